@@ -1,0 +1,18 @@
+Imports System.ComponentModel
+Imports Renvetro.Views
+
+Public Interface IEditorView
+    Inherits IObserver, IEditableView
+    Event AfterEditorInitialized(ByVal sender As Object)
+    Event IsDirtyChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Event NotifySave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Event NotifyRefresh(ByVal sender As Object, ByVal e As System.EventArgs)
+    Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
+    Event SelectionChange(ByVal sender As Object)
+    ''' <summary>
+    ''' Takes the same NavigationEventArgs that the toolbar controller's Navigate event raises, so
+    ''' it can be attached as that event's handler.
+    ''' </summary>
+    Sub OnNavigate(ByVal sender As Object, ByVal e As NavigationEventArgs)
+    Sub OnPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
+End Interface

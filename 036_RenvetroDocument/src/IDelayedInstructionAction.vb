@@ -1,0 +1,7 @@
+''' <summary>
+''' A delayed instruction that can also be executed through Go.
+''' </summary>
+Public Interface IDelayedInstructionAction
+	Inherits IDelayedInstruction
+	Sub Go()
+End Interface

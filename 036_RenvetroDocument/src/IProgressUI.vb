@@ -1,0 +1,13 @@
+Public Interface IProgressUI
+
+	Sub Init()
+
+	Sub Go()
+
+	''' <summary>
+	''' Stop is bracketed because it is a reserved Visual Basic keyword.
+	''' </summary>
+	Sub [Stop]()
+
+	Property Description As String
+End Interface

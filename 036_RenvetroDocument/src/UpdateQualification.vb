@@ -1,0 +1,41 @@
+''' <summary>
+''' Copies IsReady and Qualifiers from the reference ContentModel into matching items, and
+''' Qualifiers into matching qualifying settings. Items with no match stay as they are.
+''' </summary>
+Public Class UpdateQualification
+    Implements IDocumentAction
+
+    Public ContentModel As Renvetro.Data.ContentModel
+
+    Public Sub Run(DocumentInfo As DocumentEventArgs) Implements IDocumentAction.Run
+        For Each group As Renvetro.Data.IDataItemCollection In DocumentInfo.Document.ContentModel.Data.DataGroups
+            ' Every item must be a DataItemQualify, or the loop cast throws.
+            For Each item As Renvetro.Data.DataItemQualify In group
+                If Me.ContentModel.Data.DataGroups(group.ID).Contains(item.ID) Then
+                    Dim q As Renvetro.Data.DataItemQualify = Me.ContentModel.Data.DataGroups.Item(group.ID)(item.ID)
+                    item.IsReady = q.IsReady
+                    item.Qualifiers = q.Qualifiers
+                    item.Save()
+                    q = Nothing
+                End If
+            Next
+        Next
+
+        For Each Group As Renvetro.Data.ISettingItemCollection In DocumentInfo.Document.ContentModel.Data.SettingGroups
+            For Each Item As Renvetro.Data.SettingItem In Group
+                ' Only qualifying settings take qualifiers; other settings are skipped.
+                If TypeOf Item Is Renvetro.Data.SettingItemQualify Then
+                    Dim g As Renvetro.Data.ISettingItemCollection = Me.ContentModel.Data.SettingGroups.Item(Group.ID)
+                    ' Settings missing from the reference group keep their current qualifiers.
+                    If g.Contains(Item.ID) Then
+                        Dim i As Renvetro.Data.SettingItemQualify = g.Item(Item.ID)
+                        CType(Item, Renvetro.Data.SettingItemQualify).Qualifiers = i.Qualifiers
+                        Item.Save()
+                        i = Nothing
+                    End If
+                    g = Nothing
+                End If
+            Next
+        Next
+    End Sub
+End Class

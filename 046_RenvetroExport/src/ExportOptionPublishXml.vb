@@ -1,0 +1,164 @@
+Imports System.ComponentModel
+Imports Renvetro.Data
+Imports Renvetro.Document
+Imports Renvetro.Document.Fenbetix
+Imports System.Xml
+
+''' <summary>
+''' Export option that saves the publish XML for the selected outline items, or the whole
+''' outline, to one file.
+''' </summary>
+Public Class ExportOptionPublishXml
+    Implements IExportOption
+
+#Region " Fields and Properties "
+
+    Private WithEvents SelectFileStep As SelectFile
+    Private WithEvents FinishExport As FinishExport
+
+    Private WithEvents DocSelection As DocumentSelection
+    Private _Key As String = "PublishXml"
+    Private _Description As String = "Creates publish xml for internal use only."
+    Private _Name As String = "Publish Xml"
+    Private _WizardSteps As Wizard.SimpleWizardSteps
+    Private _Document As IPlanDocument
+    Private _Outline As IOutlineNodeCollection
+
+    Public Property Key() As String Implements export.IExportOption.Key
+        Get
+            Return _Key
+        End Get
+        Set(ByVal value As String)
+            _Key = value
+        End Set
+    End Property
+
+    Public Property Description() As String Implements export.IExportOption.Description
+        Get
+            Return _Description
+        End Get
+        Set(ByVal value As String)
+            _Description = value
+        End Set
+    End Property
+
+    Public Property Name() As String Implements export.IExportOption.Name
+        Get
+            Return _Name
+        End Get
+        Set(ByVal value As String)
+            _Name = value
+        End Set
+    End Property
+
+    Public Property WizardSteps() As Wizard.IWizardSteps Implements export.IExportOption.WizardSteps
+        Get
+            If _WizardSteps Is Nothing Then
+                _WizardSteps = GetWizard()
+            End If
+            Return _WizardSteps
+        End Get
+        Set(ByVal value As Wizard.IWizardSteps)
+            Throw New ApplicationException()
+        End Set
+    End Property
+
+#End Region
+
+#Region " Get the Wizard "
+    Private Function GetWizard() As Wizard.SimpleWizardSteps
+        Dim Wizard As New Renvetro.Wizard.SimpleWizardSteps
+        DocSelection = New DocumentSelection
+        DocSelection.Init(_Document, _Outline)
+        Wizard.Add(DocSelection)
+
+        SelectFileStep = New SelectFile
+        ' The default file name is the plan title plus ".xml", for example "Budget.xml".
+        SelectFileStep.DefaultFilename = GetDocumentTitle(_Document) & ".xml"
+        SelectFileStep.SaveFileDialog.DefaultExt = ".xml"
+        SelectFileStep.SaveFileDialog.Filter = "Publish Xml File (*.xml)|*.xml"
+        Wizard.Add(SelectFileStep)
+
+        FinishExport = New FinishExport
+        Wizard.Add(FinishExport)
+        Return Wizard
+    End Function
+#End Region
+
+    Public Function GetDocumentTitle(ByVal Document As IDocument) As String
+        ' Only a Nothing title falls back to "My Document". An empty title gives a file name
+        ' of just ".xml".
+        Dim DocTitle As String = CType(Document.ContentModel.Data.SettingGroups("PlanSettings")("Title"), NameValueItem).Value
+        If DocTitle Is Nothing Then Return "My Document"
+        Return DocTitle
+
+    End Function
+
+    Public Overrides Function ToString() As String
+        Return _Name
+    End Function
+
+    Public Property Document() As IDocument Implements export.IExportOption.Document
+        Get
+            Return _Document
+        End Get
+        Set(ByVal value As IDocument)
+            _Document = CType(value, IPlanDocument)
+            _WizardSteps = Nothing
+        End Set
+    End Property
+
+    Private Sub FinishExport_Advancing(ByVal sender As Object, ByVal CancelEventArgs As System.ComponentModel.CancelEventArgs) Handles FinishExport.Advancing
+        ' Write access is probed only when the file already exists. Opening with FileMode.Open
+        ' neither creates nor changes the file.
+        If My.Computer.FileSystem.FileExists(SelectFileStep.SelectedFile) Then
+            Try
+                'Try to open the file with write access. If this fails, it is open in another program likely.
+                Dim TestStream As New IO.FileStream(SelectFileStep.SelectedFile, IO.FileMode.Open, IO.FileAccess.Write)
+                TestStream.Close()
+                TestStream = Nothing
+            Catch ex As Exception
+                MessageBox.Show("Cannot export to the file: '" & SelectFileStep.SelectedFile & "'. Check that you have permissions to the path and that the file is not currently in use.", "Cannot write to file", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                ' Stops the advance so CreatePublishXml is not reached for a file that cannot
+                ' be written.
+                CancelEventArgs.Cancel = True
+                Exit Sub
+            End Try
+        End If
+        ' IIf evaluates both arguments. Nothing stands for the whole outline.
+        CreatePublishXml(SelectFileStep.SelectedFile, FinishExport.ViewAfterExport, CType(IIf(DocSelection.AllItems, Nothing, DocSelection.SelectedItems), IOutlineNodeCollection))
+    End Sub
+
+    Private Sub CreatePublishXml(ByVal Filename As String, ByVal View As Boolean, ByVal SelectedItems As IOutlineNodeCollection)
+        Dim Xml As XmlDocument
+
+        If SelectedItems Is Nothing Then
+            Xml = Renvetro.PrintPlan.Helper.GetPublishXml(_Document, _Outline)
+        Else
+            Xml = Renvetro.PrintPlan.Helper.GetPublishXml(_Document, SelectedItems)
+        End If
+        ' Replaces any existing file. Exceptions from Save are not caught here and leave this
+        ' handler.
+        Xml.Save(Filename)
+        If View Then
+            ' A failure to open the saved file is only reported, because the XML is already
+            ' written.
+            Try
+                Process.Start(Filename)
+            Catch ex As Exception
+                MessageBox.Show("The export successfully completed but the file could not be opened automatically. Please open the resulting file manually in the appropriate application." & Environment.NewLine & Environment.NewLine & "Details: " & ex.Message, "Error viewing file")
+            End Try
+        End If
+    End Sub
+
+    Public Property Outline() As IOutlineNodeCollection Implements export.IExportOption.Outline
+        Get
+            Return _Outline
+        End Get
+        Set(ByVal value As IOutlineNodeCollection)
+            ' Clears the cached steps so the next read rebuilds them with this outline.
+            _Outline = value
+            _WizardSteps = Nothing
+        End Set
+    End Property
+End Class

@@ -1,0 +1,78 @@
+namespace RENVETRO.Core.Mvvm;
+
+using System.Collections.Generic;
+using Prism.Regions;
+using RENVETRO.Services.Interfaces.TabService;
+
+/// <summary>
+/// Base for tabbed screens: reads the device Id and mode from navigation and loads the tab list for
+/// the navigated view.
+/// </summary>
+public class TabbedViewModelBase : RegionViewModelBase
+{
+    private readonly ITabStructureProvider _tabStructureProvider;
+    private int _selectedTabIndex;
+    private int _deviceId;
+    private string _viewMode;
+
+    public TabbedViewModelBase(ITabStructureProvider tabStructureProvider)
+    {
+        this._tabStructureProvider = tabStructureProvider;
+
+        this.Initialize();
+    }
+
+    public IReadOnlyList<TabDefinition> TabDefinitions { get; private set; }
+
+    public int SelectedTabIndex
+    {
+        get => this._selectedTabIndex;
+        set => this.SetProperty(ref this._selectedTabIndex, value);
+    }
+
+    public int DeviceId
+    {
+        get => this._deviceId;
+        private set => this.SetProperty(ref this._deviceId, value);
+    }
+
+    public string ViewMode
+    {
+        get => this._viewMode;
+        private set => this.SetProperty(ref this._viewMode, value);
+    }
+
+    public override void OnNavigatedTo(NavigationContext navigationContext)
+    {
+        base.OnNavigatedTo(navigationContext);
+
+        // Missing parameters give the type defaults, 0 for Id and null for Mode.
+        this.DeviceId = navigationContext.Parameters.GetValue<int>("Id");
+        this.ViewMode = navigationContext.Parameters.GetValue<string>("Mode");
+
+        // The raw navigation URI string is the key for the tab structure, so it must match the
+        // name the provider expects.
+        var viewModelName = navigationContext.Uri.OriginalString;
+
+        this.TabDefinitions = this._tabStructureProvider.GetTabStructure(viewModelName);
+        // TabDefinitions has no notifying setter, so the change is raised by hand for bound tab
+        // controls.
+        this.RaisePropertyChanged(nameof(this.TabDefinitions));
+    }
+
+    public override void OnNavigatedFrom(NavigationContext navigationContext)
+    {
+        // The view model destroys itself when navigated away from, so it must not be reused on a
+        // later navigation.
+        this.Destroy();
+    }
+
+    protected override void DefineCommands()
+    {
+        base.DefineCommands();
+    }
+
+    protected override void DefineEvents()
+    {
+    }
+}

@@ -1,0 +1,23 @@
+Option Strict On
+''' <summary>
+''' Values are spaced into numbered groups. New members need explicit numbers to keep the existing
+''' values.
+''' </summary>
+<CLSCompliant(True)> _
+Public Enum UpdateDataItemAction
+    Unknown
+    Save
+    Remove
+    BeginEdit
+    CancelEdit
+    AddHandlerNotifyFactChanged = 10
+    RemoveHandlerNotifyFactChanged = 11
+    SaveIfPresent = 21
+
+    AddToCache = 30
+    RemoveFromCache = 31
+
+    SaveOptimized = 101
+
+    RefreshFromDataStore = 200
+End Enum

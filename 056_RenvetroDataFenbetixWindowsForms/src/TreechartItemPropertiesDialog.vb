@@ -1,0 +1,45 @@
+Public Class TreechartItemPropertiesDialog
+    Implements IPropertiesDialog
+
+    Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.Close()
+    End Sub
+
+    Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
+        Me.DialogResult = DialogResult.Cancel
+        Me.Close()
+    End Sub
+
+    Private _item As PlanItem
+    Public Property Item() As Renvetro.Data.PlanItem Implements IPropertiesDialog.Item
+        Get
+            Return _item
+        End Get
+        Set(ByVal value As Renvetro.Data.PlanItem)
+            _item = value
+            ' Throws InvalidCastException for any item that is not a TreeChartItem; on Nothing the
+            ' control keeps its previous item.
+            TreechartItemProperties1.Item = CType(_item, Renvetro.Data.Fenbetix.TreeChartItem)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Reached only through IPropertiesDialog; shows the form modally without an explicit owner.
+    ''' </summary>
+    Private Function ShowDialog() As System.Windows.Forms.DialogResult Implements IPropertiesDialog.ShowDialog
+        Return MyBase.ShowDialog()
+    End Function
+    ''' <summary>
+    ''' Kept in the embedded control's public field.
+    ''' </summary>
+    Public Property InternalCommands() As Renvetro.Views.CommandCollection Implements IPropertiesDialog.InternalCommands
+        Get
+            Return Me.TreechartItemProperties1.InternalCommands
+        End Get
+        Set(ByVal value As Renvetro.Views.CommandCollection)
+            Me.TreechartItemProperties1.InternalCommands = value
+        End Set
+    End Property
+
+End Class

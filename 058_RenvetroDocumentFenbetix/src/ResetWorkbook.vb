@@ -1,0 +1,6 @@
+''' <summary>
+''' Document action that holds no state of its own.
+''' </summary>
+Public Class ResetWorkbook
+    Implements IDocumentAction
+End Class

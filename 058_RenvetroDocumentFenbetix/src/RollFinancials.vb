@@ -1,0 +1,2 @@
+Imports Renvetro.Data.Fenbetix
+Imports Renvetro.Fact

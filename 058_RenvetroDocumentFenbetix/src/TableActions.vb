@@ -1,0 +1,3 @@
+Option Explicit On
+
+Imports Renvetro.Data.Fenbetix

@@ -1,0 +1,21 @@
+''' <summary>
+''' Names a trigger group by ID. The collection indexer looks up the group with this ID.
+''' </summary>
+Public Class TriggerGroupEnum
+    Private _groupID As String
+
+    Public Sub New(ByVal groupID As String)
+        _groupID = groupID
+    End Sub
+
+    Public Property ID() As String
+        Get
+            Dim triggerGroupId As String = _groupID
+            Return triggerGroupId
+        End Get
+        Set(ByVal Value As String)
+            _groupID = Value
+        End Set
+    End Property
+
+End Class

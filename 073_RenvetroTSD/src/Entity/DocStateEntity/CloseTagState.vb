@@ -1,0 +1,30 @@
+Namespace Entity.DocStateEntity
+<Serializable()> _
+Public Class CloseTagState
+    Inherits DocStateBase
+    ''' <summary>
+    ''' Shared by all instances; the MatchRules setter replaces the list for every CloseTagState.
+    ''' </summary>
+    Private Shared _MatchRules As New System.Collections.Generic.List(Of StateMatchRule)
+    Public Sub New(ByVal MatchContent As String)
+        MyBase.New(MatchContent)
+    End Sub
+    Shared Sub New()
+        ' After a close tag, a closing tag start is tried first, then an opening tag, then text.
+        _MatchRules.Add(New StateMatchRule(GetType(StartCloseTagState)))
+        _MatchRules.Add(New StateMatchRule(GetType(OpenTagState)))
+        _MatchRules.Add(New StateMatchRule(GetType(ContentState)))
+    End Sub
+    Public Overrides Property MatchRules() As System.Collections.Generic.List(Of StateMatchRule)
+        Get
+            Return _MatchRules
+        End Get
+        Set(ByVal value As System.Collections.Generic.List(Of StateMatchRule))
+            _MatchRules = value
+        End Set
+    End Property
+    Public Overrides Function Accept(ByVal visitor As Interfaces.IDocStateVisitor) As Boolean
+        Return visitor.visitCloseTagState(Me)
+    End Function
+End Class
+End Namespace

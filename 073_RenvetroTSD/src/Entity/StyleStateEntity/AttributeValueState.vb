@@ -1,0 +1,52 @@
+Namespace Entity.StyleStateEntity
+<Serializable()> Public Class AttributeValueState
+    Inherits StyleStateBase
+
+
+#Region " Properties "
+    ''' <summary>
+    ''' Shared by all instances; the setter swaps the list for every instance.
+    ''' </summary>
+    Private Shared _MatchRules As List(Of StateMatchRule)
+
+#End Region
+
+#Region " Construction "
+    ''' <summary>
+    ''' The first rule that matches wins, so terminators are tried before another value. If
+    ''' AttributeValueState moved up, it could swallow a close sequence, delimiter or block close.
+    ''' </summary>
+    Shared Sub New()
+        _MatchRules = New List(Of StateMatchRule)
+        _MatchRules.Add(New StateMatchRule(GetType(AttributeCloseSequenceState)))
+        _MatchRules.Add(New StateMatchRule(GetType(AttributeListDelimeterState)))
+        _MatchRules.Add(New StateMatchRule(GetType(CloseAttributeBlockState)))
+        _MatchRules.Add(New StateMatchRule(GetType(AttributeValueState)))
+    End Sub
+
+
+    Sub New(ByVal MatchContent As String)
+        MyBase.New(MatchContent)
+    End Sub
+#End Region
+
+#Region " Methods and Functions "
+
+
+    Public Overrides Property MatchRules() As System.Collections.Generic.List(Of Renvetro.TSD.Entity.StateMatchRule)
+        Get
+            Return _MatchRules
+        End Get
+        Set(ByVal value As System.Collections.Generic.List(Of Renvetro.TSD.Entity.StateMatchRule))
+            _MatchRules = value
+        End Set
+    End Property
+
+    Public Overrides Function Accept(ByVal visitor As Interfaces.IStyleStateVisitor) As Boolean
+        Return visitor.visitAttributeValueState(Me)
+    End Function
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,51 @@
+Namespace Entity.StyleStateEntity
+<Serializable()> Public Class StartStyleDocumentState
+    Inherits StyleStateBase
+
+
+#Region " Properties "
+    ''' <summary>
+    ''' Shared by all instances; the setter swaps the list for every instance.
+    ''' </summary>
+    Private Shared _MatchRules As List(Of StateMatchRule)
+
+#End Region
+
+#Region " Construction "
+    ''' <summary>
+    ''' A full style document starts with a selector. ClassNameState and StyleTagNameState are tried
+    ''' before ClassedTagNameState, so their patterns get first claim.
+    ''' </summary>
+    Shared Sub New()
+        _MatchRules = New List(Of StateMatchRule)
+        _MatchRules.Add(New StateMatchRule(GetType(ClassNameState)))
+        _MatchRules.Add(New StateMatchRule(GetType(StyleTagNameState)))
+        _MatchRules.Add(New StateMatchRule(GetType(ClassedTagNameState)))
+    End Sub
+
+    Sub New(ByVal MatchContent As String)
+        MyBase.New(MatchContent)
+    End Sub
+
+#End Region
+
+#Region " Methods and Functions "
+
+
+    Public Overrides Property MatchRules() As System.Collections.Generic.List(Of Renvetro.TSD.Entity.StateMatchRule)
+        Get
+            Return _MatchRules
+        End Get
+        Set(ByVal value As System.Collections.Generic.List(Of Renvetro.TSD.Entity.StateMatchRule))
+            _MatchRules = value
+        End Set
+    End Property
+
+    Public Overrides Function Accept(ByVal visitor As Interfaces.IStyleStateVisitor) As Boolean
+        Return visitor.visitStartStyleDocumentState(Me)
+    End Function
+
+#End Region
+
+End Class
+End Namespace

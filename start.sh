@@ -1,0 +1,21 @@
+#!/usr/bin/env bash
+# Starts one of the programs under Mono by name: main, launcher, resources, samples.
+# Build first (./test.sh builds everything). Starts Xvfb where DISPLAY is unset.
+set -u
+cd "$(dirname "$0")"
+name=${1:-main}; shift || true
+case "$name" in
+  main)      exe=007_Renvetro/src/bin/Debug/Renvetro.exe ;;
+  launcher)  exe=014_RenvetroLauncher/src/bin/Debug/Renvetro.Launcher.exe ;;
+  resources) exe=002_RenvetroBppenu11AppResources/src/bin/Debug/Renvetro.Bppenu11.AppResources.exe ;;
+  samples)   exe=029_RenvetroBppenu11SampleBrowser/src/bin/Debug/Renvetro.Bppenu11.SampleBrowser.exe ;;
+  *) echo "usage: $0 main|launcher|resources|samples [arguments]" >&2; exit 2 ;;
+esac
+[ -f "$exe" ] || { echo "$exe is not built (run ./test.sh)" >&2; exit 1; }
+if [ -z "${DISPLAY:-}" ]; then
+  Xvfb :98 -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+  trap "kill $! 2>/dev/null" EXIT
+  export DISPLAY=:98
+  sleep 1
+fi
+MONO_IOMAP=all mono "$exe" "$@"

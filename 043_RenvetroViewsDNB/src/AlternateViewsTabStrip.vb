@@ -14,7 +14,7 @@ Public Class AlternateViewsTabStrip
 
 #Region "Events from Subject"
 
-    Public Sub NotifyAfterViewDisplayed(ByVal sender As Object, ByVal e As DisplayEventArgs)
+    Public Sub NotifyAfterViewDisplayed(ByVal sender As Object, ByVal e As DisplayEventArgs) Implements IAlternateViewNavigator.NotifyAfterViewDisplayed
         If e.AlternateView Is Nothing Then
             CurrentView = Nothing
         Else

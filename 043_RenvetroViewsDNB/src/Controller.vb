@@ -18,7 +18,7 @@ Public Class Controller
     ''' </summary>
     Dim IgnoreNotify As Boolean = False
 
-    Public Sub NotifyAfterViewDisplayed(ByVal sender As Object, ByVal e As DisplayEventArgs)
+    Public Sub NotifyAfterViewDisplayed(ByVal sender As Object, ByVal e As DisplayEventArgs) Implements IAlternateViewNavigator.NotifyAfterViewDisplayed
         If Not IgnoreNotify Then
             If e.AlternateView Is Nothing Then
                 CurrentView = Nothing

@@ -9,6 +9,7 @@ Public Interface IEditorView
     Event NotifyRefresh(ByVal sender As Object, ByVal e As System.EventArgs)
     Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
     Event SelectionChange(ByVal sender As Object)
+    Property IsDirty() As Boolean
     ''' <summary>
     ''' Takes the same NavigationEventArgs that the toolbar controller's Navigate event raises, so
     ''' it can be attached as that event's handler.

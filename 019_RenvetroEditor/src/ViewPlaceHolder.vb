@@ -71,6 +71,14 @@ Public Class ViewPlaceHolder : Inherits UserControl : Implements IEditorView
     End Property
 
     ''' <summary>
+    ''' Shows the given XML: it is written to TempXMLFile and the browser opens that file.
+    ''' </summary>
+    Public Sub Display(ByVal xml As String)
+        My.Computer.FileSystem.WriteAllText(TempXMLFile, xml, False)
+        WebBrowser1.Navigate(TempXMLFile)
+    End Sub
+
+    ''' <summary>
     ''' Once the page has loaded, the temp file is no longer needed. The next read of TempXMLFile
     ''' makes a fresh name.
     ''' </summary>
@@ -102,7 +110,7 @@ Public Class ViewPlaceHolder : Inherits UserControl : Implements IEditorView
         End Set
     End Property
 
-    Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs)
+    Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements IEditorView.NavigationHandler
         RaiseEvent Navigate(Sender, EventArgs)
     End Sub
 

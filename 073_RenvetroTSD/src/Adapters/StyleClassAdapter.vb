@@ -276,7 +276,7 @@ Namespace Adapters
 
                             Case "font-weight"
                                 If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.FontSize.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
+                                    _DocStyle.FontBold.Value = (a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue.StartsWith("bold") OrElse Val(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue) >= 600)
                                 End If
 
                             Case "font"
@@ -297,7 +297,7 @@ Namespace Adapters
                                 End If
 
                                 If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.FontSize.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
+                                    _DocStyle.FontBold.Value = (a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue.StartsWith("bold") OrElse Val(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue) >= 600)
                                 End If
 
                             ' Margins read only values the interpreter typed as Weight. A value

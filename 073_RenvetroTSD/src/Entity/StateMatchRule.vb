@@ -68,7 +68,7 @@ Namespace Entity
         ElseIf iDocumentType Is GetType(ClassNameState) Then
             MatchRule = StateMatchRules.Style_Class_Name
         End If
-        IDocumentType = iDocumentType
+        Me.IDocumentType = iDocumentType
 
     End Sub
 

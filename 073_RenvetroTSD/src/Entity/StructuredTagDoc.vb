@@ -57,7 +57,7 @@ Public Class StructuredTagDoc
     End Sub
 
     Sub New(ByVal corpus As String, ByVal docStyle As Entity.DocStyleEntity.DocStyle, ByVal styleClass As List(Of Entity.StyleClassEntity.StyleClass))
-        MyBase.New(corpus)
+        MyBase.New(corpus, docStyle, styleClass)
         _DocTreeTagInterpreter = New Renvetro.TSD.Interpreter.DocTreeTagInterpreter(DocTagInterpreter, docStyle)
     End Sub
 

@@ -22,5 +22,10 @@ Namespace Entity.DocTagEntity
             End Get
         End Property
 
+        'Group tags have no visit of their own
+        Public Overrides Function Accept(ByVal visitor As Interfaces.IDocTagVisitor) As Object
+            Return Nothing
+        End Function
+
     End Class
 End Namespace

@@ -18,6 +18,9 @@ Public MustInherit Class DocTag
     ''' </summary>
     Private _Style As New DocStyleEntity.DocStyle
     Private _MatchContent As Collection.DocStateCollection
+    Private _SingletonTag As Boolean
+    Private _Value As String = ""
+    Protected _IsTopLevelGroup As Boolean
     Public MustOverride Function Accept(ByVal visitor As Interfaces.IDocTagVisitor) As Object
     Public Overridable Property TagResolveStrategy() As Interfaces.ITagResolveStrategy
         Get
@@ -67,6 +70,39 @@ Public MustInherit Class DocTag
         _MatchContent = New Collection.DocStateCollection
         _MatchContent.Add(MatchContent)
     End Sub
+    Public Overridable ReadOnly Property TagGroupType() As DocTagGroupType
+        Get
+            Return DocTagGroupType.None
+        End Get
+    End Property
+    'A singleton tag has no separate closing part
+    Public Property SingletonTag() As Boolean
+        Get
+            Return _SingletonTag
+        End Get
+        Set(ByVal value As Boolean)
+            _SingletonTag = value
+        End Set
+    End Property
+    'Raw stored value of the tag
+    Public Property Value() As String
+        Get
+            Return _Value
+        End Get
+        Set(ByVal value As String)
+            _Value = value
+        End Set
+    End Property
+    'The tag written back as markup from the content of its states
+    Public Overridable ReadOnly Property AsTagString() As String
+        Get
+            Dim tag As New System.Text.StringBuilder
+            For Each docState As Interfaces.IDocState In DocStates
+                tag.Append(docState.MatchContent)
+            Next
+            Return tag.ToString
+        End Get
+    End Property
     Public Sub Add(ByVal docState As Interfaces.IDocState)
         _MatchContent.Add(docState)
     End Sub

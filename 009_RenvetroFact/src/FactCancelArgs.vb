@@ -90,5 +90,8 @@ Public Enum FactChangedAction
     Save
     Remove
     Add
+    Refresh
+    Clear
+    DataLoaded
 
 End Enum

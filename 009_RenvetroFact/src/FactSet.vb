@@ -18,21 +18,7 @@ Public Delegate Sub OnRefreshHandler(ByVal sender As Object, ByVal e As FactRefr
 ''' 
 <CLSCompliant(True)> _
 Public Interface IFact
-    Inherits ISimpleFact
-
-    Event OnRefresh As Renvetro.Fact.OnRefreshHandler
-    Event AfterRefresh As Renvetro.Fact.AfterRefreshHandler
-
-
-    Sub NotifyFactChanged(ByVal sender As Object, ByVal e As FactChangedEventArgs)
-
-    ''' <summary>
-    ''' FactGroupCollection calls this as a fact enters its cache, and calls RemoveHandlerForRefresh
-    ''' on every cached fact when that cache is set to Nothing.
-    ''' </summary>
-    Sub AddHandlerForRefresh()
-
-    Sub RemoveHandlerForRefresh()
+    Inherits IVariableFact, IRefresh, IFactChanged
 
 End Interface
 
@@ -310,7 +296,7 @@ Public Class FactGroupCollection
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Overloads Property Item(ByVal factGroup As Renvetro.Fact.FactGroupEnum) As Renvetro.Fact.IFactCollection
+    Default Public Overloads Property Item(ByVal factGroup As Renvetro.Fact.FactGroupEnum) As Renvetro.Fact.IFactCollection
         Get
             ' Goes to the string-key lookup, so an unknown group ID throws KeyNotFoundException.
             Return Me.Item(factGroup.ID)
@@ -320,7 +306,7 @@ Public Class FactGroupCollection
         End Set
     End Property
 
-    Public Overloads ReadOnly Property Item(ByVal factGroupsUnion As FactGroupsUnion) As IFactCollection
+    Default Public Overloads ReadOnly Property Item(ByVal factGroupsUnion As FactGroupsUnion) As IFactCollection
         Get
             ' ALLGROUPS is matched by reference, not by ID. A different union named "ALLGROUPS" is
             ' built like any other.
@@ -381,7 +367,7 @@ End Class
 ''' 
 <CLSCompliant(True)> _
 Public Interface IEditableFact
-    Inherits IFact, IEditableObject, INotifyPropertyChanged
+    Inherits IFact, IValue, INotifyPropertyChanged
 
     Sub Save()
 

@@ -86,6 +86,7 @@ Public Class UnionFactCollections
             ' The first match in array order wins, so the same id in a later group is not reached.
             For Each group As IFactCollection In _factGroups
                 Dim fact As IFact
+                If Not group.Contains(key) Then Continue For
 
                 fact = group(key)
                 If Not fact Is Nothing Then

@@ -42,7 +42,7 @@ Public Class UnionRuleCollections
             _RuleGroupsUnion.ID = Value
         End Set
     End Property
-    Default Public Overloads Property Item(ByVal index As Integer) As IRule
+    Default Public Overloads Property Item(ByVal index As Integer) As IRule Implements IRuleCollection.Item
         Get
             Dim start As Integer = 0
             Dim group As IRuleCollection
@@ -65,7 +65,7 @@ Public Class UnionRuleCollections
     ''' Groups are searched in order, so a key that exists in several groups resolves to the
     ''' earliest one.
     ''' </summary>
-    Default Public Overloads Property Item(ByVal key As String) As IRule
+    Default Public Overloads Property Item(ByVal key As String) As IRule Implements IRuleCollection.Item
         Get
             Dim group As IRuleCollection
             Dim FactFact As IRule

@@ -200,9 +200,12 @@ Public Class UnionTriggerCollections
             Dim triggers As ITrigger() = Nothing
             For Each tc In _triggerGroups
                 triggers = tc.Items(factId)
-                ' Returns the array from the first group that gives a non-Nothing result; triggers
-                ' from later groups are not added.
-                If ret Is Nothing Then ret = triggers
+                ' The matches of every group are joined, in group order.
+                If ret Is Nothing Then
+                    ret = triggers
+                ElseIf triggers IsNot Nothing Then
+                    ret = ret.Concat(triggers).ToArray()
+                End If
             Next
             Return ret
         End Get

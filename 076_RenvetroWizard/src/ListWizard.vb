@@ -144,7 +144,7 @@ Public Class ListWizard
 
     <System.ComponentModel.Browsable(False), _
       System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
-    Public Property Navigator() As IWizardNavigator
+    Public Property Navigator() As IWizardNavigator Implements IWizardHost.Navigator
         Get
             Return _Navigator.ParentNavigator
         End Get
@@ -202,9 +202,9 @@ Public Class ListWizard
         End Try
     End Function
 
-    Public Shadows Event Navigating As NavigateDelegate Implements Views.INavigator.Navigating
+    Public Shadows Event Navigating As NavigateDelegate Implements IWizardHost.Navigating
 
-    Public Event RemoveView As IWizardHost.RemoveViewEventHandler
+    Public Event RemoveView As IWizardHost.RemoveViewEventHandler Implements IWizardHost.RemoveView
 
     Private Sub WizardView_RemoveView(ByVal sender As Object, ByVal View As Object) Handles WizardView.RemoveView
         RaiseEvent RemoveView(sender, View)

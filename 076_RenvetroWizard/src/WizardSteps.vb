@@ -18,7 +18,7 @@ Public Class WizardSteps
 	''' children. Items that are not IStep are always eligible.
 	''' </summary>
 	Protected Function GetNextEnabledStep(ByVal SearchStep As IWizardStep, ByVal Found As Boolean, ByVal NavigatableOnly As Boolean) As IWizardStep
-		For Each item In Me
+		For Each item As IWizardStep In Me
 			If Found Then
 				If TypeOf item Is IStep Then
 					With DirectCast(item, IStep)
@@ -73,7 +73,7 @@ Public Class WizardSteps
 	''' step.
 	''' </summary>
 	Protected Function NextEnabledStepExists(ByVal SearchStep As IWizardStep, ByVal Found As Boolean, ByVal NavigatableOnly As Boolean) As Boolean
-		For Each item In Me
+		For Each item As IWizardStep In Me
 			If Found Then
 				If TypeOf item Is IStep Then
 					With DirectCast(item, IStep)
@@ -239,11 +239,11 @@ Public Class WizardSteps
 		Return GetPreviousEnabledStep(RelativeStep, RelativeStep Is Nothing, NavigatableOnly)
 	End Function
 
-	Public Function NextStepExists(ByVal CurrentStep As IWizardStep, Optional ByVal NavigatableOnly As Boolean = False) As Boolean
+	Public Function NextStepExists(ByVal CurrentStep As IWizardStep, Optional ByVal NavigatableOnly As Boolean = False) As Boolean Implements ISteps.NextStepExists
 		Return NextEnabledStepExists(CurrentStep, CurrentStep Is Nothing, NavigatableOnly)
 	End Function
 
-	Public Function PreviousStepExists(ByVal CurrentStep As IWizardStep, Optional ByVal NavigatableOnly As Boolean = False) As Boolean
+	Public Function PreviousStepExists(ByVal CurrentStep As IWizardStep, Optional ByVal NavigatableOnly As Boolean = False) As Boolean Implements ISteps.PreviousStepExists
 		Return PreviousEnabledStepExists(CurrentStep, CurrentStep Is Nothing, NavigatableOnly)
 	End Function
 
@@ -252,11 +252,11 @@ Public Class WizardSteps
 	''' wins, because keys only have to be unique within one collection. Returns Nothing when no
 	''' level has the key.
 	''' </summary>
-	Public Function GetStep(ByVal Key As String) As IWizardStep
+	Public Function GetStep(ByVal Key As String) As IWizardStep Implements ISteps.GetStep
 		If Contains(Key) Then
 			Return Me(Key)
 		Else
-			For Each item In Me
+			For Each item As IWizardStep In Me
 				If TypeOf item Is IStep Then
 					With DirectCast(item, IStep)
 						If .Children IsNot Nothing Then

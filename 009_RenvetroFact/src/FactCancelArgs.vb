@@ -93,5 +93,8 @@ Public Enum FactChangedAction
     Refresh
     Clear
     DataLoaded
+    Updated
+    Rebuilt
+    Renamed
 
 End Enum

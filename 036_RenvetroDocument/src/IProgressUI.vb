@@ -10,4 +10,6 @@ Public Interface IProgressUI
 	Sub [Stop]()
 
 	Property Description As String
+
+	ReadOnly Property InProgress As Boolean
 End Interface

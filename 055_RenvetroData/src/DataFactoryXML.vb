@@ -9,7 +9,7 @@ Public Class DataFactoryXML
 
     End Function
 
-    Public Function GetDataItemCollection(id As String, baseName As String, typeIDataItem As Type, xmlGroupElement As XmlElement) As IDataItemCollection
+    Public Overloads Function GetDataItemCollection(id As String, baseName As String, typeIDataItem As Type, xmlGroupElement As XmlElement) As IDataItemCollection
         ' A type name without an assembly is looked up only in the calling assembly and
         ' mscorlib. `1 marks the one-parameter generic. If the type is not found, Nothing
         ' results and MakeGenericType fails.

@@ -15,7 +15,7 @@ Public MustInherit Class DataItem
     Implements IEditableFact
     Implements IInvocationID
 
-    Public Event UpdateDataItem As IDataItem.UpdateDataItemHandler
+    Public Event UpdateDataItem As IDataItem.UpdateDataItemHandler Implements IDataItem.UpdateDataItem
 
     Private Event OnRefresh As Fact.OnRefreshHandler Implements Fact.IFact.OnRefresh
     Public Event AfterRefresh(ByVal sender As Object) Implements Fact.IFact.AfterRefresh
@@ -132,7 +132,7 @@ Public MustInherit Class DataItem
     End Function
 
 #Region " IDataItem Members "
-    Public Overridable Property [ID]() As String Implements IDataItem.ID
+    Public Overridable Property [ID]() As String Implements IDataItem.ID, IInvocationID.ID
         Get
             Return _id
         End Get
@@ -182,6 +182,7 @@ Public MustInherit Class DataItem
     ''' <summary>
     ''' The item is its own value; assignments are ignored.
     ''' </summary>
+    <XmlIgnore()> _
     Public Overridable Property Value() As Object Implements Fact.IVariableFact.Value
         Get
             Return Me
@@ -248,7 +249,7 @@ Public MustInherit Class DataItem
             _editing = False
         End If
     End Sub
-    Public Sub SaveOptimized() Implements IEditableFact.SaveOptimized
+    Public Sub SaveOptimized()
         Dim e As New UpdateDataItemEventArgs(Me, UpdateDataItemAction.SaveOptimized)
         OnUpdateDataItem(Me, e)
         If _editing Then
@@ -349,7 +350,7 @@ Public MustInherit Class DataItem
         End Set
     End Property
 
-    Public Property DataGroup() As Renvetro.Data.DataGroupEnum
+    Public Property DataGroup() As Renvetro.Data.DataGroupEnum Implements IDataItem.DataGroup
         Get
             Return _dataGroup
         End Get
@@ -383,12 +384,12 @@ Public MustInherit Class DataItem
         Return item
     End Function
 
-    Public Sub AddToCache() Implements IEditableFact.AddToCache
+    Public Sub AddToCache()
         Dim e As New UpdateDataItemEventArgs(Me, UpdateDataItemAction.AddToCache)
         OnUpdateDataItem(Me, e)
     End Sub
 
-    Public Sub RemoveFromCache() Implements IEditableFact.RemoveFromCache
+    Public Sub RemoveFromCache()
         Dim e As New UpdateDataItemEventArgs(Me, UpdateDataItemAction.RemoveFromCache)
         OnUpdateDataItem(Me, e)
     End Sub

@@ -170,7 +170,7 @@ Partial Public Class DataItemCollection(Of T As IDataItem) : Inherits KeyedColle
 
     Private _basename As String
 
-    Public Property BaseName() As String Implements Fact.IFactCollection.BaseName
+    Public Property BaseName() As String Implements IDataItemCollection.BaseName
         Get
             Return _basename
         End Get
@@ -204,7 +204,7 @@ Partial Public Class DataItemCollection(Of T As IDataItem) : Inherits KeyedColle
 
     Private _groupName As String
 
-    Public Property GroupName() As String Implements Fact.IFactCollection.GroupName
+    Public Property GroupName() As String Implements IDataItemCollection.GroupName
         Get
             Return _groupName
         End Get
@@ -268,6 +268,7 @@ Partial Public Class DataItemCollection(Of T As IDataItem) : Inherits KeyedColle
             Dim item As IDataItem = MyBase.Item(key)
             Me.Remove(key)
             Me.OnRaiseChangedEvents(Nothing, item, Fact.FactChangedAction.Clear)
+            Return True
         End If
 
     End Function
@@ -493,21 +494,25 @@ Partial Public Class DataItemCollection(Of T As IDataItem) : Inherits KeyedColle
 
     Private Overloads Function Add(ByVal key As String) As IFact _
         Implements IFactCollection.Add
-        Return Add1()
+        Return Add1(key)
     End Function
 
-    Private ReadOnly Property IFactCollection_Item(ByVal index As Integer) As IFact _
+    Private Property IFactCollection_Item(ByVal index As Integer) As IFact _
         Implements IFactCollection.Item
         Get
             Return MyBase.Item(index)
         End Get
+        Set(ByVal value As IFact)
+        End Set
     End Property
 
-    Private ReadOnly Property IFactCollection_Item(ByVal key As String) As IFact _
+    Private Property IFactCollection_Item(ByVal key As String) As IFact _
         Implements IFactCollection.Item
         Get
             Return MyBase.Item(key)
         End Get
+        Set(ByVal value As IFact)
+        End Set
     End Property
 
     ''' <summary>
@@ -569,7 +574,7 @@ Partial Public Class DataItemCollection(Of T As IDataItem) : Inherits KeyedColle
 #Region " DIRTY"
 
     Private _isDirty As Boolean
-    Public Property IsDirty() As Boolean Implements IFactCollection.IsDirty
+    Public Property IsDirty() As Boolean Implements IDataItemCollection.IsDirty
         Get
             Return _isDirty
         End Get

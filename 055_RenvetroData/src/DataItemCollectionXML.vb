@@ -12,7 +12,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 	Private Event ListChanged As System.ComponentModel.ListChangedEventHandler Implements System.ComponentModel.IBindingList.ListChanged
 
 	Public Event FactChanged(ByVal obj As Object, ByVal e As Renvetro.Fact.FactChangedEventArgs) Implements Renvetro.Fact.IFactCollection.FactChanged
-	Public Event BeforeMergeItem As IDataItemCollection.MergeItemEventHandler
+	Public Event BeforeMergeItem As IDataItemCollection.MergeItemEventHandler Implements IDataItemCollection.BeforeMergeItem
 
 	''' <summary>
 	''' One shared Reset instance with index -1 is raised on every Clear, telling bound controls
@@ -91,7 +91,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 		_internalCollection = New XMLKeyedCollection(Of T)(e, baseName)
 	End Sub
 
-	Public Overridable Property BaseName() As String Implements Renvetro.Fact.ISimpleFact.ID
+	Public Overridable Property BaseName() As String Implements IDataItemCollection.BaseName
 		Get
 			Return _baseName
 		End Get
@@ -100,7 +100,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 		End Set
 	End Property
 
-	Public Overridable Property GroupName() As String Implements ISimpleFact.Group
+	Public Overridable Property GroupName() As String Implements IDataItemCollection.GroupName
 		Get
 			Return _groupName
 		End Get
@@ -113,7 +113,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 	''' Every fetch stamps the item with this collection's data group and rewires its update
 	''' handler, so items read out always report back here.
 	''' </summary>
-	Public Overridable Property Item(ByVal index As Integer) As IDataItem
+	Public Overridable Property Item(ByVal index As Integer) As IDataItem Implements IDataItemCollection.Item
 		Get
 			Dim retval As IDataItem = _internalCollection(index)
 			retval.DataGroup = GetDataGroupEnum()
@@ -126,7 +126,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 		End Set
 	End Property
 
-	Public Overridable Property Item(ByVal key As String) As IDataItem Implements IFactCollection.Item
+	Public Overridable Property Item(ByVal key As String) As IDataItem Implements IDataItemCollection.Item
 		Get
 			Dim retVal As IDataItem = _internalCollection(key)
 			If retVal IsNot Nothing Then
@@ -163,7 +163,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 		' Bound lists are told first, then fact listeners get the removed item as the old
 		' value.
 		OnListChanged(New ListChangedEventArgs(ListChangedType.ItemDeleted, index))
-		RaiseChangedEvents(oldFact, Nothing, FactChangedAction.Delete)
+		RaiseChangedEvents(oldFact, Nothing, FactChangedAction.Remove)
 
 		Return retval
 	End Function
@@ -196,7 +196,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 			args.GroupID = Me.GetDataGroupEnum.ID
 
 			Try
-				' The new item's ID is used when present; on Delete only oldItem exists. With
+				' The new item's ID is used when present; on Remove only oldItem exists. With
 				' both Nothing no event is raised.
 				Dim factID As String = Nothing
 				If item IsNot Nothing Then
@@ -279,7 +279,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 		End If
 	End Sub
 
-	Public Overridable Function Serialize() As String Implements IDataItemCollection.Serialize, IFactCollection.Serialize
+	Public Overridable Function Serialize() As String Implements IDataItemCollection.Serialize
 		' 1024 is only the starting capacity; the MemoryStream grows as needed.
 		Dim Stream As System.IO.Stream = New System.IO.MemoryStream(1024)
 		Serialize(Stream)
@@ -293,7 +293,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 
 	End Function
 
-	Public Overridable Sub Serialize(ByRef stream As System.IO.Stream) Implements IDataItemCollection.Serialize, IFactCollection.Serialize
+	Public Overridable Sub Serialize(ByRef stream As System.IO.Stream) Implements IDataItemCollection.Serialize
 
 		' The writer is never closed or disposed, so the caller's stream stays open.
 		Dim writer As New System.IO.StreamWriter(stream)
@@ -345,12 +345,12 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 		End Get
 	End Property
 
-	Public Function GetEnumerator() As System.Collections.IEnumerator Implements IFactCollection.GetEnumerator, IEnumerable.GetEnumerator
+	Public Function GetEnumerator() As System.Collections.IEnumerator Implements IEnumerable.GetEnumerator
 		' The enumerator stamps each item with the data group and handlers, just as Item does.
 		Return New DataItemCollectionEnumerator(_internalCollection, AddressOf InitializeHandlers, GetDataGroupEnum)
 	End Function
 
-	Public Overridable Function Add() As IDataItem Implements IDataItemCollection.Add, IFactCollection.Add
+	Public Overridable Function Add() As IDataItem Implements IDataItemCollection.Add
 		Dim retval As IDataItem
 		Me.IsDirty = True
 		retval = _internalCollection.Add()
@@ -363,7 +363,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 		Return retval
 	End Function
 
-	Public Overridable Function Add(ByVal key As String) As IDataItem Implements IDataItemCollection.Add, IFactCollection.Add
+	Public Overridable Function Add(ByVal key As String) As IDataItem Implements IDataItemCollection.Add
 		Dim retval As IDataItem = _internalCollection.Add(key)
 		InitializeHandlers(retval)
 		OnListChanged(New ListChangedEventArgs(ListChangedType.ItemAdded, Me.Count - 1))
@@ -371,7 +371,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 		Return retval
 	End Function
 
-	Public Overridable Property ID() As String Implements IInvocationID.ID
+	Public Overridable Property ID() As String Implements IFactCollection.ID
 		Get
 			Return _ID
 		End Get
@@ -477,7 +477,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 		Dim index As Integer = _internalCollection.GetIndex(value)
 		_internalCollection.Remove(value)
 		OnListChanged(New ListChangedEventArgs(ListChangedType.ItemDeleted, index))
-		RaiseChangedEvents(DirectCast(value, IFact), Nothing, FactChangedAction.Delete)
+		RaiseChangedEvents(DirectCast(value, IFact), Nothing, FactChangedAction.Remove)
 	End Sub
 
 	Private Sub System_Collections_IList_RemoveAt(ByVal index As Integer) Implements System.Collections.IList.RemoveAt
@@ -688,7 +688,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 
 #Region " IsDirty "
 
-	Public Property IsDirty() As Boolean
+	Public Property IsDirty() As Boolean Implements IDataItemCollection.IsDirty
 
 		Get
 			Return _isdirty

@@ -121,7 +121,7 @@ Public Class DataItemQualify
     ''' because the fresh copy's ID stays Nothing.
     ''' </summary>
     <XmlIgnore()> _
-    Public Overrides Property [ID]() As String
+    Public Overrides Property [ID]() As String Implements Expert.IRule.ID
         Get
             Return MyBase.ID
         End Get

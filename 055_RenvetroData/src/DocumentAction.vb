@@ -10,12 +10,26 @@ Public Enum DocumentAction
     '      Some opject model outside the application.
 
     AfterOpen = 1
+    ''' <summary>
+    ''' A workbook document has loaded its content.
+    ''' </summary>
+    AfterLoad = 2
 
     BeforeSave = 10
     AfterSave = 20
 
     BeforeClose = 30
     AfterClose = 31
+
+    ''' <summary>
+    ''' The workbook document's own notices: before and after save and close, and when its
+    ''' formulas need recalculating.
+    ''' </summary>
+    DocumentSave = 40
+    DocumentSaved = 41
+    DocumentClose = 42
+    DocumentClosed = 43
+    DocumentNeedsReCalc = 44
 
 
     AfterOpenDocument = 50

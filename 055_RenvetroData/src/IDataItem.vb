@@ -8,7 +8,13 @@ Imports System.Xml.Schema
 ''' </summary>
 <CLSCompliant(True)> _
 Public Interface IDataItem
-    Inherits Renvetro.Fact.IEditableFact, System.ICloneable
+    Inherits Renvetro.Fact.IEditableFact, System.ICloneable, IDataElement
+
+    ReadOnly Property LongID() As String
+
+    Sub SaveIfPresent()
+
+    Event UpdateDataItem As UpdateDataItemHandler
 
     Function Serialize() As String
     Sub Serialize(ByRef stream As System.IO.Stream)

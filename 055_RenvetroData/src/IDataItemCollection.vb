@@ -7,6 +7,13 @@ Imports Renvetro.Fact
 Public Interface IDataItemCollection
     Inherits ICollection, IFactCollection
 
+    Property BaseName() As String
+    Property GroupName() As String
+    Property IsDirty() As Boolean
+
+    Default Shadows Property Item(ByVal index As Integer) As IDataItem
+    Default Shadows Property Item(ByVal key As String) As IDataItem
+
 #Region "Persist"
 
     ''' <summary>
@@ -31,9 +38,11 @@ Public Interface IDataItemCollection
     Overloads Sub Merge(ByVal dataItem As IDataItem)
 
     ''' <summary>
-    ''' Handler type for merge events; no event using it is declared here.
+    ''' Handler type for merge events.
     ''' </summary>
     Delegate Sub MergeItemEventHandler(ByVal sender As Object, ByVal e As MergeItemEventArgs)
+
+    Event BeforeMergeItem As MergeItemEventHandler
 
 #End Region
 

@@ -7,6 +7,20 @@ Imports Renvetro.Fact
 Public Interface IOutlineNode
     Inherits IFact, ISetRelation(Of IOutlineNode)
 
+    Property Title() As String
+    Property Tag() As Object
+    Property Nodes() As IOutlineNodeCollection
+    Property DataGroup() As DataGroupEnum
+    Property DataItemType() As System.Type
+    Property RelationNode() As RelationNode
+    Property IsQualified() As Boolean
+    ReadOnly Property LongID() As String
+    Property Parent() As IOutlineNode
+    Property Checked() As Boolean
+    Property RootOutline() As IOutlineNodeCollection
+    Property CleanTitle() As String
+    Property OutlineNumber() As String
+
     Function GetDataItem() As IDataItem
     Sub CheckAll()
     Sub UnCheckAll()

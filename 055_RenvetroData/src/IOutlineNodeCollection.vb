@@ -30,6 +30,8 @@ Public Interface IOutlineNodeCollection
     Sub OnEndUpdate(ByVal sender As Object)
     Property ID As String
 
+    Property Factory() As IOutlineFactory
+
     Sub Add(ByVal item As IOutlineNode)
     Function Add(ByVal key As String, ByVal title As String, ByVal dataGroup As DataGroupEnum) As IOutlineNode
     Function Add(ByVal dataItem As IDataItem) As IOutlineNode

@@ -11,5 +11,8 @@ Public Interface ISettingItemCollection
 
     Overloads Function Add(ByVal name As String, ByVal value As Object) As SettingItem
 
+    Default Shadows Property Item(ByVal index As Integer) As SettingItem
+    Default Shadows Property Item(ByVal key As String) As SettingItem
+
 
 End Interface

@@ -11,6 +11,19 @@ Public MustInherit Class NameValueItem
     Private _originalData As String
     Private _editing As Boolean
 
+    Protected Sub New()
+        MyBase.New()
+    End Sub
+
+    ''' <summary>
+    ''' The name is the item's ID.
+    ''' </summary>
+    Protected Sub New(ByVal name As String, ByVal value As Object)
+        MyBase.New()
+        Me.ID = name
+        Me.Value = value
+    End Sub
+
     Public Overrides Sub NotifyFactChanged(ByVal sender As Object, ByVal e As Fact.FactChangedEventArgs)
         MyBase.NotifyFactChanged(sender, e)
     End Sub

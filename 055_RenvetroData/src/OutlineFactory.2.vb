@@ -447,7 +447,7 @@ End Class
 ''' Tree view variant of the factory. Every refresh, manual or automatic, keeps each node's
 ''' expanded state by node ID.
 ''' </summary>
-Public Class OutlineFactoryTreeview(Of T As OutlineTreeNode)
+Public Class OutlineFactoryTreeview(Of T As {OutlineTreeNode, New})
     Inherits OutlineFactoryBase(Of T)
 
     Public Sub New(ByVal contentModel As ContentModel, ByVal relationNodes As IRelationNodeCollection, ByVal outlineNodes As TreeNodeCollection, ByVal qualifierFacts As Object)

@@ -48,7 +48,7 @@ Public Class OutlineFactory(Of T As OutlineNode)
             Case OutlineFactoryAction.AfterNodeAdded
 
                 ' The node must be a Data.OutlineNode, or the cast throws.
-                With CType(e.Node, Data.OutlineNode)
+                With CType(e.Node, Renvetro.Data.OutlineNode)
                     .FactIDs = .Qualifiers.GetFactIDs(.ActionServiceHandler)
                     .IsQualified = .Qualifiers.Evaluate(.ActionServiceHandler)
                 End With

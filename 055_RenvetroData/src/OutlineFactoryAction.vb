@@ -27,4 +27,5 @@ Public Enum OutlineFactoryAction
     BeforeAutoRefresh = 10
 
     BeforeNodeRemoved = 15
+    NodeRemoved
 End Enum

@@ -5,7 +5,7 @@ Imports Renvetro.Fact
 Imports System.Windows.Forms
 Imports System.Collections.Generic
 Imports System.ComponentModel.Design
-Partial Public Class OutlineFactoryTreeview2(Of T As {OutlineTreeNode})
+Partial Public Class OutlineFactoryTreeview2(Of T As {OutlineTreeNode, New})
   Inherits OutlineFactoryBase(Of T)
 
 

@@ -40,7 +40,7 @@ Partial Public Class OutlineNode
     Public Event AfterRefresh(ByVal sender As Object) _
         Implements Renvetro.Fact.IFact.AfterRefresh
 
-    Public Event OnRefresh(ByVal sender As Object) _
+    Public Event OnRefresh As Renvetro.Fact.OnRefreshHandler _
         Implements Renvetro.Fact.IFact.OnRefresh
 
 #End Region
@@ -74,7 +74,7 @@ Partial Public Class OutlineNode
 
 #Region "Properties"
 
-    Public Overridable Property ID As String Implements IOutlineNode.ID
+    Public Overridable Property ID As String Implements IOutlineNode.ID, Renvetro.Fact.IInvocationID.ID
         Set(value As String)
             _id = value
             RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("ID"))
@@ -253,8 +253,7 @@ Partial Public Class OutlineNode
 
     End Sub
 
-    Public Sub OnAfterRefresh(ByVal sender As Object) _
-        Implements Renvetro.Fact.IFact.OnAfterRefresh
+    Public Sub OnAfterRefresh(ByVal sender As Object)
 
         ' The event is raised with this node as sender, not the sender passed in.
         RaiseEvent AfterRefresh(Me)
@@ -282,7 +281,7 @@ Partial Public Class OutlineNode
 
     <XmlIgnore()> _
     Public Property FactIDs As Dictionary(Of String, ParseLongID) _
-        Implements IOutlineNodeQualifiersCache.FactIDs
+        Implements IOutlineNodeQualifiersCache.FactIDs, Renvetro.Fact.IInvocationID.FactIDs
 
         Set(value As Dictionary(Of String, ParseLongID))
             _qualifierIDs = value
@@ -314,7 +313,7 @@ Partial Public Class OutlineNode
     Public Sub RemoveHandlerForRefresh() Implements Renvetro.Fact.IFact.RemoveHandlerForRefresh
     End Sub
 
-    Public Property Value As Object
+    Public Property Value As Object Implements Renvetro.Fact.ISimpleFact.Value
         Set(value As Object)
             'The value is just the outline node
         End Set

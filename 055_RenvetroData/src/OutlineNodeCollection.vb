@@ -147,7 +147,7 @@ Public Class OutlineNodeCollection(Of T As OutlineNode)
             Return _internalTreeNodes.Count
         End Get
     End Property
-    Public Overrides Sub Clear()
+    Public Overrides Sub Clear() Implements System.Collections.IList.Clear
         _internalTreeNodes.Clear()
     End Sub
     ''' <summary>
@@ -324,7 +324,12 @@ Public Class OutlineNodeCollection(Of T As OutlineNode)
         ' Matches by ID through the base class, not by reference. A value that is not a T throws
         ' InvalidCastException.
         Dim item As T = value
-        Return MyBase.Contains(item.ID)
+        Return Me.Contains(item.ID)
+    End Function
+
+    Private Overloads Function Add(ByVal value As Object) As Integer Implements System.Collections.IList.Add
+        Me.Add(DirectCast(value, T))
+        Return _internalTreeNodes.IndexOf(DirectCast(value, T))
     End Function
 
     Overloads Function IndexOf(ByVal value As Object) As Integer Implements System.Collections.IList.IndexOf

@@ -397,7 +397,7 @@ Imports Renvetro.Fact
     ' Gets or sets OutlineNode factory for this collection
     ' </summary>
     ' <remarks></remarks>
-    Friend Property Factory() As IOutlineFactory
+    Friend Property Factory() As IOutlineFactory Implements IOutlineNodeCollection.Factory
         Get
             Return _factory
         End Get

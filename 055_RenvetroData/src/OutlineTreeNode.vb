@@ -56,7 +56,7 @@ Public Class OutlineTreeNode
     ''' ID is stored as the TreeNode Name. Changing it also changes the key the owning
     ''' TreeNodeCollection finds the node by.
     ''' </summary>
-    Public Overridable Property ID() As String Implements IOutlineNode.ID
+    Public Overridable Property ID() As String Implements IOutlineNode.ID, IInvocationID.ID
         Get
             Return Name
         End Get
@@ -90,7 +90,7 @@ Public Class OutlineTreeNode
         End Set
     End Property
 
-    Public Property RelationNode() As RelationNode
+    Public Property RelationNode() As RelationNode Implements IOutlineNode.RelationNode
         Get
             Return _relationNode
         End Get
@@ -165,7 +165,7 @@ Public Class OutlineTreeNode
         Me._relationNode.RemoveChild(GetRelationNode(child))
     End Sub
 
-    Public Sub NotifyFactChanged(ByVal sender As Object, ByVal e As Renvetro.Fact.FactChangedEventArgs) Implements Renvetro.Fact.IFactChanged.NotifyChanges
+    Public Sub NotifyFactChanged(ByVal sender As Object, ByVal e As Renvetro.Fact.FactChangedEventArgs) Implements Renvetro.Fact.IFactChanged.NotifyFactChanged
         ' Change notifications for other facts are ignored.
         If CType(e.Item, ISimpleFact).ID <> Me.ID Then Return
 
@@ -199,17 +199,17 @@ Public Class OutlineTreeNode
     End Property
 
 #Region "Events declarations"
-    Public Event AfterRefresh As Renvetro.Fact.AfterRefreshHandler Implements Renvetro.Fact.IFactChanged.AfterRefresh
-    Public Event OnRefresh As Renvetro.Fact.OnRefreshHandler Implements Renvetro.Fact.IFactChanged.OnRefresh
+    Public Event AfterRefresh As Renvetro.Fact.AfterRefreshHandler Implements Renvetro.Fact.IRefresh.AfterRefresh
+    Public Event OnRefresh As Renvetro.Fact.OnRefreshHandler Implements Renvetro.Fact.IRefresh.OnRefresh
 #End Region
 
 #Region "Event Handlers "
 
-    Public Sub AddHandlerForRefresh() Implements Renvetro.Fact.IFactChanged.AddHandlerForRefresh
+    Public Sub AddHandlerForRefresh() Implements Renvetro.Fact.IRefresh.AddHandlerForRefresh
 
     End Sub
 
-    Public Sub RemoveHandlerForRefresh() Implements Renvetro.Fact.IFactChanged.RemoveHandlerForRefresh
+    Public Sub RemoveHandlerForRefresh() Implements Renvetro.Fact.IRefresh.RemoveHandlerForRefresh
 
     End Sub
 
@@ -218,7 +218,7 @@ Public Class OutlineTreeNode
     ''' <summary>
     ''' The node itself is the value; assignments are discarded.
     ''' </summary>
-    Public Property Value() As Object Implements Renvetro.Fact.IInvocationID.Value
+    Public Property Value() As Object Implements Renvetro.Fact.ISimpleFact.Value
         Get
             Return Me
         End Get
@@ -230,7 +230,7 @@ Public Class OutlineTreeNode
     ''' Gives "group/ID" when a data group is set, else the bare ID. For example, group "sec"
     ''' and ID "12" give "sec/12", the same shape RelationNode.LongID parses.
     ''' </summary>
-    Public ReadOnly Property LongID() As String Implements Renvetro.Fact.ISimpleFact.LongID
+    Public ReadOnly Property LongID() As String Implements IOutlineNode.LongID
         Get
             If Me.DataGroup Is Nothing Then
                 Return Me.ID
@@ -277,7 +277,7 @@ Public Class OutlineTreeNode
     Private Sub UnCheckAll() Implements IOutlineNode.UnCheckAll
         Me.Checked = False
 
-        If Not Me.Nodes Is Nothing Then Me.Nodes.CheckAll()
+        If Not Me.Nodes Is Nothing Then Me.Nodes.UnCheckAll()
     End Sub
 
     ''' <summary>
@@ -332,6 +332,15 @@ Public Class OutlineTreeNode
         End Set
     End Property
 
+    ''' <summary>
+    ''' The node is visited before its children, and PopSection follows them.
+    ''' </summary>
+    Public Sub Accept(ByVal visitor As IVisitor) Implements IOutlineNode.Accept
+        visitor.Visit(Me)
+        If Not Me.Nodes Is Nothing AndAlso Me.Nodes.Count > 0 Then Me.Nodes.Accept(visitor)
+        visitor.PopSection(Me)
+    End Sub
+
     Private Function Serialize() As String Implements IOutlineNode.Serialize
         Dim stream As IO.Stream
         stream = New System.IO.MemoryStream(1024)
@@ -351,10 +360,11 @@ Public Class OutlineTreeNode
             .IsQualified = Me.IsQualified
             .Checked = Me.Checked
             .CleanTitle = Me.CleanTitle
-            If Not .Nodes Is Nothing AndAlso .Nodes.Count > 0 Then
-                .Nodes = Me.Nodes.CopyAsOutlineNodeCollection()
+            If Not Me.Nodes Is Nothing AndAlso Me.Nodes.Count > 0 Then
+                .Nodes = CObj(Me.Nodes).CopyAsOutlineNodeCollection()
             End If
         End With
+        OutlineNode.Serialize(stream)
     End Sub
 
 End Class

@@ -66,7 +66,7 @@ Public Class RelationNode
         Me.GroupID = groupID
     End Sub
 
-    Public Property ID() As String Implements ISimpleFact.ID
+    Public Property ID() As String Implements IInvocationID.ID
         Get
             Return _id
         End Get

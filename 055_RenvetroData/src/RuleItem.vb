@@ -52,7 +52,7 @@ Public Class RuleItem
     ''' The handler reports its outcome through args.Result, which is returned to the caller.
     ''' </summary>
     Public Function Remove() As Boolean Implements IDataItem.Remove
-        Dim args As New Data.UpdateDataItemEventArgs(Me, Data.UpdateDataItemAction.Remove)
+        Dim args As New Renvetro.Data.UpdateDataItemEventArgs(Me, Renvetro.Data.UpdateDataItemAction.Remove)
         RaiseEvent UpdateDataItem(Me, args)
         Return args.Result
     End Function
@@ -61,21 +61,39 @@ Public Class RuleItem
     ''' Raises the same event with the Save action, and no result is read back.
     ''' </summary>
     Public Sub Save() Implements IDataItem.Save
-        Dim args As New Data.UpdateDataItemEventArgs(Me, Data.UpdateDataItemAction.Save)
+        Dim args As New Renvetro.Data.UpdateDataItemEventArgs(Me, Renvetro.Data.UpdateDataItemAction.Save)
         RaiseEvent UpdateDataItem(Me, args)
     End Sub
+
+    ''' <summary>
+    ''' Raises the same event with the SaveIfPresent action.
+    ''' </summary>
+    Public Sub SaveIfPresent() Implements IDataItem.SaveIfPresent
+        Dim args As New Renvetro.Data.UpdateDataItemEventArgs(Me, Renvetro.Data.UpdateDataItemAction.SaveIfPresent)
+        RaiseEvent UpdateDataItem(Me, args)
+    End Sub
+
+    ''' <summary>
+    ''' "group/ID" when a data group is set, else the bare ID.
+    ''' </summary>
+    Public ReadOnly Property LongID() As String Implements IDataItem.LongID
+        Get
+            If _dataGroup Is Nothing Then Return MyBase.ID
+            Return String.Concat(_dataGroup.ID, "/", MyBase.ID)
+        End Get
+    End Property
 
     Public Sub AddHandlerForRefresh() Implements Fact.IRefresh.AddHandlerForRefresh
 
     End Sub
 
-    Public Event AfterRefresh(ByVal sender As Object, ByVal e As Renvetro.Fact.FactChangedEventArgs) Implements Renvetro.Fact.IRefresh.AfterRefresh
+    Public Event AfterRefresh As Renvetro.Fact.AfterRefreshHandler Implements Renvetro.Fact.IRefresh.AfterRefresh
 
     Public Sub NotifyFactChanged(ByVal sender As Object, ByVal e As Renvetro.Fact.FactChangedEventArgs) Implements Renvetro.Fact.IFactChanged.NotifyFactChanged
 
     End Sub
 
-    Public Event OnRefresh(ByVal sender As Object, ByVal e As Renvetro.Fact.FactChangedEventArgs) Implements Renvetro.Fact.IRefresh.OnRefresh
+    Public Event OnRefresh As Renvetro.Fact.OnRefreshHandler Implements Renvetro.Fact.IRefresh.OnRefresh
 
     Public Sub RemoveHandlerForRefresh() Implements Renvetro.Fact.IRefresh.RemoveHandlerForRefresh
 

@@ -1,4 +1,4 @@
-Imports Renvetro.Expert.IRuleCollection
+Imports Renvetro.Expert
 ''' <summary>
 ''' A collection of RuleItem objects exposed as an IRuleCollection. Each member forwards to the
 ''' base collection, so items fetched here still get the data group and handlers.

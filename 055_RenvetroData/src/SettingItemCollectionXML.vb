@@ -33,7 +33,7 @@ Public Class SettingItemCollectionXML(Of T As {SettingItem})
     ''' <summary>
     ''' Shadows the base indexer to return SettingItem instead of the base item type.
     ''' </summary>
-    Public Shadows Property Item(ByVal index As Integer) As SettingItem
+    Public Shadows Property Item(ByVal index As Integer) As SettingItem Implements ISettingItemCollection.Item
         Get
             Return DirectCast(MyBase.Item(index), SettingItem)
         End Get
@@ -42,7 +42,7 @@ Public Class SettingItemCollectionXML(Of T As {SettingItem})
         End Set
     End Property
 
-    Public Shadows Property Item(ByVal key As String) As SettingItem
+    Public Shadows Property Item(ByVal key As String) As SettingItem Implements ISettingItemCollection.Item
         Get
             Return DirectCast(MyBase.Item(key), SettingItem)
         End Get

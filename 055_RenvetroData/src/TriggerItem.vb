@@ -76,6 +76,24 @@ Public Class TriggerItem : Inherits Renvetro.Expert.Trigger : Implements IDataIt
         RaiseEvent UpdateDataItem(Me, ua)
     End Sub
 
+    ''' <summary>
+    ''' Raises the same event with the SaveIfPresent action.
+    ''' </summary>
+    Public Sub SaveIfPresent() Implements IDataItem.SaveIfPresent
+        Dim ua As New UpdateDataItemEventArgs(Me, UpdateDataItemAction.SaveIfPresent)
+        RaiseEvent UpdateDataItem(Me, ua)
+    End Sub
+
+    ''' <summary>
+    ''' "group/ID" when a data group is set, else the bare ID.
+    ''' </summary>
+    Public ReadOnly Property LongID() As String Implements IDataItem.LongID
+        Get
+            If _dataGroup Is Nothing Then Return Me.ID
+            Return String.Concat(_dataGroup.ID, "/", Me.ID)
+        End Get
+    End Property
+
 #End Region
 
 #Region " IFact Interface "
@@ -111,15 +129,15 @@ Public Class TriggerItem : Inherits Renvetro.Expert.Trigger : Implements IDataIt
         End Set
     End Property
 
-    Public Sub BeginEdit() Implements Fact.IFact.BeginEdit
+    Public Sub BeginEdit() Implements Fact.IEditableFact.BeginEdit
 
     End Sub
 
-    Public Sub CancelEdit() Implements Fact.IFact.CancelEdit
+    Public Sub CancelEdit() Implements Fact.IEditableFact.CancelEdit
 
     End Sub
 
-    Public Sub EndEdit() Implements Fact.IFact.EndEdit
+    Public Sub EndEdit() Implements Fact.IEditableFact.EndEdit
 
     End Sub
 

@@ -56,13 +56,13 @@ Public Class TriggerItemCollectionXML
 	''' array is empty. A factId containing a double quote makes the XPath invalid, and
 	''' SelectNodes then throws.
 	''' </summary>
-	Private ReadOnly Property Item(ByVal factId As String) As Renvetro.Expert.ITrigger() Implements Renvetro.Expert.ITriggerCollection.Item
+	Private ReadOnly Property Item(ByVal factId As String) As Renvetro.Expert.ITrigger() Implements Renvetro.Expert.ITriggerCollection.Items
 		Get
 			Return GetItems("./Trigger[@FactID = """ & factId & """]")
 		End Get
 	End Property
 
-	Private ReadOnly Property Item(ByVal factId As String, ByVal factGroup As String) As Renvetro.Expert.ITrigger() Implements Renvetro.Expert.ITriggerCollection.Item
+	Private ReadOnly Property Item(ByVal factId As String, ByVal factGroup As String) As Renvetro.Expert.ITrigger() Implements Renvetro.Expert.ITriggerCollection.Items
 		Get
 			' Both FactGroup and FactID must match.
 			Return GetItems("./Trigger[@FactGroup  = """ & factGroup & """ and @FactID = """ & factId & """]")

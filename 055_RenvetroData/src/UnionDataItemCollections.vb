@@ -4,7 +4,7 @@ Imports Renvetro.Fact
 ''' Presents several data groups as one item collection and forwards each group's FactChanged
 ''' notices as its own. Items are held by the member groups.
 ''' </summary>
-Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
+Partial Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
     Implements IDataItemCollection, IFactCollection
 
     Public Event FactChanged As IFactCollection.FactChangedHandler Implements IFactCollection.FactChanged
@@ -75,11 +75,11 @@ Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
 
     End Sub
 
-    Public Function Add() As IDataItem Implements IDataItemCollection.Add, IFactCollection.Add
+    Public Function Add() As IDataItem Implements IDataItemCollection.Add
         Throw New InvalidOperationException("Not implemented")
     End Function
 
-    Public Function Add(key As String) As IDataItem Implements IDataItemCollection.Add, IFactCollection.Add
+    Public Function Add(key As String) As IDataItem Implements IDataItemCollection.Add
         Throw New InvalidOperationException("Not implemented")
     End Function
 
@@ -104,7 +104,7 @@ Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
         End Set
     End Property
 
-    Public Property ID As String Implements IDataItemCollection.ID, IFactCollection.ID
+    Public Property ID As String Implements IFactCollection.ID
         Get
             Return _dataGroupsUnion.ID
         End Get
@@ -113,7 +113,7 @@ Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
         End Set
     End Property
 
-    Public Property Item(index As Integer) As IDataItem Implements IDataItemCollection.Item, IFactCollection.Item
+    Public Property Item(index As Integer) As IDataItem Implements IDataItemCollection.Item
         Get
             Dim precCount As Integer = 0
             For Each dataGroup In _datagroups
@@ -152,7 +152,7 @@ Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
     ''' Groups are searched in slot order and the first group containing the key wins. The same
     ''' key in a later group is hidden.
     ''' </summary>
-    Public Property Item(key As String) As IDataItem Implements IDataItemCollection.Item, IFactCollection.Item
+    Public Property Item(key As String) As IDataItem Implements IDataItemCollection.Item
         Get
             Dim mydic As IDataItemCollection
 
@@ -196,7 +196,7 @@ Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
         Return False
     End Function
 
-    Public Sub Save(ByRef item As IDataItem) Implements IDataItemCollection.Save, IFactCollection.Save
+    Public Sub Save(ByRef item As IDataItem) Implements IDataItemCollection.Save
         Throw New InvalidOperationException("Not implemented")
     End Sub
 
@@ -217,7 +217,7 @@ Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
     ''' Recomputed on each call as the sum of the group counts. For example, groups of 3 and 2
     ''' items give 5.
     ''' </summary>
-    Public ReadOnly Property Count() As Integer Implements IDataItemCollection.Count, IFactCollection.Count
+    Public ReadOnly Property Count() As Integer Implements IDataItemCollection.Count
         Get
             Dim n As Integer = 0
             Dim ditemcollection As IDataItemCollection
@@ -257,7 +257,7 @@ Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
     ''' <summary>
     ''' True as soon as any group holds the key.
     ''' </summary>
-    Public Function Contains(ByVal key As String) As Boolean Implements IDataItemCollection.Contains, IFactCollection.Contains
+    Public Function Contains(ByVal key As String) As Boolean Implements IFactCollection.Contains
 
         Dim mydic As IDataItemCollection
         For Each vdic_i In _datagroups
@@ -360,9 +360,9 @@ Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
 
             If _useFactChangedEvent = True Then
 
-                If e.Action = FactChangedAction.Added Or _
-                   e.Action = FactChangedAction.Removed Or _
-                   e.Action = FactChangedAction.Changed Then
+                If e.Action = FactChangedAction.Add Or _
+                   e.Action = FactChangedAction.Remove Or _
+                   e.Action = FactChangedAction.Save Then
 
                     Try
                         Dim delg As IFactCollection.FactChangedHandler

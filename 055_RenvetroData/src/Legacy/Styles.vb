@@ -83,21 +83,21 @@ Namespace Legacy
         ''' Builds one StyleItem per legacy style, in list order. Alignment, Number, and the
         ''' pattern's Fill and background colour are not carried over.
         ''' </summary>
-        Public Function CreateNewStyles() As Data.Styles.StyleCollection
+        Public Function CreateNewStyles() As Renvetro.Data.Styles.StyleCollection
 
-            Dim newStyles As Data.Styles.StyleCollection = New Data.Styles.StyleCollection
-            Dim newStyle As Data.Styles.StyleItem
+            Dim newStyles As Renvetro.Data.Styles.StyleCollection = New Renvetro.Data.Styles.StyleCollection
+            Dim newStyle As Renvetro.Data.Styles.StyleItem
 
             For Each oldStyle As Style In Me
 
-                newStyle = New Data.Styles.StyleItem
+                newStyle = New Renvetro.Data.Styles.StyleItem
                 newStyles.Add(newStyle)
                 With newStyle
 
                     .ID = oldStyle.StyleID
 
                     If oldStyle.Font IsNot Nothing Then
-                        .Font = New Data.Styles.StyleFont(oldStyle.Font.Name, oldStyle.Font.Size, oldStyle.Font.Bold, oldStyle.Font.Italic)
+                        .Font = New Renvetro.Data.Styles.StyleFont(oldStyle.Font.Name, oldStyle.Font.Size, oldStyle.Font.Bold, oldStyle.Font.Italic)
 
                         ' Font colour 0 is skipped, so the "White" mapping for zero never reaches
                         ' ForeColor. It applies only to BackColor.
@@ -114,7 +114,7 @@ Namespace Legacy
                     ' Borders is set only when a Border element was read.
                     If oldStyle.Border IsNot Nothing Then
 
-                        .Borders = New Data.Styles.StyleBorders
+                        .Borders = New Renvetro.Data.Styles.StyleBorders
                         With .Borders
 
                             ApplyPropertiesToStyleBorder(.EdgeBottom, oldStyle.Border.Bottom)
@@ -142,24 +142,24 @@ Namespace Legacy
         ''' Legacy border widths map as 0 none, 1 thin, 2 medium. Every other value, negatives
         ''' included, becomes a thick continuous line.
         ''' </summary>
-        Private Sub ApplyPropertiesToStyleBorder(ByRef border As Data.Styles.StyleBorder, ByVal oldBorderValue As Integer)
+        Private Sub ApplyPropertiesToStyleBorder(ByRef border As Renvetro.Data.Styles.StyleBorder, ByVal oldBorderValue As Integer)
 
             Select Case oldBorderValue
                 Case 0
-                    border.LineStyle = Data.Styles.LineStyle.None
-                    border.Weight = Data.Styles.LineWeight.None
+                    border.LineStyle = Renvetro.Data.Styles.LineStyle.None
+                    border.Weight = Renvetro.Data.Styles.LineWeight.None
 
                 Case 1
-                    border.LineStyle = Data.Styles.LineStyle.Continuous
-                    border.Weight = Data.Styles.LineWeight.Thin
+                    border.LineStyle = Renvetro.Data.Styles.LineStyle.Continuous
+                    border.Weight = Renvetro.Data.Styles.LineWeight.Thin
 
                 Case 2
-                    border.LineStyle = Data.Styles.LineStyle.Continuous
-                    border.Weight = Data.Styles.LineWeight.Medium
+                    border.LineStyle = Renvetro.Data.Styles.LineStyle.Continuous
+                    border.Weight = Renvetro.Data.Styles.LineWeight.Medium
 
                 Case Else
-                    border.LineStyle = Data.Styles.LineStyle.Continuous
-                    border.Weight = Data.Styles.LineWeight.Thick
+                    border.LineStyle = Renvetro.Data.Styles.LineStyle.Continuous
+                    border.Weight = Renvetro.Data.Styles.LineWeight.Thick
 
             End Select
 

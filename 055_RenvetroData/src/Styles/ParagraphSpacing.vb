@@ -16,6 +16,20 @@ Public Enum ParagraphSpacing
     spacing30pt = 30
     spacing36pt = 36
     spacing42pt = 42
+    ''' <summary>
+    ''' The same sizes under the names the topic settings and the text editor use. They are
+    ''' left out of XML, which keeps the names above.
+    ''' </summary>
+    <XmlIgnore()> Zero = 0
+    <XmlIgnore()> Six = 6
+    <XmlIgnore()> Twelve = 12
+    <XmlIgnore()> Eighteen = 18
+    <XmlIgnore()> Twentyfour = 24
+    <XmlIgnore()> Thirty = 30
+    <XmlIgnore()> Thirtysix = 36
+    <XmlIgnore()> Fourtytwo = 42
+    <XmlIgnore()> Small = 6
+    <XmlIgnore()> Medium = 12
 End Enum
 
 End Namespace

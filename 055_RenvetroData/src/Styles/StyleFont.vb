@@ -20,6 +20,12 @@ Namespace Styles
             Me.Bold = bold
             Me.Italic = italic
         End Sub
+        ''' <summary>
+        ''' Neither bold nor italic.
+        ''' </summary>
+        Public Sub New(ByVal name As String, ByVal size As String)
+            Me.New(name, size, False, False)
+        End Sub
 
         <System.Xml.Serialization.XmlAttribute("Name")> Public Property Name() As String
             Get

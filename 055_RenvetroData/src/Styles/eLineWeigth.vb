@@ -20,6 +20,13 @@ Public Enum LineSpacing
     SingleSpacing
     OnePointFiveSpacing
     DoubleSpacing
+    ''' <summary>
+    ''' The same spacings under the names the topic settings and the text editor use; left out
+    ''' of XML.
+    ''' </summary>
+    <System.Xml.Serialization.XmlIgnore()> [Single] = SingleSpacing
+    <System.Xml.Serialization.XmlIgnore()> ThreeHalve = OnePointFiveSpacing
+    <System.Xml.Serialization.XmlIgnore()> [Double] = DoubleSpacing
 End Enum
 
 <CLSCompliant(True)> _

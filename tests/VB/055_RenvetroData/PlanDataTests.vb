@@ -1,0 +1,88 @@
+Imports System.IO
+Imports System.Xml
+Imports Renvetro.Data
+Imports Renvetro.Data.Sections
+Imports Xunit
+
+Public Class PlanDataTests
+
+    ' A plan's content model, as a plan document fills it from its XML.
+    Private Class TestModel
+        Inherits ContentModel
+
+        Public Overrides Sub NotifyDocumentCancelEvent(sender As Object, e As DocumentCancelEventArgs)
+        End Sub
+        Public Overrides Sub NotifyDocumentEvent(Sender As Object, e As DocumentEventArgs)
+        End Sub
+        Public Overrides Function OpenDocumentInfo(st As Stream) As IDocumentInfo
+            Return Nothing
+        End Function
+        Public Overrides Function OpenDocumentInfo(fileName As String) As IDocumentInfo
+            Return Nothing
+        End Function
+        Public Overrides Function OpenDocument(fileName As String, fullHydration As Boolean) As IDocument
+            Return Nothing
+        End Function
+        Public Overrides Function OpenDocument(st As Stream, fullHydration As Boolean) As IDocument
+            Return Nothing
+        End Function
+        Public Overrides Sub InitializeOutlines()
+        End Sub
+        Public Overrides Sub InitializeExpertModel()
+        End Sub
+        Public Overrides Sub NotifyAfterMerge(sender As Object, e As AfterMergeEventArgs)
+        End Sub
+    End Class
+
+    Private Const PlanXml As String = _
+        "<FenbeTix Ver=""10.0.0""><DataGroups><Sections ID=""Sections"">" & _
+        "<SectionItem ID=""PlanBody""><Title>Plan Body</Title></SectionItem>" & _
+        "<SectionItem ID=""Intro""><Title>Introduction</Title></SectionItem>" & _
+        "<SectionItem ID=""Orphan""><Title>Not in the outline</Title></SectionItem>" & _
+        "</Sections></DataGroups>" & _
+        "<Relationships ID=""Main""><RelationNode ID=""Sections/PlanBody""><RelationNode ID=""Sections/Intro""/>" & _
+        "<RelationNode ID=""Sections/Missing""/></RelationNode></Relationships></FenbeTix>"
+
+    ' Items are read from the plan XML into the outline, a title edited through the outline node
+    ' reaches both the XML and the node, and the plan is written back with it.
+    <Fact>
+    Public Sub OutlineIsBuiltFromThePlanXmlAndEditsAreWrittenBack()
+        Dim xml As New XmlDocument
+        xml.LoadXml(PlanXml)
+        Dim model As New TestModel
+        model.ExpertModel = New Renvetro.Expert.ExpertModel
+        Dim factory As New DataFactoryXML
+        model.Data.DataGroups.Add(factory.GetDataItemCollection("Sections", "SectionItem", GetType(SectionItem), _
+            CType(xml.SelectSingleNode("/FenbeTix/DataGroups/Sections"), XmlElement)))
+        Dim relations As New RelationNodeCollection
+        relations.Deserialize(CType(xml.SelectSingleNode("/FenbeTix/Relationships"), XmlElement))
+        model.Data.RelationshipGroups.Add(relations)
+
+        Dim outline As IOutlineNodeCollection = New OutlineFactory(Of OutlineNode)(model, relations, Nothing).CreateNodeCollection()
+
+        ' A relation to a missing item gives no node.
+        Assert.Equal(1, outline.Count)
+        Dim planBody As IOutlineNode = outline(0)
+        Assert.Equal("Plan Body", planBody.Title)
+        Assert.Equal(1, planBody.Nodes.Count)
+        Dim intro As IOutlineNode = planBody.Nodes(0)
+        Assert.Equal("Sections/Intro", intro.LongID)
+        Assert.Same(planBody, intro.Parent)
+
+        Dim item As SectionItem = CType(intro.GetDataItem(), SectionItem)
+        Assert.Equal("Introduction", item.Title)
+        item.Title = "Executive Summary"
+        item.Save()
+
+        Assert.Equal("Executive Summary", intro.Title)
+        Assert.Equal("Executive Summary", xml.SelectSingleNode("//SectionItem[@ID='Intro']/Title").InnerText)
+        Assert.Equal(3, xml.SelectNodes("//Sections/SectionItem").Count)
+        Assert.True(model.Data.IsDirty)
+
+        Dim written As New XmlDocument
+        written.LoadXml(model.Data.Serialize())
+        Assert.Equal(1, written.SelectNodes("/FenbeTix/DataGroups/Sections/SectionItem[Title='Executive Summary']").Count)
+        Assert.Equal("Sections/Intro", written.SelectSingleNode("/FenbeTix/RelationshipGroups/Relationships/RelationNode/RelationNode/@ID").Value)
+    End Sub
+
+End Class

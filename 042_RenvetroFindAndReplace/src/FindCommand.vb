@@ -87,6 +87,27 @@ Public Class FindCommand
 
     End Function
 
+    ''' <summary>
+    ''' Called for each node of the walk. Only items with a Text property are searched, without a
+    ''' browser. Under replace-all their matches are replaced and saved and the walk goes on;
+    ''' otherwise a match brings the node up in the host, selects the match in its browser, and
+    ''' stops the walk at this node.
+    ''' </summary>
+    Public Overrides Sub ProcessNode(ByVal node As IOutlineNode)
+        _currentNode = node
+        Dim item As Object = node.GetDataItem()
+        If item Is Nothing OrElse item.GetType.GetProperty("Text") Is Nothing Then Return
+
+        If FindTextExistsInDataItem(node) Then
+            MyBase.ProcessNode(node)
+            Dim range As mshtml.IHTMLTxtRange = GetSelectedRange(Me.WebBrowser)
+            If range IsNot Nothing Then
+                PerformFindTextSub(range, False)
+            End If
+            Me.Handled = True
+        End If
+    End Sub
+
     Private Function PerformFindTextSub(ByVal rgCurrentSelection As mshtml.IHTMLTxtRange, Optional ByVal MoveToNextWord As Boolean = True) As Boolean
         Dim findcount As Boolean = False
         Dim moved As Integer

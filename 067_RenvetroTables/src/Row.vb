@@ -97,7 +97,7 @@ Public Class Row
     ''' <summary>
     ''' Counterpart of Serialize. The helper is built around this instance.
     ''' </summary>
-    Public Sub Deserialize(serializedData As String)
+    Public Sub Deserialize(serializedData As String) Implements IRow.Deserialize
         Dim serializer As New XMLSerializerHelper(Of Row)(Me)
         serializer.Deserialize(serializedData)
     End Sub

@@ -25,7 +25,7 @@ Namespace Definitions
 
 
     Private _alternateViews As IAlternateViewCollection
-    Public Property AlernateViewGroupID() As String Implements IAlternateView.GroupID
+    Public Property AlernateViewGroupID() As String Implements IAlternateView.AlernateViewGroupID
         Get
             Return _alternateViewGroupID
         End Get
@@ -695,7 +695,7 @@ Public Overrides Function GetTableDefinitions(ByVal workbook As IWorkbook) As Ta
     End Function
 
 
-  Public Overrides Sub AdjustRowsStrategy(rangeItem As Renvetro.Data.RangeItem, ByVal rowAdjustment As Integer, tableDefinition As Renvetro.Data.IDefinition, ByVal workbook As Renvetro.Data.IWorkbook)
+  Public Overrides Sub AdjustRowsStrategy(rangeItem As Renvetro.Tables.RangeItem, ByVal rowAdjustment As Integer, tableDefinition As IDefinition, ByVal workbook As Renvetro.Tables.IWorkbook)
         Dim rngRefIns As String
         Dim rngRefDel As String
 
@@ -859,7 +859,7 @@ Public Overrides Function GetTableDefinitions(ByVal workbook As IWorkbook) As Ta
                     'ability to place freeze panes in the middle of the worksheet
                     'changes to this part of the code may intoduce regesions in the handling of the frozen rows.
                     'so perform unit tests on the freeze panes when making changes here.
-                    .FreezePane(FixedRows, FixedCols) = spreadsheetTableView.SpreadsheetModel.CurrentWorkbook.UseFreezePanes
+                    .FreezePanes(FixedRows, FixedCols) = spreadsheetTableView.SpreadsheetModel.CurrentWorkbook.UseFreezePanes
                     
 
                     .ProtectContents = False

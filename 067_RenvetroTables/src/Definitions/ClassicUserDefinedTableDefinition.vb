@@ -92,7 +92,7 @@ Namespace Definitions
                         .DisplayWorksheet = Title
                         .ProtectContents = False
                         .IsUserAdded = True
-                        .TabStop(0, 0) = False
+                        .FreezePanes(0, 0) = False
                         .ShowTabs = False
                     End With
                     ' Headings and gridlines follow the current workbook's settings, not this

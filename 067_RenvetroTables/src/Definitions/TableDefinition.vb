@@ -219,7 +219,7 @@ Namespace Definitions
         ''' Interface implementation of GetDefinitions to allow generality in table definition consumption
         ''' </summary>
         ''' <param name="workbook"></param>
-        Public Function GetDefinitions(ByVal workbook As Interfaces.IWorkbook) As Object Implements IDefinition.GetDefinitions
+        Public Function GetDefinitions(ByVal workbook As IWorkbook) As Object Implements IDefinition.GetDefinitions
 
             ' Forwards to the type-specific method so callers can work through IDefinition alone.
             Return Me.GetTableDefinitions(workbook)
@@ -230,7 +230,7 @@ Namespace Definitions
         ''' Interface implementation of SaveDefinitions to allow generality in table definition consumption
         ''' </summary>
         ''' <param name="workbook"></param>
-        Public Sub SaveDefinition(ByVal workbook As Interfaces.IWorkbook) Implements IDefinition.SaveDefinition
+        Public Sub SaveDefinition(ByVal workbook As IWorkbook) Implements IDefinition.SaveDefinition
 
             Me.SaveTableDefinition(workbook)
 
@@ -240,7 +240,7 @@ Namespace Definitions
         ''' Interface implementation of RemoveDefinitions to allow generality in table definition consumption
         ''' </summary>
         ''' <param name="workbook"></param>
-        Public Sub RemoveDefinition(ByVal workbook As Interfaces.IWorkbook) Implements IDefinition.RemoveDefinition
+        Public Sub RemoveDefinition(ByVal workbook As IWorkbook) Implements IDefinition.RemoveDefinition
 
             Me.RemoveTableDefinition(workbook)
 
@@ -253,14 +253,14 @@ Namespace Definitions
         ''' Bring this table onto the specified view
         ''' </summary>
         ''' <param name="tableView">The view to display the table on</param>
-        Public MustOverride Sub Display(ByVal tableView As Interfaces.IDisplayTable)
+        Public MustOverride Sub Display(ByVal tableView As IDisplayTable)
 
         ''' <summary>
         ''' Check for table Named Range by Name
         ''' </summary>
         ''' <param name="tableView">The view to search, if the name not fully qualified assume the ownership from this display item</param>
         ''' <param name="name">The name to search for</param>        
-        Public MustOverride Function ContainsNamedRange(ByVal tableView As Renvetro.Tables.Interfaces.IDisplayTable, ByVal name As String) As Boolean
+        Public MustOverride Function ContainsNamedRange(ByVal tableView As Renvetro.Tables.IDisplayTable, ByVal name As String) As Boolean
 
         ''' <summary>
         ''' Adjusts rows in table view
@@ -269,7 +269,7 @@ Namespace Definitions
         ''' <param name="rowAdjustment">number of rows to adjust at this time</param>
         ''' <param name="tableDefinition">The chosen strategy to adjust rows</param>
         ''' <remarks>The table defintion may enforce a reset on all the formulas</remarks>
-        Public MustOverride Sub AdjustRowsStrategy(ByVal rangeItem As Renvetro.Tables.RangeItem, ByVal rowAdjustment As Integer, ByVal tableDefinition As Renvetro.Tables.Interfaces.IDefinition, ByVal workbook As Renvetro.Tables.Interfaces.IWorkbook)
+        Public MustOverride Sub AdjustRowsStrategy(ByVal rangeItem As Renvetro.Tables.RangeItem, ByVal rowAdjustment As Integer, ByVal tableDefinition As IDefinition, ByVal workbook As Renvetro.Tables.IWorkbook)
 
 
         Public MustOverride Function ReadLastSavedID(ByVal workbook As IWorkbook) As String Implements Data.ITableLastSavedID.ReadLastSavedID
@@ -277,6 +277,8 @@ Namespace Definitions
         Public MustOverride Sub SaveTableDefinition(ByVal workbook As IWorkbook)
 
         Public MustOverride Sub RemoveTableDefinition(ByVal workbook As IWorkbook)
+
+        Public MustOverride Function GetTableDefinitions(ByVal workbook As IWorkbook) As TableDefinitions
 
 #End Region
 

@@ -11,7 +11,7 @@ Namespace Definitions
         ''' one collection. The classic collection is the one returned, with the user-defined
         ''' definitions added to it.
         ''' </summary>
-        Public Overridable Function CreateDefinitions(ByVal spreadsheetModel As Renvetro.Tables.Interfaces.ISpreadsheetModel) As TableDefinitions
+        Public Overridable Function CreateDefinitions(ByVal spreadsheetModel As Renvetro.Tables.ISpreadsheetModel) As TableDefinitions
 
             ' The new instances are used only to reach each type's GetTableDefinitions. Loading
             ' the user-defined kind creates the info sheet when it is missing.
@@ -40,7 +40,7 @@ Namespace Definitions
         ''' </summary>
         ''' <param name="spreadsheetModel">The spreadsheet model to use to load the table definitions</param>
         ''' <param name="tableDefinition">This some class that implements TableDefinition (usually declared in the child classes i.e. BusinessTableDefinition)</param>                
-        Private Function InitializeTableDefinitionsFromSpreadsheetModel(ByVal spreadsheetModel As Renvetro.Tables.Interfaces.ISpreadsheetModel, _
+        Private Function InitializeTableDefinitionsFromSpreadsheetModel(ByVal spreadsheetModel As Renvetro.Tables.ISpreadsheetModel, _
                                                                                  ByVal tableDefinition As Renvetro.Tables.Definitions.TableDefinition) As Renvetro.Tables.Definitions.TableDefinitions
 
             ' Throws when there is no model or no current workbook. Both initializers make the
@@ -62,7 +62,7 @@ Namespace Definitions
 
         End Function
 
-        Private Function InitializeUserDefinedTableDefinitionsFromSpreadsheetModel(ByVal spreadsheetModel As Renvetro.Tables.Interfaces.ISpreadsheetModel, _
+        Private Function InitializeUserDefinedTableDefinitionsFromSpreadsheetModel(ByVal spreadsheetModel As Renvetro.Tables.ISpreadsheetModel, _
                                                                                         ByVal tableDefinition As Renvetro.Tables.Definitions.TableDefinition) As Renvetro.Tables.Definitions.TableDefinitions
 
             If spreadsheetModel Is Nothing Then

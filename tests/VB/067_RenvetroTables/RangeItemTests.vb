@@ -1,0 +1,67 @@
+Imports Renvetro.Tables
+Imports Renvetro.Tables.HTML
+Imports Xunit
+
+Public Class RangeItemTests
+
+    Private Shared Function NewRange(ByVal id As String, ParamArray rows()() As Object) As RangeItem
+        Dim range As New RangeItem(id)
+        For Each values() As Object In rows
+            Dim row As Row = range.Rows.Add()
+            For Each value As Object In values
+                row.Cells.Add().Value = value
+            Next
+        Next
+        Return range
+    End Function
+
+    ' Rows are merged in by their label (a new label becomes a new last row), a total column is
+    ' summed after the months, and the block is written and read back with its numbers kept as
+    ' numbers.
+    <Fact>
+    Public Sub MergedSummedAndSerializedBlockKeepsItsValues()
+        Dim expenses As RangeItem = NewRange("db_expenses", _
+            New Object() {"Rent", 10.0, 20.0, 30.0}, _
+            New Object() {"Wages", 1.0, 2.0, 3.0})
+        Dim actuals As RangeItem = NewRange("actuals", _
+            New Object() {"Wages", 5.0, 6.0, 7.0}, _
+            New Object() {"Phone", 4.0, 4.0, 4.0})
+
+        expenses.Merge(actuals, TableRangeMergeAction.Add)
+        expenses.SumAndInsertTotalColumn(1, 3)
+
+        Dim copy As New RangeItem
+        copy.Deserialize(expenses.Serialize())
+
+        Assert.Equal(3, copy.Rows.Count)
+        Assert.Equal(New Object() {"Rent", 10.0, 20.0, 30.0, 60.0}, (From c As Cell In copy.Rows(0).Cells Select c.Value).ToArray())
+        Assert.Equal(New Object() {"Wages", 5.0, 6.0, 7.0, 18.0}, (From c As Cell In copy.Rows(1).Cells Select c.Value).ToArray())
+        Assert.Equal(New Object() {"Phone", 4.0, 4.0, 4.0, 12.0}, (From c As Cell In copy.Rows(2).Cells Select c.Value).ToArray())
+        Assert.Equal("db_expenses", copy.ID)
+    End Sub
+
+    ' A block is published as an HTML table and read back by the publishers: the shown text of
+    ' each cell, text left and numbers right, the first row's column widths, the row's style class.
+    <Fact>
+    Public Sub PublishedTableIsReadBackByThePublishers()
+        Dim sales As RangeItem = NewRange("db_sales", New Object() {"Units", 1234.5})
+        sales.Rows(0).ClassStyleID = "TableFirstRow"
+        sales.Rows(0).Cells(1).FormattedText = "1,234.50"
+        sales.Columns = New ColumnCollection
+        sales.Columns.Add().Width = 90
+        sales.Columns.Add().Width = 30
+
+        Dim published As HTMLTableModel = HTMLTableModel.CreateHTMLTableModel(HTMLTableModel.CreateHTMLTableModel(sales).Serialize())
+
+        Dim row As HTMLRow = published.Rows(0)
+        Assert.Equal("TableFirstRow", row.Class)
+        Assert.Equal(New String() {"Units", "1,234.50"}, (From c In row.Cells Select c.Text).ToArray())
+        Dim label As New HTMLInlineStyleParser(row.Cells(0).Style)
+        Dim number As New HTMLInlineStyleParser(row.Cells(1).Style)
+        Assert.Same(Renvetro.Data.Styles.AlignmentEnumClass.MiddleLeft, label.Alignment)
+        Assert.Same(Renvetro.Data.Styles.AlignmentEnumClass.MiddleRight, number.Alignment)
+        Assert.Equal(75.0, label.GetWidthValue())
+        Assert.Equal("100%", published.Width)
+    End Sub
+
+End Class

@@ -10,10 +10,4 @@ Public Interface IEditorView
     Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
     Event SelectionChange(ByVal sender As Object)
     Property IsDirty() As Boolean
-    ''' <summary>
-    ''' Takes the same NavigationEventArgs that the toolbar controller's Navigate event raises, so
-    ''' it can be attached as that event's handler.
-    ''' </summary>
-    Sub OnNavigate(ByVal sender As Object, ByVal e As NavigationEventArgs)
-    Sub OnPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
 End Interface

@@ -8,7 +8,7 @@ Public MustInherit Class CommandFactory
     Implements ICommandFactory
 
 
-    Public Function CreateDefaultCollection() As CommandCollection
+    Public Function CreateDefaultCollection() As CommandCollection Implements ICommandFactory.CreateDefaultCollection
         Dim commands As New CommandCollection
         ' The first exception ends the loading silently. The caller then gets only the
         ' commands added before it, with no error.

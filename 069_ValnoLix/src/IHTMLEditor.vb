@@ -20,4 +20,12 @@ Public Interface IHTMLEditor
 
     ReadOnly Property IsReady() As Boolean
 
+    Property Commands() As Renvetro.Views.CommandCollection
+
+    Property IsDirty() As Boolean
+
+    Property ContextMenuStrip() As ContextMenuStrip
+
+    ReadOnly Property WebBrowser() As WebBrowser
+
 End Interface

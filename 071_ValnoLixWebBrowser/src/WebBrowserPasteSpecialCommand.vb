@@ -114,8 +114,8 @@ Public Class WebBrowserPasteSpecialCommand
 
 
     Private _webBrowserCommandId As String
-    Private _webBrowser As Windows.Forms.WebBrowser
-    Public ReadOnly Property WebBrowser() As Windows.Forms.WebBrowser
+    Private _webBrowser As System.Windows.Forms.WebBrowser
+    Public ReadOnly Property WebBrowser() As System.Windows.Forms.WebBrowser
         Get
             Return _webBrowser
         End Get

@@ -60,10 +60,10 @@ Public Class WebBrowserTableDialog
     Private _editExistingTable As Boolean
     Private _tableElement As IHTMLTable
 
-    Private _webBrowser As Windows.Forms.WebBrowser
+    Private _webBrowser As System.Windows.Forms.WebBrowser
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
-        Me.DialogResult = Windows.Forms.DialogResult.OK
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
 
         If Me.EditExistingTable Then
             Me.UpdateExistingTable()
@@ -168,7 +168,7 @@ Public Class WebBrowserTableDialog
     End Sub
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
-        Me.DialogResult = Windows.Forms.DialogResult.Cancel
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Close()
     End Sub
 

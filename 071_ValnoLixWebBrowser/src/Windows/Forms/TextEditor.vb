@@ -12,14 +12,14 @@ Namespace Windows.Forms
         Implements IHTMLEditor
 
 #Region "fields"
-        Public Event Navigate As NavigateDelegate Implements IObserver.Navigate
-        Public Event Navigated(ByVal sender As IHTMLEditor) Implements IHTMLEditor.Navigated
-        Public Event SelectionChange(ByVal sender As IEditorView) Implements IEditorView.SelectionChange
-        Public Event NotifySave(ByVal sender As IEditorView, ByVal e As System.EventArgs) Implements IEditorView.NotifySave
-        Public Event IsDirtyChanged(ByVal sender As IEditorView, ByVal e As System.EventArgs) Implements IEditorView.IsDirtyChanged
-        Public Event NotifyRefresh(ByVal sender As IEditorView, ByVal e As System.EventArgs) Implements IEditorView.NotifyRefresh
+        Public Event Navigate As NavigateDelegate Implements IEditorView.Navigate
+        Public Event Navigated(ByVal sender As Object) Implements IHTMLEditor.Navigated
+        Public Event SelectionChange(ByVal sender As Object) Implements IEditorView.SelectionChange
+        Public Event NotifySave(ByVal sender As Object, ByVal e As System.EventArgs) Implements IEditorView.NotifySave
+        Public Event IsDirtyChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements IEditorView.IsDirtyChanged
+        Public Event NotifyRefresh(ByVal sender As Object, ByVal e As System.EventArgs) Implements IEditorView.NotifyRefresh
         Public Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements IEditorView.PropertyChanged
-        Public Event AfterEditorInitialized(ByVal sender As IEditorView) Implements IEditorView.AfterEditorInitialized
+        Public Event AfterEditorInitialized(ByVal sender As Object) Implements IEditorView.AfterEditorInitialized
         Private _designMode As Boolean = False
         Private WithEvents _commands As CommandCollection
         Private _isDirty As Boolean = False
@@ -216,7 +216,7 @@ Namespace Windows.Forms
 
         End Sub
 
-        Public Property DocumentText() As String
+        Public Property DocumentText() As String Implements IHTMLEditor.DocumentText
             Get
                 Return WebBrowser1.DocumentText
             End Get
@@ -309,7 +309,7 @@ Namespace Windows.Forms
             End Try
         End Sub
 
-        Public Property BodyInnerHTML() As String Implements IEditorView.BodyInnerHTML, IHTMLEditor.BodyInnerHTML
+        Public Property BodyInnerHTML() As String Implements IHTMLEditor.BodyInnerHTML
             Get
                 If (Not WebBrowser1.Document Is Nothing) AndAlso (Not WebBrowser1.Document.Body Is Nothing) Then
                     Return WebBrowser1.Document.Body.InnerHtml
@@ -415,7 +415,7 @@ Namespace Windows.Forms
             RaiseEvent SelectionChange(Me)
         End Sub
 
-        Public Overridable Sub NavigationHandler(ByVal Sender As System.Object, ByVal e As NavigationEventArgs)
+        Public Overridable Sub NavigationHandler(ByVal Sender As System.Object, ByVal e As NavigationEventArgs) Implements IEditorView.NavigationHandler
 
 
         End Sub
@@ -432,7 +432,7 @@ Namespace Windows.Forms
             InitializeComponent()
         End Sub
 
-        Public Overrides Property ContextMenuStrip() As ContextMenuStrip Implements IEditorView.ContextMenuStrip, IHTMLEditor.ContextMenuStrip
+        Public Overrides Property ContextMenuStrip() As ContextMenuStrip Implements IHTMLEditor.ContextMenuStrip
             Get
                 Return MyBase.ContextMenuStrip
             End Get
@@ -455,7 +455,7 @@ Namespace Windows.Forms
             Try
                 For Each item As ToolStripItem In _contextMenuStrip.Items
                     If Not item.Tag Is Nothing Then
-                        If Commands.Contains(item.Tag) Then
+                        If Commands.Contains(CStr(item.Tag)) Then
                             Select Case item.Tag
                                 ' Table commands are hidden when unavailable; all other tagged
                                 ' items are only disabled.
@@ -581,7 +581,7 @@ Namespace Windows.Forms
         End Sub
 
 
-        Public Property DefaultParagraphFormat() As ParagraphFormat
+        Public Property DefaultParagraphFormat() As ParagraphFormat Implements IHTMLEditor.DefaultParagraphFormat
             Get
                 Return _defaultParagraphFormat
             End Get
@@ -594,13 +594,19 @@ Namespace Windows.Forms
             RaiseEvent PropertyChanged(sender, e)
         End Sub
 
-        Public ReadOnly Property WebBrowser() As System.Windows.Forms.WebBrowser Implements IEditorView.WebBrowser, IHTMLEditor.WebBrowser
+        Public ReadOnly Property WebBrowser() As System.Windows.Forms.WebBrowser Implements IHTMLEditor.WebBrowser
             Get
                 Return Me.WebBrowser1
             End Get
         End Property
 
-        Public ReadOnly Property IsReady() As Boolean
+        Public ReadOnly Property Document() As System.Windows.Forms.HtmlDocument Implements IHTMLEditor.Document
+            Get
+                Return Me.WebBrowser1.Document
+            End Get
+        End Property
+
+        Public ReadOnly Property IsReady() As Boolean Implements IHTMLEditor.IsReady
             Get
                 ' Ready means a document with a body exists; body-level reads and writes need
                 ' this.

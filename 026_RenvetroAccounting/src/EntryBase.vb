@@ -170,6 +170,13 @@ Public Class EntryBase
     End Function
 
     ''' <summary>
+    ''' Stores the number with a period as decimal separator, as GetValue reads it.
+    ''' </summary>
+    Public Sub SetValue(ByVal d As Double)
+        Value = d.ToString(System.Globalization.CultureInfo.InvariantCulture)
+    End Sub
+
+    ''' <summary>
     ''' Value composed of month and year in the format YYYYMM
     ''' </summary>
     ''' <value>Value composed of month and year in the format YYYYMM</value>

@@ -56,6 +56,7 @@ Namespace Renvetro
             Function GetContextText(ByVal ContextId As String) As String
 
             ReadOnly Property ProductSettings() As Fact.IGetFact
+            ReadOnly Property VirtualFacts() As Fact.IGetFact
 
         End Interface
 
@@ -69,6 +70,12 @@ Namespace Renvetro
             Property ExistingDocument() As String
             Property Templates() As IList(Of Template)
             Property Mru() As FileMRUList
+            Property Filter() As String
+            Property DefaultExtension() As String
+            Property Image() As Image
+            Property HelpResources() As HelpResources
+            Property Text_New() As String
+            Property Text_Existing() As String
         End Interface
 
         Public Interface IUpgrader
@@ -136,6 +143,13 @@ Namespace Renvetro
             Inherits ComponentModel.CancelEventArgs
 
             Public Filename As String
+
+            Public Sub New()
+            End Sub
+
+            Public Sub New(ByVal Filename As String)
+                Me.Filename = Filename
+            End Sub
         End Class
 
         Public Class MenubarList

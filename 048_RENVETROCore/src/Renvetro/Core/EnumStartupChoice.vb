@@ -8,6 +8,11 @@ Namespace Renvetro.Core
         [New]
         Open
         Samples
+        NewDocument = [New]
+        ExistingDocument = Open
+        OpenDocument = Open
+        SampleBrowser = Samples
+        OpenSample = Samples
     End Enum
 
 End Namespace

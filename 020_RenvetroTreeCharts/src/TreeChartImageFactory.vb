@@ -232,7 +232,7 @@ Public Class TreeChartImageFactory
     ''' <summary>
     ''' Holds one entry per tree depth, with the index equal to the level.
     ''' </summary>
-    Private _nodeLevels As New Collections.ObjectModel.Collection(Of NodeLevelInfo)
+    Private _nodeLevels As New System.Collections.ObjectModel.Collection(Of NodeLevelInfo)
     Private _boxSpacing As Integer = 20
     Private _margin As Integer = 20
     Private _shadowOffset As Integer = 10
@@ -257,6 +257,15 @@ Public Class TreeChartImageFactory
         Set(ByVal value As Integer)
             _boxSpacing = value
         End Set
+    End Property
+    ''' <summary>
+    ''' Size of the chart drawn by the last Paint, margins included: what an image of the whole
+    ''' chart needs.
+    ''' </summary>
+    Public ReadOnly Property ChartSize() As Size
+        Get
+            Return New Size(_treeChartWidth + 2 * _margin, _treeChartHeight + 2 * _margin)
+        End Get
     End Property
     Private _font As Font
     Public Property Font() As Font
@@ -322,6 +331,7 @@ Public Class TreeChartImageFactory
         Dim nodeCount As Integer = 1
         Dim newTreechartWidth As Integer = 0
         GenerateNodeLevelInfoVerticalOrientationSub(Me._model.Nodes, 0, nodeCount, newTreechartWidth)
+        Me._treeChartWidth = newTreechartWidth
     End Sub
     ''' <summary>
     ''' Builds the indented list: one row per node in depth-first order, indented 0.75 box width per

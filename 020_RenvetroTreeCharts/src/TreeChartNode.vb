@@ -129,7 +129,7 @@ End Property
     ''' With removePreviousRelation False, a node that already has a parent also stays in its
     ''' old list, and its ParentNode then points here.
     ''' </summary>
-    Public Sub AppendChild(ByVal newChild As TreeChartNode, ByVal removePreviousRelation As Boolean)
+    Public Sub AppendChild(ByVal newChild As TreeChartNode, ByVal removePreviousRelation As Boolean) Implements ISetRelation(Of TreeChartNode).AppendChild
 
         If removePreviousRelation AndAlso Not newChild.ParentNode Is Nothing Then
             newChild.ParentNode.Nodes.Remove(newChild)
@@ -144,7 +144,7 @@ End Property
     ''' removal, so moving works within one list: in [A,B,C], B.InsertAfter(A, True) gives
     ''' [B,A,C].
     ''' </summary>
-    Public Sub InsertAfter(ByVal newNode As TreeChartNode, ByVal removePreviousRelation As Boolean)
+    Public Sub InsertAfter(ByVal newNode As TreeChartNode, ByVal removePreviousRelation As Boolean) Implements ISetRelation(Of TreeChartNode).InsertAfter
 
         If removePreviousRelation AndAlso Not newNode.ParentNode Is Nothing Then newNode.ParentNode.Nodes.Remove(newNode)
         Dim n As Integer = ParentNode.Nodes.IndexOf(Me)
@@ -152,7 +152,7 @@ End Property
         RaiseEvent Update(Me)
 
     End Sub
-    Public Sub InsertBefore(ByVal newNode As TreeChartNode, ByVal removePreviousRelation As Boolean)
+    Public Sub InsertBefore(ByVal newNode As TreeChartNode, ByVal removePreviousRelation As Boolean) Implements ISetRelation(Of TreeChartNode).InsertBefore
 
         If removePreviousRelation AndAlso Not newNode.ParentNode Is Nothing Then newNode.ParentNode.Nodes.Remove(newNode)
         Dim n As Integer = ParentNode.Nodes.IndexOf(Me)
@@ -178,7 +178,7 @@ End Property
         Remove()
     End Sub
 
-    Public Sub RemoveAllChildren()
+    Public Sub RemoveAllChildren() Implements ISetRelation(Of TreeChartNode).RemoveAllChildren
         Try
             ParentNode.Nodes.Clear()
         Catch ex As Exception
@@ -186,7 +186,7 @@ End Property
         End Try
 
     End Sub
-    Public Sub RemoveChild(ByVal childID As String, ByVal childGroupID As String)
+    Public Sub RemoveChild(ByVal childID As String, ByVal childGroupID As String) Implements ISetRelation(Of TreeChartNode).RemoveChild
         Try
             Dim child As TreeChartNode = ParentNode.Nodes.Item(childID)
 
@@ -201,7 +201,7 @@ End Property
 
     End Sub
 
-    Public Sub RemoveChild(ByVal child As TreeChartNode)
+    Public Sub RemoveChild(ByVal child As TreeChartNode) Implements ISetRelation(Of TreeChartNode).RemoveChild
         Try
             ParentNode.Nodes.Remove(child)
         Catch ex As Exception

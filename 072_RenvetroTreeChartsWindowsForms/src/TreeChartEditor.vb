@@ -4,11 +4,11 @@ Imports Renvetro.TreeCharts
 Public Partial Class TreeChartEditor
     Implements Renvetro.Editor.IEditorView, ITreeChartView
     Public Event NotifySave(ByVal sender As Object, ByVal e As System.EventArgs) Implements Renvetro.Editor.IEditorView.NotifySave
-    Public Event SelectionChange(ByVal sender As Object, ByVal e As System.EventArgs) Implements Renvetro.Editor.IEditorView.SelectionChange
+    Public Event SelectionChange(ByVal sender As Object) Implements Renvetro.Editor.IEditorView.SelectionChange
     Public Event IsDirtyChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements Renvetro.Editor.IEditorView.IsDirtyChanged
     Public Event NotifyRefresh(ByVal sender As Object, ByVal e As System.EventArgs) Implements Renvetro.Editor.IEditorView.NotifyRefresh
     Public Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements Renvetro.Editor.IEditorView.PropertyChanged
-    Public Event AfterEditorInitialized(ByVal sender As Object, ByVal e As System.EventArgs) Implements Renvetro.Editor.IEditorView.AfterEditorInitialized
+    Public Event AfterEditorInitialized(ByVal sender As Object) Implements Renvetro.Editor.IEditorView.AfterEditorInitialized
 
     Private WithEvents _model As TreeChartModel
     Private _commands As Renvetro.Views.CommandCollection
@@ -163,11 +163,11 @@ Public Partial Class TreeChartEditor
         _isDirty = True
     End Sub
 
-    Public Sub OnNavigate(ByVal sender As Object, ByVal e As Renvetro.Views.NavigationEventArgs)
+    Public Sub OnNavigate(ByVal sender As Object, ByVal e As Renvetro.Views.NavigationEventArgs) Implements Renvetro.Editor.IEditorView.OnNavigate
         RaiseEvent Navigate(sender, e)
     End Sub
 
-    Public Sub OnPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
+    Public Sub OnPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements Renvetro.Editor.IEditorView.OnPropertyChanged
         RaiseEvent PropertyChanged(sender, e)
     End Sub
 

@@ -36,7 +36,7 @@ Public Class TreeviewCommand
     ''' Only moves and delete depend on the selection. Any other id, including an unknown one,
     ''' reports enabled.
     ''' </summary>
-    Public Function Enabled() As Boolean
+    Public Function Enabled() As Boolean Implements ICommand.Enabled
         Select Case _id
             Case "demote", "promote", "moveUp", "moveDown", "delete"
                 Return MoveButtonEnabled(_id)
@@ -105,7 +105,7 @@ Public Class TreeviewCommand
     End Sub
 
     Private Sub Insert()
-        Dim ins As New Global.InsertName
+        Dim ins As New Global.Renvetro.TreeCharts.Windows.Forms.InsertName
         Select Case ins.ShowDialog
             Case System.Windows.Forms.DialogResult.Cancel
                 'do nothing
@@ -135,7 +135,7 @@ Public Class TreeviewCommand
     Private Sub Rename()
         ' A tree node must be selected. No null check is made before the lookup.
         Dim node As TreeChartNode = _model.Nodes.SelectSingleNode(_treeview.TreeView1.SelectedNode.Tag)
-        Dim ins As New Global.Rename
+        Dim ins As New Global.Renvetro.TreeCharts.Windows.Forms.Rename
         ins.TextBox1.Text = node.Title
         ins.TextBox2.Text = node.Subtitle
         Select Case ins.ShowDialog

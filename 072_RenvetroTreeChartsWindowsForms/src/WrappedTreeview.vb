@@ -24,6 +24,17 @@ Public Class WrappedTreeview
         AddHandler Load, AddressOf WrappedTreeview_Load
     End Sub
 
+    ''' <summary>
+    ''' Fills the designer's toolstrip with the editing buttons and ties them to the commands, whose
+    ''' enabled states follow the selection.
+    ''' </summary>
+    Private Sub WrappedTreeview_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        _toolStripList = CreateToolstrips(New WrappedTreeviewToolstripFactory(ToolStrip1))
+        _toolStripController = CreateToolStripController(_toolStripList)
+        If _commands IsNot Nothing Then _toolStripController.Commands = _commands
+        AddHandler SelectionChange, AddressOf _toolStripController.NotifySelectionChange
+    End Sub
+
     Public Property Model() As TreeChartModel
         Get
             Return _model

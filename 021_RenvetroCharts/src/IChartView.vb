@@ -83,6 +83,16 @@ Public Interface IChartView
 
 	Property IsTitleVisible() As Boolean
 
+	''' <summary>
+	''' The stored dimensions value, the same setting as Use3D.
+	''' </summary>
+	Property Dimensions() As ChartDimensionsEnum
+
+	''' <summary>
+	''' Panel that holds a long title above the chart.
+	''' </summary>
+	ReadOnly Property LongTitlePanel() As Panel
+
 End Interface
 
 Public Interface IDisplayChart

@@ -15,11 +15,13 @@ Namespace Definitions
 
 		Public MustOverride Sub RemoveChartDefinition(ByVal chartDefinition As ChartDefinition, ByVal workbook As Renvetro.Tables.IWorkbook)
 
+		Public MustOverride Function GetChartDefinitions(ByVal workbook As Renvetro.Tables.IWorkbook) As ChartDefinitions
+
 		Public Sub New()
 		End Sub
 
 
-		Public Function GetPublishXML() As String Implements Renvetro.Tables.Definitions.IDefinition.GetPublishXML
+		Public Function GetPublishXML() As String
 			Return Nothing
 		End Function
 

@@ -190,7 +190,7 @@ Namespace Definitions
 
 		Private _alternateViewGroupID As String
 
-		Public Property AlernateViewGroupID() As String
+		Public Property AlernateViewGroupID() As String Implements Views.AlternateViews.IAlternateView.AlernateViewGroupID
 			Get
 				Return _alternateViewGroupID
 			End Get

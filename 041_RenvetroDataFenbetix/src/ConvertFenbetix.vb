@@ -37,7 +37,7 @@ Public Class ConvertFenbetix
         _mapElementNames.Add("isModified", "IsModified")
         _mapElementNames.Add("isDone", "IsDone")
 
-        _mapElementNames.Add("qualifiers", "Qualifiers" & vbTab)
+        _mapElementNames.Add("qualifiers", "Qualifiers")
 
         _mapElementNames.Add("relationships", "Relationships")
         _mapElementNames.Add("relationNode", "RelationNode")

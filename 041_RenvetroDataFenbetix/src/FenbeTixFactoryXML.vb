@@ -246,15 +246,16 @@ Public Class FenbeTixFactoryXML
     End Function
 
     ''' <summary>
-    ''' A SettingGroups child of the root selects the generic schema. Without it, the older
-    ''' per-group layout is read.
+    ''' The older per-group layout is read when the root holds PlanSettings itself, as an old plan
+    ''' does even after it was saved with the groups seeded under SettingGroups, or has no
+    ''' SettingGroups child. Otherwise the generic schema is read.
     ''' </summary>
     Private Sub InitDefaultSettingGroups(ByVal xmlDocument As System.Xml.XmlDocument)
         ' First, try finding the OLD settings. This will correctly decide which planSettings data persistence method to use.
         Dim groupsElement As System.Xml.XmlElement
         groupsElement = GetGroupElement("SettingGroups", xmlDocument.DocumentElement, False)
 
-        If groupsElement Is Nothing Then
+        If groupsElement Is Nothing OrElse GetGroupElement("PlanSettings", xmlDocument.DocumentElement, False) IsNot Nothing Then
             ' OLD== VB6 based schema
             InitDefaultSettingGroupsOldSchema(xmlDocument)
         Else

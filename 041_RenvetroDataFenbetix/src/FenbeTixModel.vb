@@ -98,7 +98,7 @@ Public Class FenbeTixModel
     ''' </summary>
     Public Overrides Sub NotifyDocumentCancelEvent(ByVal sender As Object, ByVal e As Renvetro.Data.DocumentCancelEventArgs)
 
-        If (TypeOf e.Document Is XMLDataDocument) AndAlso e.Action = DocumentAction.Save Then
+        If (TypeOf e.Document Is XMLDataDocument) AndAlso e.Action = DocumentAction.BeforeSave Then
             Try
                 Dim doc As XMLDataDocument = CType(e.Document, XMLDataDocument)
                 'hack alert - the event addRelationshipGroup is not detected because of a bug in the code.

@@ -132,7 +132,7 @@ Public MustInherit Class DataItem
     End Function
 
 #Region " IDataItem Members "
-    Public Overridable Property [ID]() As String Implements IDataItem.ID, IInvocationID.ID
+    <XmlAttribute("ID")> Public Overridable Property [ID]() As String Implements IDataItem.ID, IInvocationID.ID
         Get
             Return _id
         End Get

@@ -22,7 +22,7 @@ Partial Public Class Product
 		End Set
 	End Property
 
-	Public ReadOnly Property Activator() As Renvetro.Core.Activation.IActivator
+	Public ReadOnly Property Activator() As Renvetro.Core.Activation.IActivator Implements IProduct.Activator
 		Get
 			' Activation, registration, reports and the other services below are deserialized
 			' again on every read.
@@ -30,13 +30,13 @@ Partial Public Class Product
 		End Get
 	End Property
 
-	Public ReadOnly Property Registration() As Renvetro.Core.Registration.IRegistration
+	Public ReadOnly Property Registration() As Renvetro.Core.Registration.IRegistration Implements IProduct.Registration
 		Get
 			Return GetObject(Of Renvetro.Core.Registration.IRegistration)("Registration.xml")
 		End Get
 	End Property
 
-	Public ReadOnly Property Reporter() As Renvetro.Core.Reports.IReporter
+	Public ReadOnly Property Reporter() As Renvetro.Core.Reports.IReporter Implements IProduct.Reporter
 		Get
 			Return GetObject(Of Renvetro.Core.Reports.IReporter)("Reports.xml")
 		End Get
@@ -48,7 +48,7 @@ Partial Public Class Product
 	''' <value></value>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public ReadOnly Property Printer() As Renvetro.Core.Print.IPrinter
+	Public ReadOnly Property Printer() As Renvetro.Core.Print.IPrinter Implements IProduct.Printer
 		Get
 			Return GetObject(Of Renvetro.Core.Print.IPrinter)("Print.xml")
 		End Get
@@ -66,13 +66,13 @@ Partial Public Class Product
 	''' <value></value>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public ReadOnly Property Review() As Renvetro.Core.Review.IReviewer
+	Public ReadOnly Property Review() As Renvetro.Core.Review.IReviewer Implements IProduct.Review
 		Get
 			Return GetObject(Of Renvetro.Core.Review.IReviewer)("Review.xml")
 		End Get
 	End Property
 
-	Public ReadOnly Property CommandFactories As CommandFactories
+	Public ReadOnly Property CommandFactories As CommandFactories Implements IProduct.CommandFactories
 		Get
 			Return GetObject(Of CommandFactories)("CommandFactories.xml")
 		End Get

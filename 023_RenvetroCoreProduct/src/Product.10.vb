@@ -6,7 +6,7 @@ Partial Public Class Product
 
 #Region "Resource Groups"
 
-	Public ReadOnly Property DocumentSetup() As Renvetro.Core.DocumentSetup.IDocumentSetup
+	Public ReadOnly Property DocumentSetup() As Renvetro.Core.DocumentSetup.IDocumentSetup Implements IProduct.DocumentSetup
 		Get
 			Return GetObject(Of Renvetro.Core.DocumentSetup.IDocumentSetup)("DocumentSetup.xml")
 		End Get
@@ -14,7 +14,7 @@ Partial Public Class Product
 
 #End Region
 #Region "Documents"
-	Public Function GetObject(Of T)(ByVal ResourceId As String, Optional ByVal XPath As String = Nothing, Optional ByVal Services As System.Collections.IDictionary = Nothing) As T
+	Public Function GetObject(Of T)(ByVal ResourceId As String, Optional ByVal XPath As String = Nothing, Optional ByVal Services As System.Collections.IDictionary = Nothing) As T Implements IResourceFactory.GetObject
 		' A Nothing XPath reads the whole resource. A missing resource throws from
 		' GetResourceXml, before the deserialization wrapper below.
 		Return GetObject(Of T)(Resources.GetResourceXml(ResourceId, XPath), Services)
@@ -34,7 +34,7 @@ Partial Public Class Product
 
 	End Function
 
-	Public Function GetObject(Of T)(ByVal Reader As System.Xml.XmlReader, Optional ByVal Services As System.Collections.IDictionary = Nothing) As T
+	Public Function GetObject(Of T)(ByVal Reader As System.Xml.XmlReader, Optional ByVal Services As System.Collections.IDictionary = Nothing) As T Implements IResourceFactory.GetObject
 		Dim ContextFactory As IFactory = GetFactory(Services)
 		Try
 			' Every deserialization failure is wrapped in an ApplicationException. This lets
@@ -89,7 +89,7 @@ Partial Public Class Product
 
 #Region "Services"
 
-	Public ReadOnly Property ProductSettings() As Renvetro.Fact.IGetFact
+	Public ReadOnly Property ProductSettings() As Renvetro.Fact.IGetFact Implements IProduct.ProductSettings
 		Get
 			' Settings are served by the same ResourceSets object, not by a copy.
 			Return ResourceSets

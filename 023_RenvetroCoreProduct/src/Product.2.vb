@@ -24,7 +24,7 @@ Partial Public Class Product
 
 #Region "Constructor"
 
-	Public Sub InitDocument(ByVal Document As Renvetro.Document.IDocument)
+	Public Sub InitDocument(ByVal Document As Renvetro.Document.IDocument) Implements IProduct.InitDocument
 		' A context holds one current document. That document is closed before the new one is
 		' stamped.
 		If Not _DocumentContext.CurrentDocument Is Nothing Then
@@ -61,7 +61,7 @@ Partial Public Class Product
 		_DocumentBindings = DocumentBindings
 	End Sub
 
-	Public Sub CloseDocument(ByVal Document As Renvetro.Document.IDocument)
+	Public Sub CloseDocument(ByVal Document As Renvetro.Document.IDocument) Implements IProduct.CloseDocument
 		If Not Document Is Nothing Then
 			' This removes the handler that GetDocumentObject added, so the document stops
 			' asking this product for seed streams.
@@ -155,7 +155,7 @@ Partial Public Class Product
 
 #End Region
 
-	Public Function GetDocument(ByVal Filename As String, Optional ByVal Context As String = "Generic") As Renvetro.Document.IDocument Implements Renvetro.Document.IDocumentCreator.GetDocument
+	Public Function GetDocument(ByVal Filename As String, Optional ByVal Context As String = "Generic") As Renvetro.Document.IDocument Implements IProduct.GetDocument
 		'We now create the observer , context and another product object for this document
 		Dim Observer As New DocumentObserver 'Document observer is used to watch for errors such as missing resources
 		' Each document gets its own new context.

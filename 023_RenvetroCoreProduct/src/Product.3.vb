@@ -3,7 +3,7 @@ Partial Public Class Product
 	''' <summary>
 	''' Returned the ContextSensitive Helptext attached to this paticular View
 	''' </summary>
-	Public Function GetContextText(ByVal ContextId As String) As String
+	Public Function GetContextText(ByVal ContextId As String) As String Implements IProduct.GetContextText
 
 		Dim Resource As String
 		Dim Path As String

@@ -8,13 +8,13 @@ Partial Public Class Product
 	''' <summary>
 	''' Import.xml and Export.xml are deserialized again on every read of these properties.
 	''' </summary>
-	Public ReadOnly Property Importer() As IImporter
+	Public ReadOnly Property Importer() As IImporter Implements IProduct.Importer
 		Get
 			Return GetObject(Of IImporter)("Import.xml")
 		End Get
 	End Property
 
-	Public ReadOnly Property Exporter() As IExporter
+	Public ReadOnly Property Exporter() As IExporter Implements IProduct.Exporter
 		Get
 			Return GetObject(Of IExporter)("Export.xml")
 		End Get

@@ -47,7 +47,7 @@ Partial Public Class Product
 		End Get
 	End Property
 
-	Public ReadOnly Property Properties() As Properties
+	Public ReadOnly Property Properties() As Properties Implements IProduct.Properties
 		Get
 			Return GetObject(Of Properties)("Properties.xml")
 		End Get

@@ -19,19 +19,19 @@ Partial Public Class Product
 		End Get
 	End Property
 
-	Public ReadOnly Property Templates() As Templates
+	Public ReadOnly Property Templates() As Templates Implements IProduct.Templates
 		Get
 			Return GetObject(Of Templates)("Templates.xml")
 		End Get
 	End Property
 
-	Public ReadOnly Property Cultures() As Cultures
+	Public ReadOnly Property Cultures() As Cultures Implements IProduct.Cultures
 		Get
 			Return GetObject(Of Cultures)("Cultures.xml")
 		End Get
 	End Property
 
-	Public ReadOnly Property ToolbarList() As ToolbarList
+	Public ReadOnly Property ToolbarList() As ToolbarList Implements IProduct.ToolbarList
 		Get
 			Return GetObject(Of ToolbarList)("Toolbar.xml")
 		End Get
@@ -46,7 +46,7 @@ Partial Public Class Product
 	''' <value></value>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public ReadOnly Property DefaultRules() As System.Collections.Generic.Dictionary(Of String, IRuleCollection)
+	Public ReadOnly Property DefaultRules() As System.Collections.Generic.Dictionary(Of String, IRuleCollection) Implements IProduct.DefaultRules
 		Get
 
 			Dim Document As New System.Xml.XmlDocument
@@ -118,7 +118,7 @@ Partial Public Class Product
 		End Get
 	End Property
 
-	Public ReadOnly Property DefaultTriggers() As Dictionary(Of String, ITriggerCollection)
+	Public ReadOnly Property DefaultTriggers() As Dictionary(Of String, ITriggerCollection) Implements IProduct.DefaultTriggers
 		Get
 
 			Dim Document As New System.Xml.XmlDocument
@@ -154,13 +154,13 @@ Partial Public Class Product
 		End Get
 	End Property
 
-	Public ReadOnly Property Conversion() As Renvetro.Document.IDocumentAction
+	Public ReadOnly Property Conversion() As Renvetro.Document.IDocumentAction Implements IProduct.Conversion
 		Get
 			Return GetObject(Of Renvetro.Document.IDocumentAction)("Conversion.xml")
 		End Get
 	End Property
 
-	Private Function GetDocumentServices(ByVal Document As IDocument) As Renvetro.ServiceLocator.IServiceLocator
+	Private Function GetDocumentServices(ByVal Document As Renvetro.Document.IDocument) As Renvetro.ServiceLocator.IServiceLocator
 		' These services are scoped to the document. AddContext puts them in front of the base
 		' locators.
 		Dim DocumentServices As New Renvetro.ServiceLocator.ServiceLocator
@@ -170,7 +170,7 @@ Partial Public Class Product
 	End Function
 
 
-	Public Function GetDocumentObject(ByVal Extension As String) As IDocument Implements IDocumentCreator.GetDocumentObject
+	Public Function GetDocumentObject(ByVal Extension As String) As Renvetro.Document.IDocument Implements IProduct.GetDocumentObject
 
 
 		Dim Path As String
@@ -192,7 +192,7 @@ Partial Public Class Product
 		End Try
 		'With the ResourceSet selected create a factory
 		Dim Factory As IFactory = Me.GetFactory
-		Dim Document As IDocument = Factory.GetObject(Reader)
+		Dim Document As Renvetro.Document.IDocument = Factory.GetObject(Reader)
 		' CloseDocument removes this handler. Until then the document holds a reference to
 		' this product.
 		AddHandler Document.GetSeedDocument, AddressOf GetSeedDocument
@@ -213,7 +213,7 @@ Partial Public Class Product
 	End Sub
 
 
-	Public ReadOnly Property MainMenu() As MenubarList
+	Public ReadOnly Property MainMenu() As MenubarList Implements IProduct.MainMenu
 		Get
 			Return GetObject(Of MenubarList)("MainMenu.xml")
 		End Get
@@ -242,7 +242,7 @@ Partial Public Class Product
 	''' <value></value>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public ReadOnly Property Version() As String
+	Public ReadOnly Property Version() As String Implements IProduct.Version
 		Get
 			' The native software key is tried first, and then the Wow6432Node path that
 			' 32-bit installs use on 64-bit Windows. The registry is read on every access.
@@ -256,15 +256,15 @@ Partial Public Class Product
 		End Get
 	End Property
 
-	Public Property SerialNumber() As ISerialNumber
+	Public Property SerialNumber() As ISerialNumber Implements IProduct.SerialNumber
 
-	Public ReadOnly Property DocumentRules() As Renvetro.Document.DocumentRules
+	Public ReadOnly Property DocumentRules() As Renvetro.Document.DocumentRules Implements IProduct.DocumentRules
 		Get
 			Return GetObject(Of Renvetro.Document.DocumentRules)("DocumentRules.xml")
 		End Get
 	End Property
 
-	Public ReadOnly Property AppResources() As Renvetro.Core.AppResources.IAppResources
+	Public ReadOnly Property AppResources() As Renvetro.Core.AppResources.IAppResources Implements IProduct.AppResources
 		Get
 			Return GetObject(Of Renvetro.Core.AppResources.IAppResources)("AppResources.xml")
 		End Get

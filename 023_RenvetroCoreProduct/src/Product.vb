@@ -32,7 +32,7 @@ Partial Public Class Product
 		' name. ResourceSetInstructions.xml and ResourceGroups.xml must both be embedded in
 		' the assembly that is passed in.
 		Groups.ResourceSetInstructions = SuperGroups.Load(System.Xml.XmlReader.Create(Assembly.GetManifestResourceStream(GetResourceId(Assembly, "ResourceSetInstructions.xml"))))
-		Groups.Groups = Renvetro.Core.Product.Groups.Load(System.Xml.XmlReader.Create(Assembly.GetManifestResourceStream(GetResourceId(Assembly, "ResourceGroups.xml"))))
+		Groups.Groups = Renvetro.Core.Groups.Load(System.Xml.XmlReader.Create(Assembly.GetManifestResourceStream(GetResourceId(Assembly, "ResourceGroups.xml"))))
 		Return Groups
 	End Function
 
@@ -40,6 +40,32 @@ Partial Public Class Product
 		Dim Name As New Reflection.AssemblyName(Assembly.FullName)
 		Return Name.Name & "." & Urn
 	End Function
+
+	''' <summary>
+	''' Sets up the empty stores and service locators that the resource sets fill in. The product's
+	''' own services come first, then the resource assemblies' locators, then the default types.
+	''' Document contexts are pushed in front of all of them.
+	''' </summary>
+	Public Sub New()
+		Resources = New Renvetro.Resources.Resources
+		' The open document's package store is kept in its own group.
+		MyResourceSet = New List(Of Renvetro.Resources.IResourceStore)
+		Resources.Add(MyResourceSet)
+
+		ServiceLocator = New Renvetro.ServiceLocator.ServiceLocator
+		ServiceLocator.Add("ResourceFactory", Me)
+		ServiceLocator.Add("Product", Me)
+		ServiceLocator.Add("Resources", Resources)
+
+		Dim ResourceLocators As New Renvetro.ServiceLocator.ServiceLocators
+		BaseServiceLocator = New Renvetro.ServiceLocator.ServiceLocators
+		BaseServiceLocator.Add(ServiceLocator)
+		BaseServiceLocator.Add(ResourceLocators)
+		BaseServiceLocator.Add(DefaultServices.GetServices())
+
+		Contexts = New Stack(Of Renvetro.ServiceLocator.IServiceLocator)
+		ResourceSets = New ResourceSets(Resources, ResourceLocators, GetFactory())
+	End Sub
 
 	''' <summary>
 	''' The ResourceGroups are used to create the ResourceSets which provide is default settings

@@ -2,7 +2,7 @@ Imports Renvetro.Fact
 
 Public Class ResourceGroups
 
-    Public c as Groups
+    Public Groups As Renvetro.Core.Groups
 
     'Key Value -> "Subject" "Math"
     Public ResourceSetInstructions As SuperGroups
@@ -14,11 +14,11 @@ Public Class ResourceGroups
     Public Function GetResourceSet(ByVal Key As String, ByVal Value As String) As List(Of String)
 
         Dim groupsInResourceIds = New List(Of String)
-        Dim groupsInResourceKeyValue As Groups = ResourceSetInstructions.Item(Key)
+        Dim groupsInResourceKeyValue As Renvetro.Core.Groups = ResourceSetInstructions.Item(Key)
 
         If groupsInResourceKeyValue.ContainsKey(Value) Then
             For Each groupName As String In groupsInResourceKeyValue.Item(Value)
-                For Each a As String In c.Item(groupName)
+                For Each a As String In Groups.Item(groupName)
                     groupsInResourceIds.Add(a)
                 Next
             Next

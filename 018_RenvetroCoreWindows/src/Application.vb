@@ -606,7 +606,7 @@ Public Class Application
         RemoveHandler TemplateManager.CreateTemplate, AddressOf TemplateManager_CreateTemplate
     End Sub
     Private Sub TemplateManager_CreateTemplate(ByVal sender As Object, ByVal e As TemplateManager.CreateTemplateEventArgs)
-        Dim Document As IDocument = DocumentContext.GetDocumentPointer(String.Empty)
+        Dim Document As Document.IDocument = DocumentContext.GetDocumentPointer(String.Empty)
         Try
             Document.Open(e.Filename, False)
             e.Template = ImportDocAsTemplate(Document)
@@ -623,7 +623,7 @@ Public Class Application
         ' copy is deleted afterwards.
         Dim Filename As String = Path.Combine(My.Computer.FileSystem.SpecialDirectories.Temp, Guid.NewGuid.ToString + PdtxExtension)
         DocumentContext.SaveTo(Filename)
-        Dim Document As IDocument = DocumentContext.GetDocumentPointer(String.Empty)
+        Dim Document As Document.IDocument = DocumentContext.GetDocumentPointer(String.Empty)
         Document.Open(Filename, False)
         SaveAsTemplate(Document)
         Document.Close()
@@ -749,7 +749,7 @@ Public Class Application
             SampleBrowser = Nothing
         End If
     End Sub
-    Private Sub SampleBrowser_Open(ByVal sender As Object, ByVal e As Renvetro.Core.SampleBrowser.SampleEventArgs)
+    Private Sub SampleBrowser_Open(ByVal sender As Object, ByVal e As Renvetro.Core.OpenSampleEventArgs)
         If Desktop IsNot Nothing Then
             ' A sample is not opened while the desktop reports that it cannot close, so the
             ' current plan is not replaced.
@@ -817,7 +817,7 @@ Public Class Application
     Private Sub DocumentContext_OnCreate(ByVal sender As Object, ByVal e As DocumentLoadEventArgs) Handles DocumentContext.OnCreate
         Progress.Description = "Document created"
     End Sub
-    Private Sub DocumentContext_OnDocumentInitialize(ByVal sender As Object, ByVal e As DocumentEventArgs) Handles DocumentContext.OnDocumentInitialize
+    Private Sub DocumentContext_OnDocumentInitialize(ByVal sender As Object, ByVal e As Document.DocumentEventArgs) Handles DocumentContext.OnDocumentInitialize
         Progress.Description = "Initializing document"
     End Sub
     Private Sub DocumentContext_OnOpen(ByVal sender As Object, ByVal e As DocumentLoadEventArgs) Handles DocumentContext.OnOpen

@@ -64,6 +64,6 @@ Public Class CurrentViewCommand
     ''' <summary>
     ''' Declared to meet the interface; this class never raises it.
     ''' </summary>
-    Public Event AfterExecute() Implements Views.ICommand.AfterExecute
+    Public Event AfterExecute(ByVal sender As Object) Implements Views.ICommand.AfterExecute
 
 End Class

@@ -17,7 +17,7 @@ Public Class DocumentCreationWizard
     ''' Text becomes the wizard title. Set it and WizardSteps before calling, since both are read
     ''' only here.
     ''' </summary>
-    Public Sub Go(ByVal Parent As Object)
+    Public Sub Go(ByVal Parent As Object) Implements IDocumentSetup.Go
         Dim Dialog As New WizardForm
         Dialog.Text = Text
         Dialog.ShowWizard(WizardSteps, Parent)

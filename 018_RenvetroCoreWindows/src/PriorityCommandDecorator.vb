@@ -70,5 +70,5 @@ Public Class PriorityCommandDecorator
         Return Nothing
     End Function
 
-    Public Event AfterExecute(ByVal sender As Object, ByVal e As System.EventArgs) Implements Views.ICommand.AfterExecute
+    Public Event AfterExecute(ByVal sender As Object) Implements Views.ICommand.AfterExecute
 End Class

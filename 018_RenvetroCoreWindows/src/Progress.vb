@@ -96,7 +96,7 @@ Partial Public Class Progress
     End Property
 
     Private _InProgress As Boolean
-    Public ReadOnly Property InProgress() As Boolean
+    Public ReadOnly Property InProgress() As Boolean Implements IProgress.InProgress
         Get
             ' InProgress follows the window reference, not _InProgress. It is true only while
             ' ProgressWindow is set.
@@ -112,8 +112,20 @@ Partial Public Class Progress
         RaiseEvent Cancel(Me, e)
     End Sub
 
-    Public Sub StartProgress(ByVal StartValue As Integer, ByVal EndValue As Integer)
+    Public Sub StartProgress(ByVal StartValue As Integer, ByVal EndValue As Integer) Implements IProgress.StartProgress
         Start()
+    End Sub
+
+    ''' <summary>
+    ''' Ends one Start; the window closes when the last caller has finished.
+    ''' </summary>
+    Public Sub Finish() Implements IProgress.Finish
+        If ProgressCount > 0 Then ProgressCount -= 1
+        If ProgressCount = 0 AndAlso InProgress Then
+            ProgressWindow.ForceClose()
+            ProgressWindow.Dispose()
+            ProgressWindow = Nothing
+        End If
     End Sub
 
 End Class

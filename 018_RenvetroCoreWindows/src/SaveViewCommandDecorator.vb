@@ -6,9 +6,9 @@ Public Class SaveViewCommandDecorator
     Implements Views.ICommand
 
     Dim Command As Renvetro.Views.ICommand
-    Dim Desktop As Renvetro.Core.IDesktop
+    Dim Desktop As Renvetro.Core.Windows.IDesktop
 
-    Public Sub New(ByVal Command As Renvetro.Views.ICommand, ByVal Desktop As Renvetro.Core.IDesktop)
+    Public Sub New(ByVal Command As Renvetro.Views.ICommand, ByVal Desktop As Renvetro.Core.Windows.IDesktop)
         Me.Command = Command
         Me.Desktop = Desktop
     End Sub
@@ -61,6 +61,6 @@ Public Class SaveViewCommandDecorator
         Return Command.Value()
     End Function
 
-    Public Event AfterExecute(ByVal sender As Object, ByVal e As System.EventArgs) Implements Views.ICommand.AfterExecute
+    Public Event AfterExecute(ByVal sender As Object) Implements Views.ICommand.AfterExecute
 
 End Class

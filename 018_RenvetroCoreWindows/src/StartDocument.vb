@@ -102,7 +102,7 @@ Public Class StartDocument
             PanelExisting.ResumeLayout()
         End Set
     End Property
-    Public Property Templates() As System.Collections.Generic.IList(Of Template)
+    Public Property Templates() As System.Collections.Generic.IList(Of Template) Implements IStartup.Templates
         Get
             Return _Templates
         End Get
@@ -266,7 +266,7 @@ Public Class StartDocument
         End Set
     End Property
 
-    Public Property Text_Samples() As String Implements IStartup.Text_Samples
+    Public Property Text_Samples() As String
         Get
             Return LabelSamples.Text
         End Get
@@ -275,7 +275,7 @@ Public Class StartDocument
         End Set
     End Property
 
-    Public Property Text_SamplesDescription() As String Implements IStartup.Text_SamplesDescription
+    Public Property Text_SamplesDescription() As String
         Get
             Return LabelSamplesDescription.Text
         End Get

@@ -30,6 +30,19 @@ Partial Public Class TextBoxView
         End If
     End Sub
 
+    ''' <summary>
+    ''' The edit commands act on the wrapped text box.
+    ''' </summary>
+    Private Sub InitCommands()
+        Commands = New Views.CommandCollection
+        Commands.Add(New Views.CommandDelegator("cut", AddressOf IsSomethingSelected, AddressOf TextBoxBase.Cut))
+        Commands.Add(New Views.CommandDelegator("copy", AddressOf IsSomethingSelected, AddressOf TextBoxBase.Copy))
+        Commands.Add(New Views.CommandDelegator("paste", AddressOf TextBoxBase.Paste))
+        Commands.Add(New Views.CommandDelegator("delete", AddressOf Delete))
+        Commands.Add(New Views.CommandDelegator("undo", AddressOf CanUndo, AddressOf TextBoxBase.Undo))
+        Commands.Add(New Views.CommandDelegator("selectAll", AddressOf TextBoxBase.SelectAll))
+    End Sub
+
     Private Function CanUndo() As Boolean
         Return TextBoxBase.CanUndo
     End Function

@@ -10,6 +10,7 @@ Public Enum UpdateDataItemAction
     Remove
     BeginEdit
     CancelEdit
+    Revert = 5
     AddHandlerNotifyFactChanged = 10
     RemoveHandlerNotifyFactChanged = 11
     SaveIfPresent = 21

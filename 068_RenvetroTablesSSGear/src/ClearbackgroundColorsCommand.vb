@@ -88,7 +88,7 @@ Public Class ClearbackgroundColorsCommand
             Dim count As Integer = InternalWorkbook.Worksheets.Count
             Dim i As Integer = 0
 
-            For Each w As IWorksheet In InternalWorkbook.Worksheets
+            For Each w As SpreadsheetGear.IWorksheet In InternalWorkbook.Worksheets
                 i = i + 1
 
                 Dim args As New System.ComponentModel.ProgressChangedEventArgs(GetProgress(i, count), "Changing table currency...")

@@ -12,7 +12,7 @@ Imports Renvetro.Tables.ExtensionMethods
 Public Class InsertRowsHelper
     Dim _numberofRows As String
     Dim _targetRange As SpreadsheetGear.IRange
-    Dim _duplicateRangeNames As Collections.ObjectModel.Collection(Of String)
+    Dim _duplicateRangeNames As System.Collections.ObjectModel.Collection(Of String)
     Dim _insertRuleColumn As Integer
     Dim _numberOfInsertRows As Integer
     Dim _firstRowFlag As Boolean = False
@@ -112,7 +112,7 @@ Public Class InsertRowsHelper
 
     Sub New(ByVal targetRange As SpreadsheetGear.IRange, ByVal numberOfInsertRows As Integer,
                                    ByVal insertRuleColumn As Integer,
-                                   ByVal duplicateRangeNames As Collections.ObjectModel.Collection(Of String),
+                                   ByVal duplicateRangeNames As System.Collections.ObjectModel.Collection(Of String),
                                    workbook As SpreadsheetGear.IWorkbook)
 
         Me.New(targetRange, numberOfInsertRows, insertRuleColumn)
@@ -227,7 +227,7 @@ Public Class InsertRowsHelper
         Next
     End Sub
 
-    Public ReadOnly Property DuplicateRangeNames As Collections.ObjectModel.Collection(Of String)
+    Public ReadOnly Property DuplicateRangeNames As System.Collections.ObjectModel.Collection(Of String)
         Get
             Return Me._duplicateRangeNames
         End Get
@@ -299,7 +299,7 @@ Public Class InsertRowsHelper
                         rng.Cells(0, 0).Value = "Inserted Row"
                         rng.Cells(0, 0).Locked = False
                         If Me._insertRuleColumn <> 0 Then
-                            rng.EntireRow.Cells(0, _insertRuleColumn).Value = Val(InsertRuleRowType.NotFirstRow)
+                            rng.EntireRow.Cells(0, _insertRuleColumn).Value = Val(InsertRuleRowType.MiddleRow)
                         End If
                     End If
                 Next
@@ -307,7 +307,7 @@ Public Class InsertRowsHelper
                     ' _firstRowFlag is only set when a rule column exists, so these writes
                     ' never land in column 0.
                     range.Cells(0, 0).EntireRow.Cells(0, _insertRuleColumn).Value = Val(InsertRuleRowType.FirstRow)
-                    range.Cells(_numberOfInsertRows, 0).EntireRow.Cells(0, _insertRuleColumn).Value = Val(InsertRuleRowType.NotFirstRow)
+                    range.Cells(_numberOfInsertRows, 0).EntireRow.Cells(0, _insertRuleColumn).Value = Val(InsertRuleRowType.MiddleRow)
                 End If
 
             Catch ex As Exception
@@ -392,7 +392,7 @@ Public Class InsertRowsHelper
 
                         End If
                         If Me._insertRuleColumn <> 0 Then
-                            rng.EntireRow.Cells(0, _insertRuleColumn).Value = Val(InsertRuleRowType.NotFirstRow)
+                            rng.EntireRow.Cells(0, _insertRuleColumn).Value = Val(InsertRuleRowType.MiddleRow)
                         End If
                     End If
                 Next

@@ -15,8 +15,8 @@ Public Class PublishTable
 
 #Region "Properties"
 
-  Private _workbook As IWorkbook
-  Private _tableFormat As TableFormat = TableFormat.ClassicPublish
+  Private _workbook As SpreadsheetGear.IWorkbook
+  Private _tableFormat As TableFormat = TableFormat.HTML
   Private _spreadsheetModel As SpreadsheetModel
 
   Private _excludedColumns As New Collection(Of Int32)
@@ -308,7 +308,7 @@ Public Class PublishTable
 
 #Region "ISerialTable"
 
-  Function Create() As String Implements IDisplayTable.Create
+  Function Create() As String Implements IPublishTable.Create
     Dim htmlBoxModel As HTMLTableModel = HTMLTableModel.CreateHTMLTableModel(_displayRangeItem)
     Return htmlBoxModel.Serialize()
 
@@ -327,7 +327,7 @@ Public Class PublishTable
     End Set
   End Property
 
-  Property SpreadsheetModel() As ISpreadsheetModel Implements IPublishTable.SpreadsheetModel
+  Property SpreadsheetModel() As ISpreadsheetModel Implements IPublishTableExtended.SpreadsheetModel
     Get
       Return _spreadsheetModel
     End Get
@@ -335,7 +335,7 @@ Public Class PublishTable
       _spreadsheetModel = CType(value, SpreadsheetModel)
       ' The value must be a SpreadsheetModel; its underlying IWorkbook is cached here and supplies
       ' the lock for every workbook read, so this must be set before Display.
-      _workbook = CType(Me.SpreadsheetModel.CurrentWorkbook.InternalImplementationObject, IWorkbook)
+      _workbook = CType(Me.SpreadsheetModel.CurrentWorkbook.InternalImplementationObject, SpreadsheetGear.IWorkbook)
     End Set
   End Property
 
@@ -476,7 +476,7 @@ Public Class PublishTable
     End Set
   End Property
 
-  Property IncludeFormatting() As Boolean Implements IDisplayTable.IncludeFormatting
+  Property IncludeFormatting() As Boolean Implements IPublishTable.IncludeFormatting
     Get
       Return _includeFormatting
     End Get

@@ -17,7 +17,7 @@ Public Class DeleteRowsHelper
   Private _moveNRowsDownHack As Boolean = False
   Private _moveNRowsDown As Int32 = 0
   Private _rowsDeleted As Int32
-  Private _workbook As IWorkbook
+  Private _workbook As SpreadsheetGear.IWorkbook
 
   Public Property RowsDeleted() As Int32
     Get
@@ -63,7 +63,7 @@ Public Class DeleteRowsHelper
 
   End Sub
 
-  Public Sub New(ByVal targetRange As IRange, numberOfDeleteRows As Int32, insertRuleColumn As Int32, ByVal duplicateRangeNames As Collection(Of String), workbook As IWorkbook)
+  Public Sub New(ByVal targetRange As IRange, numberOfDeleteRows As Int32, insertRuleColumn As Int32, ByVal duplicateRangeNames As Collection(Of String), workbook As SpreadsheetGear.IWorkbook)
     Me.New(targetRange, numberOfDeleteRows, insertRuleColumn)
     _duplicateRangeNames = duplicateRangeNames
     _workbook = workbook
@@ -149,7 +149,7 @@ Public Class DeleteRowsHelper
     End Get
   End Property
 
-  Public ReadOnly Property Workbook() As IWorkbook
+  Public ReadOnly Property Workbook() As SpreadsheetGear.IWorkbook
     Get
       Return _workbook
     End Get

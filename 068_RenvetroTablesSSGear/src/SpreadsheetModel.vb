@@ -42,7 +42,7 @@ Public Class SpreadsheetModel
         _xlsDocument = document
         Me.WorkbookSet = document.WorkbookSet
     End Sub
-    Public Property WorkbookSet As SpreadsheetGear.IWorkbookSet Implements ISpreadsheetModel.WorkbookSet
+    Public Property WorkbookSet As SpreadsheetGear.IWorkbookSet
 
         Get
             Return _workbookSet

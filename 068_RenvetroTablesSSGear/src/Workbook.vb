@@ -225,7 +225,7 @@ Public Class Workbook
         Return ret
     End Function
 
-    Public Function GetRangeSummary(key As String) As RangeSummary
+    Public Function GetRangeSummary(key As String) As RangeSummary Implements IWorkbook.GetRangeSummary
 
         Dim rng As SpreadsheetGear.IRange = GetRange(key)
         Return GetRangeSummary(rng, key)
@@ -286,7 +286,7 @@ Public Class Workbook
 
     End Function
 
-    Public Function GetRangeItem(key As String, row As Long, Optional includeFormatting As Boolean = False) As RangeItem
+    Public Function GetRangeItem(key As String, row As Long, Optional includeFormatting As Boolean = False) As RangeItem Implements IWorkbook.GetRangeItem
 
         Dim rng As SpreadsheetGear.IRange = GetRangeRow(key, row)
         If rng Is Nothing Then
@@ -297,7 +297,7 @@ Public Class Workbook
 
     End Function
 
-    Public Function GetRangeItem(key As String, row As Long, column As Long, Optional includeFormatting As Boolean = False) As RangeItem
+    Public Function GetRangeItem(key As String, row As Long, column As Long, Optional includeFormatting As Boolean = False) As RangeItem Implements IWorkbook.GetRangeItem
 
         Dim rng As SpreadsheetGear.IRange = GetRangeCell(key, row, column)
         If rng Is Nothing Then
@@ -654,7 +654,7 @@ Public Class Workbook
     ''' starting with "db_" (any case) may grow or shrink the worksheet range; any other ID
     ''' throws.
     ''' </summary>
-    Public Sub SaveRangeItem(rangeItem As RangeItem)
+    Public Sub SaveRangeItem(rangeItem As RangeItem) Implements IWorkbook.SaveRangeItem
         Dim range As SpreadsheetGear.IRange
 
         Dim item As WrappedSSGearRange = GetWrappedRange(rangeItem.ID)
@@ -720,7 +720,7 @@ Public Class Workbook
     ''' Title, cleared, and sized to the item. Locked cells are overwritten, and the earlier
     ''' OverwriteLockedCells value is put back afterwards.
     ''' </summary>
-    Public Sub SaveRangeItem(rangeItem As RangeItem, tableDefinition As TableDefinition)
+    Public Sub SaveRangeItem(rangeItem As RangeItem, tableDefinition As TableDefinition) Implements IWorkbook.SaveRangeItem
         Dim forceSave As Boolean = False
         Dim range As SpreadsheetGear.IRange
         If TypeOf tableDefinition Is ClassicUserDefinedTableDefinition Then
@@ -769,7 +769,7 @@ Public Class Workbook
     End Sub
 
 
-    Public Sub SaveRangeItem(rangeItem As RangeItem, row As Long)
+    Public Sub SaveRangeItem(rangeItem As RangeItem, row As Long) Implements IWorkbook.SaveRangeItem
         Dim range As SpreadsheetGear.IRange = GetRangeRow(rangeItem.ID, row)
         If range Is Nothing Then
             Throw New Exception("Range not found in workbook: " & rangeItem.ID)
@@ -778,7 +778,7 @@ Public Class Workbook
         SaveRangeItemSub(rangeItem, range)
     End Sub
 
-    Public Sub SaveRangeItem(rangeItem As RangeItem, row As Long, column As Long)
+    Public Sub SaveRangeItem(rangeItem As RangeItem, row As Long, column As Long) Implements IWorkbook.SaveRangeItem
         Dim range As SpreadsheetGear.IRange = GetRangeCell(rangeItem.ID, row, column)
         If range Is Nothing Then
             Throw New Exception("Range not found in workbook: " & rangeItem.ID)
@@ -996,7 +996,7 @@ Public Class Workbook
         End Try
     End Sub
 
-    Public Sub Save()
+    Public Sub Save() Implements IWorkbook.Save
         Try
             _internalWorkbook.WorkbookSet.GetLock()
             _internalWorkbook.Save()
@@ -1052,7 +1052,7 @@ Public Class Workbook
     ''' Dispatches UpdateDataItem for range items, definitions and settings. Every exception is
     ''' swallowed, so a failed save shows up only as unchanged data.
     ''' </summary>
-    Public Sub NotifyUpdateDataItem(sender As Object, ByRef e As Renvetro.Data.UpdateDataItemEventArgs)
+    Public Sub NotifyUpdateDataItem(sender As Object, ByRef e As Renvetro.Data.UpdateDataItemEventArgs) Implements IWorkbook.NotifyUpdateDataItem
 
         Try
 
@@ -1174,7 +1174,7 @@ Public Class Workbook
     ''' Re-reads the item by ID without formatting and replaces its rows and number formats on
     ''' the existing object. A failure partway through leaves the item partly refreshed.
     ''' </summary>
-    Public Sub RefreshRangeItem(ByRef rangeItem As RangeItem) Implements IWorkbook.RefreshRangeItem
+    Public Sub RefreshRangeItem(ByRef rangeItem As RangeItem)
 
         Try
             Dim newDef As RangeItem = GetRangeItem(rangeItem.ID)
@@ -1208,7 +1208,7 @@ Public Class Workbook
 
     End Sub
 
-    Public Property BackgroundCalculation As Boolean
+    Public Property BackgroundCalculation As Boolean Implements IWorkbook.BackgroundCalculation
         Get
             Return _internalWorkbook.WorkbookSet.BackgroundCalculation
         End Get
@@ -1223,12 +1223,12 @@ Public Class Workbook
         End Set
     End Property
 
-    Public Sub InsertRows(rangeItem As RangeItem, numberOfInsertRows As Integer)
+    Public Sub InsertRows(rangeItem As RangeItem, numberOfInsertRows As Integer) Implements IWorkbook.InsertRows
         Dim range As SpreadsheetGear.IRange = GetRange(rangeItem.ID)
         InsertRows(range, numberOfInsertRows)
     End Sub
 
-    Public Sub InsertRows(rangeReference As String, numberOfInsertRows As Integer)
+    Public Sub InsertRows(rangeReference As String, numberOfInsertRows As Integer) Implements IWorkbook.InsertRows
         Dim range As SpreadsheetGear.IRange = GetRange(rangeReference)
         InsertRows(range, numberOfInsertRows)
     End Sub
@@ -1270,7 +1270,7 @@ Public Class Workbook
     ''' the range's first row. For example, a range at row 10 with an argument of 2 deletes row
     ''' 12.
     ''' </summary>
-    Public Sub RemoveRows(rangeItem As RangeItem, numberOfInsertRows As Integer)
+    Public Sub RemoveRows(rangeItem As RangeItem, numberOfInsertRows As Integer) Implements IWorkbook.RemoveRows
         Dim range As SpreadsheetGear.IRange = Nothing
         Try
             range = GetRange(rangeItem.ID)
@@ -1295,7 +1295,7 @@ Public Class Workbook
     ''' Deletes every worksheet row the range touches. For a worksheet name, GetRange starts at
     ''' A1, so all rows from the top through the last used row are removed.
     ''' </summary>
-    Public Sub RemoveRows(rangeReference As String)
+    Public Sub RemoveRows(rangeReference As String) Implements IWorkbook.RemoveRows
         Dim range As SpreadsheetGear.IRange = Nothing
         Try
             range = GetRange(rangeReference)
@@ -1317,7 +1317,7 @@ Public Class Workbook
     ''' Offsets are zero-based from the range's top-left cell. The sheet name is always quoted,
     ''' and GetRange strips the quotes, so the result can be passed back as a key.
     ''' </summary>
-    Public Function GetRangeReference(key As String, row1Offset As Integer, column1Offset As Integer, row2Offset As Integer, column2Offset As Integer) As String
+    Public Function GetRangeReference(key As String, row1Offset As Integer, column1Offset As Integer, row2Offset As Integer, column2Offset As Integer) As String Implements IWorkbook.GetRangeReference
         Dim range As SpreadsheetGear.IRange = Nothing
         Try
             range = GetRange(key)
@@ -1331,7 +1331,7 @@ Public Class Workbook
         End Try
     End Function
 
-    Public Function GetRangeReference(key As String) As String
+    Public Function GetRangeReference(key As String) As String Implements IWorkbook.GetRangeReference
         Dim range As SpreadsheetGear.IRange = Nothing
         Try
             range = GetRange(key)
@@ -1799,7 +1799,7 @@ Public Class Workbook
         Return ret
     End Function
 
-    Public Function GetWorksheetNameFromRangeReference(rangeReference As String) As String
+    Public Function GetWorksheetNameFromRangeReference(rangeReference As String) As String Implements IWorkbook.GetWorksheetNameFromRangeReference
         Dim name As String = Nothing
 
         Dim range As SpreadsheetGear.IRange = GetRange(rangeReference)
@@ -1867,7 +1867,7 @@ Public Class Workbook
                         Case InsertRemoveEnum.Insert
                             InsertCommand.InsertRows(range, 1, d, Me)
 
-                        Case InsertRemoveEnum.InsertBeforeThis
+                        Case InsertRemoveEnum.InsertAfter
                             'step down if needed
                             If rowindex < rangeItem.Rows.Count - 1 Then
                                 ' Cells(1, ...) relative to the row is the next worksheet row,

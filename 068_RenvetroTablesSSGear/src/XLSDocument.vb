@@ -53,7 +53,7 @@ Public Class XLSDocument
 
 #Region " Public Methods "
 
-    Public Overridable Sub Open(ByVal fileName As String)
+    Public Overridable Sub Open(ByVal fileName As String) Implements IDocument.Open
         Try
             _workbook = WorkbookSet.Workbooks.Open(fileName)
         Catch ex As Exception
@@ -61,7 +61,7 @@ Public Class XLSDocument
         End Try
     End Sub
 
-    Public Overridable Sub Open(ByVal st As Stream)
+    Public Overridable Sub Open(ByVal st As Stream) Implements IDocument.Open
         _workbook = WorkbookSet.Workbooks.OpenFromStream(st)
     End Sub
 
@@ -177,7 +177,7 @@ Public Class XLSDocument
         OnDocumentEvent(Me, New DocumentEventArgs(DocumentAction.DocumentSaved, Me))
     End Sub
 
-    Public Sub Save(ByVal fileName As String)
+    Public Sub Save(ByVal fileName As String) Implements IDocument.Save
         Dim args As New DocumentCancelEventArgs(DocumentAction.DocumentSave, Me)
         OnDocumentCancelEvent(Me, args)
         If args.Cancel Then
@@ -194,7 +194,7 @@ Public Class XLSDocument
         OnDocumentEvent(Me, New DocumentEventArgs(DocumentAction.DocumentSaved, Me))
     End Sub
 
-    Public Sub Save(ByVal outStream As System.IO.Stream)
+    Public Sub Save(ByVal outStream As System.IO.Stream) Implements IDocument.Save
         Dim args As New DocumentCancelEventArgs(DocumentAction.DocumentSave, Me)
         OnDocumentCancelEvent(Me, args)
         If args.Cancel Then

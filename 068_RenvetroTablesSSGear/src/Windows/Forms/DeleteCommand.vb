@@ -223,7 +223,7 @@ Namespace Windows.Forms
         ''' ClassicTableDefinition; any other type fails at the cast, the empty Catch absorbs it,
         ''' and nothing is deleted.
         ''' </summary>
-        Public Overloads Shared Sub DeleteRows(ByVal rangeItem As Renvetro.Tables.DataItems.RangeItem, ByVal numberRowsToDelete As Integer, ByVal tableDefinition As Renvetro.Tables.Definitions.TableDefinition, ByVal workbook As Workbook)
+        Public Overloads Shared Sub DeleteRows(ByVal rangeItem As Renvetro.Tables.RangeItem, ByVal numberRowsToDelete As Integer, ByVal tableDefinition As Renvetro.Tables.Definitions.TableDefinition, ByVal workbook As Workbook)
             Dim rng As SpreadsheetGear.IRange = workbook.GetRange(rangeItem.ID)
             Dim wb As SpreadsheetGear.IWorkbook = CType(workbook.InternalImplementationObject, SpreadsheetGear.IWorkbook)
             Try

@@ -569,7 +569,7 @@ Namespace Windows.Forms
         ''' between them still counts. Example: ranges B:C and F:G with a key in column E return
         ''' True.
         ''' </summary>
-        Public Function ContainsNamedRange(ByVal name As String, ByVal rangeNames As System.Collections.ObjectModel.Collection(Of String)) As Boolean
+        Public Function ContainsNamedRange(ByVal name As String, ByVal rangeNames As System.Collections.ObjectModel.Collection(Of String)) As Boolean Implements IDisplaySpreadsheetTable.ContainsNamedRange
             If name Is Nothing Or rangeNames Is Nothing Then Return False
             If rangeNames.Count = 0 Then Return False
             Dim rangeName As String

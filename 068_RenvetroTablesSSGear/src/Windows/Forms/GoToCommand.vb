@@ -33,7 +33,7 @@ Public Class GoToCommand
         NamedRanges = GetGotoRanges()
 
         ' Raised after NamedRanges is filled and before the dialog opens.
-        OnGoToCommandEvent(Me, New GoToCommandEventArgs(GoToCommandEventArgs.GoToAction.nameOnly, Me))
+        OnGoToCommandEvent(Me, New GoToCommandEventArgs(GoToCommandEventArgs.GoToAction.FilterNamedRanges, Me))
 
         'no named ranges in workbook... 
         If NamedRanges Is Nothing Then
@@ -64,7 +64,7 @@ Public Class GoToCommand
                     ' Set before the completed event so handlers can read the chosen name.
                     NamedRange = dlg.GoToReference
                     'Fire a goto command here ...
-                    OnGoToCommandEvent(Me, New GoToCommandEventArgs(GoToCommandEventArgs.GoToAction.completed, Me))
+                    OnGoToCommandEvent(Me, New GoToCommandEventArgs(GoToCommandEventArgs.GoToAction.NavigateToNamedRange, Me))
                 Else
                     MsgBox("The named range '" & dlg.GoToReference & "' does not exist.", MsgBoxStyle.OkOnly, "Goto Error")
                 End If

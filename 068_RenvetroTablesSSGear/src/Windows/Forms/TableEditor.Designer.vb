@@ -22,7 +22,7 @@ Partial Class TableEditor
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(TableEditor))
-        Me.RenvetroFormulaBar1 = New Renvetro.Tables.SSGear.Windows.Forms.RENVETROFormulaBar
+        Me.RenvetroFormulaBar1 = New Renvetro.Tables.SSGear.RENVETROFormulaBar
         Me.WorkbookView1 = New SpreadsheetGear.Windows.Forms.WorkbookView
         Me.SuspendLayout()
         '
@@ -55,7 +55,7 @@ Partial Class TableEditor
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents RenvetroFormulaBar1 As Renvetro.Tables.SSGear.Windows.Forms.RENVETROFormulaBar
+    Friend WithEvents RenvetroFormulaBar1 As Renvetro.Tables.SSGear.RENVETROFormulaBar
     Friend WithEvents WorkbookView1 As SpreadsheetGear.Windows.Forms.WorkbookView
 
 End Class

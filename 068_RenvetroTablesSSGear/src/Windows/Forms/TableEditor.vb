@@ -11,7 +11,7 @@ Namespace Windows.Forms
 ''' locked cells, tracks dirty state and maps commands to keys and menu items.
 ''' </summary>
 Public Class TableEditor
-    Implements ISpreadsheetView, IDisplayAlternateView
+    Implements ISpreadsheetView, IDisplayAlternateView, Editor.ISpreadsheetControl
 
     Public Shadows Event Navigate As NavigateDelegate Implements Editor.IEditorView.Navigate
     Public Event SelectionChange As Editor.IEditorView.SelectionChangeEventHandler Implements Editor.IEditorView.SelectionChange
@@ -19,7 +19,7 @@ Public Class TableEditor
     Public Event IsDirtyChanged As Editor.IEditorView.IsDirtyChangedEventHandler Implements Editor.IEditorView.IsDirtyChanged
     Public Event NotifyRefresh As Editor.IEditorView.NotifyRefreshEventHandler Implements Editor.IEditorView.NotifyRefresh
     Public Event PropertyChanged As Editor.IEditorView.PropertyChangedEventHandler Implements Editor.IEditorView.PropertyChanged
-    Public Event EditorInitialized As Editor.IEditorView.AfterEditorInitializedEventHandler Implements Editor.IEditorView.EditorInitialized
+    Public Event EditorInitialized As Editor.IEditorView.AfterEditorInitializedEventHandler Implements Editor.IEditorView.AfterEditorInitialized
     Public Event DisplayAlternateView As IDisplayAlternateView.DisplayAlternateViewEventHandler Implements IDisplayAlternateView.DisplayAlternateView
     Public Event AfterViewDisplayed As IDisplayAlternateView.AfterViewDisplayedEventHandler Implements IDisplayAlternateView.AfterViewDisplayed
     ''' <summary>
@@ -80,7 +80,7 @@ Public Class TableEditor
     Private Sub Update() Implements Editor.IObserver.Update
     End Sub
 
-    Public Sub Display(ByVal tableDefinition As Definitions.TableDefinition)
+    Public Sub Display(ByVal tableDefinition As Definitions.TableDefinition) Implements ISpreadsheetView.Display
         ' Every failure here is swallowed, so AfterViewDisplayed is raised only if all steps
         ' succeed. The SpreadsheetModel must be set first, because that creates _cachedViewStates.
         Try
@@ -150,7 +150,7 @@ Public Class TableEditor
         End If
     End Sub
 
-    Private Property SpreadsheetModel() As ISpreadsheetModel Implements ISpreadsheetView.SpreadsheetModel
+    Private Property SpreadsheetModel() As ISpreadsheetModel Implements ISpreadsheetView.SpreadsheetModel, Editor.ISpreadsheetControl.SpreadsheetModel
         Get
             Return _spreadsheetModel
         End Get
@@ -200,7 +200,7 @@ Public Class TableEditor
         End Try
     End Sub
 
-    Public Property IsCurrentTableDirty() As Boolean
+    Public Property IsCurrentTableDirty() As Boolean Implements ISpreadsheetView.IsCurrentTableDirty
         Get
             Return _isCurrentTableDirty
         End Get
@@ -264,7 +264,7 @@ Public Class TableEditor
         End Try
     End Sub
 
-    Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As Views.NavigationEventArgs)
+    Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As Views.NavigationEventArgs) Implements INavigationObserver.NavigationHandler
     End Sub
 
     Public Sub Save() Implements Editor.IEditorView.Save
@@ -297,7 +297,7 @@ Public Class TableEditor
 
     End Sub
 
-    Public ReadOnly Property RowHelpID() As String
+    Public ReadOnly Property RowHelpID() As String Implements ISpreadsheetView.RowHelpID
         Get
             If _rowLevelSupportStrategy Is Nothing Then
                 Return _rowHelpIdDefault
@@ -308,7 +308,7 @@ Public Class TableEditor
         End Get
     End Property
 
-    Public ReadOnly Property RowLabel() As String
+    Public ReadOnly Property RowLabel() As String Implements ISpreadsheetView.RowLabel
         Get
             If _currRangeSelection Is Nothing Then Return Nothing
             Dim columnLabel As String
@@ -335,7 +335,7 @@ Public Class TableEditor
         End Get
     End Property
 
-    Public ReadOnly Property RowIndex() As Integer
+    Public ReadOnly Property RowIndex() As Integer Implements ISpreadsheetView.RowIndex
         Get
             ' -1 means no selection; otherwise the zero-based row of the selection's first cell.
             If _currRangeSelection Is Nothing Then Return -1
@@ -343,7 +343,7 @@ Public Class TableEditor
         End Get
     End Property
 
-    Public Property RowHelpIdDefault() As String
+    Public Property RowHelpIdDefault() As String Implements ISpreadsheetView.RowHelpIdDefault
         Get
             Return _rowHelpIdDefault
         End Get
@@ -357,7 +357,7 @@ Public Class TableEditor
     ''' an instance from CreateRowLevelSupportStrategy is accepted; other types throw
     ''' InvalidCastException.
     ''' </summary>
-    Public Property RowLevelSupportStrategy() As Object
+    Public Property RowLevelSupportStrategy() As Object Implements ISpreadsheetView.RowLevelSupportStrategy
         Get
             Return _rowLevelSupportStrategy
         End Get
@@ -366,7 +366,7 @@ Public Class TableEditor
         End Set
     End Property
 
-    Public Property LastTableDefinition() As Definitions.TableDefinition
+    Public Property LastTableDefinition() As Definitions.TableDefinition Implements ISpreadsheetView.LastTableDefinition
         Get
             Return _lastTableDefinition
         End Get
@@ -375,7 +375,7 @@ Public Class TableEditor
         End Set
     End Property
 
-    Public ReadOnly Property RowInsertRule() As System.String
+    Public ReadOnly Property RowInsertRule() As System.String Implements ISpreadsheetView.RowInsertRule
         Get
             If _rowLevelSupportStrategy Is Nothing Then Return Nothing
             Dim insertRule As String = _rowLevelSupportStrategy.GetInsertRule(_currRangeSelection)
@@ -384,7 +384,7 @@ Public Class TableEditor
         End Get
     End Property
 
-    Public Function CreateRowLevelSupportStrategy(ByVal helpColumn As Integer, ByVal insertRuleColumn As Integer) As Object
+    Public Function CreateRowLevelSupportStrategy(ByVal helpColumn As Integer, ByVal insertRuleColumn As Integer) As Object Implements ISpreadsheetView.CreateRowLevelSupportStrategy
         Dim strategy As New RowLevelSupportStrategy(helpColumn, insertRuleColumn)
         Return strategy
     End Function
@@ -394,7 +394,7 @@ Public Class TableEditor
     ''' selection. If several intersect, Names order decides. Returns Nothing when none match or on
     ''' error.
     ''' </summary>
-    Public Function GetActiveDBRangeItem() As RangeItem
+    Public Function GetActiveDBRangeItem() As RangeItem Implements ISpreadsheetView.GetActiveDBRangeItem
         Dim rangeItem As RangeItem = Nothing
         If Not _currRangeSelection Is Nothing Then
             Try
@@ -494,7 +494,7 @@ Public Class TableEditor
         RaiseEvent NotifyRefresh(Me, New EventArgs)
     End Sub
 
-    Property ShowGridlines() As Boolean Implements Editor.IEditorView.ShowGridlines
+    Property ShowGridlines() As Boolean Implements ISpreadsheetView.ShowGridlines
         Get
             ShowGridlines = WorkbookView1.ActiveWorksheetWindowInfo.DisplayGridlines
         End Get
@@ -509,7 +509,7 @@ Public Class TableEditor
         End Set
     End Property
 
-    Property ShowHeadings() As Boolean Implements Editor.IEditorView.ShowHeadings
+    Property ShowHeadings() As Boolean Implements ISpreadsheetView.ShowHeadings
         Get
             ShowHeadings = WorkbookView1.ActiveWorksheetWindowInfo.DisplayHeadings
         End Get

@@ -25,7 +25,7 @@ Namespace Windows.Forms
 		''' Paste, cut and delete are blocked by locked cells under protection, and every other id
 		''' is always enabled.
 		''' </summary>
-		Public Overloads Function Enabled() As Boolean
+		Public Overloads Function Enabled() As Boolean Implements ICommand.Enabled
 			Dim returnVal As Boolean = True
 			Select Case _workbookViewCommandId
 				Case "undo"
@@ -298,7 +298,7 @@ Namespace Windows.Forms
 		''' <summary>
 		''' This is always enabled, because Execute lifts protection itself.
 		''' </summary>
-		Public Overloads Function Enabled() As Boolean
+		Public Overloads Function Enabled() As Boolean Implements ICommand.Enabled
 			Return True
 		End Function
 

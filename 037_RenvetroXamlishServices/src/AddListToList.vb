@@ -14,7 +14,7 @@ Public Class AddListToList : Inherits ArrayList : Implements Xamlish.IBinding
     ''' TargetObject must be set before Bind.
     ''' </summary>
     Private Sub BindAdd(ByVal List As IList)
-        For Each Item In List
+        For Each Item As Object In List
             If TypeOf Item Is IList Then
                 BindAdd(Item)
             Else

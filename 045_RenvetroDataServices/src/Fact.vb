@@ -163,7 +163,7 @@ Public Class FactCollection
         If Not ContainsKey(ID) Then
             ' A lookup never returns Nothing. An unknown id gets a new StaticFact, stored so later
             ' lookups return the same instance.
-            Dim NewFact As New Global.StaticFact
+            Dim NewFact As New StaticFact
 
             Add(ID, NewFact)
             Return NewFact
@@ -558,7 +558,7 @@ End Class
     End Property
     Private _FactIds As Dictionary(Of String, ParseLongID)
 
-    Public Property FactIDs() As Dictionary(Of String, ParseLongID)
+    Public Property FactIDs() As Dictionary(Of String, ParseLongID) Implements IInvocationID.FactIDs
         Get
             Return _FactIds
         End Get

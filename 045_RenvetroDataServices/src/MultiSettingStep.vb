@@ -54,19 +54,19 @@ Public Class MultiSettingStep
         End If
     End Sub
     ''' <summary>
-    ''' NotImplemented when no setting applies, Valid when none has been modified, otherwise
-    ''' Invalid.
+    ''' NotApplicable when no setting applies, NotStarted when none has been modified, otherwise
+    ''' Complete.
     ''' </summary>
     Property Status() As TaskStatusEnum Implements ITaskStatus.Status
         Get
             Dim t As New TaskStatusEnum
-            t = TaskStatusEnum.NotImplemented
+            t = TaskStatusEnum.NotApplicable
             If Settings Is Nothing OrElse Settings.Count = 0 Then
-                Return TaskStatusEnum.NotImplemented
+                Return TaskStatusEnum.NotApplicable
             End If
             If AllUnModified() Then
-                Return TaskStatusEnum.Valid
-            Else : Return TaskStatusEnum.Invalid
+                Return TaskStatusEnum.NotStarted
+            Else : Return TaskStatusEnum.Complete
             End If
         End Get
         Set(ByVal value As TaskStatusEnum)
@@ -75,8 +75,8 @@ Public Class MultiSettingStep
                 ' Unhooked while writing so each setting's change does not raise Status; one
                 ' notification follows the loop.
                 RemoveHandler CType(psb, DataItem).PropertyChanged, AddressOf Setting_PropertyChanged
-                ' Only Invalid marks settings as modified; any other status clears the flag.
-                psb.IsModified = (value = TaskStatusEnum.Invalid)
+                ' Only Complete marks settings as modified; any other status clears the flag.
+                psb.IsModified = (value = TaskStatusEnum.Complete)
                 psb.SaveInternal()
                 AddHandler CType(psb, DataItem).PropertyChanged, AddressOf Setting_PropertyChanged
             Next

@@ -109,7 +109,7 @@ Public Class Qualified
         End Set
     End Property
     Private _FactIds As Dictionary(Of String, ParseLongID)
-    Public Property FactIDs() As System.Collections.Generic.Dictionary(Of String, Renvetro.Fact.ParseLongID)
+    Public Property FactIDs() As System.Collections.Generic.Dictionary(Of String, Renvetro.Fact.ParseLongID) Implements IInvocationID.FactIDs
         Get
             Return _FactIds
         End Get

@@ -11,7 +11,7 @@ Public Class QualifiedBoolFact
         ' The expression holds the fact (or its negation) followed by a Qualified wrapper that
         ' tracks whether the fact applies.
         Dim expression As New FactExpression
-        Dim BoolFact As Renvetro.Data.Services.SettingItemQualify
+        Dim BoolFact As SettingItemQualify
         Dim qf As Qualified
         BoolFact = Facts.GetFact(FactId)
         BoolFact.AddHandlerForRefresh()

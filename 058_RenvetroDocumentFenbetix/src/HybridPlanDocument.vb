@@ -21,7 +21,7 @@ Public Class HybridPlanDocument
 
 #Region " Saving "
 
-    Private Sub SaveIt(ByVal pack As Package, ByVal Document As IDocument, ByVal UriString As String, ByVal ContentType As String)
+    Private Sub SaveIt(ByVal pack As Package, ByVal Document As Data.IDocument, ByVal UriString As String, ByVal ContentType As String)
         Dim uri As Uri
         Dim dataPart As PackagePart
         Dim stream As Stream

@@ -11,4 +11,8 @@ Public Interface IPlanDocument
     Event WorkbookChanged(ByVal sender As Object, ByVal e As EventArgs)
     Sub ResetWorkbook()
 
+    ReadOnly Property SpreadsheetModel As ISpreadsheetModel
+    ReadOnly Property TableDefinitions As TableDefinitions
+    ReadOnly Property ChartDefinitions As ChartDefinitions
+
 End Interface

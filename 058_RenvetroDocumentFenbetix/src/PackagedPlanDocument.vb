@@ -91,7 +91,7 @@ Public Class PackagedPlanDocument
 
     End Sub
 
-    Protected Overloads Overrides Function OpenWorkbook(ByVal Filename As String) As IDocument
+    Protected Overloads Overrides Function OpenWorkbook(ByVal Filename As String) As Data.IDocument
         Dim Pack As Package = Package.Open(Filename, FileAccess.Read)
         Try
             Dim dataPart As PackagePart = Pack.GetPart(New Uri(Uri_Workbook, UriKind.Relative))

@@ -92,6 +92,9 @@ Public Class PlanDocument
         ' fails, it throws DocumentOpeningError(). If it succeeds, it throws
         ' DocumentOpeningError(True). Either way the method never returns normally here.
         If FenbeTixModel.OpenDocument(Filename, FullHydration) Is Nothing Then
+            ' Mono has no OLE DB (its connection throws even when finalized), so no Jet provider
+            ' can probe the file: it is not taken for a legacy plan.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New Document.DocumentOpeningError()
             Dim dataConnectionString As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + Filename + ";Jet OLEDB:Database Password=YOUR_DATABASE_PASSWORD"
             Dim dataConnection As New OleDb.OleDbConnection(dataConnectionString)
             Try
@@ -379,7 +382,7 @@ Public Class PlanDocument
     ''' <summary>
     ''' A new definitions set is built on every access.
     ''' </summary>
-    Public ReadOnly Property ChartDefinitions() As ChartDefinitions Implements IDocument.ChartDefinitions
+    Public ReadOnly Property ChartDefinitions() As ChartDefinitions Implements IPlanDocument.ChartDefinitions
         Get
             Dim FACTChartStrategy As New FACTChartDefinitionsStrategy
             Dim chartModel As New ChartDefinitionsModel(SpreadsheetModel)
@@ -388,7 +391,7 @@ Public Class PlanDocument
     End Property
 
 
-    Public ReadOnly Property TableDefinitions() As TableDefinitions Implements IDocument.TableDefinitions
+    Public ReadOnly Property TableDefinitions() As TableDefinitions Implements IPlanDocument.TableDefinitions
         Get
             Return _TableDataManager.TableDefinitions
         End Get

@@ -31,12 +31,12 @@ Public Class RollFinancials2
     ''' built to their Version Document.  The Mode is then switched off so that when the document
     ''' is opened again the "Batch Utilities" are not run.
     ''' </summary>
-    Public Startup As ISimpleFact
+    Public Startup As IValue
 
     ''' <summary>
     ''' Keeps track of the Plan Roles Last year.
     ''' </summary>
-    Public StartingYear As ISimpleFact
+    Public StartingYear As IValue
 
     ''' <summary>
     ''' Whenever a Cell Value is set, the associated DataItem is saved automatically.

@@ -73,7 +73,7 @@ namespace SpreadsheetGear
             return Add(new Book(this, bytes, path));
         }
 
-        public IWorkbook OpenFromStream(Stream stream) { return Add(new Book(this, ReadAll(stream), "")); }
+        public IWorkbook OpenFromStream(Stream stream) { if (stream.CanSeek) stream.Position = 0; return Add(new Book(this, ReadAll(stream), "")); }
 
         public void Close() { Books.Clear(); ActiveBook = null; Touch(); }
 

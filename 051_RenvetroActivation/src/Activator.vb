@@ -35,6 +35,7 @@ Public Class Activator
         ' The helper is rebuilt on every call to Go, so it always uses the current serial number
         ' and phone numbers.
         ActivationHelper = New ActivationHelper(SerialNumber, Phone1, Phone2)
+        AllowContinue = False
         ' Only message keys the helper already defines are overridden. Unknown keys are ignored,
         ' and a Nothing dictionary keeps all defaults.
         If ErrorMessages IsNot Nothing Then

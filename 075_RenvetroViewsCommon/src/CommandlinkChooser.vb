@@ -44,6 +44,8 @@ Public Class CommandlinkChooser
     ''' </summary>
     Private Sub CommandLink_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         SelectedKey = DirectCast(sender, CommandLink).Name
+        RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("SelectedChoice"))
+        RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("SelectedKey"))
         RaiseEvent Advance(Me, EventArgs.Empty)
     End Sub
 
@@ -72,6 +74,7 @@ Public Class CommandlinkChooser
     End Property
 
     Public Event Advance(ByVal sender As Object, ByVal e As EventArgs) Implements Renvetro.Collections.IChooser.Advance
+    Public Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
     Public Sub New()
         ' This call is required by the Windows Form Designer. 

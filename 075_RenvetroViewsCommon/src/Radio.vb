@@ -178,7 +178,7 @@ Public Class Radio
     ''' Call once, after Value and ValueList are set: each option value is converted to the current
     ''' Value's type.
     ''' </summary>
-    Public Sub Init()
+    Public Sub Init() Implements Xamlish.IHydratable.Init
         If Not String.IsNullOrEmpty(Me.Html) Then
             Dim ohtml As Renvetro.HtmlContent.HtmlView = New Renvetro.HtmlContent.HtmlView
             ohtml.Html = Me.Html

@@ -229,7 +229,7 @@ Public Class RadioGroup
     Next RadioStep
   End Sub
 
-  Property Value() As Object Implements Renvetro.Xamlish.IHydratable.Value
+  Property Value() As Object
     Get
       Return _value
     End Get
@@ -239,7 +239,7 @@ Public Class RadioGroup
     End Set
   End Property
 
-  Property ValueModified() As Boolean Implements Renvetro.Xamlish.IHydratable.ValueModified
+  Property ValueModified() As Boolean
     Get
       Return _valueModified
     End Get
@@ -337,7 +337,7 @@ Public Class RadioGroup
   End Property
 
   Event Navigating As NavigateDelegate Implements Wizard.IWizardHost.Navigating
-  Event RemoveView() Implements Wizard.IWizardHost.RemoveView
+  Event RemoveView As Wizard.IWizardHost.RemoveViewEventHandler Implements Wizard.IWizardHost.RemoveView
   Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
   ''' <summary>

@@ -30,7 +30,7 @@ Public Class Stacker
     Next
   End Sub
 
-  Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements Renvetro.Views.Common.INavigationObserver.NavigationHandler
+  Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements INavigationObserver.NavigationHandler
     For Each Control As Control In Children
       If TypeOf Control Is INavigationObserver Then
         DirectCast(Control, INavigationObserver).NavigationHandler(Sender, EventArgs)

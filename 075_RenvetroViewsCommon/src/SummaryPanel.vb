@@ -55,11 +55,11 @@ Public Class SummaryPanel
         End Set
     End Property
 
-    Public Function GoBack() As Boolean Implements INavigator.GoBack
+    Public Function GoBack() As Boolean Implements IWizardHost.GoBack
         Call SuperSummary.GoBack()
     End Function
 
-    Public Function GoNext() As Boolean Implements INavigator.GoNext
+    Public Function GoNext() As Boolean Implements IWizardHost.GoNext
         Call SuperSummary.GoNext()
 
     End Function
@@ -192,7 +192,7 @@ Public Class SummaryPanel
     End Sub
 
     Public Event Navigating(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements IWizardHost.Navigating
-    Public Event Navigate(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements IWizardHost.Navigate
+    Public Event Navigate(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements INavigator.Navigate
     Public Event RemoveView(ByVal sender As Object, ByVal View As Object) Implements IWizardHost.RemoveView
 
     Public Property PanelMinWidth() As Integer

@@ -5,7 +5,7 @@ Imports Renvetro.Events
 Partial Public Class SummaryPanel2
     Implements Wizard.IWizardHost, INavigator
 
-    Public Event Navigating As NavigateDelegate Implements INavigator.Navigating
+    Public Event Navigating As NavigateDelegate Implements IWizardHost.Navigating
 
     ''' <summary>
     ''' A collection of wizard views and items, and parents. 
@@ -13,7 +13,7 @@ Partial Public Class SummaryPanel2
     <System.ComponentModel.DesignerSerializationVisibility( _
         System.ComponentModel.DesignerSerializationVisibility.Hidden), _
     System.ComponentModel.Browsable(False)> _
-    Public Property Wizard() As IWizardSteps Implements IWizardHost.Wizard
+    Public Property Wizard() As IWizardSteps
         Get
             ' The steps live only in the inner ListWizard; this panel keeps no copy.
             Return ListWizard.Wizard
@@ -29,7 +29,7 @@ Partial Public Class SummaryPanel2
     ''' the "Heading" property. Othherwise a generic formatted heading is supplied, based on 
     ''' the step name. 
     ''' </summary>
-    Public Property StepHeading() As String Implements IWizardHost.StepHeading
+    Public Property StepHeading() As String
         Get
             Return ListWizard.StepHeading
         End Get
@@ -42,7 +42,7 @@ Partial Public Class SummaryPanel2
     ''' The title is the label under the image, not the group box caption; ListTitle sets that
     ''' caption.
     ''' </summary>
-    Public Property Title() As String Implements Renvetro.Views.ITitledView.Title
+    Public Property Title() As String
         Get
             Return SettingLabel.Text
         End Get
@@ -57,7 +57,7 @@ Partial Public Class SummaryPanel2
     ''' plain string. The string is parsed as Html in either case. Regular HTML output
     ''' is mainly for debug.
     ''' </summary>
-    Public Property Instructions() As String Implements IInstructed.Instructions
+    Public Property Instructions() As String
         Get
             Return DescriptionHtml.Html
         End Get
@@ -71,7 +71,7 @@ Partial Public Class SummaryPanel2
     ''' To get or set the optional image associated with the view. This is 
     ''' to be displayed at the top of the view, in the "Instructions" box.
     ''' </summary>
-    Public Property Image() As Image Implements IInstructed.Image
+    Public Property Image() As Image
         Get
             Return ImageBox.Image
         End Get
@@ -111,15 +111,15 @@ Partial Public Class SummaryPanel2
     ''' This is re-raised with this panel as sender, while Navigating and RemoveView pass the
     ''' wizard's sender through.
     ''' </summary>
-    Private Sub ListWizard_Navigate(ByVal Sender As Object, ByVal EventArgs As Events.NavigationEventArgs) Handles ListWizard.Navigate
+    Private Sub ListWizard_Navigate(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Handles ListWizard.Navigate
 
         RaiseEvent Navigate(Me, EventArgs)
 
     End Sub
 
 
-    Public Event Navigate(ByVal Sender As Object, ByVal EventArgs As Events.NavigationEventArgs) Implements Events.INavigabe.Navigate
-    Private Sub ListWizard_Navigating(ByVal Sender As Object, ByVal EventArgs As Events.NavigationEventArgs) Handles ListWizard.Navigating
+    Public Event Navigate As NavigateDelegate Implements INavigator.Navigate
+    Private Sub ListWizard_Navigating(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Handles ListWizard.Navigating
         RaiseEvent Navigating(Sender, EventArgs)
     End Sub
     Public Event RemoveView(ByVal sender As Object, ByVal View As Object) Implements Wizard.IWizardHost.RemoveView

@@ -13,7 +13,7 @@ Public Class TextBox
       End Set
    End Property
 
-   Public Property Value() As String Implements Renvetro.Views.IEditableView.Value
+   Public Property Value() As String
       Get
          Return TextBoxValue.Text
       End Get
@@ -33,13 +33,13 @@ Public Class TextBox
       RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("Value"))
    End Sub
 
-   Public Event Navigate(ByVal Sender As Object, ByVal Args As NavigationEventArgs) Implements Renvetro.Events.INavigabe.Navigate
+   Public Event Navigate(ByVal Sender As Object, ByVal Args As NavigationEventArgs) Implements INavigator.Navigate
 
-   Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As Events.NavigationEventArgs) Implements Renvetro.Events.INavigationHandler.NavigationHandler
+   Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements INavigationObserver.NavigationHandler
 
    End Sub
 
-   Public Property Commands() As CommandCollection Implements IViewBase.Commands
+   Public Property Commands() As CommandCollection Implements IView.Commands
       Get
          Return _commands
       End Get

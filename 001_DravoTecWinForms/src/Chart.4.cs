@@ -40,8 +40,9 @@ namespace DravoTec.WinForms
 		{
 			get
 			{
-				// Text is always null and cannot be set, because chart text comes from Titles.
-				return null;
+				// Text is always empty and cannot be set, because chart text comes from Titles. (A
+				// null text makes the X11 window creation under Mono fail.)
+				return string.Empty;
 			}
 			set
 			{

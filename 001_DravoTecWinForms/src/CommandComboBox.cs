@@ -38,7 +38,7 @@ namespace DravoTec.WinForms
 				if((cmd.Style & CommandStyles.Selector) != 0)
 				{
 					ICommand selectorCommand = cmd;
-					if((selectorCommand.State & CommandState.CustomList) != 0)
+					if((selectorCommand.State & CommandStates.CustomList) != 0)
 						subList = cmd.SubCommands;
 				}
 			}

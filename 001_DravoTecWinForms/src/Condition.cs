@@ -300,7 +300,7 @@ namespace DravoTec.WinForms
 				condition.owner = this;
 		}
 
-		void ILabelOwner.SetLabelCollection(ILabelCollection2 owner)
+		void ILabelOwner.SetCollection(ILabelCollection2 owner)
 		{
             this.owner = owner;
         }

@@ -65,7 +65,7 @@ namespace DravoTec.WinForms {
     }
 
     void Internal.IPersistable.Serialize(bool bReading, Internal.IPersistBase persist) {
-      FileContents fileContents = persist.FileContents;
+      FileContents fileContents = (FileContents)persist.FileContents;
 
       // The defaults passed here are used when a value is missing on read, and they keep values
       // equal to the default out of the file on write. Colours, background and title are read or
@@ -89,7 +89,7 @@ namespace DravoTec.WinForms {
     void System.IDisposable.Dispose() {
       m_axes.Dispose();
       if (m_title != null) {
-        m_title.Dispose();
+        ((IDisposable)m_title).Dispose();
       }
     }
 

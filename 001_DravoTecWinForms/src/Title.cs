@@ -58,6 +58,23 @@ namespace DravoTec.WinForms
 
 		private bool editingDefaultText;
 
+		public Title()
+		{
+			font = new AmbientFont();
+		}
+
+		public Title(string text) : this()
+		{
+			this.text = text;
+		}
+
+		/// <summary>Whether the title spans only the plot area (not the whole chart).</summary>
+		public bool PlotAreaOnly
+		{
+			get { return (flags & TitleFlags.PlotAreaOnly) != 0; }
+			set { flags = value ? flags | TitleFlags.PlotAreaOnly : flags & ~TitleFlags.PlotAreaOnly; Repaint(); }
+		}
+
 		void IDisposable.Dispose()
 		{
 			font.Dispose();

@@ -116,7 +116,7 @@ namespace DravoTec.WinForms.Adornments
 			SetType(type, false);
 			
 			if (!color.IsEmpty)
-				painter.SetBorderColor(color);
+				painter.BorderColor = color;
 		}
 
 		/// <summary>
@@ -437,11 +437,11 @@ namespace DravoTec.WinForms.Adornments
 		{
 			get
 			{
-				return painter.BorderColor();
+				return painter.BorderColor;
 			}
 			set
 			{
-				painter.SetBorderColor(value);
+				painter.BorderColor = value;
 
 				// A color change only asks the host to repaint. A type change below passes true to
 				// both arguments, because cell sizes and the layout may change.
@@ -1106,7 +1106,7 @@ namespace DravoTec.WinForms.Adornments
 
 				// A nested content adornment draws with the border color as its external color.
 				// The caller's value is restored afterwards.
-				ai.clrExternal = painter.BorderColor();
+				ai.clrExternal = painter.BorderColor;
 
 				content.Draw( AdornmentItem.Background, pi.gx, ref surroundingrect, ref ai, ref pi);
 

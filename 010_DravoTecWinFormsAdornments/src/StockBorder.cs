@@ -30,8 +30,8 @@ namespace DravoTec.WinForms.Adornments {
 
         #region BackPainter Members
         public override void Draw(IGraphicsEx g, BorderCell cell, ref Rectangle rect) {
-            SpriteFrame f = this.primaryLayout.GetFrame(cell);
-            SpriteFrame s = this.secondaryLayout.GetFrame(cell);
+            SpriteFrame f = this.primaryLayout[cell];
+            SpriteFrame s = this.secondaryLayout[cell];
 
             // paint tinted mask
             g.DrawImage(s.Image, rect, s.Bounds.X, s.Bounds.Y, s.Bounds.Width, s.Bounds.Height, GraphicsUnit.Pixel, this.TintAttributes);
@@ -42,8 +42,8 @@ namespace DravoTec.WinForms.Adornments {
         }
 
         public override void DrawTiled(IGraphicsEx g, BorderCell cell, ref Rectangle rect, int tileMode, bool horizontal) {
-            SpriteFrame f = this.primaryLayout.GetFrame(cell);
-            SpriteFrame s = this.secondaryLayout.GetFrame(cell);
+            SpriteFrame f = this.primaryLayout[cell];
+            SpriteFrame s = this.secondaryLayout[cell];
             Rectangle src = f.Bounds;
             Rectangle maskSrc = s.Bounds;
             Rectangle smallDst;
@@ -187,7 +187,7 @@ namespace DravoTec.WinForms.Adornments {
         /// the frame size to keep the corner image inside rect.
         /// </summary>
         private void PaintCorner(IGraphicsEx g, BorderCell cell, Point pt, ImageAttributes imgAttrib) {
-            SpriteFrame frame = this.secondaryLayout.GetFrame(cell);
+            SpriteFrame frame = this.secondaryLayout[cell];
             Rectangle source = frame.Bounds;
 
             if ((cell & BorderCell.Right) != 0) {
@@ -246,7 +246,7 @@ namespace DravoTec.WinForms.Adornments {
             SpriteSheet bp;
 
             // An empty primary sheet falls back to the mask sheet for sizes.
-            if (this.primaryLayout.IsEmpty()) {
+            if (this.primaryLayout.IsEmpty) {
                 bp = this.secondaryLayout;
             } else {
                 bp = this.primaryLayout;
@@ -255,11 +255,11 @@ namespace DravoTec.WinForms.Adornments {
             // Any non-zero cell returns its own frame size at this point, using the mask frame
             // when the chosen sheet has no image for it.
             if (cell != 0) {
-                if (bp.GetFrame(cell).Image == null) {
-                    return this.secondaryLayout.GetFrame(cell).Bounds.Size;
+                if (bp[cell].Image == null) {
+                    return this.secondaryLayout[cell].Bounds.Size;
                 }
 
-                return bp.GetFrame(cell).Bounds.Size;
+                return bp[cell].Bounds.Size;
             }
 
             BorderCell corner1, corner2;
@@ -292,9 +292,9 @@ namespace DravoTec.WinForms.Adornments {
             }
 
             Rectangle rect1, rect2;
-            rect1 = bp.GetFrame(corner1).Bounds;
+            rect1 = bp[corner1].Bounds;
             Size size1 = rect1.Size;
-            rect2 = bp.GetFrame(corner2).Bounds;
+            rect2 = bp[corner2].Bounds;
             Size size2 = rect2.Size;
             return new Size(Math.Max(size1.Width, size2.Width), Math.Max(size1.Height, size2.Height));
         }

@@ -173,8 +173,8 @@ Public Class ImportAccounting
         End Property
         Dim _ImportSuccess As Boolean
 
-        Public WithEvents SalesForecast As New CheckBox
-        Public WithEvents ExpenseForecast As New CheckBox
+        Public WithEvents SalesForecast As New System.Windows.Forms.CheckBox
+        Public WithEvents ExpenseForecast As New System.Windows.Forms.CheckBox
 
         Public DateCombo As New ComboBox
         Public ExpenseGrowth As New NumBox
@@ -244,8 +244,8 @@ Public Class ImportAccounting
                     _startingYear = value
                 End Set
             End Property
-            Public SalesForecast As CheckBox
-            Public ExpenseForecast As CheckBox
+            Public SalesForecast As System.Windows.Forms.CheckBox
+            Public ExpenseForecast As System.Windows.Forms.CheckBox
             ''' <summary>
             ''' WithEvents means that assigning the shared combo subscribes this step's handler.
             ''' Every step then tracks the selected year in its own StartingYear.
@@ -470,8 +470,8 @@ Public Class ImportAccounting
         End Property
         Dim _ImportSuccess As Boolean
 
-        Public WithEvents SalesForecast As New CheckBox
-        Public WithEvents ExpenseForecast As New CheckBox
+        Public WithEvents SalesForecast As New System.Windows.Forms.CheckBox
+        Public WithEvents ExpenseForecast As New System.Windows.Forms.CheckBox
         Private WithEvents TableOptionStep As New cTableOptionStep
         Private WithEvents ReadyToImportStep As New cReadyToImportStep
         Private WithEvents ImportCompleteStep As New cImportCompleteStep
@@ -600,8 +600,8 @@ Public Class ImportAccounting
             Public ImportSuccess As Boolean
             Public StartingMonth As Integer
             Public StartingYear As Integer
-            Public SalesForecast As CheckBox
-            Public ExpenseForecast As CheckBox
+            Public SalesForecast As System.Windows.Forms.CheckBox
+            Public ExpenseForecast As System.Windows.Forms.CheckBox
             Public AllowExpense As Boolean
             Public Overridable Sub DrawControls()
             End Sub

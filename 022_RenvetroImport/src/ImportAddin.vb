@@ -28,7 +28,7 @@ Public Class ImportAddin
         Return _Name
     End Function
 
-    Public Property Filter As String Implements IImportOption.Filter
+    Public Property Filter As String
         Get
             Return _Filter
         End Get
@@ -36,7 +36,7 @@ Public Class ImportAddin
             _Filter = value
         End Set
     End Property
-    Public Property DefaultExt As String Implements IImportOption.DefaultExt
+    Public Property DefaultExt As String
         Get
             Return _DefaultExt
         End Get
@@ -142,7 +142,7 @@ Public Class ImportAddin
     ''' not caught.
     ''' </summary>
     Private Sub FinishImport_Advancing(ByVal sender As Object, ByVal CancelEventArgs As System.ComponentModel.CancelEventArgs) Handles FinishImport.Advancing
-        Dim E As New DocumentLoadEventArgs(Me.Document)
+        Dim E As New DocumentLoadEventArgs(Me.Document, Nothing)
         Try
             _DocumentAction.Run(E)
             If E.DelayedInstructions.Count > 0 Then

@@ -33,7 +33,7 @@ Public Class ImportDocument
         Return _Name
     End Function
 
-    Public Property Filter As String Implements IImportOption.Filter
+    Public Property Filter As String
         Get
             Return _Filter
         End Get
@@ -41,7 +41,7 @@ Public Class ImportDocument
             _Filter = value
         End Set
     End Property
-    Public Property DefaultExt As String Implements IImportOption.DefaultExt
+    Public Property DefaultExt As String
         Get
             Return _DefaultExt
         End Get
@@ -49,11 +49,11 @@ Public Class ImportDocument
             _DefaultExt = value
         End Set
     End Property
-    Public Property Document As IDocument Implements IImportOption.Document
+    Public Property Document As Renvetro.Document.IDocument Implements IImportOption.Document
         Get
             Return _Document
         End Get
-        Set(value As IDocument)
+        Set(value As Renvetro.Document.IDocument)
             ' DirectCast throws InvalidCastException unless the value implements
             ' IPlanDocument.
             _Document = DirectCast(value, IPlanDocument)
@@ -131,7 +131,7 @@ Public Class ImportDocument
     End Function
 
     Public Overridable Function OpenFile(ByVal FileName As String) As Boolean
-        Dim EConversion As IDocument
+        Dim EConversion As Renvetro.Document.IDocument
         ' Without a DocumentHelper, the file is opened locally through ConvertPlan.
         If DocumentHelper Is Nothing Then
             EConversion = ConvertPlan(FileName)
@@ -205,7 +205,7 @@ Public Class ImportDocument
         Next
         Dim List As New List(Of IDocumentAction)
         List.Add(MergeDataItems)
-        Dim E As New DocumentLoadEventArgs(Me.Document)
+        Dim E As New DocumentLoadEventArgs(Me.Document, Nothing)
         For Each Item As IDocumentAction In List
             Item.Run(E)
         Next
@@ -240,8 +240,8 @@ Public Class ImportDocument
         Return Wizard
     End Function
 
-    Private Function ConvertPlan(ByVal Filename As String) As IDocument
-        Dim NewDocument As IDocument
+    Private Function ConvertPlan(ByVal Filename As String) As Renvetro.Document.IDocument
+        Dim NewDocument As Renvetro.Document.IDocument
         Try
             ' The packaged format is tried first. Any exception from it falls back to the
             ' plain PlanDocument format.
@@ -264,7 +264,7 @@ Public Class ImportDocument
         NewDocument.ContentModel.InitializeExpertModel()
 
         If Conversion IsNot Nothing Then
-            Dim E As New DocumentLoadEventArgs(NewDocument, , "Import")
+            Dim E As New DocumentLoadEventArgs(NewDocument, Nothing, "Import")
             Conversion.Run(E)
             NewDocument = E.Document
         End If

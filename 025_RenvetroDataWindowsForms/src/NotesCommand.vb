@@ -51,7 +51,7 @@ Public Class NotesCommand
     Private Function CreateNotesDialog() As NotesDialog
         Dim notesdlg As NotesDialog = New NotesDialog
         notesdlg.Notes = Item.Notes
-        Dim f As Text.Windows.Forms.ContextMenuFactory = New ValnoLix.Windows.Forms.ContextMenuFactory
+        Dim f As ValnoLix.Windows.Forms.ContextMenuFactory = New ValnoLix.Windows.Forms.ContextMenuFactory
         ' Uses the first default menu, so the factory must return at least one.
         notesdlg.NotesEditor1.ContextMenuStrip = f.GetDefaultContextMenus()(0)
         f = Nothing

@@ -14,5 +14,11 @@ namespace Renvetro.Data.Fenbetix.Excel {
         private SpreadsheetGear.IWorkbook _internalworkbook;
         private Workbook _workbook;
         private bool _isDirty;
+
+        public DataItemCollectionWorksheets(string groupName, ExcelDocument excelDocument) {
+            _groupName = groupName;
+            ID = groupName;
+            _excelDocument = excelDocument;
+        }
     }
 }

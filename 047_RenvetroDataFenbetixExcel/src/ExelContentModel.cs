@@ -43,6 +43,17 @@ namespace Renvetro.Data.Fenbetix.Excel {
         }
 
         /// <summary>
+        /// Opening by name builds the tables and relations; the caller builds the outlines.
+        /// </summary>
+        public override IDocument OpenDocument(string fileName) {
+            return OpenDocument(fileName, false);
+        }
+
+        public override IDocument OpenDocument(Stream st) {
+            return OpenDocument(st, false);
+        }
+
+        /// <summary>
         /// The document is opened first and then the default data model is built from it, so the
         /// tables come from its worksheets.
         /// </summary>

@@ -7,7 +7,7 @@ namespace Renvetro.Data.Fenbetix.Excel {
     /// Serialized under the element name "TableItem", so saved XML matches the base table item.
     /// </summary>
     [XmlRoot("TableItem")]
-    public class TableItemExcel : Renvetro.Data.TableItem {
+    public class TableItemExcel : TableItem {
         private Workbook _workbook;
         private RangeItemCollection _tableBlocks;
 

@@ -650,7 +650,7 @@ Partial Public Class Desktop
 		NextToolStripButton.Checked = Not NextToolStripButton.Checked
 	End Sub
 
-	Public ReadOnly Property CurrentView() As Object Implements IView.CurrentView
+	Public ReadOnly Property CurrentView() As Object Implements IDesktop.CurrentView
 		Get
 			Return Me._CurrentView
 		End Get

@@ -8,7 +8,7 @@ Partial Public Class Desktop
     Inherits System.Windows.Forms.Form
     Implements IWindowsDesktop, IView, Wizard.IWizardNavigator
 
-    Public Property SetupDocumentWhenVisible As Boolean
+    Public Property SetupDocumentWhenVisible As Boolean Implements IDesktop.SetupDocumentWhenVisible
     Private WithEvents _DocumentContext As Document.DocumentContext
     Private WithEvents WizardController As Wizard.WizardController
 
@@ -33,7 +33,7 @@ Partial Public Class Desktop
             Case FormWindowState.Normal
                 WasMaximized = False
             Case FormWindowState.Maximized
-                WasMaximized = False
+                WasMaximized = True
         End Select
     End Sub
 

@@ -29,7 +29,7 @@ Partial Class Home
         Me.Line6 = New Renvetro.GUI.Line()
         Me.PictureBox2 = New System.Windows.Forms.PictureBox()
         Me.LabelHelpResources = New System.Windows.Forms.Label()
-        Me.HelpResourcesPanel = New Renvetro.Core.Windows.Desktop.StretchFlowPanel()
+        Me.HelpResourcesPanel = New Renvetro.Core.Windows.StretchFlowPanel()
         Me.FlowLayoutPanel1.SuspendLayout()
         Me.InfoContainer.SuspendLayout()
         Me.HelpResourcesBar.SuspendLayout()

@@ -61,7 +61,7 @@ Public Class TaskWizard
         End Set
     End Property
 
-    Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As Views.NavigationEventArgs)
+    Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As Views.NavigationEventArgs) Implements Views.INavigationObserver.NavigationHandler
 
     End Sub
 

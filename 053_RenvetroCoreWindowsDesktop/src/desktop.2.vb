@@ -27,8 +27,7 @@ Partial Public Class Desktop
 
 #Region "Properties"
     Private WithEvents NavigationController As New NavigationController
-    Private WithEvents Importer As Importer
-    Private _SetupDocumentWhenVisible As Boolean = False
+    Private WithEvents Importer As Renvetro.Core.Import.IImporter
     Private WithEvents QualifiedItem As QualifiedObserver
     Private WithEvents CurrentItem As IDataItem
 
@@ -72,7 +71,7 @@ Partial Public Class Desktop
     End Sub
 
     Private Shared Function RunningVistaOrLater() As Boolean
-        Return System.Environment.OSVersion.Version.Major > 5
+        Return System.Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso System.Environment.OSVersion.Version.Major > 5
     End Function
 
 
@@ -94,14 +93,14 @@ Partial Public Class Desktop
     ''' Navigation raised by Application goes to the navigation controller. Everything else goes to
     ''' the wizard, and a step the wizard cannot find is shown directly by the WizardView.
     ''' </summary>
-    Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements IWizardNavigator.NavigationHandler
+    Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements IView.NavigationHandler
         If Sender Is Application Then
             NavigationController.OnNavigate(EventArgs)
         Else
             Try
                 WizardController.Navigate(EventArgs)
             Catch ex As StepNotFoundException
-                WizardView.ShowStep(EventArgs)
+                If ResolveView(EventArgs) Then WizardView.ShowStep(EventArgs)
             End Try
         End If
     End Sub

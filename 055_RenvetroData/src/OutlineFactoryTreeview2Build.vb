@@ -25,6 +25,7 @@ Partial Public Class OutlineFactoryTreeview2(Of T As {OutlineTreeNode, New})
       For Each internalNode As OutlineNode In internalNodes
         If internalNode.IsQualified Then
           Dim treeNode As T = Me.CreateTreeNode(internalNode, treeNodes.Count, treeNodes)
+          If treeNode Is Nothing Then Continue For
           Me.BuildOutlineFromInternalNodeCollection(internalNode.Nodes, CType(treeNode.Nodes, OutlineTreeNodeCollection(Of T)), False)
         End If
       Next
@@ -34,6 +35,10 @@ Partial Public Class OutlineFactoryTreeview2(Of T As {OutlineTreeNode, New})
   End Sub
 
   Private Function CreateTreeNode(ByVal internalNode As OutlineNode, ByVal siblingIndex As Integer, ByVal treeNodes As OutlineTreeNodeCollection(Of T)) As T
+    ' A BeforeNodeAdded handler can leave the node, and with it its children, out of the tree.
+    Dim before As New OutlineFactoryEventArgs(OutlineFactoryAction.BeforeNodeAdded, internalNode, internalNode.CachedDataItem)
+    Me.OnOutlineFactoryEvent(Me, before)
+    If before.Cancel Then Return Nothing
     Dim treeNode As T = treeNodes.Insert(siblingIndex, internalNode.ID, internalNode.Title, internalNode.DataGroup)
     treeNode.CleanTitle = internalNode.CleanTitle
     treeNode.OutlineNumber = internalNode.OutlineNumber
@@ -80,6 +85,7 @@ Partial Public Class OutlineFactoryTreeview2(Of T As {OutlineTreeNode, New})
     Next
 
     treeNode = Me.CreateTreeNode(internalNode, siblingIndex, treeNodes)
+    If treeNode Is Nothing Then Exit Sub
     Me.BuildOutlineFromInternalNodeCollection(internalNode.Nodes, CType(treeNode.Nodes, OutlineTreeNodeCollection(Of T)), False)
     Me.RefreshOptimizedOutlineNumbers(New RefreshOptimizedNodeSummary(treeNode, Nothing, RefreshOptimizedAction.NodeInserted))
   End Sub

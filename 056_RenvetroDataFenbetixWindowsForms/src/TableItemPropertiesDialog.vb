@@ -16,11 +16,11 @@ Partial Public Class TableItemPropertiesDialog
     ''' The value must be a TableItem or Nothing, because the conversion to the embedded editor's
     ''' Item type fails for any other kind of item.
     ''' </summary>
-    Property Item() As Data.PlanItem Implements IPropertiesDialog.Item
+    Property Item() As Renvetro.Data.PlanItem Implements IPropertiesDialog.Item
         Get
             Return _item
         End Get
-        Set(ByVal Value As Data.PlanItem)
+        Set(ByVal Value As Renvetro.Data.PlanItem)
             _item = Value
             TableItemProperties1.Item = _item
         End Set

@@ -9,7 +9,7 @@ Partial Public Class GeneralSettingsControl
     Get
       Return _item
     End Get
-    Set(ByVal value As Renvetro.Data.SectionItem)
+    Set(ByVal value As Renvetro.Data.Sections.SectionItem)
       ' Item stays Nothing while rebinding so the SelectedIndexChanged handlers ignore the
       ' events raised by setting DataSource and SelectedValue and write nothing back into a
       ' model.
@@ -50,12 +50,12 @@ Partial Public Class GeneralSettingsControl
         uxMonthlyTablesView.ValueMember = "Value"
 
         Dim ret As List(Of ConvertEnumForBinding.EnumerationValue) = Nothing
-        ret = ConvertEnumForBinding.CreateList(PublishTableView.Portrait)
+        ret = ConvertEnumForBinding.CreateList(PublishTableView.PlanBody)
         ' IsPremier is read only here, so set it before Item; changing it later does not
         ' refilter the list.
         If IsPremier = False Then
           For Each itm As ConvertEnumForBinding.EnumerationValue In ret
-            If itm.Value = PublishTableView.Quarterly Then
+            If itm.Value = PublishTableView.AppendixQuartersAndYears Then
               ret.Remove(itm)
               ' Exit For is required, since a For Each over a list that was just changed throws
               ' on its next step.
@@ -66,8 +66,8 @@ Partial Public Class GeneralSettingsControl
         uxMonthlyTablesView.DataSource = ret
 
         'do some protection 
-        If value.TableView = PublishTableView.Quarterly AndAlso IsPremier = False Then
-          value.TableView = PublishTableView.Landscape
+        If value.TableView = PublishTableView.AppendixQuartersAndYears AndAlso IsPremier = False Then
+          value.TableView = PublishTableView.AppendixMonthsAndYears
         End If
 
         uxMonthlyTablesView.SelectedValue = value.TableView
@@ -98,8 +98,8 @@ Partial Public Class GeneralSettingsControl
       OnAfterUXChange()
       If Item.PageSetup.PageOrientation <> PageSetup.Orientation.Portrait Then
         If change = True Then
-          ' This also fires the table view handler, which stores Landscape in Item.TableView.
-          uxMonthlyTablesView.SelectedValue = PublishTableView.Landscape
+          ' This also fires the table view handler, which stores AppendixMonthsAndYears in Item.TableView.
+          uxMonthlyTablesView.SelectedValue = PublishTableView.AppendixMonthsAndYears
         End If
       End If
     End If

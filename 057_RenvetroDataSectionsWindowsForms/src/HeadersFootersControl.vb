@@ -105,11 +105,11 @@ Public Class HeadersFootersControl
         End If
 
         If value.Header.Font Is Nothing Then
-            value.Header.Font = New Data.Styles.StyleFont("Arial", "14", False, False)
+            value.Header.Font = New Renvetro.Data.Styles.StyleFont("Arial", "14", False, False)
         End If
 
         If value.Footer.Font Is Nothing Then
-            value.Footer.Font = New Data.Styles.StyleFont("Arial", "10", False, False)
+            value.Footer.Font = New Renvetro.Data.Styles.StyleFont("Arial", "10", False, False)
         End If
     End Sub
 

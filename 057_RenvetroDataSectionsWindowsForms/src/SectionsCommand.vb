@@ -45,7 +45,7 @@ Public Class SectionsCommand
         Me.Contentmodel = contentModel
         ' contentModel must not be Nothing. Sections is the union of the "Sections" and
         ' "TOCSections" groups, so either kind can be opened.
-        Me.Sections = contentModel.Data.DataGroups(New Data.DataGroupsUnion(New Data.DataGroupEnum() {New Data.DataGroupEnum("Sections"), New Data.DataGroupEnum("TOCSections")}, "SectionsUnion", "A union of all sections"))
+        Me.Sections = contentModel.Data.DataGroups(New Renvetro.Data.DataGroupsUnion(New Renvetro.Data.DataGroupEnum() {New Renvetro.Data.DataGroupEnum("Sections"), New Renvetro.Data.DataGroupEnum("TOCSections")}, "SectionsUnion", "A union of all sections"))
 
     End Sub
 
@@ -126,6 +126,6 @@ Public Class SectionsCommand
     ''' <summary>
     ''' When set, the parameterless Execute opens this section instead of choosing a default.
     ''' </summary>
-    Public Item As Renvetro.Data.Sections.Windows.Forms.SectionItem
+    Public Item As Renvetro.Data.Sections.SectionItem
 
 End Class

@@ -194,7 +194,7 @@ Public Class TablesControl
             strStyle = GetStyleString(TableFont)
             ' Replace uses a binary compare, so only an exact upper-case <HTML> tag matches.
             ' Otherwise no style is injected.
-            strStamp = Replace(HTMLExample, "<HTML>", "<HTML><HEAD><STYLE>body, table, td {" & strStyle & "}</STYLE></HEAD")
+            strStamp = Replace(HTMLExample, "<HTML>", "<HTML><HEAD><STYLE>body, table, td {" & strStyle & "}</STYLE></HEAD>")
 
             WebBrowser1.DocumentText = strStamp
 

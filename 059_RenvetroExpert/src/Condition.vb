@@ -9,6 +9,8 @@ Public MustInherit Class Condition
     Implements IEvaluate
 
     Public Overridable Function Evaluate(ByVal actionServiceHandler As ActionServiceHandler) As Boolean Implements IEvaluate.Evaluate
+        ' Without a handler (a model with no expert model) the condition reads no facts.
+        If actionServiceHandler Is Nothing Then Return Evaluate(CType(Nothing, IFactCollection), Nothing)
         Dim e As New CallServiceEventArgs(Me)
         actionServiceHandler.Invoke(Me, e)
         Return CBool(e.ReturnObject)

@@ -6,7 +6,7 @@ Partial Public Class AllItems
     ''' Holds the view whose selection drives the toolbar; it is always one of the combo items.
     ''' </summary>
     Private _ActiveOutline As AllItemsBase
-    Private _Document As IDocument
+    Private _Document As Document.IDocument
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Property ActiveOutline() As AllItemsBase
         Get
@@ -22,11 +22,11 @@ Partial Public Class AllItems
             If _ActiveOutline IsNot Nothing Then AddHandler _ActiveOutline.SelectionChanged, AddressOf Me_SelectionChanged
         End Set
     End Property
-    Public Property Document() As IDocument Implements IDocumentConsumer.Document
+    Public Property Document() As Document.IDocument Implements IDocumentConsumer.Document
         Get
             Return _Document
         End Get
-        Set(ByVal value As IDocument)
+        Set(ByVal value As Document.IDocument)
             _Document = value
         End Set
     End Property

@@ -18,11 +18,11 @@ Partial Public Class AllItemsAllTypes
 
   <Browsable(False)> _
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-  Public Overrides Property Document() As IDocument
+  Public Overrides Property Document() As Document.IDocument
     Get
       Return MyBase.Document
     End Get
-    Set(ByVal value As IDocument)
+    Set(ByVal value As Document.IDocument)
       ' Unhook the relation handlers from the outgoing document before the base setter replaces
       ' _Document, then hook them to the new one.
       If Not _RelationNodes Is Nothing AndAlso Not _Document Is Nothing Then
@@ -125,7 +125,7 @@ Partial Public Class AllItemsAllTypes
   Protected Overrides Sub NotifyOutlineFactoryEvent(ByVal sender As Object, ByVal e As OutlineFactoryEventArgs)
     MyBase.NotifyOutlineFactoryEvent(sender, e)
     Select Case e.Action
-      Case OutlineFactoryAction.AddingNode
+      Case OutlineFactoryAction.BeforeNodeAdded
         ' An item that is not an entry of the relation collection but is found by searching it
         ' is a sub-item, so it is not added at the top level.
         If _RelationNodes.ContainsLongID(e.LongID) = False Then
@@ -135,12 +135,12 @@ Partial Public Class AllItemsAllTypes
           End If
         End If
 
-      Case OutlineFactoryAction.AddedNode
+      Case OutlineFactoryAction.AfterNodeAdded
         If _RelationNodes.ContainsLongID(e.LongID) Then 'sub node
           e.Node.RelationNode = _RelationNodes.ItemByLongID(e.LongID)
 
           ' The sub-factory fills this node's children from the relation node's children.
-          Dim ProcedureTypeAwareTreeNodeFactory As New OutlineFactoryTreeview2(Of TypeAwareOutlineNode)(Document.ContentModel, e.Node.RelationNode.Nodes, e.Node.Nodes, Nothing)
+          Dim ProcedureTypeAwareTreeNodeFactory As New OutlineFactoryTreeview2(Of TypeAwareOutlineNode)(Document.ContentModel, e.Node.RelationNode.Nodes, CType(e.Node, TreeNode).Nodes, Nothing)
 
           ' Dictionary.Add throws if this tree node already has a sub-factory.
           SubTreeNodeFactories.Add(e.Node, ProcedureTypeAwareTreeNodeFactory)
@@ -149,12 +149,12 @@ Partial Public Class AllItemsAllTypes
           ' start sub-factories of their own or get cancelled here.
           AddHandler ProcedureTypeAwareTreeNodeFactory.OutlineFactoryEvent, AddressOf MyBase.NotifyOutlineFactoryEvent
           ProcedureTypeAwareTreeNodeFactory.CreateNodeCollection()
-          e.Node.ExpandAll()
+          CType(e.Node, TreeNode).ExpandAll()
           e.Cancel = True
         End If
         Return
 
-      Case OutlineFactoryAction.RemovingNode 'assure the sub node factory is destroyed.
+      Case OutlineFactoryAction.BeforeNodeRemoved 'assure the sub node factory is destroyed.
         If SubTreeNodeFactories.ContainsKey(e.Node) = True Then
           Dim ProcedureTypeAwareTreeNodeFactory As OutlineFactoryTreeview2(Of TypeAwareOutlineNode) = SubTreeNodeFactories(e.Node)
           RemoveHandler ProcedureTypeAwareTreeNodeFactory.OutlineFactoryEvent, AddressOf MyBase.NotifyOutlineFactoryEvent

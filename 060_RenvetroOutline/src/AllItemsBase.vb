@@ -220,11 +220,11 @@ Public MustInherit Class AllItemsBase
         End If
     End Sub
 
-    Public Function CanInsert(ByVal args As Object) As Boolean Implements IDocumentConsumer.CanInsert
+    Public Function CanInsert(ByVal args As Object) As Boolean
         Return Me.CanInsert(CType(args, Document.DataType))
     End Function
 
-    Public Sub InsertItem(ByVal args As Object) Implements IDocumentConsumer.InsertItem
+    Public Sub InsertItem(ByVal args As Object)
         Me.InsertItem(CType(args, Document.DataType))
     End Sub
 

@@ -12,7 +12,7 @@ Public Class DocumentOutline
     Inherits Renvetro.Outline.OutlineBase
     Implements IDocumentConsumer
 
-    Private _Document As IDocument
+    Private _Document As Document.IDocument
     Private WithEvents OutlineNodes As IOutlineNodeCollection
     Private SelectedNode As System.Windows.Forms.TreeNode
 

@@ -63,7 +63,7 @@ Public Class NodeSelector
         Init(ContentModel, DataItemInfo, ContentModel.OutlineGroups(OutlineID))
     End Sub
 
-    Public Sub Init(Document As IDocument, Optional Outline As IOutlineNodeCollection = Nothing)
+    Public Sub Init(Document As Document.IDocument, Optional Outline As IOutlineNodeCollection = Nothing)
         ' Nothing falls back to the document's current outline.
         If Outline IsNot Nothing Then
             Init(Document.ContentModel, Document.DataItemInfo, Outline)

@@ -106,11 +106,11 @@ Public Class SimpleOutline
             ' Any action other than Add and Fill is ignored.
             Select Case .Action
 
-                Case OutlineFactoryAction.Add
+                Case OutlineFactoryAction.BeforeNodeAdded
                     ' Raised before the node gets its icon.
                     RaiseEvent BeforeAdd(Me, e)
 
-                Case OutlineFactoryAction.Fill
+                Case OutlineFactoryAction.AfterNodeAdded
 
                     'NB att fackan (Fact) i detta fall inte används!
 

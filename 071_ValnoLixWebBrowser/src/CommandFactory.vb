@@ -1,8 +1,9 @@
 Imports Renvetro.Views
 
 ''' <summary>
-''' The HTML editor's commands on one WebBrowser. Ids the editor has no command for (spell check,
-''' thesaurus, find, font) get a NullCommand, so the default collection still loads in full.
+''' The HTML editor's commands on one WebBrowser; spell check is the spelling part's command. Ids
+''' the editor has no command for (thesaurus, find, font) get a NullCommand, so the default
+''' collection still loads in full.
 ''' </summary>
 <CLSCompliant(False)> _
 Public Class CommandFactory
@@ -47,6 +48,7 @@ Public Class CommandFactory
             Case "insertRow", "insertColumn", "deleteRow", "deleteColumn"
                 Return New WebBrowserTableCellCommand(commandID, _webBrowser)
             Case "formatParagraph" : Return New WebBrowserFormatParagraphCommand(commandID, _webBrowser)
+            Case "spellcheck" : Return New Renvetro.Spellcheck.RS.SpellcheckCommand(commandID)
         End Select
         Return New NullCommand(commandID)
     End Function

@@ -198,7 +198,7 @@ namespace DravoTec.WinForms.Galleries
 			pEnd.z = z0 + dz;
 
       Brush br = null;
-      if (pm.m_clippedFlags != ClippedFlags.None)
+      if (pm.m_clippedFlags != Outside.None)
       {
         br = pm.m_brushClipped;
       }

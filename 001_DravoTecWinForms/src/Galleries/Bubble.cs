@@ -146,7 +146,7 @@ namespace DravoTec.WinForms.Galleries
 			// pixels. A size value below min gives a negative diameter.
 			int diameter = (int)(((sense-min) / (max-min)) * (MaximumBubbleSize * minDim / 200.0));
 
-			if (pm.m_bPaint && pm.m_clippedFlags == ClippedFlags.None)
+			if (pm.m_bPaint && pm.m_clippedFlags == Outside.None)
 			{
 				// Drawing is clipped to the plot region only for the marker, then the full region
 				// is restored.

@@ -400,7 +400,7 @@ namespace DravoTec.WinForms.Galleries {
             return gs.MeasureString(msg, font).ToSize();
         }
 
-        bool ILegendItemCollection.GetHighlightArgs(Chart chart, int index, Highlight.HighlightEventArgs args) {
+        bool ILegendItemCollection.GetHighlightArgs(Chart chart, int index, Internal.Highlight.HighlightEventArgs args) {
             return false;
         }
 

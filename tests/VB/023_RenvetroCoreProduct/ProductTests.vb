@@ -14,7 +14,7 @@ Public Class ProductTests
     Private Shared Function GetResourceAssembly() As Assembly
         If ResourceAssembly IsNot Nothing Then Return ResourceAssembly
         Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        While Not Directory.Exists(Path.Combine(dir.FullName, "007_Renvetro"))
+        While Not Directory.Exists(Path.Combine(dir.FullName, "007_Renvetro", "src"))
             dir = dir.Parent
         End While
         Dim options As New List(Of String)

@@ -9,7 +9,7 @@ Public Class PackagedPlanDocumentTests
     ' The seed plan and seed workbook as the main program ships them.
     Private Shared Function ResourcesFolder() As String
         Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        While Not Directory.Exists(Path.Combine(dir.FullName, "007_Renvetro"))
+        While Not Directory.Exists(Path.Combine(dir.FullName, "007_Renvetro", "src"))
             dir = dir.Parent
         End While
         Return Path.Combine(dir.FullName, "007_Renvetro", "src", "Resources")

@@ -207,11 +207,11 @@ namespace DravoTec.WinForms.Internal.UI
             if (i != -1)
                 m_chart.Palette = ((IContainerX)m_chart).PaletteNames[this.cbPalette.SelectedIndex];
 
-            i = cbBackColor.SelectedId();
+            i = cbBackColor.SelectedId;
             if (i != -1)
                 m_chart.BackColor = m_ambient.GetPaletteColor(i);
 
-            i = cbInsideColor.SelectedId();
+            i = cbInsideColor.SelectedId;
             if (i != -1)
                 m_chart.PlotAreaColor  = m_ambient.GetPaletteColor(i);
 

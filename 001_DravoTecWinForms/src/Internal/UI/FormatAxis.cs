@@ -171,10 +171,10 @@ internal sealed class AxisSettingsPage : AxisTabPageBase
     if (savedColor != axis.Grids.Major.Color)
       axis.Grids.Major.Color = savedColor;
 
-    int index = cbInterlacedColor.SelectedId();
+    int index = cbInterlacedColor.SelectedId;
     // A palette selection keeps the alpha of the current interlaced colour; a custom entry carries
     // its own ARGB value in ItemNumber.
-    Color interlacedColor = (index >= 0) ? Color.FromArgb(axis.Grids.InterlacedColor.A, iAmbient.GetPaletteColor(index)) : Color.FromArgb(cbInterlacedColor.ItemNumber());
+    Color interlacedColor = (index >= 0) ? Color.FromArgb(axis.Grids.InterlacedColor.A, iAmbient.GetPaletteColor(index)) : Color.FromArgb(cbInterlacedColor.ItemNumber);
     if (interlacedColor != axis.Grids.InterlacedColor)
       axis.Grids.InterlacedColor = interlacedColor;
 
@@ -299,12 +299,12 @@ internal sealed class AxisSettingsPage : AxisTabPageBase
 
   private void onGridGColorChanged(object sender, EventArgs e)
   {
-    int index = cbGridColor.SelectedId();
+    int index = cbGridColor.SelectedId;
 
     // Same rule as the interlaced colour: palette picks keep the current alpha, custom picks use
     // the full ARGB from ItemNumber. The preview combos are redrawn because they paint with
     // savedColor.
-    savedColor = (index >= 0) ? Color.FromArgb(savedColor.A, iAmbient.GetPaletteColor(index)) : Color.FromArgb(cbGridColor.ItemNumber());
+    savedColor = (index >= 0) ? Color.FromArgb(savedColor.A, iAmbient.GetPaletteColor(index)) : Color.FromArgb(cbGridColor.ItemNumber);
     cbGridWeight.Invalidate();
     cbGridStyle.Invalidate();
   }

@@ -681,9 +681,9 @@ namespace DravoTec.WinForms.Internal.UI
         {
             // A negative SelectedId means a custom color, taken as a full ARGB value from
             // ItemNumber. A palette color instead keeps the alpha of the previous color.
-            m_colPoint = cbFillColor.SelectedId() < 0
-                             ? System.Drawing.Color.FromArgb(cbFillColor.ItemNumber())
-                             : System.Drawing.Color.FromArgb((int)m_colPoint.A, m_amb.GetPaletteColor(cbFillColor.SelectedId()));
+            m_colPoint = cbFillColor.SelectedId < 0
+                             ? System.Drawing.Color.FromArgb(cbFillColor.ItemNumber)
+                             : System.Drawing.Color.FromArgb((int)m_colPoint.A, m_amb.GetPaletteColor(cbFillColor.SelectedId));
             // The previews depend on the point color, so they are redrawn with it.
             cbPattern.Invalidate();
             cbMarkerShape.Invalidate();
@@ -695,18 +695,18 @@ namespace DravoTec.WinForms.Internal.UI
 		{
             // This follows the same rule as the fill color: a custom ARGB value, or a palette
             // color with the previous alpha kept.
-            m_colAltPoint = cbAlternateColor.SelectedId() < 0
-                                ? System.Drawing.Color.FromArgb(cbAlternateColor.ItemNumber())
-                                : System.Drawing.Color.FromArgb((int)m_colAltPoint.A, m_amb.GetPaletteColor(cbAlternateColor.SelectedId()));
+            m_colAltPoint = cbAlternateColor.SelectedId < 0
+                                ? System.Drawing.Color.FromArgb(cbAlternateColor.ItemNumber)
+                                : System.Drawing.Color.FromArgb((int)m_colAltPoint.A, m_amb.GetPaletteColor(cbAlternateColor.SelectedId));
             cbPattern.Invalidate();
         }
 
 		private void p_color_selection_changed3(Object sender, EventArgs e)
 		{
             // This follows the same rule as the fill color, applied to the border color.
-            m_colBorder = cbBorderColor.SelectedId() < 0
-                              ? System.Drawing.Color.FromArgb(cbBorderColor.ItemNumber())
-                              : System.Drawing.Color.FromArgb((int)m_colBorder.A, m_amb.GetPaletteColor(cbBorderColor.SelectedId()));
+            m_colBorder = cbBorderColor.SelectedId < 0
+                              ? System.Drawing.Color.FromArgb(cbBorderColor.ItemNumber)
+                              : System.Drawing.Color.FromArgb((int)m_colBorder.A, m_amb.GetPaletteColor(cbBorderColor.SelectedId));
             cbMarkerShape.Invalidate();
             cbBorderWeight.Invalidate();
             cbBorderStyle.Invalidate();

@@ -74,6 +74,7 @@ Namespace Windows.Forms
                 ' data.
                 saveableView.Save()
 
+#If FORECASTER_CFX Then
                 Dim form As New Forecaster.CFX.ForecasterForm
                 rangeItem.BeginEdit()
                 With form.ForecasterControl
@@ -168,6 +169,7 @@ Namespace Windows.Forms
                 End With
                 ' Modal, so Execute returns only after the dialog closes.
                 form.ShowDialog()
+#End If
             End If
         End Sub
 

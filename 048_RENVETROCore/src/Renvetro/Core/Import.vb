@@ -13,10 +13,9 @@ Namespace Renvetro.Core.Import
     ''' One choice of the import wizard, with the steps it runs.
     ''' </summary>
     Public Interface IImportOption
-        Inherits Renvetro.Collections.IDescriptiveItem
+        Inherits Renvetro.Wizard.Chooser.IWizardChoice
 
         Property Document() As Renvetro.Document.IDocument
-        Property WizardSteps() As Renvetro.Wizard.IWizardSteps
         Property StartupInfo() As Object
         Property ImportedItemId() As String
     End Interface

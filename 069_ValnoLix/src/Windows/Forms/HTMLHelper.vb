@@ -17,8 +17,8 @@ Public Shared Sub UpdateImagesSrcAttribute(ByVal imageCollection As HtmlElementC
     Dim sNewSrc As String
     For Each objImg In imageCollection
         sRenvetroID = objImg.GetAttribute("id")
-        If sRenvetroID <> "" AndAlso Left(sRenvetroID, 6) = "RENVETRO://" Then
-            sRenvetroID = Right(sRenvetroID, Len(sRenvetroID) - 6)
+        If sRenvetroID <> "" AndAlso Left(sRenvetroID, 11) = "RENVETRO://" Then
+            sRenvetroID = Right(sRenvetroID, Len(sRenvetroID) - 11)
             Try
                 ' The Dictionary indexer throws on a missing key, so the Catch turns that into
                 ' Nothing and the image is left alone.
@@ -76,7 +76,7 @@ Public Shared Sub SaveImagesToBlobItemCollection(ByVal imageCollection As HtmlEl
                 AddImageToBlobCollection(objImg, imageBlobs)
 
             Else
-                sRenvetroID = Right(sRenvetroID, Len(sRenvetroID) - 6)
+                sRenvetroID = Right(sRenvetroID, Len(sRenvetroID) - 11)
 
                 'check for an existing blob in the blob collection
                 Dim resDupBlob As Data.BlobItem = Nothing

@@ -226,8 +226,18 @@ Namespace Renvetro.Core.Editor
             RaiseEvent SelectionChange(sender)
         End Sub
 
-        Public Sub Update()
+        Public Sub Update() Implements IEditorController.Update
 
+        End Sub
+        ''' <summary>
+        ''' The observer calls are passed on: a navigation to this controller's listeners, a
+        ''' property change to NotifyPropertyChanged.
+        ''' </summary>
+        Public Sub OnNavigate(ByVal sender As Object, ByVal e As Renvetro.Views.NavigationEventArgs) Implements IEditorController.OnNavigate
+            RaiseEvent Navigate(sender, e)
+        End Sub
+        Public Sub OnPropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs) Implements IEditorController.OnPropertyChanged
+            NotifyPropertyChanged(sender, e)
         End Sub
         Public Overridable Sub NotifyProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
             RaiseEvent ProgressChanged(sender, e)

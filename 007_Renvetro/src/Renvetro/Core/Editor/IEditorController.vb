@@ -8,6 +8,10 @@ Public Interface IEditorController
     Inherits Renvetro.Editor.IObserver, Renvetro.Views.INavigator
 
 
+    Property Item() As Data.IDataItem
+    Property EditorView() As Renvetro.Editor.IEditorView
+    Property Commands() As Renvetro.Views.CommandCollection
+
     Sub Save()
 
     Sub NotifySave(ByVal sender As Object, ByVal e As System.EventArgs)

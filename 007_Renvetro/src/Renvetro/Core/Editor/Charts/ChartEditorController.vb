@@ -8,7 +8,7 @@ Partial Public Class ChartEditorController
     Private _chartDefinitions As Renvetro.Charts.Definitions.ChartDefinitions
     Private _displayChart As Renvetro.Charts.IDisplayChart 'Note that pointer is cast from charteditor to displayview.
     Private WithEvents _chartView As Renvetro.Charts.IChartView
-    Private _spreadsheetModel As Tables.ISpreadsheetModel 'Note that pointer is cast from chartview.
+    Private _spreadsheetModel As Renvetro.Tables.ISpreadsheetModel 'Note that pointer is cast from chartview.
     Private WithEvents _chartItem As Data.Fenbetix.ChartItem
     Private _chartSettingsWrapper As Renvetro.Data.Fenbetix.ChartSettingsWrapper
     Private WithEvents _displayAlternateView As Views.AlternateViews.IDisplayAlternateView
@@ -24,7 +24,7 @@ Partial Public Class ChartEditorController
         MyBase.New(view)
     End Sub
 
-    Sub New(ByVal view As Renvetro.Editor.IEditorView, ByVal spreadsheetModel As Tables.ISpreadsheetModel)
+    Sub New(ByVal view As Renvetro.Editor.IEditorView, ByVal spreadsheetModel As Renvetro.Tables.ISpreadsheetModel)
         MyBase.New(view)
         Me.SpreadsheetModel = spreadsheetModel
     End Sub
@@ -90,11 +90,11 @@ Partial Public Class ChartEditorController
     ''' </summary>
     ''' <value>The workbook object of the data definition.</value>
     ''' <remarks></remarks>
-    Public Property SpreadsheetModel() As Tables.ISpreadsheetModel
+    Public Property SpreadsheetModel() As Renvetro.Tables.ISpreadsheetModel
         Get
             Return _spreadsheetModel
         End Get
-        Set(ByVal value As Tables.ISpreadsheetModel)
+        Set(ByVal value As Renvetro.Tables.ISpreadsheetModel)
             ' Setting Item to Nothing first writes pending view edits to the outgoing item and
             ' stops it redrawing against the model that is about to be disposed. Any failure in
             ' this setter is caught, and the controller keeps whatever state it had reached.

@@ -478,7 +478,7 @@ Partial Public Class TableEditorController
             ' The forecaster command is created on the first Get after a view exists. It is not
             ' created before then.
             If Not commandCol.Contains("forecaster") AndAlso Not Me.EditorView Is Nothing Then
-                Dim cmd As Renvetro.Core.Editor.Tables.Windows.Forms.ForecasterCommand = New Renvetro.Core.Editor.Tables.Windows.Forms.ForecasterCommand("forecaster", CType(Me.EditorView, ISpreadsheetView))
+                Dim cmd As Global.Windows.Forms.ForecasterCommand = New Global.Windows.Forms.ForecasterCommand("forecaster", CType(Me.EditorView, ISpreadsheetView))
                 commandCol.Add(cmd)
             End If
             ' The getter runs often, including from the Item setter. Removing each handler before

@@ -213,7 +213,7 @@ Public Class RemoveFormattingCommand
             Select Case topicSettingsWrapper.Alignment
                 Case Data.Fenbetix.OptionsTopicAlignment.Left
                     .Align = ParagraphFormat.ParaAlignment.Left
-                Case Data.Fenbetix.OptionsTopicAlignment.Middle
+                Case Data.Fenbetix.OptionsTopicAlignment.Center
                     .Align = ParagraphFormat.ParaAlignment.Center
                 Case Data.Fenbetix.OptionsTopicAlignment.Right
                     .Align = ParagraphFormat.ParaAlignment.Right
@@ -221,49 +221,49 @@ Public Class RemoveFormattingCommand
 
             Select Case topicSettingsWrapper.SpacingAfter
                 Case Styles.ParagraphSpacing.Zero
-                    .SpacingAfter = ParagraphFormat.ParaSpacing.Zero
+                    .SpacingAfter = ParagraphFormat.ParaSpacing.spacing0pt
                 Case Styles.ParagraphSpacing.Six
-                    .SpacingAfter = ParagraphFormat.ParaSpacing.Six
+                    .SpacingAfter = ParagraphFormat.ParaSpacing.spacing6pt
                 Case Styles.ParagraphSpacing.Twelve
-                    .SpacingAfter = ParagraphFormat.ParaSpacing.Twelve
+                    .SpacingAfter = ParagraphFormat.ParaSpacing.spacing12pt
                 Case Styles.ParagraphSpacing.Eighteen
-                    .SpacingAfter = ParagraphFormat.ParaSpacing.Eighteen
+                    .SpacingAfter = ParagraphFormat.ParaSpacing.spacing18pt
                 Case Styles.ParagraphSpacing.Twentyfour
-                    .SpacingAfter = ParagraphFormat.ParaSpacing.Twentyfour
+                    .SpacingAfter = ParagraphFormat.ParaSpacing.spacing24pt
                 Case Styles.ParagraphSpacing.Thirty
-                    .SpacingAfter = ParagraphFormat.ParaSpacing.Thirty
+                    .SpacingAfter = ParagraphFormat.ParaSpacing.spacing30pt
                 Case Styles.ParagraphSpacing.Thirtysix
-                    .SpacingAfter = ParagraphFormat.ParaSpacing.Thirtysix
+                    .SpacingAfter = ParagraphFormat.ParaSpacing.spacing36pt
                 Case Styles.ParagraphSpacing.Fourtytwo
-                    .SpacingAfter = ParagraphFormat.ParaSpacing.Fourtytwo
+                    .SpacingAfter = ParagraphFormat.ParaSpacing.spacing42pt
             End Select
 
             Select Case topicSettingsWrapper.SpacingBefore
                 Case Styles.ParagraphSpacing.Zero
-                    .SpacingBefore = ParagraphFormat.ParaSpacing.Zero
+                    .SpacingBefore = ParagraphFormat.ParaSpacing.spacing0pt
                 Case Styles.ParagraphSpacing.Six
-                    .SpacingBefore = ParagraphFormat.ParaSpacing.Six
+                    .SpacingBefore = ParagraphFormat.ParaSpacing.spacing6pt
                 Case Styles.ParagraphSpacing.Twelve
-                    .SpacingBefore = ParagraphFormat.ParaSpacing.Twelve
+                    .SpacingBefore = ParagraphFormat.ParaSpacing.spacing12pt
                 Case Styles.ParagraphSpacing.Eighteen
-                    .SpacingBefore = ParagraphFormat.ParaSpacing.Eighteen
+                    .SpacingBefore = ParagraphFormat.ParaSpacing.spacing18pt
                 Case Styles.ParagraphSpacing.Twentyfour
-                    .SpacingBefore = ParagraphFormat.ParaSpacing.Twentyfour
+                    .SpacingBefore = ParagraphFormat.ParaSpacing.spacing24pt
                 Case Styles.ParagraphSpacing.Thirty
-                    .SpacingBefore = ParagraphFormat.ParaSpacing.Thirty
+                    .SpacingBefore = ParagraphFormat.ParaSpacing.spacing30pt
                 Case Styles.ParagraphSpacing.Thirtysix
-                    .SpacingBefore = ParagraphFormat.ParaSpacing.Thirtysix
+                    .SpacingBefore = ParagraphFormat.ParaSpacing.spacing36pt
                 Case Styles.ParagraphSpacing.Fourtytwo
-                    .SpacingBefore = ParagraphFormat.ParaSpacing.Fourtytwo
+                    .SpacingBefore = ParagraphFormat.ParaSpacing.spacing42pt
             End Select
 
             Select Case topicSettingsWrapper.LineSpacing
                 Case Styles.LineSpacing.Double
-                    .LineSpacing = ParagraphFormat.ParaLineSpacing.Double
+                    .LineSpacing = ParagraphFormat.ParaLineSpacing.DoubleSpacing
                 Case Styles.LineSpacing.ThreeHalve
-                    .LineSpacing = ParagraphFormat.ParaLineSpacing.ThreeHalve
+                    .LineSpacing = ParagraphFormat.ParaLineSpacing.OnePointFiveSpacing
                 Case Styles.LineSpacing.Single
-                    .LineSpacing = ParagraphFormat.ParaLineSpacing.Single
+                    .LineSpacing = ParagraphFormat.ParaLineSpacing.SingleSpacing
             End Select
         End With
 

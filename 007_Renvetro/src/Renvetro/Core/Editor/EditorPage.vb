@@ -1,0 +1,103 @@
+Imports Renvetro.Core.Windows.Desktop
+
+Namespace Renvetro.Core.Editor
+
+    ''' <summary>
+    ''' The desktop page of one plan item, as the product's Views resource names it by the item's
+    ''' long ID: the item's editor, joined to the open plan through its controller. For example
+    ''' &lt;View Key="Topics/ExecutiveSummary"&gt;&lt;EditorPage Key="Topics/ExecutiveSummary"&gt;
+    ''' with a TextEditorController whose EditorView is a TextEditor.
+    ''' </summary>
+    <CLSCompliant(False)> _
+    Public Class EditorPage
+        Inherits UserControl
+        Implements IPage, IDataItemConsumer
+
+        Public Key As String
+        Private _Controller As EditorController
+        Private _HelpTopic As String
+        Private _DataItem As Renvetro.Data.IDataItem
+
+        Public Property Controller() As EditorController
+            Get
+                Return _Controller
+            End Get
+            Set(ByVal value As EditorController)
+                _Controller = value
+                Dim View As Control = TryCast(value.EditorView, Control)
+                If View IsNot Nothing Then
+                    View.Dock = DockStyle.Fill
+                    Controls.Add(View)
+                End If
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The controller gets the open plan, its workbook for tables and charts, and then the
+        ''' item, which its editor shows.
+        ''' </summary>
+        Public Sub BeforeLoad(ByVal Desktop As IWindowsDesktop) Implements IPage.BeforeLoad
+            Dim Document As Renvetro.Document.IDocument = Desktop.DocumentContext.CurrentDocument
+            Dim Parsed As New Renvetro.Fact.ParseLongID(Key)
+            _DataItem = Document.ContentModel.Data.DataGroups(Parsed.GroupID)(Parsed.ID)
+            _Controller.ContentModel = Document.ContentModel
+            Dim Plan As Renvetro.Document.Fenbetix.PlanDocument = TryCast(Document, Renvetro.Document.Fenbetix.PlanDocument)
+            If Plan IsNot Nothing Then
+                If TypeOf _Controller Is Tables.TableEditorController Then
+                    With CType(_Controller, Tables.TableEditorController)
+                        .SpreadsheetModel = Plan.SpreadsheetModel
+                        .TableDataManager = Plan.TableDataManager
+                    End With
+                ElseIf TypeOf _Controller Is Charts.ChartEditorController Then
+                    CType(_Controller, Charts.ChartEditorController).SpreadsheetModel = Plan.SpreadsheetModel
+                End If
+            End If
+            _Controller.Item = _DataItem
+        End Sub
+
+        ''' <summary>
+        ''' The item's edits are kept when another page is shown.
+        ''' </summary>
+        Public Sub UnLoad() Implements IPage.UnLoad
+            _Controller.Save()
+        End Sub
+
+        Public ReadOnly Property Editor() As Renvetro.Editor.IEditorView Implements IPage.Editor
+            Get
+                Return _Controller.EditorView
+            End Get
+        End Property
+
+        Public Property DataItem() As Renvetro.Data.IDataItem Implements IDataItemConsumer.DataItem
+            Get
+                Return _DataItem
+            End Get
+            Set(ByVal value As Renvetro.Data.IDataItem)
+                _DataItem = value
+            End Set
+        End Property
+
+        Public Property HelpTopic() As String Implements IPage.HelpTopic
+            Get
+                Return _HelpTopic
+            End Get
+            Set(ByVal value As String)
+                _HelpTopic = value
+            End Set
+        End Property
+
+        Public ReadOnly Property Pad() As Boolean Implements IPage.Pad
+            Get
+                Return False
+            End Get
+        End Property
+
+        Public ReadOnly Property MaxTitleWidth() As Integer Implements IPage.MaxTitleWidth
+            Get
+                Return 0
+            End Get
+        End Property
+
+    End Class
+
+End Namespace

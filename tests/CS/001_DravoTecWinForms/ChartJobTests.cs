@@ -1,0 +1,85 @@
+using System;
+using System.Drawing;
+using System.IO;
+using System.Text;
+using DravoTec.WinForms;
+using DravoTec.WinForms.DataProviders;
+using Xunit;
+
+namespace Renvetro.Tests
+{
+    public class ChartJobTests
+    {
+        const string Table = "\tSales\tCosts\nJan\t10\t5\nFeb\t20\t\nMar\t30\t12\n";
+
+        static Chart ChartFromText()
+        {
+            Chart chart = new Chart { Size = new Size(400, 300) };
+            chart.DataSource = new TextProvider(new StringReader(Table));
+            return chart;
+        }
+
+        // J10 text data provider: columns become series, rows points, the first column labels;
+        // an empty cell is a hidden point.
+        [Fact]
+        public void TextProviderFillsSeriesPointsAndLabels()
+        {
+            using (Chart chart = ChartFromText())
+            {
+                Assert.Equal(2, chart.Data.Series);
+                Assert.Equal(3, chart.Data.Points);
+                Assert.Equal(30d, chart.Data.Y[0, 2]);
+                Assert.True(chart.Data.IsHidden(1, 1));
+                Assert.Equal("Costs", chart.Series[1].Text);
+                Assert.Equal("Feb", chart.AxisX.Labels[1]);
+            }
+        }
+
+        // J10 export to text: the written table reads back through the text provider unchanged.
+        [Fact]
+        public void TextExportReadsBack()
+        {
+            using (Chart chart = ChartFromText())
+            using (Chart copy = new Chart())
+            {
+                MemoryStream ms = new MemoryStream();
+                chart.Export(FileFormat.Text, ms);
+                string text = Encoding.UTF8.GetString(ms.ToArray());
+                Assert.StartsWith("\tSales\tCosts", text);
+                copy.Import(FileFormat.Text, new MemoryStream(ms.ToArray()));
+                Assert.Equal(chart.Data.Points, copy.Data.Points);
+                Assert.Equal(12d, copy.Data.Y[1, 2]);
+                Assert.True(copy.Data.IsHidden(1, 1));
+            }
+        }
+
+        // J10 export to bitmap and hit test: each bar is drawn in its series' colour (a colour
+        // set on a series wins over the palette) and a hit test on it names its series and point;
+        // the margin outside the plot is no object.
+        [Fact]
+        public void BitmapExportDrawsBarsThatHitTestFinds()
+        {
+            using (Chart chart = ChartFromText())
+            {
+                Color red = Color.FromArgb(255, 200, 0, 0);
+                chart.AllSeries.Gallery = Gallery.Bar;
+                chart.Series[0].Color = red;
+                MemoryStream ms = new MemoryStream();
+                chart.Export(FileFormat.Bitmap, ms);
+                Assert.Equal(HitType.None, chart.HitTest(2, 150).HitType);
+                Color[] seen = new Color[2];
+                using (Bitmap bmp = new Bitmap(ms))
+                    for (int x = 40; x < 400; x++)
+                    {
+                        HitTestEventArgs hit = chart.HitTest(x, 240);
+                        if (hit.HitType == HitType.Points && hit.Point == 0)
+                            seen[hit.Series] = bmp.GetPixel(x, 240);
+                    }
+                Assert.Equal(red.ToArgb(), seen[0].ToArgb());
+                Assert.False(seen[1].IsEmpty);
+                Assert.NotEqual(red.ToArgb(), seen[1].ToArgb());
+                Assert.NotEqual(chart.BackColor.ToArgb(), seen[1].ToArgb());
+            }
+        }
+    }
+}

@@ -427,7 +427,7 @@ Public Class PeachtreeCommunicator
         ' receives that already merged OutputRangeItem, so these steps must keep this order.
         Select Case MType
             Case MergeType.Actual
-                OutputRangeItem.Merge(InputRangeItem, 0, 2)
+                OutputRangeItem.Merge(InputRangeItem, Renvetro.Tables.TableRangeMergeAction.Replace, Renvetro.Tables.TableRangeMergeLabelsAction.IncludeLabels)
                 OutputRangeItem.Save()
 
 
@@ -443,10 +443,10 @@ Public Class PeachtreeCommunicator
                         ActualRangeItem = Nothing
                 End Select
 
-                ActualRangeItem.Merge(InputRangeItem, 0, 1, OutputRangeItem)
+                ActualRangeItem.Merge(InputRangeItem, Renvetro.Tables.TableRangeMergeAction.Replace, Renvetro.Tables.TableRangeMergeLabelsAction.IncludeLabels, OutputRangeItem)
                 ActualRangeItem.Save()
             Case MergeType.Planned
-                OutputRangeItem.Merge(InputRangeItem)
+                OutputRangeItem.Merge(InputRangeItem, Renvetro.Tables.TableRangeMergeAction.Replace)
                 OutputRangeItem.Save()
         End Select
 
@@ -544,10 +544,9 @@ Public Class PeachtreeCommunicator
             For Year As Integer = 13 To 24
                 ValueCell = Row.Cells(Year)
                 If Not ValueCell.Value Is Nothing Then
-                    ' Non-empty cells must hold a boxed Double, or DirectCast throws
-                    ' InvalidCastException; a boxed Decimal also throws. Empty cells (Nothing)
-                    ' count as zero.
-                    ValueTotal += DirectCast(ValueCell.Value, Double)
+                    ' Non-empty cells hold the figure as FinancialsModel writes it (text), so
+                    ' it is converted; empty cells (Nothing) count as zero.
+                    ValueTotal += CDbl(ValueCell.Value)
                 End If
                 xRow.Cells.Add(ValueCell)
             Next
@@ -564,7 +563,7 @@ Public Class PeachtreeCommunicator
             For Year As Integer = 25 To 36
                 AnnualCell = Row.Cells(Year)
                 If Not AnnualCell.Value Is Nothing Then
-                    AnnualTotal += DirectCast(AnnualCell.Value, Double)
+                    AnnualTotal += CDbl(AnnualCell.Value)
                 End If
             Next
 
@@ -577,7 +576,7 @@ Public Class PeachtreeCommunicator
             For Year As Integer = 37 To 48
                 FiveYearCell = Row.Cells(Year)
                 If Not FiveYearCell.Value Is Nothing Then
-                    FiveYearTotal += DirectCast(FiveYearCell.Value, Double)
+                    FiveYearTotal += CDbl(FiveYearCell.Value)
                 End If
             Next
 
@@ -591,7 +590,7 @@ Public Class PeachtreeCommunicator
             For Year As Integer = 49 To 60
                 LastYearCell = Row.Cells(Year)
                 If Not LastYearCell.Value Is Nothing Then
-                    LastYearTotal += DirectCast(LastYearCell.Value, Double)
+                    LastYearTotal += CDbl(LastYearCell.Value)
                 End If
             Next
 

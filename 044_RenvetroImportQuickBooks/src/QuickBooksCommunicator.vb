@@ -117,18 +117,18 @@ Public Class QuickBooksCommunicator
         If MergeType = QuickBooksCommunicator.MergeType.Actual Then
             ' this is a mess of a hack but until the whole actuals vs forecast is handled correctly this'll do
 
-            ExisitngRangeItem.Merge(ri60, TableRangeMergeAction.OverwriteAll, TableRangeMergeLabelsAction.InsertAndOverwriteAsRequired)
+            ExisitngRangeItem.Merge(ri60, TableRangeMergeAction.Replace, TableRangeMergeLabelsAction.IncludeLabels)
             CType(ExisitngRangeItem, DataItem).Save()
 
             'actuals..
 
             Dim RangeItemActual As RangeItem = Spreadsheet.CurrentWorkbook.GetRangeItem(ActualRangeID, False)
-            RangeItemActual.Merge(ri60, TableRangeMergeAction.OverwriteAll, TableRangeMergeLabelsAction.MatchExisting, ExisitngRangeItem)
+            RangeItemActual.Merge(ri60, TableRangeMergeAction.Replace, TableRangeMergeLabelsAction.IncludeLabels, ExisitngRangeItem)
             CType(RangeItemActual, DataItem).Save()
 
         Else
             ' this is a forecast
-            ExisitngRangeItem.Merge(ri60, TableRangeMergeAction.OverwriteAll, Nothing)
+            ExisitngRangeItem.Merge(ri60, TableRangeMergeAction.Replace)
             CType(ExisitngRangeItem, DataItem).Save()
         End If
 

@@ -19,7 +19,7 @@ Public Class Head
     Private _header As HeaderFooterItem
     Private _footer As HeaderFooterItem
     Private _numbering As ItemNumbering
-    Private _tableView As PublishTableView = PublishTableView.tv_PDNames
+    Private _tableView As PublishTableView = PublishTableView.PlanBody
     Private _includeTitles As Boolean = True
 
     <XmlElement("Title")> _

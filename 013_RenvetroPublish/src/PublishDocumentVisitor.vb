@@ -7,7 +7,6 @@ Imports System.Drawing.Drawing2D
 Imports System.Windows.Forms
 
 Imports Renvetro.Data
-Imports Renvetro.Data.IDataItem
 
 ''' <summary>
 ''' Walks an outline and builds a PublishDocument, keeping a stack of open sections so that child
@@ -62,7 +61,7 @@ Public Class PublishDocumentVisitor : Implements IPublishVisitor
     ''' <summary>
     ''' The created node goes into Document.Nodes at top level; the return value is not used.
     ''' </summary>
-    Public Sub Visit(ByVal item As IDataItem)
+    Public Sub Visit(ByVal item As IDataItem) Implements IVisitor.Visit
         Dim publishNode As PublishNode = VisitSub(item)
     End Sub
 
@@ -71,7 +70,7 @@ Public Class PublishDocumentVisitor : Implements IPublishVisitor
     ''' section's properties to every factory so that later nodes use the parent's settings. On an
     ''' empty stack Peek throws, and the empty Catch makes the call a no-op.
     ''' </summary>
-    Public Sub PopSection(node As IOutlineNode)
+    Public Sub PopSection(node As IOutlineNode) Implements IVisitor.PopSection
         Try
             If _publishSectionNodes IsNot Nothing AndAlso _publishSectionNodes.Peek.ID = node.ID Then
                 _publishSectionNodes.Pop()
@@ -149,7 +148,7 @@ Public Class PublishDocumentVisitor : Implements IPublishVisitor
     ''' Nodes must be visited parent before child, because each child's parent publish node is found
     ''' by reference through RefItem.
     ''' </summary>
-    Public Sub Visit(ByVal node As IOutlineNode)
+    Public Sub Visit(ByVal node As IOutlineNode) Implements IVisitor.Visit
         Try
             If TypeOf node Is OutlineNode Then
                 Dim outlineNode As OutlineNode = CType(node, OutlineNode)

@@ -1,5 +1,4 @@
 Imports System.Xml.Serialization
-Imports Renvetro.Data.IDataItem
 
 ''' <summary>
 ''' A section node for the table of contents; it inherits the head, the children and all of the

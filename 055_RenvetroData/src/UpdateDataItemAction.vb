@@ -11,6 +11,7 @@ Public Enum UpdateDataItemAction
     BeginEdit
     CancelEdit
     Revert = 5
+    HideEdit = 6
     AddHandlerNotifyFactChanged = 10
     RemoveHandlerNotifyFactChanged = 11
     SaveIfPresent = 21
@@ -21,4 +22,9 @@ Public Enum UpdateDataItemAction
     SaveOptimized = 101
 
     RefreshFromDataStore = 200
+
+    AfterInsert = 400
+    AfterDelete = 401
+    AfterMove = 402
+    AfterReturn = 403
 End Enum

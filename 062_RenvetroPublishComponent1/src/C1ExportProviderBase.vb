@@ -17,8 +17,8 @@ Public MustInherit Class C1ExportProviderBase
         MyBase.New()
     End Sub
 
-    Public MustOverride Sub ExportToFile(ByVal fileName As String) Implements Renvetro.Publish.IExportProvider.ExportToFile
-    Public MustOverride Sub ExportToStream(ByVal st As System.IO.Stream) Implements Renvetro.Publish.IExportProvider.ExportToStream
+    Public MustOverride Sub ExportToFile(ByVal fileName As String)
+    Public MustOverride Sub ExportToStream(ByVal st As System.IO.Stream)
 
     Public Overrides Sub Go(ByVal args() As Object)
         Dim hasFilename As Boolean = False
@@ -78,8 +78,8 @@ Public MustInherit Class C1ExportProviderBase
 
     'implement IExportProvider
     Public Sub Export(ByVal fileName As String) Implements Renvetro.Publish.IExportProvider.Export
-        Dim args(0) As Object
-        args(0) = fileName
+        Dim args(1) As Object
+        args(1) = fileName
         Me.Go(args)
     End Sub
 

@@ -7,10 +7,10 @@ Public Class C1PreviewDialog
     Private WithEvents _c1PrintDocument As C1PrintDocument
 
     ''' <summary>
-    ''' The document is attached on activation rather than on load, after DoEvents lets the form
-    ''' paint, and it is reassigned each time the form is activated.
+    ''' The document is attached when the form is first shown or activated rather than on load,
+    ''' after DoEvents lets the form paint, and it is reassigned each time the form is activated.
     ''' </summary>
-    Private Sub C1PreviewDialog_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Activated
+    Private Sub C1PreviewDialog_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Activated, Me.Shown
         If Not C1PrintDocument Is Nothing Then
             Application.DoEvents()
             Me.C1PrintPreviewControl1.Document = C1PrintDocument

@@ -56,6 +56,20 @@ Public MustInherit Class C1PublishProvider
         End If
     End Sub
 
+    ''' <summary>
+    ''' Takes the PublishDocument that args hold, if any, and builds this document from it on top
+    ''' of the document's own styles.
+    ''' </summary>
+    Public Overridable Sub Go(ByVal args As Object()) Implements IPublishProvider.Go
+        If args IsNot Nothing Then
+            For Each arg As Object In args
+                If TypeOf arg Is PublishDocument Then Me.Document = CType(arg, PublishDocument)
+            Next
+        End If
+        LoadStylesFromPublishDocument()
+        BuildDocument()
+    End Sub
+
     Public Overridable Sub BuildDocument()
         ' The branch node count is the denominator for GetProgress, so it must be set before
         ' ProcessNodes starts counting.

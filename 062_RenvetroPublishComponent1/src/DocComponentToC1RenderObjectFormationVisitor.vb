@@ -506,7 +506,7 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
                 If tableTreeTag.Style.Width.HasBeenSet Then
                     ' ConvertTo changes the tag's stored width to pixels in place before it is
                     ' turned into a C1 unit.
-                    tableTreeTag.Style.Width.Value.ConvertTo(TSD.Converter.SizeConverter.ConversionType.Pixels)
+                    tableTreeTag.Style.Width.Value.ConvertTo(TSD.Converter.SizeConverter.ConversionType.Pixel)
                     render.Width = TSD.Converter.DocUnitConverter.ConvertToComponentOneUnit(tableTreeTag.Style.Width.Value)
                 End If
         End Select
@@ -622,12 +622,12 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
         ' A percentage dimension keeps the source pixel size. Any other unit is converted to
         ' pixels in place, which also changes the tag's style value.
         If hypotheticalWidth.Type <> Web.UI.WebControls.UnitType.Percentage Then
-            hypotheticalWidth.ConvertTo(TSD.Converter.SizeConverter.ConversionType.Pixels)
+            hypotheticalWidth.ConvertTo(TSD.Converter.SizeConverter.ConversionType.Pixel)
             width = CInt(hypotheticalWidth.Value)
         End If
 
         If hypotheticalHeight.Type <> Web.UI.WebControls.UnitType.Percentage Then
-            hypotheticalHeight.ConvertTo(TSD.Converter.SizeConverter.ConversionType.Pixels)
+            hypotheticalHeight.ConvertTo(TSD.Converter.SizeConverter.ConversionType.Pixel)
             height = CInt(hypotheticalHeight.Value)
         End If
 

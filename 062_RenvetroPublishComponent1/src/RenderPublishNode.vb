@@ -62,7 +62,7 @@ Public MustInherit Class RenderPublishNode
 
     ''' <summary>
     ''' Precedence is the node's own PageBreak flag, then the listed fixed IDs, then the section's
-    ''' PageBreaking mode. Section mode breaks before every node, and ByChapter only before
+    ''' PageBreaking mode. Item page breaks come before every node, and chapter page breaks only before
     ''' chapters. Returns the same object it was given.
     ''' </summary>
     Public Function ApplyPageBreakRule(ByVal ro As C1.C1Preview.RenderObject, ByVal node As PublishNode) As C1.C1Preview.RenderObject
@@ -73,13 +73,13 @@ Public MustInherit Class RenderPublishNode
 
         Else
             Select Case PublishSectionNodeStack.Peek.PageBreaking
-                Case Data.Sections.PublishPageBreaking.ByChapter
+                Case Data.Sections.PublishPageBreaking.ChapterPageBreaks
                     If node.IsChapter Then
                         ro.BreakBefore = C1.C1Preview.BreakEnum.Page
                     Else
                         ro.BreakBefore = C1.C1Preview.BreakEnum.None
                     End If
-                Case Data.Sections.PublishPageBreaking.Section
+                Case Data.Sections.PublishPageBreaking.ItemPageBreaks
                     ro.BreakBefore = C1.C1Preview.BreakEnum.Page
                 Case Else
                     ro.BreakBefore = C1.C1Preview.BreakEnum.None ' no pagebreaking

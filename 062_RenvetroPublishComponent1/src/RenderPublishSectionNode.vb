@@ -63,7 +63,7 @@ Public Class RenderPublishSectionNode : Inherits Renvetro.Publish.Component1.Ren
 
         ' generate the header
         Select Case publishSectionNode.Head.Header.UseHeaderFooter
-            Case HeaderFooterItem.UseHeaderFooterEnum.No
+            Case HeaderFooterItem.UseHeaderFooterEnum.None
                 ' Even with headers off, a one-space header keeps a header object present. That
                 ' gives the top-edge border line and the 0.25 inch padding somewhere to sit.
                 pl.PageHeader = New RenderText(" ")
@@ -71,7 +71,7 @@ Public Class RenderPublishSectionNode : Inherits Renvetro.Publish.Component1.Ren
                 If publishSectionNode.Head.PageSetup.Borders.EdgeTop.LineStyle <> LineStyle.None Then pl.PageHeader.Style.Borders.Bottom = LineDef.Default
                 pl.PageHeader.Style.Padding.Bottom = New Unit(0.25, UnitTypeEnum.Inch)
 
-            Case HeaderFooterItem.UseHeaderFooterEnum.Yes
+            Case HeaderFooterItem.UseHeaderFooterEnum.UseDefault, HeaderFooterItem.UseHeaderFooterEnum.UseCustom
                 pl.PageHeader = Me.GetHeaderFooterRenderObject(publishSectionNode.Head.Header)
                 If Not (publishSectionNode.Head.PageSetup.Borders Is Nothing) Then
                     If publishSectionNode.Head.PageSetup.Borders.EdgeTop.LineStyle <> LineStyle.None Then pl.PageHeader.Style.Borders.Bottom = LineDef.Default
@@ -81,7 +81,7 @@ Public Class RenderPublishSectionNode : Inherits Renvetro.Publish.Component1.Ren
 
         ' generate the footer
         Select Case publishSectionNode.Head.Footer.UseHeaderFooter
-            Case HeaderFooterItem.UseHeaderFooterEnum.No
+            Case HeaderFooterItem.UseHeaderFooterEnum.None
                 'when the publishSectionNode.Head.Footer.UseHeaderFooter 
                 ' is set to No but we still want to display the watermark footer text
                 If Not (Me.PublishProvider.WatermarkFooter Is Nothing) AndAlso Me.PublishProvider.WatermarkFooter <> "" Then
@@ -97,7 +97,7 @@ Public Class RenderPublishSectionNode : Inherits Renvetro.Publish.Component1.Ren
                     If publishSectionNode.Head.PageSetup.Borders.EdgeBottom.LineStyle <> LineStyle.None Then pl.PageFooter.Style.Borders.Top = LineDef.Default
                 End If
                 pl.PageFooter.Style.Padding.Top = New Unit(0.25, UnitTypeEnum.Inch)
-            Case HeaderFooterItem.UseHeaderFooterEnum.Yes
+            Case HeaderFooterItem.UseHeaderFooterEnum.UseDefault, HeaderFooterItem.UseHeaderFooterEnum.UseCustom
                 If Not (Me.PublishProvider.WatermarkFooter Is Nothing) AndAlso Me.PublishProvider.WatermarkFooter <> "" Then
                     pl.PageFooter = Me.GetHeaderFooterRenderObject(publishSectionNode.Head.Footer, Me.PublishProvider.WatermarkFooter)
                 Else

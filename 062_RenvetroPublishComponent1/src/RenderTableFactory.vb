@@ -359,7 +359,7 @@ Public Class RenderTableFactory
             Select Case styleBorder.Weight
                 Case LineWeight.None
                     weight = "0pt"
-                Case LineWeight.ExtraFine
+                Case LineWeight.Medium
                     weight = "1pt"
                 Case LineWeight.Thin
                     weight = "1pt"

@@ -81,7 +81,7 @@ Public Class StyleConverter
         _C1style.FontName = _docStyle.FontName.Value.Name
         ' The size is made points before it is copied, since C1 FontSize takes the number
         ' without a unit.
-        If _docStyle.FontSize.Value.Type <> UnitType.Point Then _docStyle.FontSize.Value.ConvertTo(Renvetro.TSD.Converter.SizeConverter.ConversionType.PointUnit)
+        If _docStyle.FontSize.Value.Type <> UnitType.Point Then _docStyle.FontSize.Value.ConvertTo(Renvetro.TSD.Converter.SizeConverter.ConversionType.Point)
         ' A size of zero falls back to 10 points.
         If _docStyle.FontSize.Value.Value = 0 Then
             _C1style.FontSize = CSng("10")

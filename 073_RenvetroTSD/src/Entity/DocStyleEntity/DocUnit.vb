@@ -105,6 +105,8 @@ Namespace Entity.DocStyleEntity
                 myString = Converter.SizeConverter.ConvertTo(Converter.SizeConverter.ConversionType.HTMLDocumentSize, Converter.SizeConverter.ConversionType.Point, myInt)
             End If
 
+            ' Mono's Unit refuses fractional pixels where .NET truncates them; the value is read back below.
+            If myString.EndsWith("px") Then myString = Fix(Val(myString)) & "px"
             Dim conv As New System.Web.UI.WebControls.UnitConverter
             Dim w As System.Web.UI.WebControls.Unit = CType(conv.ConvertFrom(myString), System.Web.UI.WebControls.Unit)
 

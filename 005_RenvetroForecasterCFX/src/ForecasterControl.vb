@@ -537,7 +537,7 @@ Partial Public Class ForecasterControl
 
     Public Sub EndEdit() Implements IForecasterControl.EndEdit
         ' Pending window messages are processed before returning.
-        Windows.Forms.Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
     End Sub
 
     Public Property CurrencySymbol() As String Implements IForecasterControl.CurrencySymbol

@@ -6,7 +6,7 @@ Public Class SectionReports
     Inherits List(Of IReport)
     Implements IReports
 
-    Public Sub Init(ByVal Document As IDocument) Implements IReports.Init
+    Public Sub Init(ByVal Document As Document.IDocument) Implements IReports.Init
         ' Clearing first keeps repeated Init calls from duplicating reports.
         Me.Clear()
         For Each PlanItem As PlanItem In Document.ContentModel.Data.DataGroups("Sections")
@@ -43,7 +43,7 @@ Public Interface IReports
     Inherits IEnumerable(Of IReport)
 
     Property Name() As String
-    Sub Init(ByVal Document As IDocument)
+    Sub Init(ByVal Document As Document.IDocument)
 
 End Interface
 
@@ -52,7 +52,7 @@ Public Interface IReport
     Property Key() As String
     Property Name() As String
     Property Description() As String
-    Function GetOutline(ByVal Document As IDocument) As IOutlineNodeCollection
+    Function GetOutline(ByVal Document As Document.IDocument) As IOutlineNodeCollection
     Property Enabled() As Boolean
 
 End Interface

@@ -11,7 +11,7 @@ Public Class ReportsWindow
     Public Exporter As IExporter
     Public Printer As IPrinter
     Public Reports As Dictionary(Of ListViewItem, IReport)
-    Public Document As IDocument
+    Public Document As Document.IDocument
 
     ' Subject to change for multi-select support
     Public Property CurrentReport() As IReport
@@ -66,8 +66,8 @@ Public Class ReportsWindow
         ' Setting Font raises FontChanged, so the title font is resized here too.
         Font = SystemFonts.IconTitleFont
         ' Needs at least one list item. Selecting it raises ItemSelectionChanged, which makes the
-        ' first report current.
-        ListView1.Items(0).Selected = True
+        ' first report current, unless Go already selected the report asked for.
+        If ListView1.SelectedItems.Count = 0 Then ListView1.Items(0).Selected = True
     End Sub
 
     Private Sub ListView1_ItemSelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.ListViewItemSelectionChangedEventArgs) Handles ListView1.ItemSelectionChanged

@@ -48,7 +48,7 @@ Public Class UserSettings
     End Function
 
 
-    <Global.System.Configuration.UserScopedSettingAttribute()> _
+    <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("10")> _
     Public Property AutoBackupInterval() As Integer
         Get
             Try
@@ -70,7 +70,7 @@ Public Class UserSettings
         End Set
     End Property
 
-    <Global.System.Configuration.UserScopedSettingAttribute()> _
+    <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("True")> _
     Public Property AutoBackup() As Boolean
         Get
             Try
@@ -91,7 +91,7 @@ Public Class UserSettings
     End Property
 
 
-    <Global.System.Configuration.UserScopedSettingAttribute()> _
+    <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("True")> _
     Public Property AcrobatWarning() As Boolean
         Get
             Try
@@ -114,7 +114,7 @@ Public Class UserSettings
             End If
         End Set
     End Property
-    <Global.System.Configuration.UserScopedSettingAttribute()> _
+    <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("True")> _
     Public Property UseMru() As Boolean
         Get
             Try

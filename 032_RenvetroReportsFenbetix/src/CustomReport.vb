@@ -27,7 +27,7 @@ Public Class CustomReport
     Private _Name As String
     Private _Description As String
 
-    Public Function GetOutline(ByVal Document As IDocument) As Renvetro.Data.IOutlineNodeCollection Implements Renvetro.Reports.IReport.GetOutline
+    Public Function GetOutline(ByVal Document As Document.IDocument) As Renvetro.Data.IOutlineNodeCollection Implements Renvetro.Reports.IReport.GetOutline
        
         Dim Factory As OutlineFactory(Of OutlineNode)
         Dim node As OutlineNode

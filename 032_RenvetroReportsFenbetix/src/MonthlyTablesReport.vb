@@ -15,7 +15,7 @@ Imports Renvetro.Tables.Definitions
 Public Class MonthlyTablesReport
     Implements Renvetro.Reports.IReport
 
-    Public Function GetOutline(ByVal Document As IDocument) As Renvetro.Data.IOutlineNodeCollection Implements Renvetro.Reports.IReport.GetOutline
+    Public Function GetOutline(ByVal Document As Document.IDocument) As Renvetro.Data.IOutlineNodeCollection Implements Renvetro.Reports.IReport.GetOutline
         ' Throws an InvalidCastException when the document is not an IPlanDocument.
         Dim PlanDocument As IPlanDocument = CType(Document, IPlanDocument)
 
@@ -37,7 +37,7 @@ Public Class MonthlyTablesReport
 
         'The thing about the appendix is that it's using the appendix table view, but this is a custom report,...
         SectionItem.PageSetup.PageOrientation = PageSetup.Orientation.Landscape
-        SectionItem.TableView = PublishTableView.OutlineTableView
+        SectionItem.TableView = PublishTableView.PlanBody
         node = outlineNodes.Add(SectionItem)
         node.CachedDataItem = SectionItem
 

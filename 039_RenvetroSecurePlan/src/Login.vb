@@ -72,12 +72,13 @@ Public Class Login
     End Sub
 
     Private Sub SingupButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SingupButton.Click
-        Dim form As New Signup
-        form.HelpSystem = HelpSystem
-        form.SerialNumber = SerialNumber
-        form.Communicator = Communicator
-        form.Tos = Tos
-        form.ShowDialog()
+        Using form As New Signup
+            form.HelpSystem = HelpSystem
+            form.SerialNumber = SerialNumber
+            form.Communicator = Communicator
+            form.Tos = Tos
+            form.ShowDialog()
+        End Using
     End Sub
 
     Private Sub Me_FontChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.FontChanged

@@ -53,13 +53,13 @@ Public Class SampleBrowser
     Public EditionIds As String
     Public SerialNumber As String
 
-    Private Sub SampleBrowserWindow_Import(ByVal sender As Object, ByVal e As Renvetro.Core.SampleBrowser.SampleEventArgs)
+    Private Sub SampleBrowserWindow_Import(ByVal sender As Object, ByVal e As Renvetro.Core.OpenSampleEventArgs)
         ' The same args object is passed on, so a Cancel set by outside handlers reaches the
         ' window.
         RaiseEvent Import(sender, e)
     End Sub
 
-    Private Sub SampleBrowserWindow_Open(ByVal sender As Object, ByVal e As Renvetro.Core.SampleBrowser.SampleEventArgs)
+    Private Sub SampleBrowserWindow_Open(ByVal sender As Object, ByVal e As Renvetro.Core.OpenSampleEventArgs)
         RaiseEvent Open(sender, e)
     End Sub
 

@@ -12,8 +12,8 @@ Public Class SampleBrowserWindow
     Public HelpSystem As IHelpSystem
     Public HelpId As String
 
-    Public Event Import(ByVal sender As Object, ByVal e As Renvetro.Core.SampleBrowser.SampleEventArgs)
-    Public Event Open(ByVal sender As Object, ByVal e As Renvetro.Core.SampleBrowser.SampleEventArgs)
+    Public Event Import(ByVal sender As Object, ByVal e As Renvetro.Core.OpenSampleEventArgs)
+    Public Event Open(ByVal sender As Object, ByVal e As Renvetro.Core.OpenSampleEventArgs)
 
     ''' <summary>
     ''' Starts as Close and stays that way unless an Open or Import request is accepted, so closing
@@ -147,7 +147,7 @@ Public Class SampleBrowserWindow
     Private Sub SamplesView_Import(ByVal sender As Object, ByVal e As SampleEventArgs) Handles SamplesView.Import
         ' Ignored when import is off. Any Import handler may set Cancel to keep the dialog open.
         If AllowImport Then
-            Dim e2 As New Renvetro.Core.SampleBrowser.SampleEventArgs(e.Filename)
+            Dim e2 As New Renvetro.Core.OpenSampleEventArgs(e.Filename)
             RaiseEvent Import(sender, e2)
             If Not e2.Cancel Then
                 _Action.Action = EnumAction.Import
@@ -160,7 +160,7 @@ Public Class SampleBrowserWindow
 
     Private Sub SamplesView_Open(ByVal sender As Object, ByVal e As SampleEventArgs) Handles SamplesView.Open
         If _AllowOpen Then
-            Dim e2 As New Renvetro.Core.SampleBrowser.SampleEventArgs(e.Filename)
+            Dim e2 As New Renvetro.Core.OpenSampleEventArgs(e.Filename)
             RaiseEvent Open(sender, e2)
             If Not e2.Cancel Then
                 _Action.Action = EnumAction.OpenFile

@@ -6,7 +6,7 @@ Imports Renvetro.Charts.CFX.Windows.Forms
 Public Class ChartCommand
     Implements ICommand
 
-    Public Event AfterExecute(ByVal sender As Object, ByVal args As System.EventArgs) Implements ICommand.AfterExecute
+    Public Event AfterExecute(ByVal sender As Object) Implements ICommand.AfterExecute
     Private _customToolbarIsVisible As Boolean = True
 
 

@@ -21,7 +21,7 @@ Public Class ChartCommands
 	
 	Public Overrides Function CreateCommands(
 			ByVal Commands As CommandCollection,
-			Document As IDocument) As CommandCollection
+			Document As Renvetro.Document.IDocument) As CommandCollection
 
 		Dim MyCommands As CommandCollection
 		' The base call must run first: it creates the "properties" command that is looked up and

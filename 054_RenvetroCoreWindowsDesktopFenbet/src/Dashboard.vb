@@ -23,7 +23,7 @@ Public Class Dashboard
     Public Reports As IReporter
     Public HelpSystem As HelpSystem.IHelpSystem
 
-    Public Property Enabled As Boolean Implements Feature.IFeature.Enabled
+    Public Property Enabled As Boolean
         Set(value As Boolean)
             _Enabled = value
             ' Close raises FormClosed, whose handler also clears the field and raises Shutdown.

@@ -94,10 +94,10 @@ Partial Class Dashboard_Main
         'Chart1
         '
         Me.Chart1.ChartColors = 1
-        Me.Chart1.ChartType = Renvetro.Charts.ChartTypeEnum.ctVerticalBar
+        Me.Chart1.ChartType = Renvetro.Charts.ChartTypeEnum.clusterbar
         Me.Chart1.CurrencySymbol = "$"
         Me.Chart1.CustomToolbarIsVisible = False
-        Me.Chart1.Dimensions = Renvetro.Charts.ChartDimensionsEnum.UseTwo
+        Me.Chart1.Dimensions = Renvetro.Charts.ChartDimensionsEnum.two
         Me.Chart1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Chart1.ImageFormat = System.Drawing.Imaging.ImageFormat.Wmf
         Me.Chart1.IsDirty = True
@@ -139,10 +139,10 @@ Partial Class Dashboard_Main
         'Chart2
         '
         Me.Chart2.ChartColors = 1
-        Me.Chart2.ChartType = Renvetro.Charts.ChartTypeEnum.ctVerticalBar
+        Me.Chart2.ChartType = Renvetro.Charts.ChartTypeEnum.clusterbar
         Me.Chart2.CurrencySymbol = "$"
         Me.Chart2.CustomToolbarIsVisible = False
-        Me.Chart2.Dimensions = Renvetro.Charts.ChartDimensionsEnum.UseTwo
+        Me.Chart2.Dimensions = Renvetro.Charts.ChartDimensionsEnum.two
         Me.Chart2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Chart2.ImageFormat = System.Drawing.Imaging.ImageFormat.Wmf
         Me.Chart2.IsDirty = True
@@ -184,10 +184,10 @@ Partial Class Dashboard_Main
         'Chart3
         '
         Me.Chart3.ChartColors = 1
-        Me.Chart3.ChartType = Renvetro.Charts.ChartTypeEnum.ctVerticalBar
+        Me.Chart3.ChartType = Renvetro.Charts.ChartTypeEnum.clusterbar
         Me.Chart3.CurrencySymbol = "$"
         Me.Chart3.CustomToolbarIsVisible = False
-        Me.Chart3.Dimensions = Renvetro.Charts.ChartDimensionsEnum.UseTwo
+        Me.Chart3.Dimensions = Renvetro.Charts.ChartDimensionsEnum.two
         Me.Chart3.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Chart3.ImageFormat = System.Drawing.Imaging.ImageFormat.Wmf
         Me.Chart3.IsDirty = True

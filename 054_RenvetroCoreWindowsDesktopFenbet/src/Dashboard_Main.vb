@@ -24,9 +24,9 @@ Public Class Dashboard_Main
 
     End Sub
 
-    Public Property Description As String
-    Public Property Title As String
-    Public Event NavigateInDashboard As IDashboardComponent.NavigateInDashboardEventHandler
+    Public Property Description As String Implements IDashboardComponent.Description
+    Public Property Title As String Implements IDashboardComponent.Title
+    Public Event NavigateInDashboard As IDashboardComponent.NavigateInDashboardEventHandler Implements IDashboardComponent.NavigateInDashboard
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         ' The host decides where to jump; this control only passes the key on.

@@ -137,9 +137,9 @@ Partial Class Dashboard_PAV
         'ChartDisplay
         '
         Me.ChartDisplay.ChartColors = 1.0R
-        Me.ChartDisplay.ChartType = Renvetro.Charts.ChartTypeEnum.Areas
+        Me.ChartDisplay.ChartType = Renvetro.Charts.ChartTypeEnum.area
         Me.ChartDisplay.CurrencySymbol = "$"
-        Me.ChartDisplay.Dimensions = Renvetro.Charts.ChartDimensionsEnum.O2D
+        Me.ChartDisplay.Dimensions = Renvetro.Charts.ChartDimensionsEnum.two
         Me.ChartDisplay.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ChartDisplay.ImageFormat = System.Drawing.Imaging.ImageFormat.Wmf
         Me.ChartDisplay.IsDirty = True

@@ -59,7 +59,7 @@ Public Class Dashboard_PAV
     Public ImportKey As String
     Public ChartId_Overview As String
 
-    Private Document As IDocument
+    Private Document As Renvetro.Document.IDocument
 
 #End Region
     Private Sub RefreshChart()
@@ -126,7 +126,7 @@ Public Class Dashboard_PAV
         Return Nothing
     End Function
 
-    Public Sub Init(ByVal Document As IDocument) Implements IDashboardComponent.Init
+    Public Sub Init(ByVal Document As Renvetro.Document.IDocument) Implements IDashboardComponent.Init
         Me.Document = Document
         ComboBox1.Items.Clear()
         ComboBox1.Items.Add("Overview")
@@ -146,9 +146,9 @@ Public Class Dashboard_PAV
     End Sub
 
 #Region "Public Properties"
-    Public Property Description As String
+    Public Property Description As String Implements IDashboardComponent.Description
 
-    Public Property Title As String
+    Public Property Title As String Implements IDashboardComponent.Title
 
     Private Sub Dashboard_Sales_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ComboBox1.SelectedIndex = 0
@@ -163,7 +163,7 @@ Public Class Dashboard_PAV
     End Sub
 
 #Region "INavigator"
-    Public Event NavigateInDashboard As IDashboardComponent.NavigateInDashboardEventHandler
+    Public Event NavigateInDashboard As IDashboardComponent.NavigateInDashboardEventHandler Implements IDashboardComponent.NavigateInDashboard
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         RaiseEvent Navigate(Me, New NavigationEventArgs(NavigationKey))

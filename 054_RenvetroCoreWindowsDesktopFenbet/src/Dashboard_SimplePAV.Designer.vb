@@ -101,9 +101,9 @@ Partial Class Dashboard_SimplePAV
         'ChartDisplay
         '
         Me.ChartDisplay.ChartColors = 1
-        Me.ChartDisplay.ChartType = Renvetro.Charts.ChartTypeEnum.Bar
+        Me.ChartDisplay.ChartType = Renvetro.Charts.ChartTypeEnum.clusterbar
         Me.ChartDisplay.CurrencySymbol = "$"
-        Me.ChartDisplay.Dimensions = Renvetro.Charts.ChartDimensionsEnum.With3d
+        Me.ChartDisplay.Dimensions = Renvetro.Charts.ChartDimensionsEnum.three
         Me.ChartDisplay.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ChartDisplay.ImageFormat = System.Drawing.Imaging.ImageFormat.Wmf
         Me.ChartDisplay.IsDirty = True

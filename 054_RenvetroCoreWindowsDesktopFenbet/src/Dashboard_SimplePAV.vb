@@ -51,15 +51,15 @@ Partial Public Class Dashboard_SimplePAV
 
         RefreshChart()
     End Sub
-    Public Property Description As String
+    Public Property Description As String Implements IDashboardComponent.Description
 
-    Public Property Title As String
+    Public Property Title As String Implements IDashboardComponent.Title
 
     Private Sub RadioButton_CheckedChanged(sender As Object, e As System.EventArgs) Handles RadioButtonVariance.CheckedChanged, RadioButtonPlanned.CheckedChanged, RadioButtonActual.CheckedChanged
         RefreshChart()
     End Sub
 
-    Public Event NavigateInDashboard As IDashboardComponent.NavigateInDashboardEventHandler
+    Public Event NavigateInDashboard As IDashboardComponent.NavigateInDashboardEventHandler Implements IDashboardComponent.NavigateInDashboard
 
     Public Event Navigate As NavigateDelegate Implements INavigator.Navigate
 

@@ -18,7 +18,7 @@ Public Class FenbetixCommands
 		
 	Public Overridable Function CreateCommands(
 			ByVal Commands As CommandCollection, 
-			Document As IDocument) As CommandCollection Implements ICommandFactory.CreateCommands
+			Document As Renvetro.Document.IDocument) As CommandCollection Implements ICommandFactory.CreateCommands
             	
 		Dim MyCommands As CommandCollection		
 		MyCommands = New CommandCollection()

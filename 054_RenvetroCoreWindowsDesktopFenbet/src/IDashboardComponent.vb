@@ -5,6 +5,8 @@ Public Interface IDashboardComponent
     ''' Gives the panel the open plan document to show.
     ''' </summary>
     Sub Init(ByVal Document As IDocument)
+    ReadOnly Property Title As String
+    ReadOnly Property Description As String
     ''' <summary>
     ''' Raised when the user wants another dashboard place.
     ''' </summary>

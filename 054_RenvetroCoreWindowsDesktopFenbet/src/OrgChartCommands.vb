@@ -18,7 +18,7 @@ Public Class OrgChartCommands
 	
 	Public Overrides Function CreateCommands(
 			ByVal Commands As CommandCollection,
-			Document As IDocument) As CommandCollection		
+			Document As Renvetro.Document.IDocument) As CommandCollection		
 			
 		Dim MyCommands As CommandCollection	
 		MyCommands = MyBase.CreateCommands(Commands, Document)	

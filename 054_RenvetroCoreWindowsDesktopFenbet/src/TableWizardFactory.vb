@@ -31,7 +31,7 @@ Public Class TableWizardFactory
         If SettingIDs.Values.Count > 0 Then
             For Each kvp As Generic.KeyValuePair(Of String, Renvetro.Fact.ParseLongID) In SettingIDs
                 ' A fact that is not a SettingItem raises InvalidCastException here.
-                Dim Condition As Expert.ConditionCollection = CType(ExpertModel.GetFact(kvp.Value.GetLongID), Renvetro.Data.SettingItem).Qualifiers
+                Dim Condition As Expert.ConditionCollection = CType(ExpertModel.GetFact(kvp.Value.GetLongID), Renvetro.Data.SettingItemQualify).Qualifiers
                 Dim containedIDs As Generic.Dictionary(Of String, Renvetro.Fact.ParseLongID) = Condition.GetFactIDs(ExpertModel.ActionServicehandler)
                 Dim result As Boolean = Condition.Evaluate(ExpertModel.ActionServicehandler)
                 If result Then

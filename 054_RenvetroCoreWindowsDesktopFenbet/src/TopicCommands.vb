@@ -17,7 +17,7 @@ Public Class TopicCommands
 	
 	Public Overrides Function CreateCommands(
 			ByVal Commands As CommandCollection,
-			Document As IDocument) As CommandCollection
+			Document As Renvetro.Document.IDocument) As CommandCollection
 		
 		Dim MyCommands As CommandCollection
 		MyCommands = MyBase.CreateCommands(Commands, Document)

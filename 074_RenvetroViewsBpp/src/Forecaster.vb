@@ -15,7 +15,7 @@ Public Class Forecaster
     Dim HtmlView As New HtmlView
 
 
-    Public Sub Init()
+    Public Sub Init() Implements IHydratable.Init
         RangeItem.AddToCache()
 
         With ForecasterControl
@@ -64,14 +64,14 @@ Public Class Forecaster
         Return b.Substring(0, b.Length - col.Length) & col
     End Function
 
-    Public Sub Save()
+    Public Sub Save() Implements IEditableView.Save
         SaveRangeItem()
     End Sub
 
     Private Sub SaveRangeItem()
         RangeItem.Save()
     End Sub
-    Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs)
+    Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements IEditableView.NavigationHandler
     End Sub
     Public Event Navigate As NavigateDelegate Implements IEditableView.Navigate
     ''' <summary>

@@ -302,18 +302,18 @@ Public Partial Class GridBase
 
     Public Event Navigate As NavigateDelegate Implements IEditableView.Navigate
 
-    Public Property Commands As Renvetro.Data.CommandCollection Implements Renvetro.Data.IView.Commands
+    Public Property Commands As Renvetro.Views.CommandCollection Implements Renvetro.Views.IView.Commands
         Get
             ' Each read returns a new empty collection, and assignments are ignored.
             Return New CommandCollection
         End Get
-        Set(value As Renvetro.Data.CommandCollection)
+        Set(value As Renvetro.Views.CommandCollection)
         End Set
     End Property
 
 #Region "Build Grid"
 
-    Public Overridable Sub Init()
+    Public Overridable Sub Init() Implements IHydratable.Init
 
         ' Without a RangeItem the control stays empty.
         If IsNothing(RangeItem) Then Exit Sub

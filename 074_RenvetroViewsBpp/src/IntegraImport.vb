@@ -32,7 +32,7 @@ Public Class IntegraImport : Inherits System.Windows.Forms.UserControl
     Public NonProfit As Boolean
 
 
-    Public Sub Init()
+    Public Sub Init() Implements Xamlish.IHydratable.Init
         ' A search value that is already set reruns the search. Without one, the profile shows the
         ' plan against the empty industry range.
         If Not String.IsNullOrEmpty(SearchValue) Then

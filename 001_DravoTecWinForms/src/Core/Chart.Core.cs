@@ -119,7 +119,7 @@ namespace DravoTec.WinForms
 		public DataValues Data { get { return dataValues; } }
 
 		[Browsable(false), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
-		public SeriesAttributesCollection Series { get { return seriesAttributes; } }
+		public SeriesAttributesCollection Series { get { PrepareSeriesData(); return seriesAttributes; } }
 
 		[Browsable(false), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
 		public GlobalAttributes AllSeries { get { return globalAttributes; } }
@@ -578,6 +578,13 @@ namespace DravoTec.WinForms
 
 		internal Image RenderBitmap(object options) { return d(options); }
 		internal Image RenderMetafile(object options) { return b(options); }
+
+		/// <summary>Reads a chart from a file in a file format.</summary>
+		public void Import(FileFormat format, string fileName)
+		{
+			using (FileStream stream = File.OpenRead(fileName))
+				Import(format, stream);
+		}
 
 		/// <summary>Reads a chart from a stream in a file format.</summary>
 		public void Import(FileFormat format, Stream stream)

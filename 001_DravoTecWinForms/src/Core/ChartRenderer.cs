@@ -197,6 +197,13 @@ namespace DravoTec.WinForms.Internal
 			AxisX axisX = chart.AxisX;
 			AxisY axisY = chart.AxisY;
 			Stacked stacked = chart.AllSeries.Stacked;
+			// Series that turn their own stacking off leave the stack; when none stacks, none do.
+			bool anyStacked = false;
+			for (int s = 0; s < data.Series; s++)
+				anyStacked |= s >= chart.Series.Count || !chart.Series[s].HasAttribute(AttributeCode.Stacked)
+					|| chart.Series[s].Stacked != Stacked.No;
+			if (!anyStacked)
+				stacked = Stacked.No;
 			bool xy = data.X.HasData && (chart.AllSeries.Gallery == Gallery.Scatter || chart.AllSeries.Gallery == Gallery.Bubble);
 			bool horizontal = chart.AllSeries.Horizontal || chart.AllSeries.Gallery == Gallery.Gantt;
 

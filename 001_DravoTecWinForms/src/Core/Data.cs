@@ -73,6 +73,13 @@ namespace DravoTec.WinForms
 		public DataArray X { get { return x; } }
 		public DataArray Y { get { return y; } }
 		public DataArray YFrom { get { return yFrom; } }
+
+		/// <summary>A Y value by series and point.</summary>
+		public double this[int series, int point]
+		{
+			get { return y[series, point]; }
+			set { y[series, point] = value; }
+		}
 		IDataArray IData.X { get { return x; } }
 		IDataArray IData.Y { get { return y; } }
 		IDataArray IData.YFrom { get { return yFrom; } }
@@ -236,6 +243,9 @@ namespace DravoTec.WinForms
 		}
 
 		public int Count { get { return labels.Count; } }
+
+		/// <summary>Sets the label after the last one.</summary>
+		public void Add(string label) { this[labels.Count] = label; }
 
 		public int CountNotEmpty
 		{

@@ -1941,6 +1941,7 @@ namespace DravoTec.WinForms.Internal
 		public int AngleY { get; set; }
 		public bool Rotated { get; set; }
 		public bool Enabled { get; set; }
+		public int Depth { get; set; }
 		public Attributes3D(Chart p0) { }
 	}
 

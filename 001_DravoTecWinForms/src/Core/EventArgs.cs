@@ -31,6 +31,8 @@ namespace DravoTec.WinForms
 		public object Object { get { return element; } }
 		public Control Control { get; private set; }
 		public bool Handled { get; set; }
+		/// <summary>The location in the chart control's coordinates.</summary>
+		public System.Drawing.Point AbsoluteLocation { get { return new System.Drawing.Point(X, Y); } }
 		internal IHitTestElement Element { get { return element; } }
 	}
 

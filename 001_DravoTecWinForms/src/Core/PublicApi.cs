@@ -211,10 +211,10 @@ namespace DravoTec.WinForms
 				ChangedByUser(this, e);
 		}
 
-		/// <summary>The text an axis label shows, after the host's handlers.</summary>
+		/// <summary>The text an axis label shows, after the host's handlers (axes with Notify set).</summary>
 		internal string OnGetAxisLabel(Axis axis, string text, double value)
 		{
-			if (GetAxisLabel == null)
+			if (GetAxisLabel == null || !axis.Notify)
 				return text;
 			AxisLabelEventArgs e = new AxisLabelEventArgs(axis, text, value);
 			GetAxisLabel(this, e);

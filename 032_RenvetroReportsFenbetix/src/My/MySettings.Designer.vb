@@ -44,4 +44,14 @@ Namespace My
             End Get
         End Property
     End Class
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
+        Friend ReadOnly Property Settings() As Global.Renvetro.Reports.Fenbetix.My.MySettings
+            Get
+                Return Global.Renvetro.Reports.Fenbetix.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace

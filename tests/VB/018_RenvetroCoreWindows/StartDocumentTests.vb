@@ -4,6 +4,7 @@ Imports Renvetro.Core
 Imports Renvetro.Core.Windows
 Imports Xunit
 
+<Collection("Wizard windows")>
 Public Class StartDocumentTests
 
     Private Shared Function Links(Of T As LinkLabel)(ByVal Parent As Control) As List(Of T)

@@ -1,4 +1,3 @@
-Imports System.CodeDom.Compiler
 Imports System.IO
 Imports System.Reflection
 Imports Renvetro.Core.Product
@@ -7,33 +6,9 @@ Imports Xunit
 
 Public Class ProductTests
 
-    ' The main program's resource files, embedded as the main program ships them: in an assembly
-    ' named Renvetro, each under "Renvetro." and its file name.
-    Private Shared ResourceAssembly As Assembly
-
-    Private Shared Function GetResourceAssembly() As Assembly
-        If ResourceAssembly IsNot Nothing Then Return ResourceAssembly
-        Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        While Not Directory.Exists(Path.Combine(dir.FullName, "007_Renvetro", "src"))
-            dir = dir.Parent
-        End While
-        Dim options As New List(Of String)
-        For Each file As String In Directory.GetFiles(Path.Combine(dir.FullName, "007_Renvetro", "src", "Resources"))
-            options.Add("-resource:" & file & ",Renvetro." & Path.GetFileName(file))
-        Next
-        Dim parameters As New CompilerParameters
-        parameters.OutputAssembly = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "Renvetro.dll")
-        Directory.CreateDirectory(Path.GetDirectoryName(parameters.OutputAssembly))
-        parameters.CompilerOptions = String.Join(" ", options)
-        Dim results As CompilerResults = New Microsoft.CSharp.CSharpCodeProvider().CompileAssemblyFromSource(parameters, "class Resources {}")
-        Assert.Empty(results.Errors)
-        ResourceAssembly = Assembly.LoadFrom(parameters.OutputAssembly)
-        AddHandler AppDomain.CurrentDomain.AssemblyResolve, Function(sender, e) If(New AssemblyName(e.Name).Name = "Renvetro", ResourceAssembly, Nothing)
-        Return ResourceAssembly
-    End Function
-
+    ' The product's resources as the main program embeds them.
     Private Shared Function NewProduct() As Product
-        Return New Product(Product.GetResourceGroups(GetResourceAssembly()))
+        Return New Product(Product.GetResourceGroups(Assembly.Load("Renvetro")))
     End Function
 
     ' A plan that starts from the product's seed, as the plan documents do.

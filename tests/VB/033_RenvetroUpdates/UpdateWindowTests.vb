@@ -4,6 +4,7 @@ Imports System.Windows.Forms
 Imports Renvetro.Updates
 Imports Xunit
 
+<Collection("Wizard windows")>
 Public Class UpdateWindowTests
 
     <Fact>

@@ -11,17 +11,30 @@ Public Class ActivatorTests
 
     ''' <summary>
     ''' Plays the user: every tick runs the first action whose window is up, until none are left.
-    ''' Clicks are posted, so a message box they open is answered by a later tick.
+    ''' Clicks are posted, so a message box they open is answered by a later tick. An action that
+    ''' fails, or a window not up within a minute, closes this thread's windows and fails the test
+    ''' instead of leaving it waiting. The test disposes the timer it gets back.
     ''' </summary>
-    Friend Shared Sub Script(ByVal ParamArray Actions As Func(Of Boolean)())
+    Friend Shared Function Script(ByVal ParamArray Actions As Func(Of Boolean)()) As Timer
         Dim Pending As New Queue(Of Func(Of Boolean))(Actions)
+        Dim Deadline As Date = Date.Now.AddMinutes(1)
         Dim Timer As New Timer With {.Interval = 150}
         AddHandler Timer.Tick, Sub()
                                    If Pending.Count = 0 Then Timer.Stop() : Return
-                                   If Pending.Peek()() Then Pending.Dequeue()
+                                   Try
+                                       If Date.Now > Deadline Then Throw New TimeoutException("The scripted window did not come up.")
+                                       If Pending.Peek()() Then Pending.Dequeue()
+                                   Catch
+                                       Timer.Stop()
+                                       For Each Open As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) Not f.InvokeRequired).ToArray()
+                                           Open.Close()
+                                       Next
+                                       Throw
+                                   End Try
                                End Sub
         Timer.Start()
-    End Sub
+        Return Timer
+    End Function
 
     Friend Shared Function Find(Of T As Control)(ByVal Parent As Control) As T
         For Each Child As Control In Parent.Controls
@@ -39,11 +52,11 @@ Public Class ActivatorTests
     End Function
 
     Friend Shared Function MessageBox() As Form
-        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso Not f.InvokeRequired)
     End Function
 
     Private Shared Function Window() As ActivationWindow
-        Return Application.OpenForms.OfType(Of ActivationWindow).SingleOrDefault
+        Return Application.OpenForms.OfType(Of ActivationWindow).SingleOrDefault(Function(f) Not f.InvokeRequired)
     End Function
 
     Private Shared Function Offered() As String
@@ -62,29 +75,30 @@ Public Class ActivatorTests
             Dim activator As New Activator With {.SerialNumber = "12345123451234512345", .ProductName = "Planner"}
 
             Dim Choices As String = Nothing, Refusal As String = Nothing, LaterText As String = Nothing
-            Script(Function() Window() IsNot Nothing AndAlso Find(Of Intro)(Window()) IsNot Nothing AndAlso Click(Window(), "Next >"),
-                   Function() Find(Of Internet)(Window()) IsNot Nothing AndAlso Click(Window(), "Next >"),
-                   Function()
-                       ' The refusal is shown in a message box over the wizard.
-                       Dim Box As Form = MessageBox()
-                       If Box Is Nothing Then Return False
-                       Refusal = Box.Text
-                       Box.Close()
-                       Return True
-                   End Function,
-                   Function() Find(Of Internet)(Window()) IsNot Nothing AndAlso Click(Window(), "< Back"),
-                   Function()
-                       If Find(Of Intro)(Window()) Is Nothing Then Return False
-                       Choices = Offered()
-                       Find(Of Intro)(Window()).SelectedKey = "Later"
-                       Return Click(Window(), "Next >")
-                   End Function,
-                   Function()
-                       If Find(Of Later)(Window()) Is Nothing Then Return False
-                       LaterText = Find(Of Later)(Window()).Controls("LabelHeader").Text
-                       Return Click(Window(), "Finish")
-                   End Function)
-            Assert.True(activator.Go(Nothing))
+            Using Script(Function() Window() IsNot Nothing AndAlso Find(Of Intro)(Window()) IsNot Nothing AndAlso Click(Window(), "Next >"),
+                         Function() Find(Of Internet)(Window()) IsNot Nothing AndAlso Click(Window(), "Next >"),
+                         Function()
+                             ' The refusal is shown in a message box over the wizard.
+                             Dim Box As Form = MessageBox()
+                             If Box Is Nothing Then Return False
+                             Refusal = Box.Text
+                             Box.Close()
+                             Return True
+                         End Function,
+                         Function() Find(Of Internet)(Window()) IsNot Nothing AndAlso Click(Window(), "< Back"),
+                         Function()
+                             If Find(Of Intro)(Window()) Is Nothing Then Return False
+                             Choices = Offered()
+                             Find(Of Intro)(Window()).SelectedKey = "Later"
+                             Return Click(Window(), "Next >")
+                         End Function,
+                         Function()
+                             If Find(Of Later)(Window()) Is Nothing Then Return False
+                             LaterText = Find(Of Later)(Window()).Controls("LabelHeader").Text
+                             Return Click(Window(), "Finish")
+                         End Function)
+                Assert.True(activator.Go(Nothing))
+            End Using
             Assert.Equal("Activation Failed", Refusal)
             Assert.Equal("Internet,Telephone,Later", Choices)
             Assert.Contains("will run 10 more times", LaterText)
@@ -96,12 +110,13 @@ Public Class ActivatorTests
             While Helper.Remaining > 0
                 Helper.UseRemaining()
             End While
-            Script(Function()
-                       If Window() Is Nothing Then Return False
-                       Choices = Offered()
-                       Return Click(Window(), "Close")
-                   End Function)
-            Assert.False(activator.Go(Nothing))
+            Using Script(Function()
+                             If Window() Is Nothing Then Return False
+                             Choices = Offered()
+                             Return Click(Window(), "Close")
+                         End Function)
+                Assert.False(activator.Go(Nothing))
+            End Using
             Assert.Equal("Internet,Telephone", Choices)
             Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
         End Using

@@ -15,18 +15,18 @@ Public Class ChartEditor
 #Region "Member Variables"
 
 #Region "Events"
-    Public Event AfterEditorInitialized(ByVal sender As Object, ByVal e As System.EventArgs) Implements IEditorView.AfterEditorInitialized
+    Public Event AfterEditorInitialized(ByVal sender As Object) Implements IEditorView.AfterEditorInitialized
     Public Counter As Integer = 0
 
-    Public Event Navigate(ByVal sender As Object, ByVal e As Renvetro.Views.NavigationEventArgs) Implements Renvetro.Views.INavigationTarget.Navigate
+    Public Event Navigate(ByVal sender As Object, ByVal e As Renvetro.Views.NavigationEventArgs) Implements Renvetro.Views.INavigator.Navigate
     Public Event SelectionChange(ByVal sender As Object) Implements Renvetro.Editor.IEditorView.SelectionChange
     Public Event NotifySave(ByVal sender As Object, ByVal e As EventArgs) Implements Renvetro.Editor.IEditorView.NotifySave
     Public Event AfterViewDisplayed(ByVal sender As Object, ByVal e As Renvetro.Views.AlternateViews.DisplayEventArgs) Implements IDisplayAlternateView.AfterViewDisplayed
     Public Event IsDirtyChanged(ByVal sender As Object, ByVal e As EventArgs) Implements IEditorView.IsDirtyChanged
-    Public Event NotifyRefresh(ByVal sender As Object) Implements IEditorView.NotifyRefresh
+    Public Event NotifyRefresh(ByVal sender As Object, ByVal e As System.EventArgs) Implements IEditorView.NotifyRefresh
     Public Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements IEditorView.PropertyChanged
     Public Event ClearCustomFormat(ByVal sender As Object, ByVal e As EventArgs) Implements IChartView.ClearCustomFormat
-    Public Event DisplayAlternateView(ByVal sender As Object, ByVal e As System.ComponentModel.HandledEventArgs) Implements Renvetro.Views.AlternateViews.IDisplayAlternateView.DisplayAlternateView
+    Public Event DisplayAlternateView(ByVal alternateView As IAlternateView, ByVal e As System.ComponentModel.HandledEventArgs) Implements Renvetro.Views.AlternateViews.IDisplayAlternateView.DisplayAlternateView
 #End Region
 
     Private _commands As Renvetro.Views.CommandCollection
@@ -58,7 +58,7 @@ Public Class ChartEditor
     ''' <param name="rangeDataSource">A range that represents the values to be charted</param>
     ''' <remarks>This functionality assumes that the rangeDataSource represents the entire datasource.</remarks>
     Public Sub Display(ByVal customFormat As String, ByVal chartDefinition As ChartDefinition, ByVal rangeDataSource As RangeItem, _
-     Optional ByVal title As String = Nothing)
+     Optional ByVal title As String = Nothing) Implements IDisplayChart.Display
         _useCustomFormat = True
         ' _chartDefinition and RangeDataSource must be set before CustomFormat, because its setter
         ' reads both to refill the chart.
@@ -97,7 +97,7 @@ Public Class ChartEditor
     End Sub 'Display
 
     Public Sub Display(ByVal chartDefinition As ChartDefinition, ByVal rangeDataSource As RangeItem, _
-     Optional ByVal title As String = Nothing)
+     Optional ByVal title As String = Nothing) Implements IDisplayChart.Display
         _useCustomFormat = False
         _chartDefinition = chartDefinition
         Chart1.Series.Clear()
@@ -185,12 +185,12 @@ Public Class ChartEditor
 
             ' Make point charts front.
             For i = 0 To chartTypes.Items.Count - 1
-                ' The same reordering as above, for type 5. Because it runs second, these series
-                ' end up in front of the type-0 series.
-                If chartTypes.Items(i) = 5 Then
+                ' The same reordering as above, for line (drawn as points). Because it runs
+                ' second, these series end up in front of the type-0 series.
+                If chartTypes.Items(i) = ChartTypeEnum.line Then
                     Chart1.Series.Item(i).BringToFront()
                     Dim NewChartTypes As New CombinationChartTypes, ChartType As ChartTypeEnum
-                    NewChartTypes.Items.Add(5)
+                    NewChartTypes.Items.Add(ChartTypeEnum.line)
                     chartTypes.Items.RemoveAt(i)
                     For Each ChartType In chartTypes.Items
                         NewChartTypes.Items.Add(ChartType)
@@ -201,12 +201,12 @@ Public Class ChartEditor
 
             ' Temporary Patch !!!!
             For i = 0 To chartTypes.Items.Count - 1
-                ' Galleries are assigned by position in the reordered list. Bar and Points get
+                ' Galleries are assigned by position in the reordered list. Bar and line (points) get
                 ' their own gallery; every other type is drawn as Area.
                 Select Case chartTypes.Items(i)
-                    Case ChartTypeEnum.Bar
+                    Case ChartTypeEnum.clusterbar
                         Chart1.Series.Item(i).Gallery = DravoTec.WinForms.Gallery.Bar
-                    Case ChartTypeEnum.Points
+                    Case ChartTypeEnum.line
                         Chart1.Series.Item(i).Gallery = DravoTec.WinForms.Gallery.Scatter
                     Case Else
                         Chart1.Series.Item(i).Gallery = DravoTec.WinForms.Gallery.Area
@@ -553,7 +553,7 @@ Public Class ChartEditor
 
 #Region "Properties"
 #Region "Commands"
-    Public Property Commands() As CommandCollection Implements Renvetro.Views.ICommandableView.Commands
+    Public Property Commands() As CommandCollection Implements Renvetro.Views.IView.Commands
         Get
             ' Built on first access from the default set for this view.
             If _commands Is Nothing Then
@@ -593,7 +593,9 @@ Public Class ChartEditor
                 Case DravoTec.WinForms.Gallery.Gantt
                     Return ChartTypeEnum.Gantt
                 Case DravoTec.WinForms.Gallery.Bar
-                    Return ChartTypeEnum.column
+                    Return ChartTypeEnum.clusterbar
+                Case DravoTec.WinForms.Gallery.Lines
+                    Return ChartTypeEnum.line
                 Case DravoTec.WinForms.Gallery.Pie
                     Return ChartTypeEnum.pie
                 Case DravoTec.WinForms.Gallery.Bubble
@@ -607,8 +609,10 @@ Public Class ChartEditor
             Select Case Value
                 Case ChartTypeEnum.Gantt
                     Chart1.Gallery = DravoTec.WinForms.Gallery.Gantt
-                Case ChartTypeEnum.column
+                Case ChartTypeEnum.clusterbar
                     Chart1.Gallery = DravoTec.WinForms.Gallery.Bar
+                Case ChartTypeEnum.line
+                    Chart1.Gallery = DravoTec.WinForms.Gallery.Lines
                 Case ChartTypeEnum.pie
                     Chart1.Gallery = DravoTec.WinForms.Gallery.Pie
                 Case ChartTypeEnum.Bubble
@@ -709,12 +713,12 @@ Public Class ChartEditor
     ''' <summary>
     ''' Only the data source is dropped; the chart keeps what it is showing.
     ''' </summary>
-    Public Sub Clear() Implements Renvetro.Views.IView.Clear
+    Public Sub Clear() Implements IDisplayChart.Clear
         _rangeDataSource = Nothing
     End Sub
 
 #Region "NavigationHandler"
-    Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements Renvetro.Views.INavigationTarget.NavigationHandler
+    Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements Renvetro.Views.INavigationObserver.NavigationHandler
         'Not Used
     End Sub
 #End Region
@@ -796,7 +800,7 @@ Public Class ChartEditor
     End Sub
 
 #Region "SpreadsheetModel"
-    Public Property SpreadsheetModel() As ISpreadsheetModel Implements ISpreadsheetControl.SpreadsheetModel
+    Public Property SpreadsheetModel() As ISpreadsheetModel Implements IDisplayChart.SpreadsheetModel
         Get
             Return _spreadsheetModel
         End Get
@@ -812,7 +816,7 @@ Public Class ChartEditor
 #End Region
 
 #Region "OnNavigate"
-    Public Sub OnNavigate(ByVal sender As Object, ByVal e As Renvetro.Views.NavigationEventArgs)
+    Public Sub OnNavigate(ByVal sender As Object, ByVal e As Renvetro.Views.NavigationEventArgs) Implements IObserver.OnNavigate
         RaiseEvent Navigate(sender, e)
     End Sub
 #End Region
@@ -955,13 +959,13 @@ Public Class ChartEditor
 #End Region
 
 #Region "OnPropertyChanged"
-    Public Sub OnPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
+    Public Sub OnPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements IObserver.OnPropertyChanged
         RaiseEvent PropertyChanged(sender, e)
     End Sub
 #End Region
 
 #Region "OnClearCustomFormat"
-    Public Sub OnClearCustomFormat(ByVal sender As Object, ByVal e As EventArgs)
+    Public Sub OnClearCustomFormat(ByVal sender As Object, ByVal e As EventArgs) Implements IChartView.OnClearCustomFormat
         RaiseEvent ClearCustomFormat(sender, e)
     End Sub
 #End Region
@@ -1026,7 +1030,7 @@ Public Class ChartEditor
     End Property
 #End Region
 
-    Public ReadOnly Property InternalImplementationObject() As Object Implements Renvetro.Views.IOptimizedView.InternalImplementationObject
+    Public ReadOnly Property InternalImplementationObject() As Object Implements IChartView.InternalImplementationObject
         Get
             Return Chart1
         End Get
@@ -1108,7 +1112,7 @@ Public Class ChartEditor
 
 #End Region
 #Region "Chart Formating"
-    Public Sub Reset()
+    Public Sub Reset() Implements IDisplayChart.Reset
 
         'Reset formatting and custom format when dataset changes
         Chart1.Reset()
@@ -1165,15 +1169,15 @@ Public Class ChartEditor
         Get
             Select Case Use3D
                 Case False
-                    Return ChartDimensionsEnum.TwoD
+                    Return ChartDimensionsEnum.two
                 Case True
-                    Return ChartDimensionsEnum.ThreeD
+                    Return ChartDimensionsEnum.three
             End Select
         End Get
         Set(ByVal Value As ChartDimensionsEnum)
             ' Any value other than TwoD enables 3D.
             Select Case Value
-                Case ChartDimensionsEnum.TwoD
+                Case ChartDimensionsEnum.two
                     Use3D = False
                 Case Else
                     Use3D = True

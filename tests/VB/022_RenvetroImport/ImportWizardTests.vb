@@ -1,0 +1,57 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Renvetro.Data
+Imports Renvetro.Import
+Imports Renvetro.Wizard
+Imports Xunit
+
+<Collection("Wizard windows")>
+Public Class ImportWizardTests
+
+    Private Const Plan As String = _
+        "<FenbeTix Ver=""10.0.0""><DataGroups><Sections ID=""Sections""><SectionItem ID=""PlanBody""><Title>Plan Body</Title></SectionItem></Sections>" & _
+        "<Topics ID=""Topics""><TopicItem ID=""Market""><Title>Market</Title></TopicItem>{0}</Topics></DataGroups>" & _
+        "<SettingGroups><PlanSettings ID=""PlanSettings""><Setting ID=""DocumentType""><Value Type=""System.String"">Main</Value></Setting></PlanSettings>" & _
+        "<TableSettings ID=""TableSettings""/><PlanInfo ID=""PlanInfo""/></SettingGroups>" & _
+        "<RelationshipGroups><Relationships ID=""Main""><RelationNode ID=""Sections/PlanBody""><RelationNode ID=""Topics/Market""/>{1}</RelationNode></Relationships></RelationshipGroups></FenbeTix>"
+
+    Private Shared Function NewType(ByVal Id As String) As Renvetro.Document.DataType
+        Return New Renvetro.Document.DataType With {.Id = Id, .Name = Id, .SmallImage = New Drawing.Bitmap(16, 16), .CanBecomeUserAdded = Id = "Topics"}
+    End Function
+
+    ' J21: the import wizard, keyed "Document" with a plan file as the program starts it, lists
+    ' that plan's items; the one checked is added to the current plan as a new user item.
+    <Fact>
+    Public Sub CheckedItemOfAnotherPlanIsAddedToTheCurrentPlan()
+        Dim source As String = Path.GetTempFileName()
+        File.WriteAllText(source, String.Format(Plan, "<TopicItem ID=""Pricing""><Title>Pricing</Title><Text>&lt;P&gt;Ours&lt;/P&gt;</Text></TopicItem>", "<RelationNode ID=""Topics/Pricing""/>"))
+        Dim target As String = Path.GetTempFileName()
+        File.WriteAllText(target, String.Format(Plan, "", ""))
+        Dim model As New Renvetro.Data.Fenbetix.FenbeTixModel
+        model.OpenDocument(target)
+        Dim current As New Renvetro.Document.Fenbetix.PlanDocument With {.ContentModel = model, .DataItemInfo = New Renvetro.Document.DataItemInfo}
+        current.DataItemInfo.DataTypes = New Renvetro.Document.DataTypes From {NewType("Sections"), NewType("Topics")}
+
+        Dim importer As New Importer From {New ImportDocument}
+        importer.TargetDocument = current
+        Dim window As Func(Of Form) = Function() Application.OpenForms.OfType(Of WizardForm).SingleOrDefault(Function(f) Not f.InvokeRequired)
+        Using ActivatorTests.Script(
+                  Function()
+                      Dim selector As Renvetro.Outline.NodeSelector = If(window() Is Nothing, Nothing, ActivatorTests.Find(Of Renvetro.Outline.NodeSelector)(window()))
+                      If selector Is Nothing Then Return False
+                      selector.AllItems = False
+                      selector.SimpleOutline.Nodes(0).Nodes(1).Checked = True
+                      Return ActivatorTests.Click(window(), "Next >")
+                  End Function,
+                  Function() ActivatorTests.Find(Of Renvetro.Wizard.Views.FinishImport)(window()) IsNot Nothing AndAlso ActivatorTests.Click(window(), "Finish"),
+                  Function() window() Is Nothing OrElse ActivatorTests.Click(window(), "Close")) ' a failed finish leaves it open
+            Assert.Equal("Topics/Pricing", importer.Go(Nothing, "Document", source))
+        End Using
+        Dim added As Fenbetix.TopicItem = CType(model.Data.DataGroups("Topics")("Pricing"), Fenbetix.TopicItem)
+        Assert.Equal("<P>Ours</P>", added.Text)
+        Assert.True(added.IsUserAdded)
+        File.Delete(source)
+        File.Delete(target)
+    End Sub
+
+End Class

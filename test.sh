@@ -1,14 +1,19 @@
 #!/usr/bin/env bash
-# Installs what the machine lacks (Mono with Windows Forms and Visual Basic, Xvfb), builds the
+# Installs what the machine lacks (Mono with Windows Forms and Visual Basic, Xvfb, a print spooler), builds the
 # solution and runs every test under Mono, starting Xvfb where DISPLAY is unset.
 set -uo pipefail
 cd "$(dirname "$0")"
 need=()
 command -v mono >/dev/null || need+=(mono-complete)
 command -v Xvfb >/dev/null || need+=(xvfb xauth)
+[ -x /usr/sbin/cupsd ] || need+=(cups-daemon cups-client)
 if [ ${#need[@]} -gt 0 ]; then
   apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${need[@]}" >/dev/null || exit 1
 fi
+# Printing is tried on a printer that writes to nowhere.
+pgrep -x cupsd >/dev/null || /usr/sbin/cupsd
+for i in 1 2 3 4 5; do lpstat -r >/dev/null 2>&1 && break; sleep 1; done
+lpstat -p TestPrinter >/dev/null 2>&1 || /usr/sbin/lpadmin -p TestPrinter -E -v file:///dev/null
 dotnet build Renvetro.sln -nologo -clp:ErrorsOnly -v:q || exit 1
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb :97 -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &

@@ -131,7 +131,7 @@ Public Class PublishTableNodeFactory
 
   ' 2nd year
 
-  Public Function CreatePublishNode2ndYear(ByVal item As IDataItem, ByVal publishSectionNode As PublishSectionNode) As PublishNode
+  Public Function CreatePublishNode2ndYear(ByVal item As IDataItem, ByVal publishSectionNode As PublishSectionNode) As PublishNode Implements IPublishNodeAlternateViewFactory.CreatePublishNode2ndYear
 
     Dim pn As PublishTableNode = Nothing
     ' Both the section flag and landscape orientation are required. Actual and variance views
@@ -148,7 +148,7 @@ Public Class PublishTableNodeFactory
 
   ' Actual
 
-  Public Function CreatePublishNodeActual(ByVal item As IDataItem, ByVal publishSectionNode As PublishSectionNode) As PublishNode
+  Public Function CreatePublishNodeActual(ByVal item As IDataItem, ByVal publishSectionNode As PublishSectionNode) As PublishNode Implements IPublishNodeAlternateViewFactory.CreatePublishNodeActual
 
     Dim pn As PublishTableNode = Nothing
     If publishSectionNode.IncludeActualTables Then
@@ -160,7 +160,7 @@ Public Class PublishTableNodeFactory
 
   ' Variance
 
-  Public Function CreatePublishNodeVariance(ByVal item As IDataItem, ByVal publishSectionNode As PublishSectionNode) As PublishNode
+  Public Function CreatePublishNodeVariance(ByVal item As IDataItem, ByVal publishSectionNode As PublishSectionNode) As PublishNode Implements IPublishNodeAlternateViewFactory.CreatePublishNodeVariance
     Dim pn As PublishTableNode = Nothing
     If publishSectionNode.IncludeVarianceTables Then
       pn = CreatePublishNodeAlternateView(item, publishSectionNode, "Variance")
@@ -218,7 +218,7 @@ Public Class PublishTableNodeFactory
   ''' </summary>
   Public Overrides Sub ApplySectionProperties(ByVal node As PublishSectionNode)
     Me.CurrentSectionNode = node
-    PublishTable.TableFormat = Tables.TableFormat.Normal
+    PublishTable.TableFormat = Tables.TableFormat.HTML
     PublishTable.IncludeFormatting = False
     If TypeOf (Me.PublishTable) Is IPublishTableExtended Then CType(Me.PublishTable, IPublishTableExtended).TableView = node.Head.TableView
   End Sub

@@ -32,7 +32,7 @@ Public Class Printer
         Dim PublishProviderFactory As New PublishProviderFactory
         Dim PreviewProvider As IPublishProvider
         PreviewProvider = PublishProviderFactory.CreatePreviewProvider()
-        PreviewProvider.Go(PublishDocument)
+        PreviewProvider.Go(New Object() {PublishDocument})
     End Sub
 
     Public Sub Print(ByVal Document As Renvetro.Document.IDocument, ByVal Parent As Object, Optional ByVal Outline As IOutlineNodeCollection = Nothing, Optional ByVal AllowSelection As Boolean = True) Implements Renvetro.Core.Print.IPrinter.Print
@@ -46,6 +46,7 @@ Public Class Printer
             Outline.CheckAll()
 
             Outline = Outline.CreateOutlineFromCheckedNodes()
+            Outline.CheckAll()
             Outline.ApplyOutlineNumbers()
 
             Dim Visitor = Helper.GetPublishDocumentVisitor(Document, Outline)
@@ -71,7 +72,7 @@ Public Class Printer
             Dim PublishProviderFactory As New PublishProviderFactory
             Dim PrintProvider As IPublishProvider
             PrintProvider = PublishProviderFactory.CreatePrintProvider()
-            PrintProvider.Go(PublishDocument)
+            PrintProvider.Go(New Object() {PublishDocument})
         End If
 
     End Sub

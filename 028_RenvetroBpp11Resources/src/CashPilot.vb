@@ -9,7 +9,7 @@ Public Class CashPilot : Implements IFeature
    Public Enabled As Boolean
    Public DisabledMessage As String
 
-   Public Property HelpSystem As IHelpSystem Implements IFeature.HelpSystem
+   Public Property HelpSystem As IHelpSystem
       Get
          Return CashPilotWindow.HelpSystem
       End Get

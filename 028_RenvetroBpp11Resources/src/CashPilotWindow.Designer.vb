@@ -150,10 +150,10 @@ Partial Class CashPilotWindow
         resources.ApplyResources(Me.ChartDisplay2, "ChartDisplay2")
         Me.ChartDisplay2.BackgroundImage = Nothing
         Me.ChartDisplay2.ChartColors = 1
-        Me.ChartDisplay2.ChartType = Renvetro.Charts.ChartTypeEnum.rcBar
+        Me.ChartDisplay2.ChartType = Renvetro.Charts.ChartTypeEnum.clusterbar
         Me.ChartDisplay2.CurrencySymbol = "$"
         Me.ChartDisplay2.CustomToolbarIsVisible = False
-        Me.ChartDisplay2.Dimensions = Renvetro.Charts.ChartDimensionsEnum.rcTwodee
+        Me.ChartDisplay2.Dimensions = Renvetro.Charts.ChartDimensionsEnum.two
         Me.ChartDisplay2.ImageFormat = System.Drawing.Imaging.ImageFormat.Wmf
         Me.ChartDisplay2.IsDirty = True
         Me.ChartDisplay2.IsTitleVisible = False
@@ -180,10 +180,10 @@ Partial Class CashPilotWindow
         resources.ApplyResources(Me.ChartDisplay, "ChartDisplay")
         Me.ChartDisplay.BackgroundImage = Nothing
         Me.ChartDisplay.ChartColors = 1
-        Me.ChartDisplay.ChartType = Renvetro.Charts.ChartTypeEnum.rcBar
+        Me.ChartDisplay.ChartType = Renvetro.Charts.ChartTypeEnum.clusterbar
         Me.ChartDisplay.CurrencySymbol = "$"
         Me.ChartDisplay.CustomToolbarIsVisible = False
-        Me.ChartDisplay.Dimensions = Renvetro.Charts.ChartDimensionsEnum.rcTwodee
+        Me.ChartDisplay.Dimensions = Renvetro.Charts.ChartDimensionsEnum.two
         Me.ChartDisplay.ImageFormat = System.Drawing.Imaging.ImageFormat.Wmf
         Me.ChartDisplay.IsDirty = True
         Me.ChartDisplay.IsTitleVisible = False
@@ -222,10 +222,10 @@ Partial Class CashPilotWindow
         resources.ApplyResources(Me.ChartDisplayAdjusted2, "ChartDisplayAdjusted2")
         Me.ChartDisplayAdjusted2.BackgroundImage = Nothing
         Me.ChartDisplayAdjusted2.ChartColors = 1
-        Me.ChartDisplayAdjusted2.ChartType = Renvetro.Charts.ChartTypeEnum.rcBar
+        Me.ChartDisplayAdjusted2.ChartType = Renvetro.Charts.ChartTypeEnum.clusterbar
         Me.ChartDisplayAdjusted2.CurrencySymbol = "$"
         Me.ChartDisplayAdjusted2.CustomToolbarIsVisible = False
-        Me.ChartDisplayAdjusted2.Dimensions = Renvetro.Charts.ChartDimensionsEnum.rcTwodee
+        Me.ChartDisplayAdjusted2.Dimensions = Renvetro.Charts.ChartDimensionsEnum.two
         Me.ChartDisplayAdjusted2.ImageFormat = System.Drawing.Imaging.ImageFormat.Wmf
         Me.ChartDisplayAdjusted2.IsDirty = True
         Me.ChartDisplayAdjusted2.IsTitleVisible = False
@@ -252,10 +252,10 @@ Partial Class CashPilotWindow
         resources.ApplyResources(Me.ChartDisplayAdjusted, "ChartDisplayAdjusted")
         Me.ChartDisplayAdjusted.BackgroundImage = Nothing
         Me.ChartDisplayAdjusted.ChartColors = 1
-        Me.ChartDisplayAdjusted.ChartType = Renvetro.Charts.ChartTypeEnum.rcBar
+        Me.ChartDisplayAdjusted.ChartType = Renvetro.Charts.ChartTypeEnum.clusterbar
         Me.ChartDisplayAdjusted.CurrencySymbol = "$"
         Me.ChartDisplayAdjusted.CustomToolbarIsVisible = False
-        Me.ChartDisplayAdjusted.Dimensions = Renvetro.Charts.ChartDimensionsEnum.rcTwodee
+        Me.ChartDisplayAdjusted.Dimensions = Renvetro.Charts.ChartDimensionsEnum.two
         Me.ChartDisplayAdjusted.ImageFormat = System.Drawing.Imaging.ImageFormat.Wmf
         Me.ChartDisplayAdjusted.IsDirty = True
         Me.ChartDisplayAdjusted.IsTitleVisible = False

@@ -26,10 +26,10 @@ Public Class RollForward
         AddHandler msg.LinkClicked, AddressOf Me.MessageboxLink_Click
         Try
             Dim win As System.Windows.Forms.IWin32Window = Nothing
-            If TypeOf (Parent) Is Windows.Forms.IWin32Window Then
+            If TypeOf (Parent) Is System.Windows.Forms.IWin32Window Then
                 win = CType(Parent, System.Windows.Forms.IWin32Window)
             End If
-            If msg.ShowDialog(win) = Windows.Forms.DialogResult.Yes Then
+            If msg.ShowDialog(win) = System.Windows.Forms.DialogResult.Yes Then
                 'Run the module
                 Dim ctl As Control = Nothing
                 If TypeOf (Parent) Is Control Then
@@ -46,7 +46,7 @@ Public Class RollForward
                     myDoc = Nothing
                     ' The archive is taken before this action runs, so it holds the plan as it
                     ' stood before.
-                    DocumentAction.Run(New DocumentEventArgs(Document))
+                    DocumentAction.Run(New Document.DocumentEventArgs(Document))
                 Finally
                     If ctl IsNot Nothing Then
                         ctl.Cursor = Cursors.Default

@@ -29,7 +29,7 @@ Public Class DocumentSelection
         End Set
     End Property
 
-    Public Sub Init(ByVal Document As IDocument, Optional ByVal Outline As IOutlineNodeCollection = Nothing)
+    Public Sub Init(ByVal Document As Renvetro.Document.IDocument, Optional ByVal Outline As IOutlineNodeCollection = Nothing)
         ' Clearing first keeps repeated Init calls from adding duplicate image keys. Images are
         ' keyed by data type Id.
         ImageList.Images.Clear()

@@ -95,7 +95,7 @@ Public Class ExportOptionWord
         Return wızard
     End Function
 
-    Public Function GetDocumentTitle(ByVal Document As IDocument) As String
+    Public Function GetDocumentTitle(ByVal Document As Renvetro.Document.IDocument) As String
         ' Throws if the document has no "PlanSettings" group or no "Title" setting in it.
         Dim title As String = Document.ContentModel.Data.SettingGroups("PlanSettings")("Title").Value
         If title Is Nothing Then
@@ -115,11 +115,11 @@ Public Class ExportOptionWord
     ''' The value is stored in an IPlanDocument field, so a document of any other type fails the
     ''' cast here.
     ''' </summary>
-    Public Property Document As IDocument Implements IExportOption.Document
+    Public Property Document As Renvetro.Document.IDocument Implements IExportOption.Document
         Get
             Return _Document
         End Get
-        Set(ByVal value As IDocument)
+        Set(ByVal value As Renvetro.Document.IDocument)
             _Document = value
             ' Drops the cached steps so the next read rebuilds them with this document's title
             ' and sections.
@@ -270,7 +270,7 @@ Public Class ExportOptionRTF
         Return wızard
     End Function
 
-    Public Function GetDocumentTitle(ByVal Document As IDocument) As String
+    Public Function GetDocumentTitle(ByVal Document As Renvetro.Document.IDocument) As String
         Dim title As String = Document.ContentModel.Data.SettingGroups("PlanSettings")("Title").Value
         If title Is Nothing Then
             Return "My Document"
@@ -289,11 +289,11 @@ Public Class ExportOptionRTF
     ''' The value is stored in an IPlanDocument field, so a document of any other type fails the
     ''' cast here.
     ''' </summary>
-    Public Property Document As IDocument Implements IExportOption.Document
+    Public Property Document As Renvetro.Document.IDocument Implements IExportOption.Document
         Get
             Return _Document
         End Get
-        Set(ByVal value As IDocument)
+        Set(ByVal value As Renvetro.Document.IDocument)
             _Document = value
             _WizardSteps = Nothing
         End Set

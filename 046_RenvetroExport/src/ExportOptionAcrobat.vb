@@ -25,7 +25,7 @@ Public Class ExportOptionAcrobat
 #Region " Global Variables and Properties "
 
     Public Property Key() As String = "Acrobat" Implements ISimpleItem.Key
-    Public Property Description() As String = "Create an Adobe Acrobat portable document format (PDF) file that can be opened in Adobe Acrobat Reader." Implements ISimpleItem.Description
+    Public Property Description() As String = "Create an Adobe Acrobat portable document format (PDF) file that can be opened in Adobe Acrobat Reader." Implements IExportOption.Description
     Public Property Name() As String = "Adobe Acrobat PDF Document" Implements ISimpleItem.Name
 
     Private WithEvents SelectFileStep As SelectFile
@@ -41,7 +41,7 @@ Public Class ExportOptionAcrobat
     ''' Steps are built on first read and reused until Document or Outline changes. Outside code
     ''' can't replace them; assigning throws.
     ''' </summary>
-    Public Property WizardSteps() As IWizardSteps Implements ISimpleItem.WizardSteps
+    Public Property WizardSteps() As IWizardSteps Implements IExportOption.WizardSteps
         Get
             If _WizardSteps Is Nothing Then
                 _WizardSteps = GetWizard()
@@ -79,7 +79,7 @@ Public Class ExportOptionAcrobat
     End Function
 
 
-    Public Function GetDocumentTitle(ByVal Document As IDocument) As String
+    Public Function GetDocumentTitle(ByVal Document As Renvetro.Document.IDocument) As String
         ' A missing Title value falls back to "My Document".
         Dim defaultFilename As String = CType(CType(Document.ContentModel.Data.SettingGroups.Item("PlanSettings").Item("Title"), Renvetro.Data.NameValueItem).Value, String)
         If defaultFilename Is Nothing Then defaultFilename = "My Document"
@@ -91,7 +91,7 @@ Public Class ExportOptionAcrobat
     End Function
 
     Private _Document As IPlanDocument
-    Public Property Document() As Renvetro.Document.IDocument Implements Renvetro.Collections.ISimpleItem.Document
+    Public Property Document() As Renvetro.Document.IDocument Implements IExportOption.Document
         Get
             Return _Document
         End Get

@@ -7,12 +7,12 @@ Public Class ExportOptionCustom
     Implements IExportOption
 
     Public Property Key() As String = "Custom" Implements Collections.ISimpleItem.Key
-    Public Property Description() As String Implements Collections.ISimpleItem.Description
+    Public Property Description() As String Implements IExportOption.Description
     Public Property Name() As String Implements Collections.ISimpleItem.Name
 
-    Public Property Document() As Renvetro.Document.IDocument Implements Renvetro.Collections.ISimpleItem.Document
+    Public Property Document() As Renvetro.Document.IDocument Implements IExportOption.Document
 
-    Public Property WizardSteps() As Wizard.IWizardSteps Implements Collections.ISimpleItem.WizardSteps
+    Public Property WizardSteps() As Wizard.IWizardSteps Implements IExportOption.WizardSteps
 
     Public Overrides Function ToString() As String
         Return Name

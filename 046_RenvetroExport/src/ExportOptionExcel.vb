@@ -110,7 +110,7 @@ Public Class ExportOptionExcel
         Return _Name
     End Function
 
-    Dim _Document As Fenbetix.IPlanDocument
+    Dim _Document As Renvetro.Document.Fenbetix.IPlanDocument
 
     Public Property Document() As Document.IDocument Implements IExportOption.Document
         Get

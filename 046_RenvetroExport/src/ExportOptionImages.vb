@@ -101,11 +101,11 @@ Public Class ExportOptionImages
         Return _Name
     End Function
 
-    Public Property Document() As IDocument Implements export.IExportOption.Document
+    Public Property Document() As Renvetro.Document.IDocument Implements export.IExportOption.Document
         Get
             Return _Document
         End Get
-        Set(ByVal value As IDocument)
+        Set(ByVal value As Renvetro.Document.IDocument)
             ' CType throws if the value is not an IPlanDocument.
             _Document = CType(value, IPlanDocument)
             _WizardSteps = Nothing
@@ -140,7 +140,7 @@ Public Class ExportOptionImages
                     Dim chart As Charts.Definitions.ChartDefinition = _Document.ChartDefinitions(PlanItem.ID)
                     Dim ChartRange As Tables.RangeItem = _Document.SpreadsheetModel.CurrentWorkbook.GetRangeItem(chart.DataSourceRange, False)
                     PublishChart.CurrencySymbol = _Document.SpreadsheetModel.CurrentWorkbook.CurrencySymbol
-                    PublishChart.Display(chart, ChartRange, Node.CleanTitle)
+                    CType(PublishChart, Charts.IDisplayChart).Display(chart, ChartRange, Node.CleanTitle)
                     ImageData = PublishChart.Create
                     ' The file name depends only on the node title. Two nodes with the same
                     ' title map to one file, and the second one triggers the overwrite prompt.
@@ -172,7 +172,7 @@ Public Class ExportOptionImages
                     ' When the file does not exist, [Continue] is Yes or YesToAll here,
                     ' because No is always reset below. The image is therefore written.
                     Select Case [Continue]
-                        Case YesNoAll.Results.Cancel
+                        Case YesNoAll.Results.NoToAll
                             Exit For
                         Case YesNoAll.Results.Yes, YesNoAll.Results.YesToAll
                             'Continue on the overwrite
@@ -189,7 +189,7 @@ Public Class ExportOptionImages
                 ' View is False so only the top-level call opens the folder. A Cancel inside
                 ' the child level stops this level too.
                 Call CreateImageFiles(Folder, False, Node.Nodes, [Continue])
-                If [Continue] = YesNoAll.Results.Cancel Then Exit For
+                If [Continue] = YesNoAll.Results.NoToAll Then Exit For
             End If
         Next
         ' Also runs after Cancel, opening the folder with whatever was written so far.

@@ -85,7 +85,7 @@ Public Class ExportOptionPowerPoint
     End Function
 #End Region
 
-    Public Function GetDocumentTitle(ByVal Document As IDocument) As String
+    Public Function GetDocumentTitle(ByVal Document As Renvetro.Document.IDocument) As String
         ' Reads the "Title" setting from the "PlanSettings" group. Only a Nothing value falls
         ' back to "My Document". An empty title gives a file name of just ".ppt".
         Dim DocTitle As String = CType(Document.ContentModel.Data.SettingGroups("PlanSettings")("Title"), NameValueItem).Value
@@ -98,11 +98,11 @@ Public Class ExportOptionPowerPoint
         Return _Name
     End Function
 
-    Public Property Document() As IDocument Implements export.IExportOption.Document
+    Public Property Document() As Renvetro.Document.IDocument Implements export.IExportOption.Document
         Get
             Return _Document
         End Get
-        Set(ByVal value As IDocument)
+        Set(ByVal value As Renvetro.Document.IDocument)
             _Document = CType(value, IPlanDocument)
             _WizardSteps = Nothing
         End Set

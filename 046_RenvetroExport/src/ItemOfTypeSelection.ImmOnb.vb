@@ -67,7 +67,7 @@ Public Class ItemOfTypeSelection
         End Set
     End Property
 
-    Public Sub Init(ByVal Document As IDocument, ByVal Outline As RENVETRO.Data.IOutlineNodeCollection, ByVal ParamArray DataTypeIds() As String)
+    Public Sub Init(ByVal Document As Renvetro.Document.IDocument, ByVal Outline As RENVETRO.Data.IOutlineNodeCollection, ByVal ParamArray DataTypeIds() As String)
 
         Dim Nodes As IOutlineNodeCollection
 

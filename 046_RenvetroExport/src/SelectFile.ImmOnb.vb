@@ -33,8 +33,8 @@ Public Class SelectFile
         End If
 
         ' Path treats "/" as a directory separator, so the filename check below would never see
-        ' it.
-        If Me.SelectedFile.Contains("/") Then
+        ' it. Where "/" is the directory separator itself (under Mono), every path holds it.
+        If Me.SelectedFile.Contains("/") AndAlso Path.DirectorySeparatorChar <> "/"c Then
             MessageBox.Show("The filename you entered cannot contain a forward slash. Please choose a different name or location.", Title)
             Throw New Wizard.ValidateException
         End If

@@ -193,12 +193,12 @@ Public MustInherit Class RenderPublishNode
 				Else
 					Select Case PublishSectionNodeStack.Peek.PageBreaking
 
-						Case Renvetro.Data.Sections.PublishPageBreaking.BreakAtChapters
+						Case Renvetro.Data.Sections.PublishPageBreaking.ChapterPageBreaks
 							If node.IsChapter Then
 								PublishProvider.AsposeDocumentBuilder.InsertBreak(BreakType.PageBreak)
 							End If
 
-						Case Renvetro.Data.Sections.PublishPageBreaking.BreakAtSections
+						Case Renvetro.Data.Sections.PublishPageBreaking.ItemPageBreaks
 							PublishProvider.AsposeDocumentBuilder.InsertBreak(BreakType.PageBreak)
 
 						Case Else

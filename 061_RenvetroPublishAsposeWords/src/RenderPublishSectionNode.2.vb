@@ -68,10 +68,10 @@ Public Class RenderPublishSectionNode
 			.CurrentSection.PageSetup.PageStartingNumber = 1
 			.CurrentSection.PageSetup.HeaderDistance = 20
 
-			' UseInherited writes nothing into this section's header.
+			' None writes nothing into this section's header.
 			Select Case _section.Head.Header.UseHeaderFooter
 
-				Case HeaderFooterItem.UseHeaderFooterEnum.UseInherited
+				Case HeaderFooterItem.UseHeaderFooterEnum.None
 				Case Else
 					' This moves the builder into the header or footer. The text and table
 					' renderers call MoveToDocumentEnd before they write.
@@ -81,7 +81,7 @@ Public Class RenderPublishSectionNode
 
 			Select Case _section.Head.Footer.UseHeaderFooter
 
-				Case HeaderFooterItem.UseHeaderFooterEnum.UseInherited
+				Case HeaderFooterItem.UseHeaderFooterEnum.None
 				Case Else
 					.MoveToHeaderFooter(HeaderFooterType.FooterPrimary)
 					RenderFooterKludge(_section.Head.Footer, "")

@@ -48,12 +48,8 @@ Public Class RenderPublishTOCSectionNode
 
 		Dim ws As Object = Nothing
 
-		Dim t As Type = Type.GetTypeFromProgID("Word.Application")
-
 		Try
-			If Not t Is Nothing Then
-				ws = Activator.CreateInstance(t)
-			End If
+			ws = CreateObject("Word.Application")
 		Catch ex As Exception
 			'just swallow it
 		End Try

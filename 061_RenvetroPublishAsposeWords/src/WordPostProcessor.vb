@@ -134,11 +134,8 @@ Public Class WordPostProcessor
 
         _wordApp = Nothing
         ' Nothing when Word is not registered on this machine.
-        Dim wrdApp = Type.GetTypeFromProgID("Word.Application")
         Try
-            If wrdApp IsNot Nothing Then
-                _wordApp = Activator.CreateInstance(wrdApp)
-            End If
+            _wordApp = CreateObject("Word.Application")
         Catch ex As Exception
         End Try
         ' False when Word is missing or could not be started.

@@ -192,7 +192,8 @@ namespace Aspose.Words
         public Row EndRow()
         {
             TableState state = _tables.Peek();
-            Row row = state.Row;
+            // A row that got no cell is left out of the table (a table row needs a cell).
+            Row row = state.Row ?? new Row();
             state.Row = null;
             state.CellFormat = state.CellFormat.Clone();
             return row;

@@ -117,7 +117,7 @@ namespace Aspose.Words
             foreach (Node n in story)
             {
                 if (n is Paragraph) list.Add(Paragraph((Paragraph)n));
-                else if (n is Table) list.Add(Table((Table)n));
+                else if (n is Table && ((Table)n).FirstRow != null) list.Add(Table((Table)n));
             }
             // A cell, header or footer must end with a paragraph.
             if (!(story is Body) && !(list.LastOrDefault() is W.Paragraph)) list.Add(new W.Paragraph());

@@ -115,7 +115,7 @@ namespace Aspose.Words
             foreach (Node n in story)
             {
                 if (n is Paragraph) Paragraph((Paragraph)n, "\\par");
-                else if (n is Table) Table((Table)n, ps);
+                else if (n is Table && ((Table)n).FirstRow != null) Table((Table)n, ps);
             }
         }
 

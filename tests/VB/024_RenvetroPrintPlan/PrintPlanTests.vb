@@ -1,0 +1,77 @@
+Imports System.Drawing.Printing
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Renvetro.Core.Product
+Imports Xunit
+
+<Collection("Wizard windows")>
+Public Class PrintPlanTests
+
+    Private Shared Function OpenForm(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible AndAlso Not f.InvokeRequired)
+    End Function
+
+    Private Shared Function Click(ByVal Window As Form, ByVal Name As String) As Boolean
+        Dim Button As Button = CType(Window.Controls.Find(Name, True)(0), Button)
+        Window.BeginInvoke(New MethodInvoker(AddressOf Button.PerformClick))
+        Return True
+    End Function
+
+    ' J19: File > Print of a new plan, as the program reaches it (the product's Print.xml names
+    ' the printer): the items chosen in the dialog are previewed through the C1 stand-in, then the
+    ' entire plan is printed to a file.
+    <Fact>
+    Public Sub ChosenItemsArePreviewedAndThePlanIsPrintedToAFile()
+        Dim Product As New Product(Product.GetResourceGroups(Assembly.Load("Renvetro")))
+        Product.SerialNumber = New Renvetro.Editions.SerialHelper(Function(Code) False, "Renvetro")
+        Dim App As New Renvetro.Core.Windows.Application(Product)
+        Dim Context = CType(GetType(Renvetro.Core.Windows.Application).GetField("_DocumentContext", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(App), Renvetro.Document.DocumentContext)
+        Assert.True(Context.CreateDocument(String.Empty))
+        Dim Dialog = Function() OpenForm(Of Renvetro.Core.Publish.Windows.Forms.PrintSelectedItemsDialog)()
+
+        Dim Previewed As String = Nothing
+        Using ActivatorTests.Script(
+                  Function()
+                      If Dialog() Is Nothing Then Return False
+                      CType(Dialog().Controls.Find("RadioButton2", True)(0), RadioButton).Checked = True
+                      Dim Tree As TreeView = CType(Dialog().Controls.Find("SimpleOutline1", True)(0), TreeView)
+                      Dim Introduction = Tree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text.EndsWith("Introduction"))
+                      Introduction.Nodes(0).Checked = False
+                      Return Click(Dialog(), "Preview_Button")
+                  End Function,
+                  Function()
+                      Dim Preview = OpenForm(Of Renvetro.Publish.Component1.C1PreviewDialog)()
+                      If Preview Is Nothing OrElse CType(Preview.Controls.Find("C1PrintPreviewControl1", True)(0), C1.Win.C1Preview.C1PrintPreviewControl).Document Is Nothing Then Return False
+                      Using Rtf As New MemoryStream
+                          Dim Exporter As New C1.C1Preview.Export.RtfExporter With {.Document = Preview.C1PrintDocument}
+                          Exporter.Export(Rtf)
+                          Previewed = System.Text.Encoding.ASCII.GetString(Rtf.ToArray())
+                      End Using
+                      Preview.Close()
+                      Return True
+                  End Function)
+            App.Print()
+        End Using
+        ' The sections chosen are previewed with their page header; the topic left out is not.
+        Assert.Contains("My Plan Title", Previewed)
+        Assert.DoesNotContain("Executive Summary", Previewed)
+
+        Dim Printed As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ps")
+        Using ActivatorTests.Script(
+                  Function()
+                      If Dialog() Is Nothing Then Return False
+                      ' As chosen in the Printer Settings dialog: print to a file.
+                      Dim Settings = CType(Dialog().GetType().GetField("_printerSettings", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialog()), PrinterSettings)
+                      Settings.PrintToFile = True
+                      Settings.PrintFileName = Printed
+                      Return Click(Dialog(), "Print_Button")
+                  End Function)
+            App.Print()
+        End Using
+        Assert.StartsWith("%!PS", File.ReadAllText(Printed))
+        File.Delete(Printed)
+    End Sub
+
+End Class

@@ -94,7 +94,7 @@ Public Class RestoreWindow
     End Sub
 
     Private Sub ListView1_ItemSelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ListViewItemSelectionChangedEventArgs) Handles ListView1.ItemSelectionChanged
-        ButtonRestore.Enabled = (ListView1.SelectedItems.Count > 0)
+        ButtonRestore.Enabled = e.IsSelected OrElse (ListView1.SelectedItems.Count > 0)
     End Sub
 
     Private Sub RestoreWindow_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

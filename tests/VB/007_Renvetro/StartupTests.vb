@@ -28,7 +28,8 @@ Public Class StartupTests
     Public Sub ProgramStartsOnItsTrialAndOpensANewPlanOnTheDesktop()
         ' A fresh profile: no free run used and no user settings saved yet.
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
-        For Each Saved As String In Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "user.config", SearchOption.AllDirectories)
+        Dim LocalData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+        For Each Saved As String In If(Directory.Exists(LocalData), Directory.GetFiles(LocalData, "user.config", SearchOption.AllDirectories), New String() {})
             If Saved.Contains(GetType(StartupTests).Assembly.GetName().Name) Then File.Delete(Saved)
         Next
         Dim Program As Assembly = Assembly.Load("Renvetro")
@@ -75,11 +76,189 @@ Public Class StartupTests
         End Using
 
         Assert.Contains("will run 10 more times", LaterText)
-        Assert.Equal({"Table of Contents", "Introduction", "1.0 Executive Summary", "Plan Body", "Appendix"}, Outline)
+        Assert.Equal({"Table of Contents", "Introduction", "1.0 Executive Summary", "Plan Body", "Sales Forecast", "Sales by Year", "Appendix"}, Outline)
         Dim Section = Assert.IsType(Of Renvetro.Core.Editor.EditorPage)(Page)
         Assert.IsType(Of Renvetro.Data.Sections.Windows.Forms.SectionEditor)(Section.Editor)
         Assert.Equal("Introduction", CType(Section.DataItem, Renvetro.Data.PlanItem).Title)
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
+    ' Starts the program on a fresh profile as its users run it (Args as on its command line),
+    ' passes the trial's gate with Later and then plays Steps.
+    Private Shared Sub RunProgram(ByVal Args As String(), ByVal ParamArray Steps As Func(Of Boolean)())
+        Dim Settings = CType(GetType(Renvetro.Core.Windows.Application).Assembly.GetType("Renvetro.Core.Windows.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        For Each Name As String In {"PromptForUpdate", "UpdateEnabled", "CdiEnabled"}
+            Settings(Name) = False
+        Next
+        Settings("RanOnce") = True
+        Settings("OpenFile") = ""
+        Dim Activation = Function() OpenForm(Of Renvetro.Activation.ActivationWindow)()
+        Dim Later As Func(Of Boolean)() = {
+            Function()
+                If Activation() Is Nothing OrElse ActivatorTests.Find(Of Renvetro.Activation.Intro)(Activation()) Is Nothing Then Return False
+                ActivatorTests.Find(Of Renvetro.Activation.Intro)(Activation()).SelectedKey = "Later"
+                Return ActivatorTests.Click(Activation(), "Next >")
+            End Function,
+            Function() ActivatorTests.Find(Of Renvetro.Activation.Later)(Activation()) IsNot Nothing AndAlso ActivatorTests.Click(Activation(), "Finish")}
+        Using ActivatorTests.Script(Later.Concat(Steps).ToArray())
+            Assembly.Load("Renvetro").GetType("Startup").GetMethod("Main").Invoke(Nothing, {Args})
+        End Using
+    End Sub
+
+    Private Shared Function StartsAPlan() As Boolean
+        Dim Start = OpenForm(Of Renvetro.Core.Windows.StartDocument)()
+        If Start Is Nothing Then Return False
+        Dim Link = AllControls(Of Renvetro.Core.Windows.StartDocument.TemplateLink)(Start).First()
+        Start.BeginInvoke(New MethodInvoker(Sub() GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Link, {New LinkLabelLinkClickedEventArgs(Link.Links(0))})))
+        Return True
+    End Function
+
+    Private Shared Function Workbook(ByVal Desktop As Renvetro.Core.Windows.Desktop.Desktop) As Renvetro.Tables.IWorkbook
+        Return CType(Desktop.DocumentContext.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument).SpreadsheetModel.CurrentWorkbook
+    End Function
+
+    ' The title of the plan's first section, chosen in the outline, given Value when one is given.
+    Private Shared Function Introduction(ByVal Desktop As Renvetro.Core.Windows.Desktop.Desktop, Optional ByVal Value As String = Nothing) As String
+        Dim Tree As TreeView = AllControls(Of Renvetro.Outline.DocumentOutline)(Desktop).First().Controls.OfType(Of TreeView).First()
+        Tree.SelectedNode = Tree.Nodes(1)
+        Dim Item = CType(CType(Desktop.CurrentView, Renvetro.Core.Editor.EditorPage).DataItem, Renvetro.Data.PlanItem)
+        If Value IsNot Nothing Then Item.Title = Value : Item.Save()
+        Return Item.Title
+    End Function
+
+    ' The desktop closed as its user closes it; a question about unsaved changes answered No.
+    Private Shared Function Closes() As Boolean
+        Dim Desktop = OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Desktop.BeginInvoke(New MethodInvoker(AddressOf Desktop.Close))
+        Return True
+    End Function
+
+    Private Shared Function AnswersNo() As Boolean
+        Dim Box As Form = ActivatorTests.MessageBox()
+        If Box Is Nothing Then Return False
+        Dim No As Button = AllControls(Of Button)(Box).First(Function(b) b.Text = "No")
+        Box.BeginInvoke(New MethodInvoker(AddressOf No.PerformClick))
+        Return True
+    End Function
+
+    ' J2 and J3: a new plan with a section renamed, saved as one package with its workbook and
+    ' closed; then opened again from the command line with the new title, and saved in place.
+    <Fact>
+    Public Sub PlanIsSavedClosedAndOpenedFromTheCommandLineWithItsWorkbook()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Plan As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".bpdx")
+        Dim Saved, Resaved As Boolean?, Reopened As Object = Nothing, Adopted As String = Nothing, Box As String = Nothing
+        Dim Desktop = Function() OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        RunProgram({}, AddressOf StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Introduction(Desktop(), "Saved Introduction")
+                       Saved = Desktop().DocumentContext.SaveAs(Plan)
+                       Return True
+                   End Function, AddressOf Closes, AddressOf AnswersNo)
+        RunProgram({Plan},
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Reopened = Introduction(Desktop())
+                       Adopted = Desktop().DocumentContext.Filename
+                       Desktop().BeginInvoke(New MethodInvoker(Sub() Resaved = Adopted = Plan AndAlso Desktop().DocumentContext.Save()))
+                       Return True
+                   End Function,
+                   Function()
+                       If ActivatorTests.MessageBox() IsNot Nothing Then Box = ActivatorTests.MessageBox().Text : ActivatorTests.MessageBox().Close()
+                       Return Resaved IsNot Nothing AndAlso Closes()
+                   End Function, AddressOf AnswersNo)
+
+        Assert.True(Saved)
+        Dim Package = Renvetro.Packaging.Package.Open(Plan, FileAccess.Read)
+        Dim Parts As String() = Package.Partnames.OrderBy(Function(n) n).ToArray()
+        Package.Close()
+        Assert.Equal({"Fenbetix.xml", "Workbook.xls"}, Parts)
+        Assert.Equal("Saved Introduction", Reopened)
+        Assert.Equal(Plan, Adopted)
+        Assert.Null(Box)
+        Assert.True(Resaved)
+        File.Delete(Plan)
+    End Sub
+
+    ' J9 and J10 on a new plan: the seed table's page shows its definition from the seed workbook,
+    ' whose total is computed, and the seed chart's page draws it from that table's range.
+    <Fact>
+    Public Sub NewPlanShowsTheSeedTableAndChartPages()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Table As Renvetro.Editor.IEditorView = Nothing, Chart As Renvetro.Editor.IEditorView = Nothing, Total As Object = Nothing
+        Dim Desktop = Function() OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        RunProgram({}, AddressOf StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Dim Tree As TreeView = AllControls(Of Renvetro.Outline.DocumentOutline)(Desktop()).First().Controls.OfType(Of TreeView).First()
+                       Tree.SelectedNode = Tree.Nodes(2).Nodes(0)
+                       Table = CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage).Editor
+                       Total = Workbook(Desktop()).GetRangeItem("db_sales").Rows(3).Cells(1).Value
+                       Tree.SelectedNode = Tree.Nodes(2).Nodes(1)
+                       Chart = CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage).Editor
+                       Application.ExitThread()
+                       Return True
+                   End Function)
+
+        Assert.Equal("SalesForecast", CType(Table, Renvetro.Tables.ISpreadsheetView).LastTableDefinition.ID)
+        Assert.Equal(70000.0, CDbl(Total))
+        Assert.Equal("Sales by Year", Assert.IsType(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)(Chart).Title)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
+
+    Private Shared Function MenuItem(ByVal Desktop As Form, ByVal Text As String) As ToolStripMenuItem
+        Return AllControls(Of ToolStrip)(Desktop).SelectMany(Function(m) m.Items.OfType(Of ToolStripMenuItem)).SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text.Replace("&", "") = Text)
+    End Function
+
+    ' J4: a saved plan backed up from the File menu and restored from the Restore window, which
+    ' comes up with a backup chosen and ready to restore, in place of the open plan.
+    <Fact>
+    Public Sub PlanIsBackedUpFromTheMenuAndRestored()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Plan As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".bpdx")
+        Dim Backup As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Renvetro", "Backups", Path.GetFileName(Plan))
+        Dim Box As String = Nothing, Offered As String = Nothing, Ready As Boolean, Changed As Object = Nothing, Restored As Object = Nothing
+        Dim Desktop = Function() OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Dim Window = Function() OpenForm(Of Renvetro.Core.Windows.RestoreWindow)()
+        RunProgram({}, AddressOf StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Desktop().DocumentContext.SaveAs(Plan)
+                       Desktop().BeginInvoke(New MethodInvoker(AddressOf MenuItem(Desktop(), "Backup").PerformClick))
+                       Return True
+                   End Function,
+                   Function()
+                       If ActivatorTests.MessageBox() Is Nothing Then Return False
+                       Box = ActivatorTests.MessageBox().Text
+                       ActivatorTests.MessageBox().Close()
+                       Changed = Desktop().DocumentContext.CurrentDocument
+                       Desktop().BeginInvoke(New MethodInvoker(AddressOf MenuItem(Desktop(), "Restore...").PerformClick))
+                       Return True
+                   End Function,
+                   Function()
+                       If Window() Is Nothing Then Return False
+                       Dim List As ListView = Window().Controls.Find("ListView1", True)(0)
+                       Dim Restore As Button = Window().Controls.Find("ButtonRestore", True)(0)
+                       Ready = Restore.Enabled
+                       Dim Item As ListViewItem = List.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = Path.GetFileName(Plan))
+                       If Item IsNot Nothing Then Offered = Item.Text : Item.Selected = True
+                       Window().BeginInvoke(New MethodInvoker(Sub() If Ready Then Restore.PerformClick() Else Window().Close()))
+                       Return True
+                   End Function,
+                   Function()
+                       If Window() IsNot Nothing Then Return False
+                       Restored = Desktop().DocumentContext.CurrentDocument
+                       Return Closes()
+                   End Function, AddressOf AnswersNo)
+
+        Assert.Equal("Backup", Box)
+        Assert.Equal(Path.GetFileName(Plan), Offered)
+        Assert.True(Ready)
+        Assert.NotSame(Changed, Restored)
+        File.Delete(Plan)
+        File.Delete(Backup)
     End Sub
 
 End Class

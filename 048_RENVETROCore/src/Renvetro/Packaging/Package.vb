@@ -26,7 +26,7 @@ Namespace Renvetro.Packaging
         Public Shared Function Open(ByVal Path As String, ByVal Access As FileAccess) As Package
             Select Case Access
                 Case FileAccess.Read
-                    Return New Package(Zip.Package.Open(Path, FileMode.Open, FileAccess.Read, FileShare.Read))
+                    Return New Package(Zip.Package.Open(New MemoryStream(File.ReadAllBytes(Path)), FileMode.Open, FileAccess.Read))
                 Case FileAccess.Write
                     Return New Package(Zip.Package.Open(Path, FileMode.Create, FileAccess.ReadWrite, FileShare.None))
                 Case Else

@@ -71,10 +71,12 @@ Public Class CashPilotAndArchiveTests
         Dim collection As Func(Of Object) = Function() plan.ContentModel.Data.SettingGroups("PlanSettings").Item("CollectionDays").Value
         Dim seen As New List(Of Object)
         Dim title As String = Nothing, inventoryOn As Boolean = True
+        Dim shown As CashPilotWindow = Nothing
         Using ActivatorTests.Script(
             Function()
                 Dim window As CashPilotWindow = Opened(Of CashPilotWindow)()
                 If window Is Nothing OrElse Not window.Visible Then Return False
+                shown = window
                 title = Named(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)(window, "ChartDisplayAdjusted").Title
                 inventoryOn = Named(Of Control)(window, "InventoryOnHand").Enabled
                 Named(Of NumericUpDown)(window, "CollectionDays").Value = 45
@@ -87,6 +89,8 @@ Public Class CashPilotAndArchiveTests
             Dim feature As New CashPilot With {.Enabled = True}
             feature.Go(plan, Nothing)
         End Using
+        ' The closed dialog's what-if timer must not tick on into later tests.
+        If shown IsNot Nothing Then shown.Dispose()
         Assert.Equal("Cash Year 1", title)
         Assert.False(inventoryOn)
         Assert.Equal(New Object() {45, 60}, seen.ToArray())

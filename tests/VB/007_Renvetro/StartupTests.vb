@@ -76,7 +76,7 @@ Public Class StartupTests
         End Using
 
         Assert.Contains("will run 10 more times", LaterText)
-        Assert.Equal({"Table of Contents", "Introduction", "1.0 Executive Summary", "Plan Body", "Appendix"}, Outline)
+        Assert.Equal({"Table of Contents", "Introduction", "1.0 Executive Summary", "Plan Body", "Sales Forecast", "Sales by Year", "Appendix"}, Outline)
         Dim Section = Assert.IsType(Of Renvetro.Core.Editor.EditorPage)(Page)
         Assert.IsType(Of Renvetro.Data.Sections.Windows.Forms.SectionEditor)(Section.Editor)
         Assert.Equal("Introduction", CType(Section.DataItem, Renvetro.Data.PlanItem).Title)
@@ -111,6 +111,10 @@ Public Class StartupTests
         Dim Link = AllControls(Of Renvetro.Core.Windows.StartDocument.TemplateLink)(Start).First()
         Start.BeginInvoke(New MethodInvoker(Sub() GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Link, {New LinkLabelLinkClickedEventArgs(Link.Links(0))})))
         Return True
+    End Function
+
+    Private Shared Function Workbook(ByVal Desktop As Renvetro.Core.Windows.Desktop.Desktop) As Renvetro.Tables.IWorkbook
+        Return CType(Desktop.DocumentContext.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument).SpreadsheetModel.CurrentWorkbook
     End Function
 
     ' The title of the plan's first section, chosen in the outline, given Value when one is given.
@@ -177,6 +181,31 @@ Public Class StartupTests
         File.Delete(Plan)
     End Sub
 
+    ' J9 and J10 on a new plan: the seed table's page shows its definition from the seed workbook,
+    ' whose total is computed, and the seed chart's page draws it from that table's range.
+    <Fact>
+    Public Sub NewPlanShowsTheSeedTableAndChartPages()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Table As Renvetro.Editor.IEditorView = Nothing, Chart As Renvetro.Editor.IEditorView = Nothing, Total As Object = Nothing
+        Dim Desktop = Function() OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        RunProgram({}, AddressOf StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Dim Tree As TreeView = AllControls(Of Renvetro.Outline.DocumentOutline)(Desktop()).First().Controls.OfType(Of TreeView).First()
+                       Tree.SelectedNode = Tree.Nodes(2).Nodes(0)
+                       Table = CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage).Editor
+                       Total = Workbook(Desktop()).GetRangeItem("db_sales").Rows(3).Cells(1).Value
+                       Tree.SelectedNode = Tree.Nodes(2).Nodes(1)
+                       Chart = CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage).Editor
+                       Application.ExitThread()
+                       Return True
+                   End Function)
+
+        Assert.Equal("SalesForecast", CType(Table, Renvetro.Tables.ISpreadsheetView).LastTableDefinition.ID)
+        Assert.Equal(70000.0, CDbl(Total))
+        Assert.Equal("Sales by Year", Assert.IsType(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)(Chart).Title)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
 
 
     Private Shared Function MenuItem(ByVal Desktop As Form, ByVal Text As String) As ToolStripMenuItem

@@ -107,13 +107,13 @@ Public Class ReportsTests
     Public Sub AllItemsReportKeepsSectionsWithItemsAndAppendsTheRest()
         Dim Product As New Renvetro.Core.Product.Product(Renvetro.Core.Product.Product.GetResourceGroups(Assembly.Load("Renvetro")))
         Dim Reporter As Reporter = CType(Product.GetObject(Of Renvetro.Core.Reports.IReporter)("Reports.xml", Nothing, New Hashtable From {{"Product", New ProductParts}}), Reporter)
-        Dim Plan As PackagedPlanDocument = NewPlan(Function(Xml) Xml.Replace("</DataGroups>", "<Tables ID=""Tables""><TableItem ID=""Sales""><Title>Sales</Title></TableItem><TableItem ID=""Balance""><Title>Balance</Title></TableItem></Tables></DataGroups>").Replace("<RelationNode ID=""Sections/PlanBody"" />", "<RelationNode ID=""Sections/PlanBody""><RelationNode ID=""Tables/Sales"" /></RelationNode>"))
+        Dim Plan As PackagedPlanDocument = NewPlan(Function(Xml) Xml.Replace("</Tables>", "<TableItem ID=""Balance""><Title>Balance</Title></TableItem></Tables>"))
         Plan.DataItemInfo = Product.DataItemInfo
 
         Dim Report As AllItemsReport = Reporter.ReportGroups(1).OfType(Of AllItemsReport).Single()
         Dim Outline As IOutlineNodeCollection = Report.GetOutline(Plan)
 
-        Assert.Equal("Plan Body(Sales),All Tables(Balance)", Titles(Outline))
+        Assert.Equal("Plan Body(Sales Forecast),All Tables(Balance)", Titles(Outline))
         Assert.False(CType(Outline(0).GetDataItem(), Renvetro.Data.Sections.SectionItem).Numbering.Visible)
         Assert.Equal("All Tables", CType(Outline(1).GetDataItem(), Renvetro.Data.Sections.SectionItem).Header.TextCenter)
         Assert.Equal("Appendix", CType(Plan.ContentModel.Data.DataGroups("Sections")("Appendix"), PlanItem).Title)

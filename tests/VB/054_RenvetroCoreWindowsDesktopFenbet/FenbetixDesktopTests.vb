@@ -118,13 +118,13 @@ Public Class FenbetixDesktopTests
         Put(data, 1, "Widgets", 10.0, 20.0)
         Put(data, 2, "Costs", "Jan", "Feb")
         Put(data, 3, "Rent", 5.0, 5.0)
-        For Each range As String() In {New String() {"db_sales", "Figures!$A$1:$C$2"}, New String() {"db_costs", "Figures!$A$3:$C$4"}}
+        For Each range As String() In {New String() {"db_monthsales", "Figures!$A$1:$C$2"}, New String() {"db_costs", "Figures!$A$3:$C$4"}}
             Dim name As SS.IName = book.CreateName()
             name.NameName = range(0)
             name.RefersToFormula = range(1)
         Next
         Dim charts As SS.ISheet = book.GetSheet("Chart Definitions")
-        Put(charts, 1, "Sales by Month", "", "sales", "", "db_sales", "<chartformat><type>clusterbar</type><yformat>#,##0</yformat></chartformat>")
+        Put(charts, 1, "Sales by Month", "", "sales", "", "db_monthsales", "<chartformat><type>clusterbar</type><yformat>#,##0</yformat></chartformat>")
         Put(charts, 2, "Costs by Month", "", "costs", "", "db_costs", "<chartformat><type>line</type><yformat>#,##0</yformat></chartformat>")
         Dim workbook As String = Path.Combine(Path.GetTempPath(), "Dashboard-" & Guid.NewGuid().ToString("N") & ".xls")
         Using file As FileStream = IO.File.Create(workbook)

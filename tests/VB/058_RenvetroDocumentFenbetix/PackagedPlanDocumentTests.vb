@@ -55,7 +55,7 @@ Public Class PackagedPlanDocumentTests
         opened.Open(file)
         Assert.Equal("Acme", Setting(opened, "PlanSettings", "CompanyName"))
         Assert.Equal("10.1.0", Setting(opened, "PlanInfo", "WorkbookVersion"))
-        Assert.Empty(opened.TableDefinitions)
+        Assert.Single(opened.TableDefinitions)
         Assert.False(opened.ArchiveExists("VersionA"))
         opened.Close()
     End Sub

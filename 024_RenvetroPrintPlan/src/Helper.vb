@@ -31,6 +31,8 @@ Public Class Helper
         Dim TableDefinitions As TableDefinitions = Document.TableDefinitions
 
         Dim Chart As IPublishChart = New Renvetro.Charts.CFX.Windows.Forms.ChartEditor()
+        ' No metafile can be written here: charts are published as PNG pictures.
+        Chart.ImageFormat = Drawing.Imaging.ImageFormat.Png
         Dim Table As IPublishTable = New Renvetro.Tables.SSGear.PublishTable()
         Dim TreeChart As IPublishTreeChart = New DisplayTreeChart()
 
@@ -162,6 +164,7 @@ Public Class Helper
 
             ChartDefinitions = Document.ChartDefinitions
             ColorChart = New Renvetro.Charts.CFX.Windows.Forms.ChartEditor()
+            ColorChart.ImageFormat = Drawing.Imaging.ImageFormat.Png
             ChartSettingsWrapper = New Data.Fenbetix.ChartSettingsWrapper(Document.ContentModel.Data.SettingGroups.Item("ChartSettings"))
 
         End If

@@ -34,8 +34,9 @@ Public Class SelectFolder
             Throw New ValidateException()
         End If
 
-        ' Only backslash-separated paths pass, so a path like "C:/Exports" is refused.
-        If SelectedFolder.Contains("/") Then
+        ' Where the separator is a backslash, only backslash-separated paths pass, so a path like
+        ' "C:/Exports" is refused.
+        If SelectedFolder.Contains("/") AndAlso Path.DirectorySeparatorChar <> "/"c Then
             MessageBox.Show("The path you entered cannot contain a forward slash. Please choose a different name or location.", Me.Title)
             Throw New ValidateException()
         End If

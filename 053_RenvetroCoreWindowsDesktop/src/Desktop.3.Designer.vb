@@ -24,6 +24,7 @@ Partial Class Desktop
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents SplitContainer2 As System.Windows.Forms.SplitContainer
     Friend WithEvents MainPanel As Renvetro.GUI.RoundedRectangle
+    Friend WithEvents AlternateViewsTabStrip As Renvetro.Views.DNB.AlternateViewsTabStrip
     Friend WithEvents LabelTitle As System.Windows.Forms.Label
     Friend WithEvents WizardView As Renvetro.Wizard.WizardView
     Friend WithEvents NavigationToolStrip As System.Windows.Forms.ToolStrip

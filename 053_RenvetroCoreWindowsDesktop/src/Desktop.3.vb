@@ -184,7 +184,8 @@ Partial Public Class Desktop
 	End Sub
 
 	Private Sub ToolStripButtonHome_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HomeToolStripButton.Click, HomeToolStripMenuItem.Click
-		NavigationHandler(Me, New NavigationEventArgs("Home"))
+		' Through the navigation controller, so the title, outline and task pane follow the page.
+		NavigationController.OnNavigate(New NavigationEventArgs("Home"))
 	End Sub
 
 	Private Sub ToolStripButtonIntro_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IntroToolStripButton.Click, IntroToolStripMenuItem.Click
@@ -690,6 +691,14 @@ Partial Public Class Desktop
 
 	Private Sub WizardView_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles WizardView.Resize
 		SetMaxTitleWidth()
+	End Sub
+
+	''' <summary>
+	''' The view keeps the panel's margins. Under Mono a font change scales the view before its
+	''' panel, which leaves the view's anchors past the panel's edges.
+	''' </summary>
+	Private Sub MainPanel_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainPanel.Resize
+		WizardView.Size = New Size(Math.Max(MainPanel.ClientSize.Width - 1 - WizardView.Left, 0), Math.Max(MainPanel.ClientSize.Height - 6 - WizardView.Top, 0))
 	End Sub
 
 	Private Sub Desktop_LocationChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.LocationChanged

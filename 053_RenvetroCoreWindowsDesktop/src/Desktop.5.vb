@@ -105,7 +105,6 @@ Partial Public Class Desktop
             .Add(New SaveViewCommandDecorator(New CommandDelegator(CommandId_Print, AddressOf Application.Print), Me))
             .Add(New SaveViewCommandDecorator(New CommandDelegator(CommandId_PrintPreview, AddressOf Application.PrintPreview), Me))
             .Add(New CommandDelegator(CommandId_Notes, AddressOf AllItems.Everything.CanDoNotes, AddressOf AllItems.Everything.DoNotes))
-            .Add(New CommandDelegator(CommandId_Properties, AddressOf AllItems.Everything.CanDoProperties, AddressOf AllItems.Everything.DoProperties))
             .Add(New SaveViewCommandDecorator(FindCommand, Me))
             .Add(New SaveViewCommandDecorator(ReplaceCommand, Me))
             ' The current view's own spellcheck goes first; the desktop's walks the whole plan.
@@ -114,16 +113,39 @@ Partial Public Class Desktop
         End With
     End Sub
 
+    Const CommandId_Settings As String = "settings"
+
     ''' <summary>
     ''' Commands that work on one document: the print options and those of the product's command
-    ''' factories. Those of the previous document are replaced.
+    ''' factories, each keyed by its data group: an item's properties and its group's settings
+    ''' run the command of the item's group. Those of the previous document are replaced.
     ''' </summary>
     Private Sub SetupDocumentCommands(ByVal Document As Renvetro.Document.IDocument)
         If _Commands.Contains(CommandId_PrintOptions) Then _Commands.Remove(CommandId_PrintOptions)
         _Commands.Add(New Renvetro.Data.Sections.Windows.Forms.SectionsCommand(CommandId_PrintOptions, Document.ContentModel))
-        For Each Factory As ICommandFactory In Application.Product.CommandFactories.Values
-            Factory.CreateCommands(_Commands, Document)
+        Dim ItemCommands() As DataTypeSpecificCommandDecorator = {New DataTypeSpecificCommandDecorator(CommandId_Properties), New DataTypeSpecificCommandDecorator(CommandId_Settings)}
+        For Each Factory As KeyValuePair(Of String, ICommandFactory) In Application.Product.CommandFactories
+            Dim GroupCommands As CommandCollection = Factory.Value.CreateCommands(_Commands, Document)
+            For Each ItemCommand As DataTypeSpecificCommandDecorator In ItemCommands
+                If GroupCommands.Contains(ItemCommand.ID) Then ItemCommand.Commands(Factory.Key) = GroupCommands(ItemCommand.ID)
+            Next
         Next
+        For Each ItemCommand As DataTypeSpecificCommandDecorator In ItemCommands
+            If _Commands.Contains(ItemCommand.ID) Then _Commands.Remove(ItemCommand.ID)
+            _Commands.Add(ItemCommand)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' An outline's Properties and Notes work on the plan item of the node they name.
+    ''' </summary>
+    Private Sub Outline_Properties(ByVal sender As Object, ByVal e As ItemActionEventArgs) Handles DocumentOutline.Properties
+        _Commands(CommandId_Properties).Execute(e.Node.GetDataItem())
+    End Sub
+
+    Private Sub Outline_Notes(ByVal sender As Object, ByVal e As ItemActionEventArgs) Handles DocumentOutline.Notes
+        Dim Notes As New Renvetro.Data.Windows.Forms.NotesCommand(CommandId_Notes)
+        Notes.Execute(e.Node.GetDataItem())
     End Sub
 
 #End Region
@@ -164,6 +186,12 @@ Partial Public Class Desktop
         DocumentOutline.Document = Document
         AllItems.Document = Document
         AllItems.Init(Application.Product.GetDefaultRelationships(Document.ContentModel))
+        For Each Outline As OutlineBase In AllItems.Outlines
+            RemoveHandler Outline.Properties, AddressOf Outline_Properties
+            AddHandler Outline.Properties, AddressOf Outline_Properties
+            RemoveHandler Outline.Notes, AddressOf Outline_Notes
+            AddHandler Outline.Notes, AddressOf Outline_Notes
+        Next
         SetupDocumentCommands(Document)
 
         With Document.ContentModel.Data.SettingGroups
@@ -243,6 +271,7 @@ Partial Public Class Desktop
         Dim Page As IPage = GetPage()
         _PadView = Page IsNot Nothing AndAlso Page.Pad
         WizardView.Padding = If(_PadView, New Padding(6), Padding.Empty)
+        ShowAlternateViews(Page)
         If Page IsNot Nothing Then Page.BeforeLoad(Me)
         SetMaxTitleWidth()
     End Sub

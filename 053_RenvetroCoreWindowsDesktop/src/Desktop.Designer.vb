@@ -118,6 +118,7 @@ Partial Class Desktop
 		Me.TaskWizard = New Renvetro.Core.Windows.Desktop.TaskWizard
 		Me.SplitContainer2 = New System.Windows.Forms.SplitContainer
 		Me.MainPanel = New Renvetro.GUI.RoundedRectangle
+		Me.AlternateViewsTabStrip = New Renvetro.Views.DNB.AlternateViewsTabStrip
 		Me.LabelTitle = New System.Windows.Forms.Label
 		Me.WizardView = New Renvetro.Wizard.WizardView
 		Me.Panel2 = New System.Windows.Forms.Panel
@@ -906,6 +907,7 @@ Partial Class Desktop
 		'SplitContainer2.Panel1
 		'
 		Me.SplitContainer2.Panel1.Controls.Add(Me.MainPanel)
+		Me.SplitContainer2.Panel1.Controls.Add(Me.AlternateViewsTabStrip)
 		Me.SplitContainer2.Panel1.Controls.Add(Me.Panel2)
 		Me.SplitContainer2.Panel1.Controls.Add(Me.NavigationToolStrip)
 		'
@@ -958,6 +960,16 @@ Partial Class Desktop
 		Me.WizardView.Navigator = Nothing
 		Me.WizardView.Size = New System.Drawing.Size(507, 514)
 		Me.WizardView.TabIndex = 31
+		'
+		'AlternateViewsTabStrip
+		'
+		Me.AlternateViewsTabStrip.Dock = System.Windows.Forms.DockStyle.Bottom
+		Me.AlternateViewsTabStrip.Location = New System.Drawing.Point(0, 504)
+		Me.AlternateViewsTabStrip.Name = "AlternateViewsTabStrip"
+		Me.AlternateViewsTabStrip.Size = New System.Drawing.Size(509, 22)
+		Me.AlternateViewsTabStrip.Style = DevComponents.DotNetBar.eTabStripStyle.Office2007Dock
+		Me.AlternateViewsTabStrip.TabIndex = 42
+		Me.AlternateViewsTabStrip.Visible = False
 		'
 		'Panel2
 		'

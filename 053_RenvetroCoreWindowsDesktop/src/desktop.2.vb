@@ -83,6 +83,15 @@ Partial Public Class Desktop
         SaveView(_CurrentView)
 
     End Sub
+    ''' <summary>
+    ''' The tab strip below the page follows the page's editor when it offers alternate views, as
+    ''' tables and charts do; it is hidden until the editor displays a view that has some.
+    ''' </summary>
+    Private Sub ShowAlternateViews(ByVal Page As IPage)
+        AlternateViewsTabStrip.CurrentView = Nothing
+        AlternateViewsTabStrip.View = If(Page Is Nothing, Nothing, TryCast(Page.Editor, Views.AlternateViews.IDisplayAlternateView))
+    End Sub
+
     Private Sub SaveView(ByVal View As Object)
         If TypeOf View Is IEditableView Then
             CType(View, IEditableView).Save()
@@ -131,6 +140,7 @@ Partial Public Class Desktop
         Me.NavigationController.Add(Me)
         Me.NavigationController.Add(Me.WizardView)
         Me.NavigationController.Add(Me.DocumentOutline)
+        Me.NavigationController.Add(Me.AllItems.Everything)
         Me.NavigationController.Add(Me.TaskWizard)
 
         Me.LoadToolbar(Application.Product.ToolbarList)

@@ -86,7 +86,14 @@ Public Class SectionDialog
         End Get
         Set(ByVal value As SectionItem)
             If value Is Nothing Then Return
-            If Not Originals.ContainsKey(value.LongID) Then Originals.Add(value.LongID, New KeyValuePair(Of SectionItem, String)(value, value.Serialize))
+            ' A section shown again may come as another copy (the strip keeps its own): the copy
+            ' takes the edits made so far and is the one saved or put back on closing.
+            If Not Originals.ContainsKey(value.LongID) Then
+                Originals.Add(value.LongID, New KeyValuePair(Of SectionItem, String)(value, value.Serialize))
+            ElseIf Originals(value.LongID).Key IsNot value Then
+                value.Deserialize(Originals(value.LongID).Key.Serialize)
+                Originals(value.LongID) = New KeyValuePair(Of SectionItem, String)(value, Originals(value.LongID).Value)
+            End If
             General.Item = value
             Fonts.Item = value
             Header.Item = value

@@ -62,6 +62,11 @@ Public Class RenderPublishTableNode
 			Dim be As BookmarkEnd = .EndBookmark(tableBookmark)
 			LastBookmarkID = be.Name
 			be = Nothing
+			' Word's post-processing gives the table in this bookmark the look of its style.
+			Dim styleID As String = If(String.IsNullOrEmpty(node.StyleID), "Table", node.StyleID)
+			If Me.PublishSectionNodeStack.Peek.Head.Styles.Contains(styleID) Then
+				Me.PublishProvider.MapTableBookmarksToTableStyles(LastBookmarkID) = Me.PublishSectionNodeStack.Peek.Head.Styles(styleID).Tag
+			End If
 
 			If Not TopicFont Is Nothing Then
 				Me.PublishProvider.AsposeDocumentBuilder.PopFont()

@@ -2,7 +2,7 @@ Imports Renvetro.Views
 
 ''' <summary>
 ''' The HTML editor's commands on one WebBrowser; spell check is the spelling part's command. Ids
-''' the editor has no command for (thesaurus, find, font) get a NullCommand, so the default
+''' the editor has no command for (thesaurus, font) get a NullCommand, so the default
 ''' collection still loads in full.
 ''' </summary>
 <CLSCompliant(False)> _
@@ -49,6 +49,8 @@ Public Class CommandFactory
                 Return New WebBrowserTableCellCommand(commandID, _webBrowser)
             Case "formatParagraph" : Return New WebBrowserFormatParagraphCommand(commandID, _webBrowser)
             Case "spellcheck" : Return New Renvetro.Spellcheck.RS.SpellcheckCommand(commandID)
+            Case "find" : Return New Renvetro.FindAndReplace.FindCommand With {.ID = commandID, .View = _webBrowser}
+            Case "findAndReplace" : Return New Renvetro.FindAndReplace.FindAndReplaceCommand(commandID, _webBrowser)
         End Select
         Return New NullCommand(commandID)
     End Function

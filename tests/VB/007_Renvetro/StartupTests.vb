@@ -9,11 +9,11 @@ Imports Xunit
 <Collection("Wizard windows")>
 Public Class StartupTests
 
-    Private Shared Function OpenForm(Of T As Form)() As T
+    Friend Shared Function OpenForm(Of T As Form)() As T
         Return Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible AndAlso Not f.InvokeRequired)
     End Function
 
-    Private Shared Function AllControls(Of T As Control)(ByVal Parent As Control) As IEnumerable(Of T)
+    Friend Shared Function AllControls(Of T As Control)(ByVal Parent As Control) As IEnumerable(Of T)
         Return Parent.Controls.Cast(Of Control).SelectMany(Function(c) If(TypeOf c Is T, {DirectCast(c, T)}, AllControls(Of T)(c)))
     End Function
 
@@ -85,7 +85,7 @@ Public Class StartupTests
 
     ' Starts the program on a fresh profile as its users run it (Args as on its command line),
     ' passes the trial's gate with Later and then plays Steps.
-    Private Shared Sub RunProgram(ByVal Args As String(), ByVal ParamArray Steps As Func(Of Boolean)())
+    Friend Shared Sub RunProgram(ByVal Args As String(), ByVal ParamArray Steps As Func(Of Boolean)())
         Dim Settings = CType(GetType(Renvetro.Core.Windows.Application).Assembly.GetType("Renvetro.Core.Windows.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
         For Each Name As String In {"PromptForUpdate", "UpdateEnabled", "CdiEnabled"}
             Settings(Name) = False
@@ -105,7 +105,7 @@ Public Class StartupTests
         End Using
     End Sub
 
-    Private Shared Function StartsAPlan() As Boolean
+    Friend Shared Function StartsAPlan() As Boolean
         Dim Start = OpenForm(Of Renvetro.Core.Windows.StartDocument)()
         If Start Is Nothing Then Return False
         Dim Link = AllControls(Of Renvetro.Core.Windows.StartDocument.TemplateLink)(Start).First()
@@ -113,7 +113,7 @@ Public Class StartupTests
         Return True
     End Function
 
-    Private Shared Function Workbook(ByVal Desktop As Renvetro.Core.Windows.Desktop.Desktop) As Renvetro.Tables.IWorkbook
+    Friend Shared Function Workbook(ByVal Desktop As Renvetro.Core.Windows.Desktop.Desktop) As Renvetro.Tables.IWorkbook
         Return CType(Desktop.DocumentContext.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument).SpreadsheetModel.CurrentWorkbook
     End Function
 
@@ -127,13 +127,13 @@ Public Class StartupTests
     End Function
 
     ' The desktop closed as its user closes it; a question about unsaved changes answered No.
-    Private Shared Function Closes() As Boolean
+    Friend Shared Function Closes() As Boolean
         Dim Desktop = OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
         Desktop.BeginInvoke(New MethodInvoker(AddressOf Desktop.Close))
         Return True
     End Function
 
-    Private Shared Function AnswersNo() As Boolean
+    Friend Shared Function AnswersNo() As Boolean
         Dim Box As Form = ActivatorTests.MessageBox()
         If Box Is Nothing Then Return False
         Dim No As Button = AllControls(Of Button)(Box).First(Function(b) b.Text = "No")

@@ -31,9 +31,10 @@ Public Class ReportsTests
         End Function
     End Class
 
-    ' Stands where the Product is in Reports.xml's bindings, with the printer above.
+    ' Stands where the Product is in Reports.xml's bindings, with the printer and exporter above.
     Public Class ProductParts
         Public Property Printer As Renvetro.Core.Print.IPrinter
+        Public Property Exporter As Renvetro.Core.Export.IExporter
         Public Property HelpSystem As Renvetro.Core.HelpSystem.IHelpSystem
     End Class
 
@@ -69,8 +70,7 @@ Public Class ReportsTests
     Public Sub ChosenReportOutlineIsPrintedPreviewedAndExported()
         Dim Product As New Renvetro.Core.Product.Product(Renvetro.Core.Product.Product.GetResourceGroups(Assembly.Load("Renvetro")))
         Dim Printer As New PrinterDouble
-        Dim Reporter As Reporter = CType(Product.GetObject(Of Renvetro.Core.Reports.IReporter)("Reports.xml", Nothing, New Hashtable From {{"Product", New ProductParts With {.Printer = Printer}}}), Reporter)
-        Reporter.Exporter = Printer
+        Dim Reporter As Reporter = CType(Product.GetObject(Of Renvetro.Core.Reports.IReporter)("Reports.xml", Nothing, New Hashtable From {{"Product", New ProductParts With {.Printer = Printer, .Exporter = Printer}}}), Reporter)
         Dim Plan As PackagedPlanDocument = NewPlan()
         For Each Id As String In {"Sales", "Balance"}
             Dim Table As TableItem = CType(Plan.ContentModel.Data.DataGroups("Tables").Add(Id), TableItem)
@@ -117,6 +117,53 @@ Public Class ReportsTests
         Assert.False(CType(Outline(0).GetDataItem(), Renvetro.Data.Sections.SectionItem).Numbering.Visible)
         Assert.Equal("All Tables", CType(Outline(1).GetDataItem(), Renvetro.Data.Sections.SectionItem).Header.TextCenter)
         Assert.Equal("Appendix", CType(Plan.ContentModel.Data.DataGroups("Sections")("Appendix"), PlanItem).Title)
+    End Sub
+
+    ' J22 from the program's start: Reports from the Desktop's menu on a new plan previews the
+    ' All Tables report (the seed table, not the topics) and hands it to the export wizard.
+    <Fact>
+    Public Sub ReportsMenuPreviewsAndExportsAReport()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Dim Window = Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "ReportsWindow" AndAlso Not f.InvokeRequired)
+        Dim Press = Function(Form As Form, Name As String) Form.BeginInvoke(New MethodInvoker(AddressOf CType(Form.Controls.Find(Name, True)(0), Button).PerformClick)) IsNot Nothing
+        Dim Previewed As String = Nothing, Exporting As String = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+            Function()
+                If Desktop() Is Nothing Then Return False
+                Dim Item = StartupTests.AllControls(Of ToolStrip)(Desktop()).SelectMany(Function(m) m.Items.OfType(Of ToolStripMenuItem)).SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text = "&Reports")
+                Desktop().BeginInvoke(New MethodInvoker(AddressOf Item.PerformClick))
+                Return True
+            End Function,
+            Function()
+                If Window() Is Nothing Then Return False
+                CType(Window().Controls.Find("ListView1", True)(0), ListView).Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "All Tables").Selected = True
+                Return Press(Window(), "ButtonPreview")
+            End Function,
+            Function()
+                Dim Preview = StartupTests.OpenForm(Of Renvetro.Publish.Component1.C1PreviewDialog)()
+                If Preview Is Nothing OrElse Preview.C1PrintDocument Is Nothing Then Return False
+                Using Rtf As New MemoryStream
+                    Dim Exporter As New C1.C1Preview.Export.RtfExporter With {.Document = Preview.C1PrintDocument}
+                    Exporter.Export(Rtf)
+                    Previewed = System.Text.Encoding.ASCII.GetString(Rtf.ToArray())
+                End Using
+                Preview.Close()
+                Return Press(Window(), "ButtonExport")
+            End Function,
+            Function()
+                Dim Wizard = StartupTests.OpenForm(Of Renvetro.Wizard.WizardForm)()
+                If Wizard Is Nothing Then Return False
+                Exporting = Wizard.Text
+                Return ActivatorTests.Click(Wizard, "Close")
+            End Function,
+            Function() StartupTests.OpenForm(Of Renvetro.Wizard.WizardForm)() Is Nothing AndAlso Press(Window(), "ButtonClose"),
+            Function() Window() Is Nothing AndAlso StartupTests.Closes(), AddressOf StartupTests.AnswersNo)
+
+        Assert.Contains("Sales Forecast", Previewed)
+        Assert.DoesNotContain("Executive Summary", Previewed)
+        Assert.Equal("Export", Exporting)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
 End Class

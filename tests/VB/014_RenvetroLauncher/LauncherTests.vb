@@ -24,6 +24,8 @@ Public Class LauncherTests
         Dim KeyPath As String = "Software\Contoso Labs\CoreX\" & Product.ToLower
         Using Key As RegistryKey = Registry.LocalMachine.CreateSubKey(KeyPath)
             Key.SetValue("CommandLine", Script)
+            ' Mono writes its registry to disk a while later; the launcher reads it from there at once.
+            Key.Flush()
         End Using
         Try
             Dim OldPlan As String = Path.Combine(Folder, "old plan.bpd")

@@ -54,4 +54,57 @@ Public Class ImportWizardTests
         File.Delete(target)
     End Sub
 
+    ' J21 from the program's start: File > Import's add-in option reads the chosen add-in file
+    ' through the product into a document action and finishes on the current plan; a file that
+    ' holds no planning data keeps the user on the file page with the product's message.
+    <Fact>
+    Public Sub FileImportRunsAnAddinAndRefusesOtherFiles()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Addin As String = Path.GetTempFileName(), NotAddin As String = Path.GetTempFileName()
+        File.WriteAllText(Addin, "<DocumentActions />")
+        File.WriteAllText(NotAddin, "not planning data")
+        Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Dim Window = Function() StartupTests.OpenForm(Of WizardForm)()
+        Dim Choose = Function(Name As String)
+                         ActivatorTests.Find(Of TextBox)(Window()).Text = Name
+                         Return ActivatorTests.Click(Window(), "Next >")
+                     End Function
+        Dim Refused As String = Nothing, Finished As Boolean
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+            Function()
+                If Desktop() Is Nothing Then Return False
+                Dim Import As ToolStripMenuItem = StartupTests.AllControls(Of MenuStrip)(Desktop()).First().Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text = "&Import...")
+                Desktop().BeginInvoke(New MethodInvoker(AddressOf Import.PerformClick))
+                Return True
+            End Function,
+            Function()
+                If Window() Is Nothing OrElse ActivatorTests.Find(Of Renvetro.Views.Common.ListboxChooser)(Window()) Is Nothing Then Return False
+                ActivatorTests.Find(Of Renvetro.Views.Common.ListboxChooser)(Window()).SelectedKey = "Addin"
+                Return ActivatorTests.Click(Window(), "Next >")
+            End Function,
+            Function() ActivatorTests.Find(Of Renvetro.Wizard.Views.SelectFile)(Window()) IsNot Nothing AndAlso Choose(NotAddin),
+            Function()
+                If ActivatorTests.MessageBox() Is Nothing Then Return False
+                Refused = CStr(ActivatorTests.MessageBox().GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ActivatorTests.MessageBox()))
+                ActivatorTests.MessageBox().Close()
+                Return True
+            End Function,
+            Function()
+                If ActivatorTests.MessageBox() IsNot Nothing Then ActivatorTests.MessageBox().Close() : Return False
+                Return ActivatorTests.Find(Of Renvetro.Wizard.Views.SelectFile)(Window()) IsNot Nothing AndAlso Choose(Addin)
+            End Function,
+            Function()
+                If ActivatorTests.Find(Of Renvetro.Wizard.Views.FinishImport)(Window()) Is Nothing Then Return False
+                Finished = True
+                Return ActivatorTests.Click(Window(), "Finish")
+            End Function,
+            Function() Window() Is Nothing AndAlso ActivatorTests.MessageBox() Is Nothing AndAlso StartupTests.Closes(), AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal("You must select a file containing planning data to continue.", Refused)
+        Assert.True(Finished)
+        File.Delete(Addin)
+        File.Delete(NotAddin)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
 End Class

@@ -1,7 +1,5 @@
 Imports System.IO
 Imports System.Windows.Forms
-Imports NPOI.HSSF.UserModel
-Imports SS = NPOI.SS.UserModel
 Imports Renvetro.Bpp11.Resources
 Imports Renvetro.Document.Fenbetix
 Imports Xunit
@@ -26,34 +24,11 @@ Public Class CashPilotAndArchiveTests
     End Function
 
     ''' <summary>
-    ''' A new plan from the shipped seeds; its workbook holds a cash table charted for each year.
+    ''' A new plan from the shipped seeds; its workbook holds the cash charted for each year.
     ''' </summary>
     Private Shared Function NewPlan() As PackagedPlanDocument
-        Dim book As HSSFWorkbook
-        Using seed As FileStream = File.OpenRead(Path.Combine(ResourcesFolder(), "Default.xls"))
-            book = New HSSFWorkbook(seed)
-        End Using
-        Dim data As SS.ISheet = book.CreateSheet("Cash")
-        Dim row As SS.IRow = data.CreateRow(0)
-        row.CreateCell(0).SetCellValue("Cash") : row.CreateCell(1).SetCellValue("Jan")
-        row = data.CreateRow(1)
-        row.CreateCell(0).SetCellValue("Balance") : row.CreateCell(1).SetCellValue(100.0)
-        Dim name As SS.IName = book.CreateName()
-        name.NameName = "db_cash"
-        name.RefersToFormula = "Cash!$A$1:$B$2"
-        Dim charts As SS.ISheet = book.GetSheet("Chart Definitions")
-        For Each chart As String() In {New String() {"Cash Year 1", "Cash"}, New String() {"Cash Year 2", "Cash2ndYear"}}
-            row = charts.CreateRow(charts.LastRowNum + 1)
-            For Each cell As String In {chart(0), "", chart(1), "", "db_cash", "<chartformat><type>clusterbar</type><yformat>#,##0</yformat></chartformat>"}
-                row.CreateCell(row.Cells.Count).SetCellValue(cell)
-            Next
-        Next
-        Dim workbook As String = Path.Combine(Path.GetTempPath(), "CashPilot-" & Guid.NewGuid().ToString("N") & ".xls")
-        Using file As FileStream = IO.File.Create(workbook)
-            book.Write(file)
-        End Using
         Dim plan As New PackagedPlanDocument With {.SpreadsheetExtension = "xls"}
-        AddHandler plan.GetSeedDocument, Sub(sender As Object, e As Renvetro.Document.SeedDocumentEventArgs) e.Stream = IO.File.OpenRead(If(e.Id.EndsWith(".xls"), workbook, Path.Combine(ResourcesFolder(), e.Id)))
+        AddHandler plan.GetSeedDocument, Sub(sender As Object, e As Renvetro.Document.SeedDocumentEventArgs) e.Stream = IO.File.OpenRead(Path.Combine(ResourcesFolder(), e.Id))
         plan.StartNew(String.Empty)
         Return plan
     End Function
@@ -63,11 +38,7 @@ Public Class CashPilotAndArchiveTests
     <Fact>
     Public Sub CashPilotSavesWhatIfInputsAndResetRestoresThem()
         Dim plan As PackagedPlanDocument = NewPlan()
-        With plan.ContentModel.Data.SettingGroups("PlanSettings")
-            .Add("Accrual", True) : .Add("Inventory", False) : .Add("Receivables", True)
-            .Add("CollectionDays", 60) : .Add("SalesOnCreditPercent", 0.25) : .Add("PaymentDelay", 30)
-            .Add("InventoryOnHand", 1.0) : .Add("InventoryPurchase", 1000)
-        End With
+        With plan.ContentModel.Data.SettingGroups("PlanSettings").Item("Inventory") : .Value = False : .Save() : End With
         Dim collection As Func(Of Object) = Function() plan.ContentModel.Data.SettingGroups("PlanSettings").Item("CollectionDays").Value
         Dim seen As New List(Of Object)
         Dim title As String = Nothing, inventoryOn As Boolean = True
@@ -147,6 +118,67 @@ Public Class CashPilotAndArchiveTests
         End Using
         Assert.Equal(key, listed)
         reopened.Close()
+    End Sub
+
+    Private Shared Sub Choose(ByVal Desktop As Form, ByVal Text As String)
+        Dim Item As ToolStripMenuItem = StartupTests.AllControls(Of MenuStrip)(Desktop).SelectMany(Function(m) m.Items.OfType(Of ToolStripMenuItem)) _
+            .SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text.Replace("&", "") = Text)
+        Desktop.BeginInvoke(New MethodInvoker(AddressOf Item.PerformClick))
+    End Sub
+
+    ' J15 from the program's start, on a new plan from the seed: Tools > Cash Pilot charts the
+    ' cash that the seed's workbook computes from the plan's settings (collections after 60
+    ' days on a quarter of the sales on credit); Tools > Archive and Roll Forward keeps an
+    ' archive, moves the starting year on and shifts the sales a year to the left (the total's
+    ' formula stays); Tools > Open Archive lists the archive.
+    <Fact>
+    Public Sub ToolsMenuRunsCashPilotRollForwardAndOpenArchive()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Dim Pilot = Function() StartupTests.OpenForm(Of CashPilotWindow)()
+        Dim Collected As Object = Nothing, Year As Object = Nothing, Sales As Object = Nothing, Listed As Integer = -1
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+            Function()
+                If Desktop() Is Nothing Then Return False
+                Choose(Desktop(), "Cash Pilot...")
+                Return True
+            End Function,
+            Function()
+                If Pilot() Is Nothing Then Return False
+                Collected = CType(Named(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)(Pilot(), "ChartDisplayAdjusted").RangeDataSource, Renvetro.Tables.RangeItem).Rows(2).Cells(1).Value
+                Pilot().Close()
+                Choose(Desktop(), "Archive and Roll Forward...")
+                Return True
+            End Function,
+            Function()
+                Dim Ask = StartupTests.OpenForm(Of Renvetro.GUI.SuperMessageBox)()
+                If Ask Is Nothing Then Return False
+                Named(Of Button)(Ask, "Button1").PerformClick()
+                Return True
+            End Function,
+            Function()
+                Dim Box As Form = ActivatorTests.MessageBox()
+                If Box Is Nothing Then Return False
+                Box.Close()
+                Year = Desktop().DocumentContext.CurrentDocument.ContentModel.Data.SettingGroups("PlanSettings").Item("StartingYear").Value
+                Sales = StartupTests.Workbook(Desktop()).GetRangeItem("db_sales").Rows(3).Cells(1).Value
+                Choose(Desktop(), "Open Archive...")
+                Return True
+            End Function,
+            Function()
+                Dim Archives = StartupTests.OpenForm(Of OpenArchiveWindow)()
+                If Archives Is Nothing Then Return False
+                Listed = Named(Of ListView)(Archives, "ListView1").Items.Count
+                Archives.Close()
+                Return True
+            End Function,
+            AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal(70000 * 0.25 * (1 - 60 / 365), CDbl(Collected), 2)
+        Assert.Equal(Date.Now.Year + 1, Year)
+        Assert.Equal(91000.0, CDbl(Sales))
+        Assert.Equal(1, Listed)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
 End Class

@@ -132,4 +132,53 @@ Public Class QuickBooksImportTests
         Assert.Equal(False, accounting.Value)
     End Sub
 
+    ' J21 from the program's start: on a new plan, File > Import lists QuickBooks; its "Actual"
+    ' choice fills the seed plan's monthly Actual tables from the plan's start month and marks
+    ' the plan as using accounting data.
+    <Fact>
+    Public Sub FileImportBringsQuickBooksActualsIntoANewPlan()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Start As Date = New Date(Now.Year, Now.Month, 1)
+        Environment.SetEnvironmentVariable("QUICKBOOKS_COMPANY_FILE", Company(
+            "<Account name=""Sales"" type=""Income""/><Account name=""Expenses"" type=""Expense""/>" &
+            "<Transaction account=""Sales"" date=""" & Start.AddMonths(1).ToString("yyyy-MM-dd") & """ amount=""900.00""/>" &
+            "<Transaction account=""Expenses"" date=""" & Start.ToString("yyyy-MM-dd") & """ amount=""500.00""/>"))
+        Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Dim Wizard = Function() StartupTests.OpenForm(Of WizardForm)()
+        Dim Sales, Expenses As String, Shown As String = Nothing, Accounting As Object = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+            Function()
+                If Desktop() Is Nothing Then Return False
+                Dim Import As ToolStripMenuItem = StartupTests.AllControls(Of MenuStrip)(Desktop()).First().Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text = "&Import...")
+                Desktop().BeginInvoke(New MethodInvoker(AddressOf Import.PerformClick))
+                Return True
+            End Function,
+            Function()
+                If Wizard() Is Nothing OrElse ActivatorTests.Find(Of Renvetro.Views.Common.ListboxChooser)(Wizard()) Is Nothing Then Return False
+                ActivatorTests.Find(Of Renvetro.Views.Common.ListboxChooser)(Wizard()).SelectedKey = "QuickBooks"
+                Return ActivatorTests.Click(Wizard(), "Next >")
+            End Function,
+            Function()
+                If ActivatorTests.MessageBox() IsNot Nothing Then Shown = ActivatorTests.MessageBox().Text : ActivatorTests.MessageBox().Close()
+                If Wizard() Is Nothing Then Return True
+                Dim Chooser As Renvetro.Views.Common.RadioChooser = ActivatorTests.Find(Of Renvetro.Views.Common.RadioChooser)(Wizard())
+                If Chooser IsNot Nothing Then Chooser.SelectedKey = "Actuals"
+                ActivatorTests.Click(Wizard(), If(Wizard().Controls.Find("WizardNavigator", True)(0).Controls(0).Controls.OfType(Of Button).Any(Function(b) b.Text = "Finish"), "Finish", "Next >"))
+                Return False
+            End Function,
+            Function()
+                Dim Row = Function(Key As String) String.Join("|", StartupTests.Workbook(Desktop()).GetRangeItem(Key).Rows(0).Cells.Cast(Of Cell).Take(4).Select(Function(c) CStr(c.Value)))
+                Sales = Row("db_sales_monthly_actual")
+                Expenses = Row("db_expenses_monthly_actual")
+                Accounting = CType(Desktop().DocumentContext.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument).ContentModel.Data.SettingGroups("PlanSettings")("Accounting").Value
+                Return StartupTests.Closes()
+            End Function, AddressOf StartupTests.AnswersNo)
+
+        Assert.Null(Shown)
+        Assert.Equal("Sales||0|900", Sales)
+        Assert.Equal("Expenses||500|0", Expenses)
+        Assert.Equal(True, Accounting)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
 End Class

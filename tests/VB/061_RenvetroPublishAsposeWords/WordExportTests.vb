@@ -48,4 +48,26 @@ Public Class WordExportTests
         File.Delete(Rtf) : File.Delete(Docx)
     End Sub
 
+    ' J12/J20: the table style chosen for a section (057's Tables page) reaches the .docx: Word's
+    ' post-processing gives the seed's table in that section the look of Colorful 2 (maroon head).
+    <Fact>
+    Public Sub SectionTableStyleIsGivenToTheDocxTable()
+        Dim Plan = NewPlan()
+        With CType(Plan.ContentModel.Data.DataGroups("Sections")("PlanBody"), Renvetro.Data.Sections.SectionItem)
+            .TableDefaultStyle = Renvetro.Data.Sections.PublishTableDefaultStyle.Colorful2
+            ' The view whose columns the seed's table definition lists (its print columns).
+            .TableView = Renvetro.Data.Sections.PublishTableView.Desktop
+            .Save()
+        End With
+        Dim Docx As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".docx")
+        Dim Factory As New Renvetro.Core.Publish.PublishProviderFactory
+        Factory.CreateWordDocXExportProvider().Go(New Object() {Renvetro.PrintPlan.Helper.GetPublishDocument(Plan, Nothing), Docx})
+        Using Word = WordprocessingDocument.Open(Docx, False)
+            Dim Head = Word.MainDocumentPart.Document.Body.Descendants(Of DocumentFormat.OpenXml.Wordprocessing.TableRow).First()
+            Assert.All(Head.Descendants(Of DocumentFormat.OpenXml.Wordprocessing.Shading), Sub(s) Assert.Equal("800000", s.Fill.Value))
+            Assert.NotEmpty(Head.Descendants(Of DocumentFormat.OpenXml.Wordprocessing.Shading))
+        End Using
+        File.Delete(Docx)
+    End Sub
+
 End Class

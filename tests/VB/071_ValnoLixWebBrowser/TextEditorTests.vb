@@ -54,4 +54,18 @@ Public Class TextEditorTests
         Assert.Equal({1, 1, 2, 3, 4, 4, 5, 6, 7, 7}, {6, 8, 10, 12, 14, 16, 18, 24, 36, 72}.Select(Function(pt) WebBrowserFontSizeCommand.GetHTMLSize(pt)).ToArray())
     End Sub
 
+    ' J32: the editor's Find and Replace is the plan's own, on the editor's browser; replace-all
+    ' rewrites a topic's HTML, which it computes without the browser.
+    <Fact>
+    Public Sub FindAndReplaceOfTheEditorReplacesInTheTopicsHtml()
+        Dim editor As New ValnoLix.WebBrowser.Windows.Forms.TextEditor
+        Dim replace = Assert.IsType(Of Renvetro.FindAndReplace.FindAndReplaceCommand)(editor.Commands("findAndReplace"))
+        Dim topic As New Renvetro.Data.Fenbetix.TextItem With {.Text = "<p>Our cat sat on a cat.</p>"}
+        replace.FindText = "cat"
+        replace.ReplacementText = "dog"
+        replace.UseReplaceAll = True
+        replace.ProcessNode(New Renvetro.Data.OutlineNode With {.CachedDataItem = topic})
+        Assert.Equal("<p>Our dog sat on a dog.</p>", topic.Text)
+    End Sub
+
 End Class

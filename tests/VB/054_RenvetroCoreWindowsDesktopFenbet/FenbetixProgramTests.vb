@@ -1,0 +1,107 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Microsoft.Win32
+Imports Renvetro.Core.Windows.Desktop.Fenbetix
+Imports Xunit
+
+<Collection("Wizard windows")>
+Public Class FenbetixProgramTests
+
+    Private Shared Function Desktop() As Renvetro.Core.Windows.Desktop.Desktop
+        Return StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+    End Function
+
+    ' The Desktop's menu entry with this text, found in any menu or submenu.
+    Private Shared Function MenuItem(ByVal Text As String) As ToolStripMenuItem
+        Dim Items = StartupTests.AllControls(Of MenuStrip)(Desktop()).SelectMany(Function(m) m.Items.OfType(Of ToolStripMenuItem))
+        Items = Items.Concat(Items.SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)))
+        Return Items.First(Function(i) i.Text.Replace("&", "") = Text)
+    End Function
+
+    ' J14 from the program's start: Tools > Dashboard opens the dashboard on its main page, with
+    ' the new plan's chart drawn from the plan's workbook.
+    <Fact>
+    Public Sub DashboardOpensFromItsMenuWithThePlansChart()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Title As String = Nothing, Chart As String = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Desktop().BeginInvoke(New MethodInvoker(AddressOf MenuItem("Dashboard...").PerformClick))
+                       Return True
+                   End Function,
+                   Function()
+                       Dim Window = StartupTests.OpenForm(Of DashboardWindow)()
+                       If Window Is Nothing Then Return False
+                       Title = Window.Controls.Find("LabelTitle", True)(0).Text
+                       Chart = CType(Window.Controls.Find("Chart3", True)(0), Renvetro.Charts.CFX.Windows.Forms.ChartEditor).Title
+                       Window.Close()
+                       Return True
+                   End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal("Main Charts", Title)
+        Assert.Equal("Sales by Year", Chart)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
+    ' J16 from the program's start: File > Save As Template asks the template's title and writes
+    ' the template among the user's templates.
+    <Fact>
+    Public Sub SaveAsTemplateFromItsMenuWritesTheTemplate()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Name As String = "Template " & Guid.NewGuid().ToString("N"), Box As String = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Desktop().BeginInvoke(New MethodInvoker(AddressOf MenuItem("Save As Template...").PerformClick))
+                       Return True
+                   End Function,
+                   Function()
+                       Dim Window = StartupTests.OpenForm(Of FormSaveAsTemplate)()
+                       If Window Is Nothing Then Return False
+                       Window.Controls.Find("TextBoxTitle", True)(0).Text = Name
+                       Dim Ok As Button = CType(Window.Controls.Find("ButtonOk", True)(0), Button)
+                       Window.BeginInvoke(New MethodInvoker(AddressOf Ok.PerformClick))
+                       Return True
+                   End Function,
+                   Function()
+                       If ActivatorTests.MessageBox() Is Nothing Then Return False
+                       Box = ActivatorTests.MessageBox().Text
+                       ActivatorTests.MessageBox().Close()
+                       Return True
+                   End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal("Template Saved", Box)
+        Dim Settings As New Renvetro.Core.Windows.UserSettings
+        Dim Template = Settings.Templates.Cast(Of Renvetro.Core.Template).Single(Function(t) t.Name = Name)
+        Assert.True(File.Exists(Template.Filename))
+        File.Delete(Template.Filename)
+        Settings.Templates.Remove(Template)
+        Settings.Save()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
+    ' J13 from the program's start: Next walks the new plan's table task through its table
+    ' wizard's pages, the introduction, the spreadsheet and the preview of the table.
+    <Fact>
+    Public Sub NextWalksTheTableWizardsPages()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Pages As New List(Of String), Previewed As String = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Dim NextButton = StartupTests.AllControls(Of ToolStrip)(Desktop()).SelectMany(Function(t) t.Items.OfType(Of ToolStripItem)).First(Function(i) i.Name = "NextToolStripButton")
+                       Do While NextButton.Enabled
+                           NextButton.PerformClick()
+                           Pages.Add(Desktop().CurrentView.GetType().Name)
+                       Loop
+                       Previewed = CType(Desktop().CurrentView, Workspace_Preview).TableId
+                       Return True
+                   End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal({"TableIntro", "EditorPage", "Workspace_Preview"}, Pages)
+        Assert.Equal("Tables/SalesForecast", Previewed)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
+End Class

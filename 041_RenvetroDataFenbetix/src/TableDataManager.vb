@@ -442,6 +442,7 @@ Partial Public Class TableDataManager
       ' Settings without a "ps_" range in this workbook are not subscribed.
       If rngItem IsNot Nothing Then
         Me.SubscribedSettings.Add(setting)
+        setting.AddHandlerForRefresh()
         Try
           'Have to test this because some systems
           'dont have a value in the worksheet

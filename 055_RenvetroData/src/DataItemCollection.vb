@@ -41,6 +41,8 @@ Partial Public Class DataItemCollection(Of T As IDataItem) : Inherits KeyedColle
         If (Not (item Is Nothing)) Then
             RemoveHandler item.UpdateDataItem, AddressOf Me.NotifyUpdateDataItem
             AddHandler item.UpdateDataItem, AddressOf Me.NotifyUpdateDataItem
+            RemoveHandler item.AfterRefresh, AddressOf Me.NotifyAfterRefreshHandler
+            AddHandler item.AfterRefresh, AddressOf Me.NotifyAfterRefreshHandler
         End If
     End Sub
 

@@ -136,7 +136,7 @@ Public Class CashPilotAndArchiveTests
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
         Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
         Dim Pilot = Function() StartupTests.OpenForm(Of CashPilotWindow)()
-        Dim Collected As Object = Nothing, Year As Object = Nothing, Sales As Object = Nothing, Listed As Integer = -1
+        Dim Collected As Object = Nothing, WhatIf As Object = Nothing, Year As Object = Nothing, Sales As Object = Nothing, Listed As Integer = -1
         StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
             Function()
                 If Desktop() Is Nothing Then Return False
@@ -146,6 +146,13 @@ Public Class CashPilotAndArchiveTests
             Function()
                 If Pilot() Is Nothing Then Return False
                 Collected = CType(Named(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)(Pilot(), "ChartDisplayAdjusted").RangeDataSource, Renvetro.Tables.RangeItem).Rows(2).Cells(1).Value
+                Named(Of NumericUpDown)(Pilot(), "CollectionDays").Value = 45
+                Return True
+            End Function,
+            Function()
+                ' The adjusted chart is drawn again from the recomputed cash once the what-if settles.
+                WhatIf = CType(Named(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)(Pilot(), "ChartDisplayAdjusted").RangeDataSource, Renvetro.Tables.RangeItem).Rows(2).Cells(1).Value
+                If CDbl(WhatIf) = CDbl(Collected) Then Return False
                 Pilot().Close()
                 Choose(Desktop(), "Archive and Roll Forward...")
                 Return True
@@ -175,6 +182,7 @@ Public Class CashPilotAndArchiveTests
             AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
 
         Assert.Equal(70000 * 0.25 * (1 - 60 / 365), CDbl(Collected), 2)
+        Assert.Equal(70000 * 0.25 * (1 - 45 / 365), CDbl(WhatIf), 2)
         Assert.Equal(Date.Now.Year + 1, Year)
         Assert.Equal(91000.0, CDbl(Sales))
         Assert.Equal(1, Listed)

@@ -56,8 +56,6 @@ Public Class ExportWizardTests
     Public Sub PublishXmlWorkbookAndChartImagesAreWritten()
         Dim App As Renvetro.Core.Windows.Application = Nothing
         Dim Plan = WordExportTests.NewPlan(App)
-        ' The publish XML reads the plan's Premier setting, which the seed does not hold yet.
-        If Plan.ContentModel.Data.SettingGroups("PlanSettings")("Premier") Is Nothing Then Plan.ContentModel.Data.SettingGroups("PlanSettings").Add("Premier", True)
         Dim Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
         Dim Xml As String = Path.Combine(Folder, "Plan.xml"), Xls As String = Path.Combine(Folder, "Plan.xls")
 

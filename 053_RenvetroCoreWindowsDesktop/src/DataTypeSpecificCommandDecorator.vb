@@ -27,6 +27,8 @@ Public Class DataTypeSpecificCommandDecorator
         If TypeOf args Is PlanItem Then
             'only plan item commands have datagroup to determine value
             Dim datagroup As String = CType(args, PlanItem).DataGroup.ID
+            ' A group without such a command (sections have no options) reports disabled.
+            If Not Me.Commands.ContainsKey(datagroup) Then Return False
             'get the commands specific datatype state
             Return Me.Commands(datagroup).Enabled(args)
         End If

@@ -4,6 +4,7 @@ Partial Class Desktop
     Friend WithEvents ResourcesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PrintingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DesktopToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ItemOptionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Help_ContentsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Help_IndexToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Help_SearchToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

@@ -541,10 +541,12 @@ Partial Public Class Desktop
 	End Sub
 
 	Private Sub ButtonBack_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BackToolStripButton.Click, BackToolStripMenuItem.Click
+		Save_CurrentView()
 		RaiseEvent OnBack(Me, EventArgs.Empty)
 	End Sub
 
 	Private Sub ButtonNext_Click(ByVal sender As Object, ByVal e As EventArgs) Handles NextToolStripButton.Click, NextToolStripMenuItem.Click
+		Save_CurrentView()
 		RaiseEvent OnNext(Me, EventArgs.Empty)
 	End Sub
 
@@ -593,6 +595,13 @@ Partial Public Class Desktop
 		_Commands.Item(CommandId_PrintOptions).Execute()
 	End Sub
 
+	''' <summary>
+	''' The options of the item shown, as its data group's "settings" command gives them.
+	''' </summary>
+	Private Sub ItemOptionsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ItemOptionsToolStripMenuItem.Click
+		_Commands.Item(CommandId_Settings).Execute(CurrentItem)
+	End Sub
+
 	Private Sub ToolStripButtonReview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReviewToolStripButton.Click, ReviewToolStripMenuItem.Click
 		_Commands.Item(CommandId_Review).Execute()
 	End Sub
@@ -619,10 +628,12 @@ Partial Public Class Desktop
 
 	Private Sub ToolsToolStripMenuItem_DropDownClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolsToolStripMenuItem.DropDownClosed
 		ThesaurusToolStripMenuItem.Enabled = True
+		ItemOptionsToolStripMenuItem.Enabled = True
 	End Sub
 
 	Private Sub ToolsToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolsToolStripMenuItem.DropDownOpening
 		ThesaurusToolStripMenuItem.Enabled = _Commands.Item(CommandId_Thesaurus).Enabled()
+		ItemOptionsToolStripMenuItem.Enabled = _Commands.Contains(CommandId_Settings) AndAlso _Commands.Item(CommandId_Settings).Enabled(CurrentItem)
 	End Sub
 
 	Private Sub UpgradeToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles UpgradeToolStripMenuItem.Click

@@ -185,14 +185,22 @@ Partial Public Class Desktop
         UpdateTitle()
         DocumentOutline.Document = Document
         AllItems.Document = Document
+        ' The lists of each type are made anew for each document and navigate as All Items does.
+        For Each Outline As OutlineBase In AllItems.Outlines
+            If Outline IsNot AllItems.Everything Then NavigationController.Remove(Outline)
+        Next
         AllItems.Init(Application.Product.GetDefaultRelationships(Document.ContentModel))
         For Each Outline As OutlineBase In AllItems.Outlines
+            If Outline IsNot AllItems.Everything Then NavigationController.Add(Outline)
             RemoveHandler Outline.Properties, AddressOf Outline_Properties
             AddHandler Outline.Properties, AddressOf Outline_Properties
             RemoveHandler Outline.Notes, AddressOf Outline_Notes
             AddHandler Outline.Notes, AddressOf Outline_Notes
         Next
         SetupDocumentCommands(Document)
+        ' Each fact of the plan is looked up once, so a setting step and the page that edits its
+        ' setting share it: what the page writes is what the step keeps.
+        Document.ContentModel.ExpertModel.FactGroups.UseFactCache = True
 
         With Document.ContentModel.Data.SettingGroups
             If .Contains("PlanSettings") AndAlso .Item("PlanSettings").Contains("DocumentType") Then

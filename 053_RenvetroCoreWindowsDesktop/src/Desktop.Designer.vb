@@ -93,6 +93,7 @@ Partial Class Desktop
 		Me.OptionsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
 		Me.PrintingToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
 		Me.DesktopToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+		Me.ItemOptionsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
 		Me.ToolStripSeparator21 = New System.Windows.Forms.ToolStripSeparator
 		Me.SpellcheckToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
 		Me.ThesaurusToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
@@ -733,7 +734,7 @@ Partial Class Desktop
 		'
 		'OptionsToolStripMenuItem
 		'
-		Me.OptionsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PrintingToolStripMenuItem, Me.DesktopToolStripMenuItem})
+		Me.OptionsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PrintingToolStripMenuItem, Me.DesktopToolStripMenuItem, Me.ItemOptionsToolStripMenuItem})
 		Me.OptionsToolStripMenuItem.Name = "OptionsToolStripMenuItem"
 		Me.OptionsToolStripMenuItem.Size = New System.Drawing.Size(180, 22)
 		Me.OptionsToolStripMenuItem.Text = "&Options"
@@ -749,6 +750,11 @@ Partial Class Desktop
 		Me.DesktopToolStripMenuItem.Name = "DesktopToolStripMenuItem"
 		Me.DesktopToolStripMenuItem.Size = New System.Drawing.Size(117, 22)
 		Me.DesktopToolStripMenuItem.Text = "&Desktop"
+		'
+		'ItemOptionsToolStripMenuItem
+		'
+		Me.ItemOptionsToolStripMenuItem.Name = "ItemOptionsToolStripMenuItem"
+		Me.ItemOptionsToolStripMenuItem.Text = "&Item..."
 		'
 		'ToolStripSeparator21
 		'

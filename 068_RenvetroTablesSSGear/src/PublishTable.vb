@@ -32,7 +32,7 @@ Public Class PublishTable
 
 #Region "IDisplayTable"
 
-  Private _view As PublishTableView = PublishTableView.Desktop
+  Private _view As PublishTableView = PublishTableView.PlanBody
   Private _includeFormatting As Boolean = False
 
   ''' <summary>
@@ -130,14 +130,14 @@ Public Class PublishTable
         'Get the column collections
 
         Dim tableColumns As String = Nothing
-        ' Mobile and MobileCurrent append AppYearCols to AppCols, MobileSmall uses AppCols alone,
-        ' and a view without AppCols falls back to PrintCols. A view not listed leaves
-        ' tableColumns Nothing.
+        ' The plan body takes PrintCols; the months-and-years and quarters-and-years appendices
+        ' append AppYearCols to AppCols, months only uses AppCols alone, and an appendix without
+        ' AppCols falls back to PrintCols. A view not listed leaves tableColumns Nothing.
         Select Case TableView
-          Case PublishTableView.Desktop
+          Case PublishTableView.PlanBody
             tableColumns = classicTable.PrintCols
 
-          Case PublishTableView.Mobile
+          Case PublishTableView.AppendixMonthsAndYears
             If (Not classicTable.AppCols Is Nothing AndAlso classicTable.AppCols <> "") Then
               tableColumns = classicTable.AppCols
               If (Not classicTable.AppYearCols Is Nothing AndAlso classicTable.AppYearCols <> "") Then
@@ -147,14 +147,14 @@ Public Class PublishTable
               tableColumns = classicTable.PrintCols
             End If
 
-          Case PublishTableView.MobileSmall
+          Case PublishTableView.AppendixMonthsOnly
             If (Not classicTable.AppCols Is Nothing AndAlso classicTable.AppCols <> "") Then
               tableColumns = classicTable.AppCols
             Else
               tableColumns = classicTable.PrintCols
             End If
 
-          Case PublishTableView.MobileCurrent
+          Case PublishTableView.AppendixQuartersAndYears
             If (Not classicTable.AppCols Is Nothing AndAlso classicTable.AppCols <> "") Then
               tableColumns = classicTable.AppCols
               If (Not classicTable.AppYearCols Is Nothing AndAlso classicTable.AppYearCols <> "") Then
@@ -183,8 +183,8 @@ Public Class PublishTable
           _displayRangeItem = CorrectColumnIsHiddenBugs(_displayRangeItem)
         End If
 
-        ' Only MobileCurrent views of PAV tables copy row instructions and collapse quarters.
-        If TableView = PublishTableView.MobileCurrent AndAlso CType(tableDefinition, ClassicTableDefinition).PAVObject Then
+        ' Only quarters-and-years views of PAV tables copy row instructions and collapse quarters.
+        If TableView = PublishTableView.AppendixQuartersAndYears AndAlso CType(tableDefinition, ClassicTableDefinition).PAVObject Then
           Dim pavClassic As ClassicTableDefinition = CType(tableDefinition, ClassicTableDefinition)
           Try
             _workbook.WorkbookSet.GetLock()

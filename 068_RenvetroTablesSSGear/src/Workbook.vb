@@ -1400,15 +1400,15 @@ Public Class Workbook
     End Function
 
     ''' <summary>
-    ''' Serialized as an Open XML workbook under the lock. The file is written after the lock is
-    ''' released.
+    ''' Serialized under the lock as an Open XML workbook for an .xlsx name, else as Excel 97. The
+    ''' file is written after the lock is released.
     ''' </summary>
     Public Sub SaveTo(fileName As String) Implements IWorkbook.SaveTo
         If InternalWorkbook IsNot Nothing Then
             Dim ms As New MemoryStream
             Try
                 InternalWorkbook.WorkbookSet.GetLock()
-                InternalWorkbook.SaveToStream(ms, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
+                InternalWorkbook.SaveToStream(ms, If(fileName.EndsWith(".xlsx", StringComparison.OrdinalIgnoreCase), SpreadsheetGear.FileFormat.OpenXMLWorkbook, SpreadsheetGear.FileFormat.Excel8))
             Catch
             Finally
                 InternalWorkbook.WorkbookSet.ReleaseLock()

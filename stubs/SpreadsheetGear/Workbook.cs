@@ -213,15 +213,21 @@ namespace SpreadsheetGear
 
         public void Save() { SaveAs(_fullName, IsXls ? FileFormat.Excel8 : FileFormat.OpenXMLWorkbook); }
 
+        /// <summary>An .xls name is written as Excel 97 and an .xlsx name as Open XML, whatever the
+        /// format asked.</summary>
         public void SaveAs(string fileName, FileFormat fileFormat)
         {
+            string ext = Path.GetExtension(fileName).ToLowerInvariant();
+            if (ext == ".xls") fileFormat = FileFormat.Excel8;
+            else if (ext == ".xlsx") fileFormat = FileFormat.OpenXMLWorkbook;
             using (var fs = new FileStream(fileName, FileMode.Create, FileAccess.Write)) SaveToStream(fs, fileFormat);
             _fullName = Path.GetFullPath(fileName);
         }
 
         /// <summary>Formula results are computed and stored first, so other readers see current
-        /// values. The workbook is written in the format it holds: .xls stays Excel 97, .xlsx stays
-        /// Open XML (no conversion between the two).</summary>
+        /// values. The workbook is written in the format asked: Excel8 as Excel 97 (HSSF),
+        /// OpenXMLWorkbook as Open XML (XSSF); a workbook held in the other format is copied into
+        /// it first (CopyAs).</summary>
         public void SaveToStream(Stream stream, FileFormat fileFormat)
         {
             foreach (var s in Sheets)
@@ -229,7 +235,82 @@ namespace SpreadsheetGear
                     foreach (var cell in row.Cells)
                         if (cell.CellType == N.CellType.Formula)
                             try { Ev.EvaluateFormulaCell(cell); } catch { }
-            X.Write(stream, true);
+            (IsXls == (fileFormat == FileFormat.Excel8) ? X : CopyAs(fileFormat == FileFormat.Excel8)).Write(stream, true);
+        }
+
+        /// <summary>The sheets (shown or hidden; cells, formulas, styles, merged cells, row heights,
+        /// column widths, hidden rows and columns) and the defined names copied into a new workbook of the other
+        /// format. A formula the target can't hold keeps its computed value.</summary>
+        private N.IWorkbook CopyAs(bool xls)
+        {
+            N.IWorkbook to = xls ? (N.IWorkbook)new HSSFWorkbook() : new XSSFWorkbook();
+            var styles = new Dictionary<short, N.ICellStyle>();
+            for (int i = 0; i < X.NumberOfSheets; i++)
+            {
+                N.ISheet from = X.GetSheetAt(i), sheet = to.CreateSheet(from.SheetName);
+                to.SetSheetHidden(i, X.IsSheetVeryHidden(i) ? N.SheetState.VeryHidden : X.IsSheetHidden(i) ? N.SheetState.Hidden : N.SheetState.Visible);
+                int lastColumn = 0;
+                foreach (N.IRow row in from)
+                {
+                    var copy = sheet.CreateRow(row.RowNum);
+                    if (row.Height != from.DefaultRowHeight) copy.Height = row.Height;
+                    copy.ZeroHeight = row.ZeroHeight;
+                    lastColumn = Math.Max(lastColumn, row.LastCellNum);
+                    foreach (var cell in row.Cells)
+                    {
+                        var c = copy.CreateCell(cell.ColumnIndex);
+                        c.CellStyle = CopyStyle(to, cell.CellStyle, styles);
+                        var type = cell.CellType == N.CellType.Formula ? cell.CachedFormulaResultType : cell.CellType;
+                        if (type == N.CellType.Numeric) c.SetCellValue(cell.NumericCellValue);
+                        else if (type == N.CellType.String) c.SetCellValue(cell.StringCellValue);
+                        else if (type == N.CellType.Boolean) c.SetCellValue(cell.BooleanCellValue);
+                        if (cell.CellType == N.CellType.Formula) try { c.SetCellFormula(cell.CellFormula); } catch { }
+                    }
+                }
+                for (int col = 0; col <= lastColumn; col++)
+                {
+                    sheet.SetColumnWidth(col, from.GetColumnWidth(col));
+                    sheet.SetColumnHidden(col, from.IsColumnHidden(col));
+                }
+                foreach (var region in from.MergedRegions) sheet.AddMergedRegion(region);
+            }
+            foreach (var name in X.GetAllNames().Where(n => !n.IsFunctionName && n.RefersToFormula != null))
+                try
+                {
+                    var copy = to.CreateName();
+                    copy.NameName = name.NameName;
+                    copy.SheetIndex = name.SheetIndex;
+                    copy.RefersToFormula = name.RefersToFormula;
+                }
+                catch { }
+            return to;
+        }
+
+        private N.ICellStyle CopyStyle(N.IWorkbook to, N.ICellStyle from, Dictionary<short, N.ICellStyle> styles)
+        {
+            if (styles.TryGetValue(from.Index, out var style)) return style;
+            style = styles[from.Index] = to.CreateCellStyle();
+            style.DataFormat = to.CreateDataFormat().GetFormat(from.GetDataFormatString());
+            style.Alignment = from.Alignment;
+            style.VerticalAlignment = from.VerticalAlignment;
+            style.WrapText = from.WrapText;
+            style.Indention = from.Indention;
+            style.IsLocked = from.IsLocked;
+            style.IsHidden = from.IsHidden;
+            style.BorderLeft = from.BorderLeft; style.BorderRight = from.BorderRight;
+            style.BorderTop = from.BorderTop; style.BorderBottom = from.BorderBottom;
+            style.FillPattern = from.FillPattern;
+            style.FillForegroundColor = from.FillForegroundColor;
+            style.FillBackgroundColor = from.FillBackgroundColor;
+            N.IFont f = from.GetFont(X), font = to.CreateFont();
+            font.FontName = f.FontName;
+            font.FontHeight = f.FontHeight;
+            font.IsBold = f.IsBold;
+            font.IsItalic = f.IsItalic;
+            font.Underline = f.Underline;
+            font.Color = f.Color;
+            style.SetFont(font);
+            return style;
         }
 
         // IWorksheets

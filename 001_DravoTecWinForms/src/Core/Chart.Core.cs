@@ -506,8 +506,9 @@ namespace DravoTec.WinForms
 						bmp.Save(stream, ImageFormat.Png);
 					break;
 				case FileFormat.Metafile:
+					// Where there is no metafile encoder (Mono), the picture is written as PNG, as GDI+ does.
 					using (Bitmap bmp = d(null))
-						bmp.Save(stream, ImageFormat.Emf);
+						bmp.Save(stream, Array.Exists(ImageCodecInfo.GetImageEncoders(), c => c.FormatID == ImageFormat.Emf.Guid) ? ImageFormat.Emf : ImageFormat.Png);
 					break;
 				case FileFormat.Xml: {
 					XmlPersistWriter writer = new XmlPersistWriter(stream, CultureInfo.InvariantCulture, PersFlags.Serialize);

@@ -17,12 +17,5 @@ Namespace Sections
         ''' Appendix with rows by quarters and columns by years
         ''' </summary>
         AppendixQuartersAndYears
-        ''' <summary>
-        ''' Views of a published table for the desktop and for the mobile app (068's PublishTable)
-        ''' </summary>
-        Desktop
-        Mobile
-        MobileSmall
-        MobileCurrent
     End Enum
 End Namespace

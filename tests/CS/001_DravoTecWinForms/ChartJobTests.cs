@@ -81,5 +81,20 @@ namespace Renvetro.Tests
                 Assert.NotEqual(chart.BackColor.ToArgb(), seen[1].ToArgb());
             }
         }
+
+        // J10 export to metafile, as the dashboard, Cash Pilot and printing ask for it (Wmf): where
+        // no metafile encoder is had (Mono) the chart still comes out as a picture of its size.
+        [Fact]
+        public void MetafileExportGivesAPicture()
+        {
+            using (Chart chart = ChartFromText())
+            {
+                MemoryStream ms = new MemoryStream();
+                chart.Export(FileFormat.Metafile, ms);
+                ms.Position = 0;
+                using (Image picture = Image.FromStream(ms))
+                    Assert.Equal(new Size(400, 300), picture.Size);
+            }
+        }
     }
 }

@@ -16,7 +16,7 @@ Public Class HelpWindowsTests
     <Fact>
     Public Sub AboutUpgradeAndUpdatesFromTheDesktopsMenus()
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
-        Dim Version As String = Nothing, Serial As String = Nothing, Refused As String = Nothing, StaysOpen As Boolean, Upgraded As Boolean, Checked As String = Nothing
+        Dim Shown As New List(Of Form), Version As String = Nothing, Serial As String = Nothing, Refused As String = Nothing, StaysOpen As Boolean, Upgraded As Boolean, Checked As String = Nothing
         Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
         Dim Upgrade = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.UpgradeWindow)()
         StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
@@ -31,6 +31,7 @@ Public Class HelpWindowsTests
                        Version = About.Controls.Find("LabelVersion", True)(0).Text
                        Serial = About.Controls.Find("TextBoxSerialNumber", True)(0).Text
                        About.Close()
+                       Shown.Add(About)
                        Choose(Desktop(), "UpgradeToolStripMenuItem")
                        Return True
                    End Function,
@@ -50,6 +51,7 @@ Public Class HelpWindowsTests
                    Function()
                        If ActivatorTests.MessageBox() IsNot Nothing Then Return False
                        StaysOpen = Upgrade() IsNot Nothing
+                       Shown.Add(Upgrade())
                        Dim Cancel As Button = Upgrade().Controls.Find("ButtonCancel", True)(0)
                        Upgrade().BeginInvoke(New MethodInvoker(AddressOf Cancel.PerformClick))
                        Return True
@@ -68,6 +70,8 @@ Public Class HelpWindowsTests
                        Return True
                    End Function,
                    AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+        ' Closed dialogs left to the finalizer crash Mono's drawing; dispose them here.
+        Shown.ForEach(Sub(f) f.Dispose())
 
         Assert.Equal("", Serial)
         Assert.Equal("Serial Number Invalid", Refused)

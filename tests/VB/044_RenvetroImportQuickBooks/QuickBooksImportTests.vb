@@ -118,6 +118,29 @@ Public Class QuickBooksImportTests
         Assert.Equal(True, accounting.Value)
     End Sub
 
+    ' J21: on the seed plan, an account that matches no row label gets a new row with its
+    ' figures in the monthly table and its Actual twin: the named ranges grow.
+    <Fact>
+    Public Sub AnAccountWithNoMatchingRowGetsANewRowInTheSeedPlan()
+        Dim seed As String = IO.Path.Combine(IO.Path.GetTempPath(), "Seed-" & Guid.NewGuid().ToString("N") & ".xls")
+        File.Copy(IO.Path.Combine(FenbetixDesktopTests.ResourcesFolder(), "Default.xls"), seed)
+        Environment.SetEnvironmentVariable("QUICKBOOKS_COMPANY_FILE", Company(
+            "<Account name=""Sales"" type=""Income""/><Account name=""Consulting"" type=""Income""/>" &
+            "<Transaction account=""Sales"" date=""2024-01-15"" amount=""1200.00""/><Transaction account=""Consulting"" date=""2024-02-10"" amount=""700.00""/>"))
+        Dim model As New SpreadsheetModel(New XLSDocument(seed))
+        Dim [option] As ImportAccounting_QuickBooks = NewOption(model, New Renvetro.Data.SettingItem("Accounting", False))
+        [option].SalesID = "db_sales_monthly" : [option].COGSID = "db_cogs_monthly" : [option].ExpensesID = "db_expenses_monthly"
+        [option].SalesActualID = "db_sales_monthly_actual" : [option].COGSActualID = "db_cogs_monthly_actual" : [option].ExpensesActualID = "db_expenses_monthly_actual"
+
+        Assert.Equal("", RunWizard([option], "Actuals", 0))
+
+        For Each key As String In {"db_sales_monthly", "db_sales_monthly_actual"}
+            Dim rows As RowCollection = model.CurrentWorkbook.GetRangeItem(key).Rows
+            Assert.Equal({"Sales|1200|0", "Other Sales|0|0", "Consulting|0|700"}, (From r As Row In rows Select String.Join("|", {CStr(r.Cells(0).Value), CStr(r.Cells(2).Value), CStr(r.Cells(3).Value)})).ToArray())
+        Next
+        Assert.Equal("Cost of Sales", CStr(model.CurrentWorkbook.GetRangeItem("db_cogs_monthly_actual").Rows(0).Cells(0).Value))
+    End Sub
+
     ' J21: with no company open in QuickBooks the import stops with QuickBooks' message, writes
     ' nothing and leaves the plan's accounting flag as it was.
     <Fact>

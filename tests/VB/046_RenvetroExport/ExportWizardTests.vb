@@ -61,6 +61,7 @@ Public Class ExportWizardTests
 
         Export(App, "PublishXml", Page(Of DocumentSelection)(Sub(s) s.AllItems = True), Page(Of SelectFile)(Sub(f) f.SelectedFile = Xml))
         Export(App, "Excel", Page(Of SelectFile)(Sub(f) f.SelectedFile = Xls))
+        Export(App, "Excel", Page(Of SelectFile)(Sub(f) f.SelectedFile = Xls & "x"))
         Export(App, "Images", Page(Of ItemOfTypeSelection)(Sub(s) s.AllItems = True), Page(Of SelectFolder)(Sub(f) f.SelectedFolder = Folder))
 
         Dim Published As New System.Xml.XmlDocument
@@ -70,6 +71,12 @@ Public Class ExportWizardTests
             Dim Sheets = Enumerable.Range(0, Book.NumberOfSheets).Select(Function(i) Book.GetSheetName(i)).ToArray()
             Assert.Contains("Sales", Sheets)
             Assert.DoesNotContain("Chart Definitions", Sheets)
+            Assert.IsType(Of NPOI.HSSF.UserModel.HSSFWorkbook)(Book)
+        End Using
+        ' An .xlsx name is written as Open XML, with the sheets' values.
+        Using Book = NPOI.SS.UserModel.WorkbookFactory.Create(Xls & "x")
+            Assert.IsType(Of NPOI.XSSF.UserModel.XSSFWorkbook)(Book)
+            Assert.Equal("Product Sales", Book.GetSheet("Sales").GetRow(1).GetCell(0).StringCellValue)
         End Using
         Using Picture As New System.Drawing.Bitmap(Path.Combine(Folder, "Sales by Year.Png"))
             Assert.True(Picture.Width > 100)
@@ -78,7 +85,7 @@ Public Class ExportWizardTests
     End Sub
 
     ' J19/J20 from the program's start: on the desktop of a new plan, File > Print Preview shows
-    ' the plan, and File > Export writes it as a .docx holding the picture of its chart.
+    ' the plan with its table's cells, and File > Export writes it as a .docx holding the picture of its chart.
     <Fact>
     Public Sub DesktopMenusPreviewAndExportThePlan()
         Dim Docx As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".docx")
@@ -113,6 +120,7 @@ Public Class ExportWizardTests
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
 
         Assert.Contains("Executive Summary", Previewed)
+        Assert.Contains("$50,000", Previewed)
         Using Word = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(Docx, False)
             Assert.Single(Word.MainDocumentPart.ImageParts)
         End Using

@@ -96,7 +96,7 @@ Public Class FenbetixDesktopTests
         Next
     End Sub
 
-    Private Shared Function ResourcesFolder() As String
+    Friend Shared Function ResourcesFolder() As String
         Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         While Not Directory.Exists(Path.Combine(dir.FullName, "007_Renvetro", "src"))
             dir = dir.Parent

@@ -12,7 +12,7 @@ Public Class FenbetixProgramTests
     End Function
 
     ' The Desktop's menu entry with this text, found in any menu or submenu.
-    Private Shared Function MenuItem(ByVal Text As String) As ToolStripMenuItem
+    Friend Shared Function MenuItem(ByVal Text As String) As ToolStripMenuItem
         Dim Items = StartupTests.AllControls(Of MenuStrip)(Desktop()).SelectMany(Function(m) m.Items.OfType(Of ToolStripMenuItem))
         Items = Items.Concat(Items.SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)))
         Return Items.First(Function(i) i.Text.Replace("&", "") = Text)
@@ -41,6 +41,38 @@ Public Class FenbetixProgramTests
 
         Assert.Equal("Main Charts", Title)
         Assert.Equal("Sales by Year", Chart)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
+    ' J14 from the program's start: the main page's "More" link opens Sales plan vs actual, whose
+    ' monthly Actuals chart is drawn from the seed plan's Actual table.
+    <Fact>
+    Public Sub DashboardPlanVsActualShowsTheActualChart()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Title As String = Nothing, Rows As String = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Desktop().BeginInvoke(New MethodInvoker(AddressOf MenuItem("Dashboard...").PerformClick))
+                       Return True
+                   End Function,
+                   Function()
+                       Dim Window = StartupTests.OpenForm(Of DashboardWindow)()
+                       If Window Is Nothing Then Return False
+                       Dim More As Control = Window.Controls.Find("LinkLabel1", True)(0)
+                       More.GetType().GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(More, {New LinkLabelLinkClickedEventArgs(Nothing)})
+                       Dim Page As Dashboard_PAV = StartupTests.AllControls(Of Dashboard_PAV)(Window).Single()
+                       CType(Page.Controls.Find("ComboBox1", True)(0), ComboBox).SelectedIndex = 1
+                       CType(Page.Controls.Find("RadioButtonActual", True)(0), RadioButton).Checked = True
+                       Dim Chart = CType(Page.Controls.Find("ChartDisplay", True)(0), Renvetro.Charts.CFX.Windows.Forms.ChartEditor)
+                       Title = Chart.Title
+                       Rows = String.Join(",", Chart.RangeDataSource.Rows.Cast(Of Renvetro.Tables.Row).Select(Function(r) CStr(r.Cells(0).Value)))
+                       Window.Close()
+                       Return True
+                   End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal("Sales Actual by Month", Title)
+        Assert.Equal("Sales,Other Sales", Rows)
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
@@ -82,7 +114,8 @@ Public Class FenbetixProgramTests
     End Sub
 
     ' J13 from the program's start: Next walks the new plan's table task through its table
-    ' wizard's pages, the introduction, the spreadsheet and the preview of the table.
+    ' wizard's pages, the introduction, the spreadsheet and the preview of the table, then the
+    ' currency and forecast grid steps.
     <Fact>
     Public Sub NextWalksTheTableWizardsPages()
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
@@ -94,12 +127,12 @@ Public Class FenbetixProgramTests
                        Do While NextButton.Enabled
                            NextButton.PerformClick()
                            Pages.Add(Desktop().CurrentView.GetType().Name)
+                           If TypeOf Desktop().CurrentView Is Workspace_Preview Then Previewed = CType(Desktop().CurrentView, Workspace_Preview).TableId
                        Loop
-                       Previewed = CType(Desktop().CurrentView, Workspace_Preview).TableId
                        Return True
                    End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
 
-        Assert.Equal({"TableIntro", "EditorPage", "Workspace_Preview"}, Pages)
+        Assert.Equal({"TableIntro", "EditorPage", "Workspace_Preview", "ChangeCurrency", "Grid"}, Pages.SkipWhile(Function(p) p <> "TableIntro"))
         Assert.Equal("Tables/SalesForecast", Previewed)
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub

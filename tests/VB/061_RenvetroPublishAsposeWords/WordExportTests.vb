@@ -55,8 +55,6 @@ Public Class WordExportTests
         Dim Plan = NewPlan()
         With CType(Plan.ContentModel.Data.DataGroups("Sections")("PlanBody"), Renvetro.Data.Sections.SectionItem)
             .TableDefaultStyle = Renvetro.Data.Sections.PublishTableDefaultStyle.Colorful2
-            ' The view whose columns the seed's table definition lists (its print columns).
-            .TableView = Renvetro.Data.Sections.PublishTableView.Desktop
             .Save()
         End With
         Dim Docx As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".docx")

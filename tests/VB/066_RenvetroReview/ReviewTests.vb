@@ -48,4 +48,29 @@ Public Class ReviewTests
         Assert.Equal("<p><b>Result:</b> Cash stays positive.</p>", After)
     End Sub
 
+    ' J23 from the program's start: Review on a new plan shows the shipped review, failed until
+    ' the plan holds actual results.
+    <Fact>
+    Public Sub ReviewFromItsMenuShowsThePlansReview()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Shown As String = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+            Function()
+                If StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)() Is Nothing Then Return False
+                Dim Item As ToolStripMenuItem = FenbetixProgramTests.MenuItem("Review")
+                Item.Owner.BeginInvoke(New MethodInvoker(AddressOf Item.PerformClick))
+                Return True
+            End Function,
+            Function()
+                Dim Window As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Review")
+                If Window Is Nothing Then Return False
+                Shown = String.Join(" ", StartupTests.AllControls(Of ReviewView)(Window).Select(Function(v) CType(v.Controls.Find("HtmlViewResult", True)(0), Renvetro.HtmlContent.HtmlView).Html))
+                Window.Close()
+                Return True
+            End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal("<p><b>Result:</b> No actual results have been imported yet. Use File &gt; Import or the Dashboard's plan vs actual page.</p>", Shown)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
 End Class

@@ -17,6 +17,7 @@ Namespace Renvetro.Core.Editor
         Private _Controller As EditorController
         Private _HelpTopic As String
         Private _DataItem As Renvetro.Data.IDataItem
+        Private WithEvents _Instructions As Renvetro.Core.Windows.Desktop.Fenbetix.InstructionView
 
         Public Property Controller() As EditorController
             Get
@@ -31,6 +32,30 @@ Namespace Renvetro.Core.Editor
                 End If
             End Set
         End Property
+
+        ''' <summary>
+        ''' The instructions and examples shown above the item's editor.
+        ''' </summary>
+        Public Property Instructions() As Renvetro.Core.Windows.Desktop.Fenbetix.InstructionView
+            Get
+                Return _Instructions
+            End Get
+            Set(ByVal value As Renvetro.Core.Windows.Desktop.Fenbetix.InstructionView)
+                _Instructions = value
+                value.Dock = DockStyle.Top
+                Controls.Add(value)
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' A pasted example is added to the end of the topic's text.
+        ''' </summary>
+        Private Sub Instructions_PasteExample(ByVal sender As Object, ByVal e As Renvetro.Core.Windows.Desktop.Fenbetix.InstructionView.PasteExampleEventArgs) Handles _Instructions.PasteExample
+            With CType(_DataItem, Renvetro.Data.Fenbetix.TextItem)
+                .Text &= e.ExampleContent
+                .Save()
+            End With
+        End Sub
 
         ''' <summary>
         ''' The controller gets the open plan, its workbook for tables and charts, and then the
@@ -53,6 +78,9 @@ Namespace Renvetro.Core.Editor
                 End If
             End If
             _Controller.Item = _DataItem
+            ' The item's own instructions, where it has some, replace those the page was given.
+            Dim Instructions As String = CType(_DataItem, Renvetro.Data.PlanItem).Instructions
+            If _Instructions IsNot Nothing AndAlso Not String.IsNullOrEmpty(Instructions) Then _Instructions.InstructionsContent = New Renvetro.HtmlContent.HtmlContent(Instructions)
         End Sub
 
         ''' <summary>

@@ -1,0 +1,50 @@
+Imports System.Linq
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Microsoft.Win32
+Imports Renvetro.Views.Bpp
+Imports Xunit
+
+<Collection("Wizard windows")>
+Public Class TaskPaneStepsTests
+
+    Private Shared Function Desktop() As Renvetro.Core.Windows.Desktop.Desktop
+        Return StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+    End Function
+
+    Private Shared Function Nodes(ByVal Items As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return Items.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(Nodes(n.Nodes)))
+    End Function
+
+    ' Chooses the task pane's step with this title as its user's click does, and gives its page.
+    Private Shared Function Choose(ByVal Title As String) As Control
+        Dim Tree As TreeView = StartupTests.AllControls(Of Renvetro.Core.Windows.Desktop.TaskWizard)(Desktop()).First().Controls.Find("Treeview1", True).OfType(Of TreeView).First()
+        Dim Node As TreeNode = Nodes(Tree.Nodes).First(Function(n) n.Text = Title)
+        GetType(TreeView).GetMethod("OnBeforeSelect", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Tree, {New TreeViewCancelEventArgs(Node, False, TreeViewAction.ByMouse)})
+        Return CType(Desktop().CurrentView, Control)
+    End Function
+
+    ' J13 from the program's start: on a new plan, the task pane's Currency step changes the
+    ' workbook's currency symbol, and an edit on its Sales Forecast Grid step reaches the table
+    ' once the page is saved, as on closing.
+    <Fact>
+    Public Sub CurrencyAndForecastGridStepsChangeThePlansTable()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Symbols As String() = Nothing, Workbook As Renvetro.Tables.IWorkbook = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       CType(Choose("Currency").Controls.Find("ComboBox1", True)(0), ComboBox).SelectedItem = "€"
+                       Dim Grid As DataGridView = Choose("Sales Forecast Grid").Controls.Find("DataGridView1", True).OfType(Of DataGridView).First()
+                       Grid.Rows(0).Cells(1).Value = "52000"
+                       Workbook = StartupTests.Workbook(Desktop())
+                       Symbols = {Workbook.CurrencySymbol, Workbook.GetRangeItem("PS_currencysymbol").Rows(0).Cells(0).Value}
+                       Return StartupTests.Closes()
+                   End Function, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal({"€", "€"}, Symbols)
+        Assert.Equal(52000.0, CDbl(Workbook.GetRangeItem("db_sales").Rows(1).Cells(1).Value))
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
+End Class

@@ -25,7 +25,7 @@ Public Class TaskPaneStepsTests
     End Function
 
     ' J13 from the program's start: on a new plan, the task pane's Currency step changes the
-    ' workbook's currency symbol, and an edit on its Sales Forecast Grid step reaches the table
+    ' workbook's currency symbol and, on Next, the plan's setting, and an edit on its Sales Forecast Grid step reaches the table
     ' once the page is saved, as on closing.
     <Fact>
     Public Sub CurrencyAndForecastGridStepsChangeThePlansTable()
@@ -35,14 +35,16 @@ Public Class TaskPaneStepsTests
                    Function()
                        If Desktop() Is Nothing Then Return False
                        CType(Choose("Currency").Controls.Find("ComboBox1", True)(0), ComboBox).SelectedItem = "€"
+                       StartupTests.AllControls(Of ToolStrip)(Desktop()).SelectMany(Function(t) t.Items.OfType(Of ToolStripItem)).First(Function(i) i.Name = "NextToolStripButton").PerformClick()
                        Dim Grid As DataGridView = Choose("Sales Forecast Grid").Controls.Find("DataGridView1", True).OfType(Of DataGridView).First()
                        Grid.Rows(0).Cells(1).Value = "52000"
                        Workbook = StartupTests.Workbook(Desktop())
-                       Symbols = {Workbook.CurrencySymbol, Workbook.GetRangeItem("PS_currencysymbol").Rows(0).Cells(0).Value}
+                       Symbols = {Workbook.CurrencySymbol, Workbook.GetRangeItem("PS_currencysymbol").Rows(0).Cells(0).Value,
+                                  CStr(CType(Desktop().DocumentContext.CurrentDocument.ContentModel.Data.SettingGroups("TableSettings")("CurrencySymbol"), Renvetro.Data.SettingItemQualify).Value)}
                        Return StartupTests.Closes()
                    End Function, AddressOf StartupTests.AnswersNo)
 
-        Assert.Equal({"€", "€"}, Symbols)
+        Assert.Equal({"€", "€", "€"}, Symbols)
         Assert.Equal(52000.0, CDbl(Workbook.GetRangeItem("db_sales").Rows(1).Cells(1).Value))
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub

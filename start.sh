@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Starts one of the programs under Mono by name: main, launcher, resources, samples.
-# Build first (./test.sh builds everything). Starts Xvfb where DISPLAY is unset.
+# Build first (./test.sh builds everything). Starts Xvfb where DISPLAY is unset, and the local
+# services stand-in on 127.0.0.1:8731 where nothing answers there; both stop when the program ends.
 set -u
 cd "$(dirname "$0")"
 name=${1:-main}; shift || true
@@ -12,10 +13,17 @@ case "$name" in
   *) echo "usage: $0 main|launcher|resources|samples [arguments]" >&2; exit 2 ;;
 esac
 [ -f "$exe" ] || { echo "$exe is not built (run ./test.sh)" >&2; exit 1; }
+started=()
+trap 'kill ${started[@]} 2>/dev/null' EXIT
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb :98 -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
-  trap "kill $! 2>/dev/null" EXIT
+  started+=($!)
   export DISPLAY=:98
   sleep 1
+fi
+if ! (exec 3<>/dev/tcp/127.0.0.1/8731) 2>/dev/null; then
+  mono stubs/LocalServices/bin/Debug/LocalServices.exe --port 8731 >/dev/null &
+  started+=($!)
+  for i in $(seq 50); do (exec 3<>/dev/tcp/127.0.0.1/8731) 2>/dev/null && break; sleep 0.2; done
 fi
 MONO_IOMAP=all mono "$exe" "$@"

@@ -56,6 +56,7 @@ Public Class Dashboard_PAV
     Public ChartId_YearlyVariance As String
 
     Public Importer As IImporter
+    Public Product As IProduct
     Public ImportKey As String
     Public ChartId_Overview As String
 
@@ -176,10 +177,13 @@ Public Class Dashboard_PAV
 #Region "IImportSource"
 
     Private Sub ButtonImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonImport.Click
-        ' The target document is set before Go so the import writes into this dashboard's
-        ' document.
+        ' The importer is read from the product at the click, once the plan is open, so its
+        ' options bind that plan. The target document is set before Go so the import writes
+        ' into this dashboard's document.
+        Importer = Product.Importer
         Importer.TargetDocument = Document
         Importer.Go(Me, ImportKey, Nothing)
+        RefreshChart()
     End Sub
 
 #End Region

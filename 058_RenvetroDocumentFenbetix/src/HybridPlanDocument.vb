@@ -37,8 +37,10 @@ Public Class HybridPlanDocument
 
     Private Sub ArchiveTo(ByVal pack As Package, ByVal Key As String)
 
-        ' Only an archive's plan data is written under its key. Its workbook is not stored.
+        ' An archive's plan data and its workbook, with the archive's figures, are written
+        ' under its key.
         SaveIt(pack, DataDocument, Key & "\" & Uri_Fenbetix, "application/xml")
+        If Not SpreadsheetDocument Is Nothing Then SaveIt(pack, SpreadsheetDocument, Key & "\" & Uri_Workbook, "application/excel")
 
     End Sub
 

@@ -22,10 +22,10 @@ Public Class PackagedPlanDocument
             Dim PartName As String
             For Each PartName In Pack.Partnames
                 Dim key As String = GetKey(PartName)
-                ' Root parts give an empty key and are skipped. Each part inside a folder is
-                ' read as an archive of that key, and each archive reopens the same file while
+                ' Root parts give an empty key and are skipped. The parts inside a folder are
+                ' read as one archive of that key, and each archive reopens the same file while
                 ' this package is still open for reading.
-                If Not String.IsNullOrEmpty(key) Then
+                If Not String.IsNullOrEmpty(key) AndAlso Not Archives.ContainsKey(key) Then
                     Dim Archive As New PackagedPlanDocument
                     Archive.FromArchive(Filename, key)
                     Archives.Add(key, Archive)
@@ -46,6 +46,7 @@ Public Class PackagedPlanDocument
         If String.IsNullOrEmpty(Filename) Then
             MyBase.SoftStartNew(Filename)
         Else
+            TemplateFilename = Filename
             Dim Pack As Package = Package.Open(Filename, FileAccess.Read)
             Try
                 Dim dataPart As PackagePart = Pack.GetPart(New Uri(Uri_Fenbetix, UriKind.Relative))
@@ -126,11 +127,13 @@ Public Class PackagedPlanDocument
             FenbeTixModel.OpenDocument(dataPart.GetStream)
 
             dataPart = Pack.GetPart(New Uri(Key & "/Workbook.xls", UriKind.Relative))
-            ' The workbook part is optional in an archive. Only its plan data is required.
+            ' The workbook part is optional in an archive. Only its plan data is required. With
+            ' it the archive is set up as an opened plan, so it can be saved again.
             If Not dataPart Is Nothing Then
                 Dim WorkbookStream As New MemoryStream
                 CopyStream(dataPart.GetStream, WorkbookStream)
-                FenbeTixModel.OpenDocument(WorkbookStream)
+                FenbeTixModel.Documents.DocTypes.Add(GetType(Renvetro.Tables.SSGear.XLSDocument))
+                PostInitDocument(FenbeTixModel.OpenDocument(WorkbookStream))
             End If
 
         Finally

@@ -238,9 +238,16 @@ Public Class PlanDocument
         FinishSoftStartNew()
     End Sub
 
+    ''' <summary>
+    ''' The template a new plan is started from, whose workbook FinishSoftStartNew opens; empty
+    ''' for the seed.
+    ''' </summary>
+    Protected TemplateFilename As String
+
     Public Overridable Sub SoftStartNew(ByVal Filename As String) Implements IDocument.SoftStartNew
         ' An empty name loads the "Default.xml" seed; otherwise the named file must already
         ' exist (FileMode.Open).
+        TemplateFilename = Filename
         If String.IsNullOrEmpty(Filename) Then
             SoftStartNew(GetSeedStream("Default.xml"))
         Else
@@ -261,7 +268,11 @@ Public Class PlanDocument
     Public Sub FinishSoftStartNew() Implements IDocument.FinishSoftStartNew
         FenbeTixModel.Documents.DocTypes.Add(GetType(XLSDocument))
 
-        Dim spreadsheetDocument As Data.IDocument = GetDefaultWorkbook()
+        ' A template saved with its table numbers brings its own workbook; otherwise, or when
+        ' it has none, the seed workbook is used.
+        Dim spreadsheetDocument As Data.IDocument = Nothing
+        If Not String.IsNullOrEmpty(TemplateFilename) AndAlso FenbeTixModel.Data.SettingGroups("PlanInfo")("TemplateIncludeTables").Value Then spreadsheetDocument = OpenWorkbook(TemplateFilename)
+        If spreadsheetDocument Is Nothing Then spreadsheetDocument = GetDefaultWorkbook()
 
         RaiseEvent UpdateProgress(Me, New ProgressChangedEventArgs(50, Nothing))
 

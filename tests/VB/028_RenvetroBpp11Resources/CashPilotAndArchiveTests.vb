@@ -120,6 +120,42 @@ Public Class CashPilotAndArchiveTests
         reopened.Close()
     End Sub
 
+    ' Issue 15 item 6: an archive kept in a plan that was saved and opened again is saved as Open
+    ' Archive saves it ("<guid>.temp") and opened by the program from its command line with its
+    ' own figures; the copy is used up.
+    <Fact>
+    Public Sub AnArchiveOpensInTheProgramWithItsFigures()
+        Dim plan As PackagedPlanDocument = NewPlan()
+        With plan.SpreadsheetModel.CurrentWorkbook
+            Dim range As Renvetro.Tables.RangeItem = .GetRangeItem("db_sales")
+            range.Rows(1).Cells(1).Value = 55000.0
+            .SaveRangeItem(range)
+        End With
+        plan.Archive(Now.ToString("s"))
+        Dim file As String = Path.Combine(Path.GetTempPath(), "Archived-" & Guid.NewGuid().ToString("N") & ".bpdx")
+        plan.Save(file)
+        plan.Close()
+        Dim reopened As New PackagedPlanDocument With {.SpreadsheetExtension = "xls"}
+        reopened.Open(file)
+        Dim copy As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".temp")
+        reopened.GetArchive(reopened.GetArchiveKeys().Single()).Save(copy)
+        reopened.Close()
+
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Sales As Object = Nothing
+        StartupTests.RunProgram({copy},
+            Function()
+                Dim Desktop = StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+                If Desktop Is Nothing Then Return False
+                Sales = StartupTests.Workbook(Desktop).GetRangeItem("db_sales").Rows(1).Cells(1).Value
+                Return StartupTests.Closes()
+            End Function, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal(55000.0, CDbl(Sales))
+        Assert.False(IO.File.Exists(copy))
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
     Private Shared Sub Choose(ByVal Desktop As Form, ByVal Text As String)
         Dim Item As ToolStripMenuItem = StartupTests.AllControls(Of MenuStrip)(Desktop).SelectMany(Function(m) m.Items.OfType(Of ToolStripMenuItem)) _
             .SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text.Replace("&", "") = Text)

@@ -76,6 +76,53 @@ Public Class FenbetixProgramTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' Issue 15 item 5 from the program's start: Import on Sales plan vs actual runs the product's
+    ' QuickBooks import ("Actual" choice) into the plan, and the page's monthly Actuals chart is
+    ' drawn again with the imported sales.
+    <Fact>
+    Public Sub DashboardImportBringsQuickBooksActualsIntoItsChart()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Company As String = Path.GetTempFileName()
+        File.WriteAllText(Company, "<QBCompany><Account name=""Sales"" type=""Income""/><Transaction account=""Sales"" date=""" & Now.ToString("yyyy-MM-01") & """ amount=""900.00""/></QBCompany>")
+        Environment.SetEnvironmentVariable("QUICKBOOKS_COMPANY_FILE", Company)
+        Dim Wizard = Function() StartupTests.OpenForm(Of Renvetro.Wizard.WizardForm)()
+        Dim Page As Dashboard_PAV = Nothing, Sales As String = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Desktop().BeginInvoke(New MethodInvoker(AddressOf MenuItem("Dashboard...").PerformClick))
+                       Return True
+                   End Function,
+                   Function()
+                       Dim Window = StartupTests.OpenForm(Of DashboardWindow)()
+                       If Window Is Nothing Then Return False
+                       Dim More As Control = Window.Controls.Find("LinkLabel1", True)(0)
+                       More.GetType().GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(More, {New LinkLabelLinkClickedEventArgs(Nothing)})
+                       Page = StartupTests.AllControls(Of Dashboard_PAV)(Window).Single()
+                       CType(Page.Controls.Find("ComboBox1", True)(0), ComboBox).SelectedIndex = 1
+                       CType(Page.Controls.Find("RadioButtonActual", True)(0), RadioButton).Checked = True
+                       Page.BeginInvoke(New MethodInvoker(AddressOf CType(Page.Controls.Find("ButtonImport", True)(0), Button).PerformClick))
+                       Return True
+                   End Function,
+                   Function() Wizard() IsNot Nothing,
+                   Function()
+                       If Wizard() Is Nothing Then Return True
+                       Dim Chooser As Renvetro.Views.Common.RadioChooser = ActivatorTests.Find(Of Renvetro.Views.Common.RadioChooser)(Wizard())
+                       If Chooser IsNot Nothing Then Chooser.SelectedKey = "Actuals"
+                       ActivatorTests.Click(Wizard(), If(Wizard().Controls.Find("WizardNavigator", True)(0).Controls(0).Controls.OfType(Of Button).Any(Function(b) b.Text = "Finish"), "Finish", "Next >"))
+                       Return False
+                   End Function,
+                   Function()
+                       Dim Chart = CType(Page.Controls.Find("ChartDisplay", True)(0), Renvetro.Charts.CFX.Windows.Forms.ChartEditor)
+                       Sales = String.Join("|", Chart.RangeDataSource.Rows(0).Cells.Cast(Of Renvetro.Tables.Cell).Take(4).Select(Function(c) CStr(c.Value)))
+                       StartupTests.OpenForm(Of DashboardWindow)().Close()
+                       Return True
+                   End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal("Sales||900|0", Sales)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
     ' J16 from the program's start: File > Save As Template asks the template's title and writes
     ' the template among the user's templates.
     <Fact>

@@ -36,8 +36,8 @@ Public Class TemplateProgramTests
             Function()
                 If ActivatorTests.MessageBox() Is Nothing Then Return False
                 ActivatorTests.MessageBox().Close()
-                Return StartupTests.Closes()
-            End Function, AddressOf StartupTests.AnswersNo)
+                Return True
+            End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
         StartupTests.RunProgram({},
             Function()
                 Dim Start = StartupTests.OpenForm(Of Renvetro.Core.Windows.StartDocument)()

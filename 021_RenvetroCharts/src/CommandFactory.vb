@@ -10,7 +10,7 @@ Public MustInherit Class CommandFactory
 	Public MustOverride Function CreateCommand(ByVal commandID As String) As Views.ICommand Implements Views.ICommandFactory.CreateCommand
 
 	''' <summary>
-	''' CreateCommand must handle all five IDs used here, including customProperties, which has
+	''' CreateCommand must handle all six IDs used here, including customProperties, which has
 	''' no toolbar button.
 	''' </summary>
 	Public Function CreateDefaultCollection() As Views.CommandCollection Implements Views.ICommandFactory.CreateDefaultCollection
@@ -20,6 +20,7 @@ Public MustInherit Class CommandFactory
 		commands.Add(CreateCommand("customProperties"))
 		commands.Add(CreateCommand("resetProperties"))
 		commands.Add(CreateCommand("dataGrid"))
+		commands.Add(CreateCommand("legend"))
 		Return commands
 	End Function
 End Class

@@ -39,7 +39,7 @@ Public Class ChartCommand
     Public Function Enabled() As Boolean Implements ICommand.Enabled
         Dim s As Boolean
         Select Case _id
-            Case "defaultFormat", "customFormat", "dataGrid"
+            Case "defaultFormat", "customFormat", "dataGrid", "legend"
                 Return True
             Case "customProperties", "resetProperties"
                 Return _chart.UseCustomFormat
@@ -66,6 +66,9 @@ Public Class ChartCommand
             Case "dataGrid"
                 ' Each call flips the grid, so two calls leave it as it was.
                 _chart.UseDataGrid = Not _chart.UseDataGrid
+            Case "legend"
+                _chart.UseLegend = Not _chart.UseLegend
+                _chart.Chart1.Invalidate(True)
 
         End Select
     End Sub
@@ -190,7 +193,7 @@ Public Class ChartCommand
     End Property
 
     ''' <summary>
-    ''' defaultFormat and customFormat always report opposite states; ids other than these three
+    ''' defaultFormat and customFormat always report opposite states; ids other than these four
     ''' report False.
     ''' </summary>
     Public Function State() As Boolean Implements ICommand.State
@@ -201,6 +204,8 @@ Public Class ChartCommand
                 Return _chart.UseCustomFormat
             Case "dataGrid"
                 Return _chart.UseDataGrid
+            Case "legend"
+                Return _chart.UseLegend
         End Select
         Return False
     End Function

@@ -58,12 +58,14 @@ Partial Public Class Desktop
 
     ''' <summary>
     ''' The component the Edit menu works on: one set here, else the outline holding the focus,
-    ''' else the current view when it is an IView, else the document outline.
+    ''' else the editor of the page shown, else the current view when it is an IView, else the
+    ''' document outline.
     ''' </summary>
     Public Property CurrentComponent As IView Implements IDesktop.CurrentComponent
         Get
             If _CurrentComponent IsNot Nothing Then Return _CurrentComponent
             If DocumentOutline.ContainsFocus OrElse AllItems.ContainsFocus Then Return GetActiveOutline()
+            If GetPage() IsNot Nothing Then Return GetPage().Editor
             If TypeOf _CurrentView Is IView Then Return CType(_CurrentView, IView)
             Return DocumentOutline
         End Get

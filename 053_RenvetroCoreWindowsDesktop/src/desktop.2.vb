@@ -93,6 +93,7 @@ Partial Public Class Desktop
     End Sub
 
     Private Sub SaveView(ByVal View As Object)
+        If TypeOf View Is IPage Then View = CType(View, IPage).Editor
         If TypeOf View Is IEditableView Then
             CType(View, IEditableView).Save()
         End If

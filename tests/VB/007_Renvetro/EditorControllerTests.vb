@@ -129,4 +129,57 @@ Public Class EditorControllerTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' Issue 14 item 1 from the program's start: the table page's context menu hides the chosen
+    ' cell's column, and the chart page's toolbar hides its legend.
+    <Fact>
+    Public Sub TableAndChartPagesRunTheirEditorsMenuAndToolbar()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Hidden As Boolean, Legend As Boolean = True
+        ' The item of the shown page's toolbars or of its editor's context menu that runs Command.
+        Dim Run = Sub(Editor As Control, Command As String) CType(Desktop().CurrentView, Control).Controls.OfType(Of ToolStripPanel).SelectMany(Function(p) p.Controls.OfType(Of ToolStrip)).Concat({Editor.ContextMenuStrip}.OfType(Of ToolStrip)).SelectMany(Function(t) MenuItems(t.Items)).FirstOrDefault(Function(i) Command.Equals(i.Tag))?.PerformClick()
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Dim Table = CType(Page(2, 0), Renvetro.Tables.SSGear.Windows.Forms.TableEditor)
+                       Dim Cell = Table.WorkbookView.ActiveWorksheet.Cells(1, 1)
+                       Table.WorkbookView.RangeSelection = Cell
+                       Run(Table, "columnHide")
+                       Hidden = Cell.EntireColumn.Hidden
+                       Dim Chart = CType(Page(2, 1), Renvetro.Charts.CFX.Windows.Forms.ChartEditor)
+                       Run(Chart, "legend")
+                       Legend = Chart.UseLegend
+                       Return StartupTests.Closes()
+                   End Function, AddressOf StartupTests.AnswersNo)
+
+        Assert.True(Hidden)
+        Assert.False(Legend)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
+    ' Issue 14 item 2 from the program's start: with the table page shown and its grid focused,
+    ' Edit, Cut clears the chosen cell, so the total drops, and Edit, Undo brings it back.
+    <Fact>
+    Public Sub EditMenuCutsAndUndoesInTheTablePage()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Cut As Object = Nothing, Undone As Object = Nothing
+        Dim Edit = Function(Name As String) StartupTests.AllControls(Of ToolStrip)(Desktop()).SelectMany(Function(m) MenuItems(m.Items)).First(Function(i) i.Name = Name)
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Dim Table = CType(Page(2, 0), Renvetro.Tables.SSGear.Windows.Forms.TableEditor)
+                       Dim Range = StartupTests.Workbook(Desktop()).GetRangeItem("db_sales")
+                       Table.WorkbookView.RangeSelection = Table.WorkbookView.ActiveWorksheet.Cells(Range.StartRow + 2, Range.StartColumn + 1)
+                       Table.WorkbookView.Focus()
+                       Edit("CutToolStripMenuItem").PerformClick()
+                       Cut = StartupTests.Workbook(Desktop()).GetRangeItem("db_sales").Rows(3).Cells(1).Value
+                       Edit("UndoToolStripMenuItem").PerformClick()
+                       Undone = StartupTests.Workbook(Desktop()).GetRangeItem("db_sales").Rows(3).Cells(1).Value
+                       Return StartupTests.Closes()
+                   End Function, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal(50000.0, CDbl(Cut))
+        Assert.Equal(70000.0, CDbl(Undone))
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
 End Class

@@ -9,7 +9,7 @@ Namespace Windows.Forms
 		Inherits Editor.Windows.Forms.ContextMenuFactoryBase
 
 		''' <summary>
-		''' Only the name is set and no items are added. Callers can find this menu by
+		''' The chart's commands, each item's Tag its command ID. Callers can find this menu by
 		''' "ChartEditorContextMenu".
 		''' </summary>
 		Public Function CreateChartEditorContextMenu() As ContextMenuStrip
@@ -18,6 +18,13 @@ Namespace Windows.Forms
 			Try
 				With contextMenuStrip
 					.Name = "ChartEditorContextMenu"
+					.Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("Legend", "legend", "Legend", "Legend"))
+					.Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("DataGrid", "dataGrid", "Data Grid", My.Resources.ResourcesChartEditor.DataGrid, "Data Grid"))
+					.Items.Add(New ToolStripSeparator)
+					.Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("DefaultFormat", "defaultFormat", "Default Format", "Default Format"))
+					.Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("CustomFormat", "customFormat", "Custom Format", "Custom Format"))
+					.Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("CustomProperties", "customProperties", "Properties...", "Custom Chart Properties"))
+					.Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("ResetProperties", "resetProperties", "Reset", "Reset Custom Chart Properties"))
 				End With
 
 			Catch e As Exception

@@ -62,8 +62,9 @@ Namespace Windows.Forms
 				toolstrip = _existingToolstripFormat
 			End If
 
-			' The keys dataGrid, defaultFormat, customFormat and resetProperties match command IDs
+			' The keys legend, dataGrid, defaultFormat, customFormat and resetProperties match command IDs
 			' built by CommandFactory.CreateDefaultCollection.
+			toolstrip.Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripButton)("Legend", "legend", "Legend", "Legend"))
 			toolstrip.Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripButton)("dataGrid", "dataGrid", My.Resources.ResourcesChartEditor.DataGrid, "Data Grid"))
 			toolstrip.Items.Add(New ToolStripSeparator)
 			toolstrip.Items.Add(ToolstripMenuItemFactory.CreateToolStripRadioButtonMenuItem("DefaultFormat", "defaultFormat", "   Default Format", "Default Format"))

@@ -53,6 +53,18 @@ Namespace Windows.Forms
                     .Items.Add(New ToolStripSeparator)
                     .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("insertRows", "insertRows", "Insert Rows", "Insert Rows"))
                     .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("deleteRows", "deleteRows", "Delete Rows", "Delete Rows"))
+                    .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("insertColumns", "insertColumns", "Insert Columns", "Insert Columns"))
+                    .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("deleteColumns", "deleteColumns", "Delete Columns", "Delete Columns"))
+                    .Items.Add(New ToolStripSeparator)
+                    .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("rowHide", "rowHide", "Hide Rows", "Hide Rows"))
+                    .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("rowUnhide", "rowUnhide", "Unhide Rows", "Unhide Rows"))
+                    .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("columnHide", "columnHide", "Hide Columns", "Hide Columns"))
+                    .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("columnUnhide", "columnUnhide", "Unhide Columns", "Unhide Columns"))
+                    .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("columnWidth", "columnWidth", "Column Width...", "Column Width"))
+                    .Items.Add(New ToolStripSeparator)
+                    .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("setPrintArea", "setPrintArea", "Set Print Area", "Set Print Area"))
+                    .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("showPrintArea", "showPrintArea", "Show Print Area", "Show Print Area"))
+                    .Items.Add(ToolstripMenuItemFactory.CreateToolStripItem(Of ToolStripMenuItem)("clearPrintArea", "clearPrintArea", "Clear Print Area", "Clear Print Area"))
                 End With
             Catch ex As Exception
             End Try

@@ -29,9 +29,36 @@ Namespace Renvetro.Core.Editor
                 If View IsNot Nothing Then
                     View.Dock = DockStyle.Fill
                     Controls.Add(View)
+                    JoinToolStrips(View)
                 End If
             End Set
         End Property
+
+        ''' <summary>
+        ''' The editor's toolbars, above it, and its context menu, from its part's factories, as the
+        ''' notes editor has them: their buttons and items run the controller's commands.
+        ''' </summary>
+        Private Sub JoinToolStrips(ByVal View As Control)
+            Dim Factory As Renvetro.Editor.IToolStripFactory, MenuFactory As Renvetro.Editor.IContextMenuFactory
+            If TypeOf _Controller Is Text.TextEditorController Then
+                Factory = New Global.ValnoLix.Windows.Forms.ToolStripFactory : MenuFactory = New Global.ValnoLix.Windows.Forms.ContextMenuFactory
+            ElseIf TypeOf _Controller Is Tables.TableEditorController Then
+                Factory = New Renvetro.Tables.Windows.Forms.ToolStripFactory : MenuFactory = New Renvetro.Tables.Windows.Forms.ContextMenuFactory
+            ElseIf TypeOf _Controller Is Charts.ChartEditorController Then
+                Factory = New Renvetro.Charts.Windows.Forms.ToolstripFactory : MenuFactory = New Renvetro.Charts.Windows.Forms.ContextMenuFactory
+            Else
+                Return
+            End If
+            Dim ToolStrips As List(Of ToolStrip) = Factory.GetDefaultToolStrips(), Menus As List(Of ContextMenuStrip) = MenuFactory.GetDefaultContextMenus()
+            View.ContextMenuStrip = Menus(0)
+            Dim Panel As New ToolStripPanel With {.Dock = DockStyle.Top}
+            For Each Strip As ToolStrip In ToolStrips
+                Panel.Controls.Add(Strip)
+            Next
+            Controls.Add(Panel)
+            _Controller.ToolStripController = New Renvetro.Editor.Windows.Forms.ToolStripController(_Controller.Commands, ToolStrips, Menus)
+            AddHandler _Controller.EditorView.SelectionChange, AddressOf _Controller.ToolStripController.NotifySelectionChange
+        End Sub
 
         ''' <summary>
         ''' The instructions and examples shown above the item's editor.

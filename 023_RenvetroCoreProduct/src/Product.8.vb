@@ -113,6 +113,14 @@ Partial Public Class Product
 		Try
 			Return GetObject(Of Object)(Resource, Path)
 		Catch ex As Renvetro.Resources.ResourceNotFoundException
+			' An item the user added (its ID a new GUID) has no view of its own: it gets the view of
+			' its data group, e.g. "Topics" for "Topics/3F25...", where <ItemKey /> stands for its key.
+			If Lengths.Length = 1 AndAlso Key.Contains("/") Then
+				Try
+					Return GetObject(Of Object)(Resource, "/Views/View[@Key='" & Split(Key, "/")(0) & "']/*", New Hashtable From {{"ItemKey", Key}})
+				Catch ex2 As Renvetro.Resources.ResourceNotFoundException
+				End Try
+			End If
 			' A missing resource becomes a ViewNotFoundException that carries the whole key.
 			' Deserialization errors pass through as ApplicationException.
 			Throw New ViewNotFoundException(Key, ex)

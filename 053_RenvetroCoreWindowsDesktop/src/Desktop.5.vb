@@ -156,6 +156,15 @@ Partial Public Class Desktop
         LoadDocument()
     End Sub
 
+    ''' <summary>
+    ''' The page shown leaves, keeping its edits, while its plan is still open; the next page
+    ''' shown has no page to unload.
+    ''' </summary>
+    Private Sub _DocumentContext_OnClose(ByVal sender As Object, ByVal e As EventArgs) Handles _DocumentContext.OnClose
+        If GetPage() IsNot Nothing Then GetPage().UnLoad()
+        _CurrentView = Nothing
+    End Sub
+
     Private Sub _DocumentContext_AfterCreate(ByVal sender As Object, ByVal e As EventArgs) Handles _DocumentContext.AfterCreate
         WizardController.GoNext()
     End Sub

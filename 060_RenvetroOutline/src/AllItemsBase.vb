@@ -354,14 +354,17 @@ Public MustInherit Class AllItemsBase
 
     ''' <summary>
     ''' Takes a sender so it can handle the outline nodes' BeginUpdate and EndUpdate events. Each
-    ''' call must be paired with EndUpdate.
+    ''' call must be paired with EndUpdate. While the nodes are rebuilt, the selection the tree
+    ''' moves by itself off a removed node is no choice of the user's and navigates nowhere.
     ''' </summary>
     Protected Sub BeginUpdate(ByVal sender As Object)
         Me.TreeView.BeginUpdate()
+        IgnoreSelection = True
     End Sub
 
     Protected Sub EndUpdate(ByVal sender As Object)
         Me.TreeView.EndUpdate()
+        IgnoreSelection = False
     End Sub
 
 #End Region

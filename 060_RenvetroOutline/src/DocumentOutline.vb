@@ -708,14 +708,17 @@ Public Class DocumentOutline
 
     ''' <summary>
     ''' The outline node collection's BeginUpdate and EndUpdate suspend and resume tree
-    ''' painting. They must stay paired, or the tree stays frozen.
+    ''' painting. They must stay paired, or the tree stays frozen. While the nodes are rebuilt,
+    ''' the selection the tree moves by itself off a removed node navigates nowhere.
     ''' </summary>
     Private Sub BeginUpdate(ByVal sender As Object) Handles OutlineNodes.BeginUpdate
         TreeView.BeginUpdate()
+        IgnoreSelection = True
     End Sub
 
     Private Sub EndUpdate(ByVal sender As Object) Handles OutlineNodes.EndUpdate
         TreeView.EndUpdate()
+        IgnoreSelection = False
     End Sub
 
     ''' <summary>

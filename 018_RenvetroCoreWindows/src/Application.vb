@@ -313,6 +313,8 @@ Public Class Application
         If Product.Activator.Go(Nothing) Then
             CdiLogger = CdiHelper.StartSession(Product.Version)
             CdiLogger.AddEntry("Start")
+            ' The help pages visited are logged in this session too.
+            If TypeOf Product.HelpSystem Is Renvetro.WebHelp.HelpWindowController Then CType(Product.HelpSystem, Renvetro.WebHelp.HelpWindowController).CdiLogger = CdiLogger
 
             Desktop = CreateDesktopPointer(Me)
             Desktop.UserSettings = Me.UserSettings

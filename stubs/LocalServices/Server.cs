@@ -4,6 +4,7 @@
 // Usage: mono LocalServices.exe [--port 8731] [--data DIR] [--files DIR]
 //   --data  where it keeps what it is sent (usage sessions, accounts, uploaded plans, registrations)
 //   --files what it offers: files/updates/<ProductId>/<Version>/<file>, files/samples/<EditionId>/...
+//           (default: LocalServicesFiles beside this program, which ships two samples and redirects.txt)
 using System;
 using System.IO;
 using System.Linq;
@@ -137,7 +138,7 @@ namespace LocalServices
         static int Main(string[] args)
         {
             int port = 8731;
-            string data = "LocalServicesData", files = "LocalServicesFiles";
+            string data = "LocalServicesData", files = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LocalServicesFiles");
             for (int i = 0; i < args.Length; i += 2)
             {
                 string value = i + 1 < args.Length ? args[i + 1] : null;

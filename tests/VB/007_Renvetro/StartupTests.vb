@@ -208,7 +208,7 @@ Public Class StartupTests
     End Sub
 
 
-    Private Shared Function MenuItem(ByVal Desktop As Form, ByVal Text As String) As ToolStripMenuItem
+    Friend Shared Function MenuItem(ByVal Desktop As Form, ByVal Text As String) As ToolStripMenuItem
         Return AllControls(Of ToolStrip)(Desktop).SelectMany(Function(m) m.Items.OfType(Of ToolStripMenuItem)).SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text.Replace("&", "") = Text)
     End Function
 

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Linq
+Imports System.Reflection
 Imports System.Text
 Imports System.Windows.Forms
 Imports Renvetro.VentureCapitalBrowser
@@ -51,6 +52,26 @@ Public Class FormMainTests
             SelectText(Combo(form, "ComboBoxFundingStage"), "Seed")
             Assert.Equal("Alpha,Gamma", Shown(form))
         End Using
+    End Sub
+
+    ' I17.4: the example program (027 example) opens FormMain on the database named on its command line.
+    <Fact>
+    Public Sub ExampleProgramOpensTheDatabaseOnItsCommandLine()
+        Dim File As String = Path.GetTempFileName()
+        IO.File.WriteAllText(File, Database)
+        Dim Listed As String = Nothing
+        Using ActivatorTests.Script(
+            Function()
+                Dim Form As FormMain = Application.OpenForms.OfType(Of FormMain).FirstOrDefault(Function(f) f.Visible)
+                If Form Is Nothing Then Return False
+                Listed = Shown(Form)
+                Form.Close()
+                Return True
+            End Function)
+            Assembly.Load("Renvetro.VentureCapitalBrowser.Example").GetType("Renvetro.VentureCapitalBrowser.Example.Startup").GetMethod("Main").Invoke(Nothing, {New String() {File}})
+        End Using
+        Assert.Equal("Alpha,Beta,Gamma", Listed)
+        IO.File.Delete(File)
     End Sub
 
 End Class

@@ -1,5 +1,6 @@
 #!/usr/bin/env bash
-# Starts one of the programs under Mono by name: main, launcher, resources, samples.
+# Starts one of the programs under Mono by name: main, launcher, resources, samples,
+# funders.
 # Build first (./test.sh builds everything). Starts Xvfb where DISPLAY is unset, and the local
 # services stand-in on 127.0.0.1:8731 where nothing answers there; both stop when the program ends.
 set -u
@@ -10,7 +11,8 @@ case "$name" in
   launcher)  exe=014_RenvetroLauncher/src/bin/Debug/Renvetro.Launcher.exe ;;
   resources) exe=002_RenvetroBppenu11AppResources/src/bin/Debug/Renvetro.Bppenu11.AppResources.exe ;;
   samples)   exe=029_RenvetroBppenu11SampleBrowser/src/bin/Debug/Renvetro.Bppenu11.SampleBrowser.exe ;;
-  *) echo "usage: $0 main|launcher|resources|samples [arguments]" >&2; exit 2 ;;
+  funders)   exe=027_RenvetroVentureCapitalBrowser/example/bin/Debug/Renvetro.VentureCapitalBrowser.Example.exe ;;
+  *) echo "usage: $0 main|launcher|resources|samples|funders [arguments]" >&2; exit 2 ;;
 esac
 [ -f "$exe" ] || { echo "$exe is not built (run ./test.sh)" >&2; exit 1; }
 started=()
@@ -22,7 +24,7 @@ if [ -z "${DISPLAY:-}" ]; then
   sleep 1
 fi
 if ! (exec 3<>/dev/tcp/127.0.0.1/8731) 2>/dev/null; then
-  mono stubs/LocalServices/bin/Debug/LocalServices.exe --port 8731 >/dev/null &
+  mono stubs/LocalServices/bin/Debug/LocalServices.exe --port 8731 --data "$HOME/.LocalServicesData" >/dev/null &
   started+=($!)
   for i in $(seq 50); do (exec 3<>/dev/tcp/127.0.0.1/8731) 2>/dev/null && break; sleep 0.2; done
 fi

@@ -70,6 +70,9 @@ Public Class SectionDialog
         For Each section As SectionItem In Sections
             list.Add(section)
         Next
+        ' The pages edit these same sections: a list reset on each edit would move the strip to
+        ' another section (or none) and the pages' next writes would land there.
+        list.RaiseListChangedEvents = False
         Dim strip As ToolStrip = New ToolStripFactory().GetDefaultToolStrips(list, "Section:", "Title", "ID")(0)
         NavigationComboBox = strip.Items.OfType(Of ToolStripComboBox).First
         strip.Dock = DockStyle.Top

@@ -83,4 +83,38 @@ Public Class SectionDialogTests
         End Try
     End Sub
 
+    ' I15 item 2: an edit on one section, kept through a change of page, stays on that section
+    ' (the strip still shows it) when another section is picked from the strip.
+    <Fact>
+    Public Sub EachSectionKeepsItsOwnEdits()
+        Dim path As String = IO.Path.GetTempFileName()
+        Try
+            File.WriteAllText(path, PlanXml.Replace("<SectionItem ID=""PlanBody"">", "<SectionItem ID=""Introduction""><Title>Introduction</Title></SectionItem><SectionItem ID=""PlanBody"">"))
+            Dim model As New FenbeTixModel
+            model.OpenDocument(path)
+            Dim command As New SectionsCommand(model)
+            Dim shown As String = Nothing
+            WhenShown(Sub(dialog)
+                          Dim strip As ToolStripComboBox = Find(Of ToolStrip)(dialog).Items.OfType(Of ToolStripComboBox).First()
+                          Dim numbering As CheckBox = CType(dialog.Controls.Find("uxItemNumbering", True)(0), CheckBox)
+                          numbering.Focus()
+                          numbering.Checked = False
+                          Find(Of TabControl)(dialog).SelectedIndex = 1
+                          shown = strip.Text
+                          strip.SelectedIndex = 0
+                          dialog.DialogResult = DialogResult.OK
+                      End Sub)
+            command.Execute(command.Sections.Item("PlanBody"))
+            model.Save()
+
+            Dim reopened As New FenbeTixModel
+            reopened.OpenDocument(path)
+            Dim saved = Function(id As String) CType(reopened.Data.DataGroups("Sections")(id), SectionItem).Numbering.Visible
+            Assert.Equal("Plan Body", shown)
+            Assert.Equal({False, True}, {saved("PlanBody"), saved("Introduction")})
+        Finally
+            File.Delete(path)
+        End Try
+    End Sub
+
 End Class

@@ -131,8 +131,9 @@ Public Partial Class GridBase
                 If Cell IsNot Nothing Then
 
                     Dim NewCellValue As Object = Cell.Value
-                    ' A cell left as Nothing does not trigger a save here.
-                    If NewCellValue IsNot Nothing AndAlso Not NewCellValue.Equals(CellValueCache) Then SaveRangeItem()
+                    ' A cell left as Nothing does not trigger a save here. The save rebinds the grid, so
+                    ' it waits until the grid's EndEdit, still running, is done with the current cell.
+                    If NewCellValue IsNot Nothing AndAlso Not NewCellValue.Equals(CellValueCache) Then BeginInvoke(New MethodInvoker(AddressOf SaveRangeItem))
 
                 End If
 

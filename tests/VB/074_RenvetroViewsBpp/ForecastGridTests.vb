@@ -31,6 +31,7 @@ Public Class ForecastGridTests
             View.BeginEdit(True)
             View.EditingControl.Text = "250"
             View.EndEdit()
+            Application.DoEvents()
             Assert.Equal("250", Table.Rows(1).Column004)
             Assert.Equal(New UpdateDataItemAction() {UpdateDataItemAction.AddToCache, UpdateDataItemAction.SaveOptimized}, Saves.ToArray())
 

@@ -49,4 +49,29 @@ Public Class TaskPaneStepsTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' I15 item 3: a value typed into the Sales Forecast Grid step and committed with Return
+    ' reaches the workbook, and the program goes on.
+    <Fact>
+    Public Sub ForecastGridEditCommittedWithReturnReachesTheWorkbook()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Grid As DataGridView = Nothing, Sales As Object = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Grid = Choose("Sales Forecast Grid").Controls.Find("DataGridView1", True).OfType(Of DataGridView).First()
+                       Grid.CurrentCell = Grid.Rows(0).Cells(1)
+                       Grid.BeginEdit(True)
+                       Grid.EditingControl.Text = "52000"
+                       GetType(Control).GetMethod("ProcessDialogKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Grid.EditingControl, {Keys.Return})
+                       Return True
+                   End Function,
+                   Function()
+                       Sales = StartupTests.Workbook(Desktop()).GetRangeItem("db_sales").Rows(1).Cells(1).Value
+                       Return StartupTests.Closes()
+                   End Function, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal(52000.0, CDbl(Sales))
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
 End Class

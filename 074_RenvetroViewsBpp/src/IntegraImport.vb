@@ -33,6 +33,8 @@ Public Class IntegraImport : Inherits System.Windows.Forms.UserControl
 
 
     Public Sub Init() Implements Xamlish.IHydratable.Init
+        ' Without industries given, the search lists the product's own, as IndustryReports.xml holds them.
+        If Industries Is Nothing Then Industries = ResourceFactory.GetObject(Of Industries)("IndustryReports.xml", "/IndustryReports/Industries")
         ' A search value that is already set reruns the search. Without one, the profile shows the
         ' plan against the empty industry range.
         If Not String.IsNullOrEmpty(SearchValue) Then

@@ -74,4 +74,39 @@ Public Class TaskPaneStepsTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' I15 item 4: the task pane's Industry Profile step: the industry picked shows its figures
+    ' beside the plan's ratios from the workbook, and Import writes them into the plan's workbook.
+    <Fact>
+    Public Sub IndustryProfileStepComparesAndImportsTheIndustry()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Page As Control = Nothing, Shown As Decimal() = Nothing, Imported As Object = Nothing
+        Dim Line = Function(Name As String) CType(Page.Controls.Find(Name, True)(0), IntegraImport_Line)
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Page = Choose("Industry Profile")
+                       Page.Controls.Find("SearchTextBox", True)(0).Text = "bakeries"
+                       CType(Page.Controls.Find("SearchButton", True)(0), Button).PerformClick()
+                       CType(Page.Controls.Find("SearchListBox", True)(0), ListBox).SelectedIndex = 0
+                       Desktop().BeginInvoke(New MethodInvoker(AddressOf CType(Page.Controls.Find("ImportButton", True)(0), Button).PerformClick))
+                       Return True
+                   End Function,
+                   Function()
+                       Dim Box As Form = ActivatorTests.MessageBox()
+                       If Box Is Nothing Then Return False
+                       Box.Close()
+                       Return True
+                   End Function,
+                   Function()
+                       If ActivatorTests.MessageBox() IsNot Nothing Then Return False
+                       Shown = {Line("SalesGrowth").Planned, Line("GrossMargin").Industry}
+                       Imported = StartupTests.Workbook(Desktop()).GetRangeItem("db_industry").Rows(17).Cells(0).Value
+                       Return StartupTests.Closes()
+                   End Function, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal({30D, 52.4D}, Shown)
+        Assert.Equal(52.4, CDbl(Imported))
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
 End Class

@@ -115,7 +115,7 @@ Public Class FenbetixProgramTests
 
     ' J13 from the program's start: Next walks the new plan's table task through its table
     ' wizard's pages, the introduction, the spreadsheet and the preview of the table, then the
-    ' currency and forecast grid steps.
+    ' currency, forecast grid and industry profile steps.
     <Fact>
     Public Sub NextWalksTheTableWizardsPages()
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
@@ -132,7 +132,7 @@ Public Class FenbetixProgramTests
                        Return True
                    End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
 
-        Assert.Equal({"TableIntro", "EditorPage", "Workspace_Preview", "ChangeCurrency", "Grid"}, Pages.SkipWhile(Function(p) p <> "TableIntro"))
+        Assert.Equal({"TableIntro", "EditorPage", "Workspace_Preview", "ChangeCurrency", "Grid", "IntegraImport"}, Pages.SkipWhile(Function(p) p <> "TableIntro"))
         Assert.Equal("Tables/SalesForecast", Previewed)
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub

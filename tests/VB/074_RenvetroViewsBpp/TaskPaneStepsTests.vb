@@ -49,4 +49,64 @@ Public Class TaskPaneStepsTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' I15 item 3: a value typed into the Sales Forecast Grid step and committed with Return
+    ' reaches the workbook, and the program goes on.
+    <Fact>
+    Public Sub ForecastGridEditCommittedWithReturnReachesTheWorkbook()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Grid As DataGridView = Nothing, Sales As Object = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Grid = Choose("Sales Forecast Grid").Controls.Find("DataGridView1", True).OfType(Of DataGridView).First()
+                       Grid.CurrentCell = Grid.Rows(0).Cells(1)
+                       Grid.BeginEdit(True)
+                       Grid.EditingControl.Text = "52000"
+                       GetType(Control).GetMethod("ProcessDialogKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Grid.EditingControl, {Keys.Return})
+                       Return True
+                   End Function,
+                   Function()
+                       Sales = StartupTests.Workbook(Desktop()).GetRangeItem("db_sales").Rows(1).Cells(1).Value
+                       Return StartupTests.Closes()
+                   End Function, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal(52000.0, CDbl(Sales))
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
+    ' I15 item 4: the task pane's Industry Profile step: the industry picked shows its figures
+    ' beside the plan's ratios from the workbook, and Import writes them into the plan's workbook.
+    <Fact>
+    Public Sub IndustryProfileStepComparesAndImportsTheIndustry()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Page As Control = Nothing, Shown As Decimal() = Nothing, Imported As Object = Nothing
+        Dim Line = Function(Name As String) CType(Page.Controls.Find(Name, True)(0), IntegraImport_Line)
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Page = Choose("Industry Profile")
+                       Page.Controls.Find("SearchTextBox", True)(0).Text = "bakeries"
+                       CType(Page.Controls.Find("SearchButton", True)(0), Button).PerformClick()
+                       CType(Page.Controls.Find("SearchListBox", True)(0), ListBox).SelectedIndex = 0
+                       Desktop().BeginInvoke(New MethodInvoker(AddressOf CType(Page.Controls.Find("ImportButton", True)(0), Button).PerformClick))
+                       Return True
+                   End Function,
+                   Function()
+                       Dim Box As Form = ActivatorTests.MessageBox()
+                       If Box Is Nothing Then Return False
+                       Box.Close()
+                       Return True
+                   End Function,
+                   Function()
+                       If ActivatorTests.MessageBox() IsNot Nothing Then Return False
+                       Shown = {Line("SalesGrowth").Planned, Line("GrossMargin").Industry}
+                       Imported = StartupTests.Workbook(Desktop()).GetRangeItem("db_industry").Rows(17).Cells(0).Value
+                       Return StartupTests.Closes()
+                   End Function, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal({30D, 52.4D}, Shown)
+        Assert.Equal(52.4, CDbl(Imported))
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
 End Class

@@ -417,6 +417,7 @@ Public Class Application
         My.Settings.CdiEnabled = window.CdiEnabled
         My.Settings.UpdateEnabled = window.UpdateEnabled
         My.Settings.Save()
+        window.Dispose()
     End Sub
     Private Sub SendCdiLogs(ByVal sender As Object, ByVal e As EventArgs)
         CdiHelper.SendSessions()
@@ -784,6 +785,7 @@ Public Class Application
         AboutBox.Version = Product.Version
         AboutBox.SerialNumber = Product.SerialNumber
         AboutBox.ShowDialog(Desktop)
+        AboutBox.Dispose()
     End Sub
 
     Public Sub Upgrade()
@@ -797,6 +799,7 @@ Public Class Application
     Public Sub DesktopOptions()
         Dim Window As New DesktopOptions(UserSettings)
         Window.ShowDialog(Desktop)
+        Window.Dispose()
     End Sub
 
     Public Sub Reports()

@@ -56,6 +56,7 @@ Public Class UpgradeWindow
         Me.SerialHelper = SerialHelper
 
         Dim result As DialogResult = ShowDialog()
+        Dispose()
         Return result = System.Windows.Forms.DialogResult.OK
     End Function
 

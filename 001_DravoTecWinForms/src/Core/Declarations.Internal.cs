@@ -390,7 +390,33 @@ namespace DravoTec.WinForms.Internal
 		public static void ApplyResources(object rtTable, DevStudioPromptDialog p1) { }
 		public static RadioButton CreateRadioButton(object rtTable, string p1) { return default(RadioButton); }
 		public static Button CreateButton(object rtTable, string p1) { return default(Button); }
-		public static bool ShowPropertiesDialog(object chartHost, Chart p1, IUIObject p2, int pageNumber, object p4) { return default(bool); }
+		/// <summary>
+		/// A plain stand-in for the vendor's properties dialog, which is not shipped: grids on the
+		/// parts a chart's custom format keeps (its series, axes and legend), opened on the part
+		/// asked for. The chart draws each change and reports them as the user's on OK.
+		/// </summary>
+		public static bool ShowPropertiesDialog(object chartHost, Chart p1, IUIObject p2, int pageNumber, object p4)
+		{
+			object[] parts = { p1.AllSeries, p1.AxisX, p1.AxisY, p1.LegendBox };
+			string[] names = { "Series", "X Axis", "Y Axis", "Legend" };
+			using (Form form = new Form { Text = "Chart Properties", Size = new Size(420, 520), StartPosition = FormStartPosition.CenterParent }) {
+				TabControl tabs = new TabControl { Dock = DockStyle.Fill };
+				for (int i = 0; i < parts.Length; i++) {
+					PropertyGrid grid = new PropertyGrid { Dock = DockStyle.Fill, SelectedObject = parts[i] };
+					grid.PropertyValueChanged += delegate { p1.Invalidate(true); };
+					tabs.TabPages.Add(new TabPage(names[i]));
+					tabs.TabPages[i].Controls.Add(grid);
+				}
+				tabs.SelectedIndex = Math.Max(0, Array.IndexOf(parts, p2));
+				Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK, Dock = DockStyle.Bottom };
+				form.AcceptButton = form.CancelButton = ok;
+				form.Controls.Add(tabs);
+				form.Controls.Add(ok);
+				form.ShowDialog(p1);
+			}
+			p1.OnChangedByUser(new ChangedByUserEventArgs(p1));
+			return true;
+		}
 	}
 
 	[Flags]

@@ -12,7 +12,7 @@ Public Class HelpWindowsTests
 
     ' J18 from the program's start, on its trial: Help > About shows no serial and the version
     ' that Check for Updates shows; Help > Upgrade Product refuses a serial the product cannot
-    ' verify and stays open, and leaves no upgrade behind when cancelled.
+    ' verify and stays open, and leaves no upgrade behind when cancelled; each window is disposed.
     <Fact>
     Public Sub AboutUpgradeAndUpdatesFromTheDesktopsMenus()
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
@@ -67,11 +67,12 @@ Public Class HelpWindowsTests
                        If Updates Is Nothing Then Return False
                        Checked = Updates.Controls.Find("LabelVersion", True)(0).Text
                        Updates.Close()
+                       Shown.Add(Updates)
                        Return True
                    End Function,
                    AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
-        ' Closed dialogs left to the finalizer crash Mono's drawing; dispose them here.
-        Shown.ForEach(Sub(f) f.Dispose())
+        ' Issue 14.6: the program disposes the dialogs it closed, leaving none to the finalizer.
+        Assert.True(Shown.TrueForAll(Function(f) f.IsDisposed))
 
         Assert.Equal("", Serial)
         Assert.Equal("Serial Number Invalid", Refused)

@@ -419,6 +419,7 @@ Public Class Application
         My.Settings.CdiEnabled = window.CdiEnabled
         My.Settings.UpdateEnabled = window.UpdateEnabled
         My.Settings.Save()
+        window.Dispose()
     End Sub
     Private Sub SendCdiLogs(ByVal sender As Object, ByVal e As EventArgs)
         CdiHelper.SendSessions()
@@ -786,6 +787,7 @@ Public Class Application
         AboutBox.Version = Product.Version
         AboutBox.SerialNumber = Product.SerialNumber
         AboutBox.ShowDialog(Desktop)
+        AboutBox.Dispose()
     End Sub
 
     Public Sub Upgrade()
@@ -799,6 +801,7 @@ Public Class Application
     Public Sub DesktopOptions()
         Dim Window As New DesktopOptions(UserSettings)
         Window.ShowDialog(Desktop)
+        Window.Dispose()
     End Sub
 
     Public Sub Reports()

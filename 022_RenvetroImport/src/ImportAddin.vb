@@ -120,10 +120,10 @@ Public Class ImportAddin
         ' refers to.
         X.XmlResolver = Nothing
         Try
-            ' If reading fails, _DocumentAction keeps whatever value it had before, and the
-            ' message is the only feedback.
+            ' If reading fails, the earlier file's action is dropped, so Next stays blocked.
             _DocumentAction = DocumentHelper.GetDocumentAction(X)
         Catch ex As Exception
+            _DocumentAction = Nothing
             MessageBox.Show("You must select a file containing planning data to continue.")
         End Try
 

@@ -18,6 +18,8 @@ Partial Public Class TableDataManager
     Dim tableDef As New ClassicUserDefinedTableDefinition
     tableDef.ID = table.ID
     tableDef.Title = table.Title
+    ' Not yet saved: an empty last saved ID (the info sheet takes no Nothing), so the blocks load.
+    tableDef.LastSavedID = ""
     tableDef.SaveTableDefinition(Me._workbook)
 
     Me.InitializeNewTableDefinitions()

@@ -119,8 +119,9 @@ Public Class ReportsTests
         Assert.Equal("Appendix", CType(Plan.ContentModel.Data.DataGroups("Sections")("Appendix"), PlanItem).Title)
     End Sub
 
-    ' J22 from the program's start: Reports from the Desktop's menu on a new plan previews the
-    ' All Tables report (the seed table, not the topics) and hands it to the export wizard.
+    ' J22 from the program's start: Reports from the Desktop's menu on a new plan with a table
+    ' imported from Excel previews the All Tables report (the seed table and the imported one,
+    ' not the topics) and hands it to the export wizard.
     <Fact>
     Public Sub ReportsMenuPreviewsAndExportsAReport()
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
@@ -128,7 +129,7 @@ Public Class ReportsTests
         Dim Window = Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "ReportsWindow" AndAlso Not f.InvokeRequired)
         Dim Press = Function(Form As Form, Name As String) Form.BeginInvoke(New MethodInvoker(AddressOf CType(Form.Controls.Find(Name, True)(0), Button).PerformClick)) IsNot Nothing
         Dim Previewed As String = Nothing, Exporting As String = Nothing
-        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+        Dim Steps = ImportWizardTests.ImportSteps("Excel", ImportWizardTests.Workbook()).Concat({
             Function()
                 If Desktop() Is Nothing Then Return False
                 Dim Item = StartupTests.AllControls(Of ToolStrip)(Desktop()).SelectMany(Function(m) m.Items.OfType(Of ToolStripMenuItem)).SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text = "&Reports")
@@ -158,9 +159,11 @@ Public Class ReportsTests
                 Return ActivatorTests.Click(Wizard, "Close")
             End Function,
             Function() StartupTests.OpenForm(Of Renvetro.Wizard.WizardForm)() Is Nothing AndAlso Press(Window(), "ButtonClose"),
-            Function() Window() Is Nothing AndAlso StartupTests.Closes(), AddressOf StartupTests.AnswersNo)
+            Function() Window() Is Nothing AndAlso StartupTests.Closes(), AddressOf StartupTests.AnswersNo})
+        StartupTests.RunProgram({}, New Func(Of Boolean)() {AddressOf StartupTests.StartsAPlan}.Concat(Steps).ToArray())
 
         Assert.Contains("Sales Forecast", Previewed)
+        Assert.Contains("Wages", Previewed)
         Assert.DoesNotContain("Executive Summary", Previewed)
         Assert.Equal("Export", Exporting)
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)

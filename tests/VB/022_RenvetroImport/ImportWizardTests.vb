@@ -54,14 +54,50 @@ Public Class ImportWizardTests
         File.Delete(target)
     End Sub
 
+    ' A workbook of one sheet, Budget, with a row of label and two yearly figures.
+    Friend Shared Function Workbook() As String
+        Dim Book As New NPOI.HSSF.UserModel.HSSFWorkbook, Name As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xls")
+        Dim Row = Book.CreateSheet("Budget").CreateRow(0)
+        Row.CreateCell(0).SetCellValue("Wages") : Row.CreateCell(1).SetCellValue(5000) : Row.CreateCell(2).SetCellValue(5500)
+        Using Stream As FileStream = File.Create(Name)
+            Book.Write(Stream)
+        End Using
+        Return Name
+    End Function
+
+    ' The desktop's File > Import: the option keyed Key and the file Name, then Next up to Finish.
+    Friend Shared Function ImportSteps(ByVal Key As String, ByVal Name As String) As Func(Of Boolean)()
+        Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Dim Window = Function() StartupTests.OpenForm(Of WizardForm)()
+        Return {Function()
+                    If Desktop() Is Nothing Then Return False
+                    Desktop().BeginInvoke(New MethodInvoker(AddressOf StartupTests.AllControls(Of MenuStrip)(Desktop()).First().Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text = "&Import...").PerformClick))
+                    Return True
+                End Function,
+                Function()
+                    If Window() Is Nothing OrElse ActivatorTests.Find(Of Renvetro.Views.Common.ListboxChooser)(Window()) Is Nothing Then Return False
+                    ActivatorTests.Find(Of Renvetro.Views.Common.ListboxChooser)(Window()).SelectedKey = Key
+                    Return ActivatorTests.Click(Window(), "Next >")
+                End Function,
+                Function()
+                    If Window() Is Nothing Then Return True
+                    If ActivatorTests.Find(Of Renvetro.Wizard.Views.SelectFile)(Window()) IsNot Nothing Then ActivatorTests.Find(Of TextBox)(Window()).Text = Name
+                    ActivatorTests.Click(Window(), If(ActivatorTests.Find(Of Renvetro.Wizard.Views.FinishImport)(Window()) Is Nothing, "Next >", "Finish"))
+                    Return False
+                End Function}
+    End Function
+
     ' J21 from the program's start: File > Import's add-in option reads the chosen add-in file
-    ' through the product into a document action and finishes on the current plan; a file that
-    ' holds no planning data keeps the user on the file page with the product's message.
+    ' through the product (an AddIn with the document's actions) and applies it to the current
+    ' plan on Finish; a file that holds no planning data, chosen after going back from a good one,
+    ' keeps the user on the file page with the product's message.
     <Fact>
     Public Sub FileImportRunsAnAddinAndRefusesOtherFiles()
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
         Dim Addin As String = Path.GetTempFileName(), NotAddin As String = Path.GetTempFileName()
-        File.WriteAllText(Addin, "<DocumentActions />")
+        File.WriteAllText(Addin, "<AddIn FamilyId=""Plan"" Version=""11""><AddIn.ResourceFactory><Product /></AddIn.ResourceFactory>" &
+            "<AddIn.SupportedFamilyIds><ListOf Type=""System.String"">Plan</ListOf></AddIn.SupportedFamilyIds><AddIn.SupportedVersions><ListOf Type=""System.String"">11</ListOf></AddIn.SupportedVersions>" &
+            "<DocumentActions><UpdateTitle ItemKey=""Topics/ExecutiveSummary"" Title=""Summary at a Glance"" /></DocumentActions></AddIn>")
         File.WriteAllText(NotAddin, "not planning data")
         Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
         Dim Window = Function() StartupTests.OpenForm(Of WizardForm)()
@@ -69,39 +105,25 @@ Public Class ImportWizardTests
                          ActivatorTests.Find(Of TextBox)(Window()).Text = Name
                          Return ActivatorTests.Click(Window(), "Next >")
                      End Function
-        Dim Refused As String = Nothing, Finished As Boolean
-        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
-            Function()
-                If Desktop() Is Nothing Then Return False
-                Dim Import As ToolStripMenuItem = StartupTests.AllControls(Of MenuStrip)(Desktop()).First().Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text = "&Import...")
-                Desktop().BeginInvoke(New MethodInvoker(AddressOf Import.PerformClick))
-                Return True
-            End Function,
-            Function()
-                If Window() Is Nothing OrElse ActivatorTests.Find(Of Renvetro.Views.Common.ListboxChooser)(Window()) Is Nothing Then Return False
-                ActivatorTests.Find(Of Renvetro.Views.Common.ListboxChooser)(Window()).SelectedKey = "Addin"
-                Return ActivatorTests.Click(Window(), "Next >")
-            End Function,
+        Dim Refused As New List(Of String), Title As String = Nothing
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan, ImportSteps("Addin", Addin)(0), ImportSteps("Addin", Addin)(1),
+            Function() ActivatorTests.Find(Of Renvetro.Wizard.Views.SelectFile)(Window()) IsNot Nothing AndAlso Choose(Addin),
+            Function() ActivatorTests.Find(Of Renvetro.Wizard.Views.FinishImport)(Window()) IsNot Nothing AndAlso ActivatorTests.Click(Window(), "< Back"),
             Function() ActivatorTests.Find(Of Renvetro.Wizard.Views.SelectFile)(Window()) IsNot Nothing AndAlso Choose(NotAddin),
             Function()
-                If ActivatorTests.MessageBox() Is Nothing Then Return False
-                Refused = CStr(ActivatorTests.MessageBox().GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ActivatorTests.MessageBox()))
+                If ActivatorTests.MessageBox() Is Nothing Then Return Refused.Count = 2 OrElse ActivatorTests.Find(Of Renvetro.Wizard.Views.FinishImport)(Window()) IsNot Nothing
+                Refused.Add(CStr(ActivatorTests.MessageBox().GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ActivatorTests.MessageBox())))
                 ActivatorTests.MessageBox().Close()
-                Return True
+                Return False
             End Function,
+            ImportSteps("Addin", Addin)(2),
             Function()
-                If ActivatorTests.MessageBox() IsNot Nothing Then ActivatorTests.MessageBox().Close() : Return False
-                Return ActivatorTests.Find(Of Renvetro.Wizard.Views.SelectFile)(Window()) IsNot Nothing AndAlso Choose(Addin)
-            End Function,
-            Function()
-                If ActivatorTests.Find(Of Renvetro.Wizard.Views.FinishImport)(Window()) Is Nothing Then Return False
-                Finished = True
-                Return ActivatorTests.Click(Window(), "Finish")
-            End Function,
-            Function() Window() Is Nothing AndAlso ActivatorTests.MessageBox() Is Nothing AndAlso StartupTests.Closes(), AddressOf StartupTests.AnswersNo)
+                Title = CType(CType(Desktop().DocumentContext.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument).ContentModel.Data.DataGroups("Topics")("ExecutiveSummary"), PlanItem).Title
+                Return StartupTests.Closes()
+            End Function, AddressOf StartupTests.AnswersNo)
 
-        Assert.Equal("You must select a file containing planning data to continue.", Refused)
-        Assert.True(Finished)
+        Assert.Equal({"You must select a file containing planning data to continue.", "You must select a file containing planning data to continue."}, Refused)
+        Assert.Equal("Summary at a Glance", Title)
         File.Delete(Addin)
         File.Delete(NotAddin)
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)

@@ -90,7 +90,8 @@ namespace SpreadsheetGear
         public object Value
         {
             get { return S.ValueAt(R1, C1); }
-            set { ForEach((r, c) => S.SetValue(r, c, value)); }
+            // Text other than a formula is taken as the user would type it: "1200" is the number.
+            set { ForEach((r, c) => { if (value is string t && !t.StartsWith("=")) S.Enter(r, c, t); else S.SetValue(r, c, value); }); }
         }
 
         /// <summary>Setting a formula on several cells enters it in each, relative references moved.</summary>

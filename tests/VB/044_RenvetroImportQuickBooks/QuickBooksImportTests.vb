@@ -156,8 +156,8 @@ Public Class QuickBooksImportTests
     End Sub
 
     ' J21 from the program's start: on a new plan, File > Import lists QuickBooks; its "Actual"
-    ' choice fills the seed plan's monthly Actual tables from the plan's start month and marks
-    ' the plan as using accounting data.
+    ' choice fills the seed plan's monthly Actual tables from the plan's start month, as numbers,
+    ' and marks the plan as using accounting data.
     <Fact>
     Public Sub FileImportBringsQuickBooksActualsIntoANewPlan()
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
@@ -168,7 +168,7 @@ Public Class QuickBooksImportTests
             "<Transaction account=""Expenses"" date=""" & Start.ToString("yyyy-MM-dd") & """ amount=""500.00""/>"))
         Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
         Dim Wizard = Function() StartupTests.OpenForm(Of WizardForm)()
-        Dim Sales, Expenses As String, Shown As String = Nothing, Accounting As Object = Nothing
+        Dim Sales, Expenses As String, Shown As String = Nothing, Accounting As Object = Nothing, Figure As Object = Nothing
         StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
             Function()
                 If Desktop() Is Nothing Then Return False
@@ -192,6 +192,7 @@ Public Class QuickBooksImportTests
             Function()
                 Dim Row = Function(Key As String) String.Join("|", StartupTests.Workbook(Desktop()).GetRangeItem(Key).Rows(0).Cells.Cast(Of Cell).Take(4).Select(Function(c) CStr(c.Value)))
                 Sales = Row("db_sales_monthly_actual")
+                Figure = StartupTests.Workbook(Desktop()).GetRangeItem("db_sales_monthly_actual").Rows(0).Cells(3).Value
                 Expenses = Row("db_expenses_monthly_actual")
                 Accounting = CType(Desktop().DocumentContext.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument).ContentModel.Data.SettingGroups("PlanSettings")("Accounting").Value
                 Return StartupTests.Closes()
@@ -199,6 +200,7 @@ Public Class QuickBooksImportTests
 
         Assert.Null(Shown)
         Assert.Equal("Sales||0|900", Sales)
+        Assert.Equal(900.0, Figure) ' a number the workbook sums, not the text "900"
         Assert.Equal("Expenses||500|0", Expenses)
         Assert.Equal(True, Accounting)
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)

@@ -7,7 +7,7 @@ Imports Xunit
 Public Class PeachtreeImportTests
 
     ''' <summary>A Peachtree company folder holding the given XML files, named by the setting's variable.</summary>
-    Private Shared Sub OpenCompany(ByVal ParamArray Files() As String)
+    Friend Shared Sub OpenCompany(ByVal ParamArray Files() As String)
         Dim folder As String = Path.Combine(Path.GetTempPath(), "Peachtree-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         For i As Integer = 0 To Files.Length - 1 Step 2

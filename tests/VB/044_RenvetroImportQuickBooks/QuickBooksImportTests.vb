@@ -126,7 +126,8 @@ Public Class QuickBooksImportTests
         File.Copy(IO.Path.Combine(FenbetixDesktopTests.ResourcesFolder(), "Default.xls"), seed)
         Environment.SetEnvironmentVariable("QUICKBOOKS_COMPANY_FILE", Company(
             "<Account name=""Sales"" type=""Income""/><Account name=""Consulting"" type=""Income""/>" &
-            "<Transaction account=""Sales"" date=""2024-01-15"" amount=""1200.00""/><Transaction account=""Consulting"" date=""2024-02-10"" amount=""700.00""/>"))
+            "<Transaction account=""Sales"" date=""2024-01-15"" amount=""1200.00""/><Transaction account=""Consulting"" date=""2024-02-10"" amount=""700.00""/>" &
+            "<Transaction account=""Consulting"" date=""2024-12-10"" amount=""700.00""/>"))
         Dim model As New SpreadsheetModel(New XLSDocument(seed))
         Dim [option] As ImportAccounting_QuickBooks = NewOption(model, New Renvetro.Data.SettingItem("Accounting", False))
         [option].SalesID = "db_sales_monthly" : [option].COGSID = "db_cogs_monthly" : [option].ExpensesID = "db_expenses_monthly"
@@ -139,6 +140,17 @@ Public Class QuickBooksImportTests
             Assert.Equal({"Sales|1200|0", "Other Sales|0|0", "Consulting|0|700"}, (From r As Row In rows Select String.Join("|", {CStr(r.Cells(0).Value), CStr(r.Cells(2).Value), CStr(r.Cells(3).Value)})).ToArray())
         Next
         Assert.Equal("Cost of Sales", CStr(model.CurrentWorkbook.GetRangeItem("db_cogs_monthly_actual").Rows(0).Cells(0).Value))
+
+        ' A Peachtree forecast then adds "Widgets" below: the new row holds only its own figures.
+        PeachtreeImportTests.OpenCompany("Company.xml", "<PAW_Company><FiscalYearStart>2024-01-01</FiscalYearStart></PAW_Company>",
+            "Inventory.xml", "<PAW_Items><PAW_Item><ID>W1</ID><Description>Widgets</Description></PAW_Item></PAW_Items>",
+            "Invoices.xml", "<PAW_Invoices><PAW_Invoice><Date>2024-02-15</Date><SalesLines><SalesLine><Item_ID>W1</Item_ID><Amount>-200.00</Amount><Cost_of_Sales_Amount>80.00</Cost_of_Sales_Amount></SalesLine></SalesLines></PAW_Invoice></PAW_Invoices>",
+            "Accounts.xml", "<PAW_Accounts><PAW_Account><ID>6000</ID><Description>Rent</Description><Acct_Type_Description>Expenses</Acct_Type_Description></PAW_Account></PAW_Accounts>",
+            "GeneralLedger.xml", "<PAW_GeneralLedgerRows><PAW_GeneralLedgerRow><AccountID>6000</AccountID><Date>2024-01-01</Date><Amount>500.00</Amount></PAW_GeneralLedgerRow></PAW_GeneralLedgerRows>")
+        Assert.Equal("", RunWizard(New Renvetro.Import.Peachtree.ImportAccounting_Peachtree With {.AccountingApp = "Peachtree", .StartingMonth = 1, .StartingYear = 2024, .Spreadsheet = model,
+            .Accounting = New Renvetro.Data.SettingItem("Accounting", False), .SalesID = "db_sales_monthly", .COGSID = "db_cogs_monthly", .ExpensesID = "db_expenses_monthly"}, Nothing, 0))
+        Dim widgets As Row = model.CurrentWorkbook.GetRangeItem("db_sales_monthly").Rows(3)
+        Assert.Equal("Widgets|200|", String.Join("|", {CStr(widgets.Cells(0).Value), CStr(widgets.Cells(3).Value), CStr(widgets.Cells(13).Value)}))
     End Sub
 
     ' J21: with no company open in QuickBooks the import stops with QuickBooks' message, writes

@@ -120,12 +120,17 @@ Namespace Windows.Forms
 
         ''' <summary>
         ''' Inserts rows into the table of a range item, before its last row, so the named range
-        ''' grows. Used when a saved item holds more rows than its range.
+        ''' grows. The old last row, now the range's last, is where the item's last added row is
+        ''' written, so its inputs are cleared. Used when a saved item holds more rows than its range.
         ''' </summary>
         Public Overloads Shared Sub InsertRows(ByVal rangeItem As Renvetro.Tables.RangeItem, ByVal numberOfInsertRows As Integer, ByVal tableDefinition As Renvetro.Tables.Definitions.TableDefinition, ByVal workbook As Workbook)
             Dim range As IRange = workbook.GetRange(rangeItem.ID)
             If range Is Nothing Then Exit Sub
             InsertRows(range.Cells(range.RowCount - 1, 0).EntireRow, numberOfInsertRows, tableDefinition, workbook)
+            range = workbook.GetRange(rangeItem.ID)
+            For Each cell As IRange In range.Cells(range.RowCount - 1, 0, range.RowCount - 1, range.ColumnCount - 1).Cells
+                If Not cell.HasFormula AndAlso Not cell.Locked Then cell.ClearContents()
+            Next
         End Sub
 
         ''' <summary>

@@ -100,11 +100,13 @@ Partial Public Class Desktop
     End Sub
 
     ''' <summary>
-    ''' Navigation raised by Application goes to the navigation controller. Everything else goes to
+    ''' Navigation raised by Application (the jump to what an import added) goes to the navigation
+    ''' controller once the outlines are drawn anew with the imported items. Everything else goes to
     ''' the wizard, and a step the wizard cannot find is shown directly by the WizardView.
     ''' </summary>
     Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements IView.NavigationHandler
         If Sender Is Application Then
+            LoadDocument()
             NavigationController.OnNavigate(EventArgs)
         Else
             Try

@@ -87,6 +87,27 @@ Public Class ImportWizardTests
                 End Function}
     End Function
 
+    ' Issue 16.5: a sheet imported from Excel is listed at once in All Items, and the jump to it
+    ' shows its page.
+    <Fact>
+    Public Sub ImportedTableIsListedAtOnceAndShown()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Dim Listed As Boolean, Shown As String = Nothing
+        StartupTests.RunProgram({}, New Func(Of Boolean)() {AddressOf StartupTests.StartsAPlan}.Concat(ImportSteps("Excel", Workbook())).Concat({
+            Function()
+                Dim Item = CType(Desktop().DocumentContext.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument).ContentModel.Data.DataGroups("Tables").Cast(Of PlanItem).Single(Function(i) i.Title = "Budget")
+                Listed = StartupTests.AllControls(Of Renvetro.Outline.AllItemsAllTypes)(Desktop()).First().GetNodeById("Tables/" & Item.ID) IsNot Nothing
+                Shown = CType(CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage).DataItem, PlanItem).Title
+                Application.ExitThread()
+                Return True
+            End Function}).ToArray())
+
+        Assert.True(Listed)
+        Assert.Equal("Budget", Shown)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
     ' J21 from the program's start: File > Import's add-in option reads the chosen add-in file
     ' through the product (an AddIn with the document's actions) and applies it to the current
     ' plan on Finish; a file that holds no planning data, chosen after going back from a good one,

@@ -26,12 +26,16 @@ export MONO_IOMAP=all
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 status=0
 log=$(mktemp)
+# An assembly whose runner ended without its summary counts as one failed.
+unfinished=0
 for t in tests/VB/bin/Debug/Renvetro.Tests.dll tests/CS/bin/Debug/Renvetro.Tests.CS.dll; do
   [ -f "$t" ] || continue
-  mono "$runner" "$t" -noshadow 2>&1 | tee -a "$log"
+  mono "$runner" "$t" -noshadow 2>&1 | tee "$log.one"
   [ "${PIPESTATUS[0]}" -eq 0 ] || status=1
+  grep -Eq 'Total: [0-9]+' "$log.one" || { unfinished=$((unfinished + 1)); status=1; echo "$t: the runner ended without its summary"; }
+  cat "$log.one" >> "$log"
 done
-awk -F'[:,] *' '/Total: [0-9]+, Errors/ { for (i = 1; i < NF; i++) { if ($i ~ /Total$/) t += $(i+1); if ($i ~ /Errors$/) e += $(i+1); if ($i ~ /Failed$/) f += $(i+1); if ($i ~ /Skipped$/) s += $(i+1) } }
-  END { printf "%d passed, %d failed, %d skipped\n", t - e - f - s, e + f, s }' "$log"
-rm -f "$log"
+awk -F'[:,] *' -v u=$unfinished '/Total: [0-9]+, Errors/ { for (i = 1; i < NF; i++) { if ($i ~ /Total$/) t += $(i+1); if ($i ~ /Errors$/) e += $(i+1); if ($i ~ /Failed$/) f += $(i+1); if ($i ~ /Skipped$/) s += $(i+1) } }
+  END { printf "%d passed, %d failed, %d skipped%s\n", t - e - f - s, e + f + u, s, u ? " (" u " assembly run(s) ended without a summary)" : "" }' "$log"
+rm -f "$log" "$log.one"
 exit $status

@@ -689,6 +689,8 @@ Public Class Application
             Desktop.Close()
         End If
 
+        ' The backup timer stops with the program, so it keeps no closed desktop alive.
+        BackupTimer.Enabled = False
         CdiLogger.AddEntry("Close")
         CdiLogger.Close()
     End Sub

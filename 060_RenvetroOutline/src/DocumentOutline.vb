@@ -741,7 +741,7 @@ Public Class DocumentOutline
     End Sub
 
     Private Sub DocumentOutline_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
-        Cleanup()
+        If myOutlinefactory IsNot Nothing Then Cleanup()
     End Sub
 
     Private Sub DocumentOutline_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SelectionChanged

@@ -261,4 +261,21 @@ Public Class StartupTests
         File.Delete(Backup)
     End Sub
 
+    ' A program closed by its user stops its auto backup, so no timer keeps the closed desktop
+    ' and its plan backing up after the program has ended.
+    <Fact>
+    Public Sub ClosedProgramStopsItsAutoBackup()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim App As Object = Nothing, Backup = GetType(Renvetro.Core.Windows.Application).GetProperty("BackupTimer", BindingFlags.NonPublic Or BindingFlags.Instance)
+        RunProgram({}, AddressOf StartsAPlan,
+                   Function()
+                       Dim Desktop = OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+                       If Desktop Is Nothing Then Return False
+                       App = GetType(Renvetro.Core.Windows.Desktop.Desktop).GetField("Application", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Desktop)
+                       Assert.True(CType(Backup.GetValue(App), Timer).Enabled)
+                       Return Closes()
+                   End Function, Function() OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)() Is Nothing OrElse AnswersNo())
+        Assert.False(CType(Backup.GetValue(App), Timer).Enabled)
+    End Sub
+
 End Class

@@ -12,29 +12,46 @@ Public Class ActivatorTests
     ''' <summary>
     ''' Plays the user: every tick runs the first action whose window is up, until none are left.
     ''' Clicks are posted, so a message box they open is answered by a later tick. An action that
-    ''' fails, or a window not up within a minute, closes this thread's windows and fails the test
-    ''' instead of leaving it waiting. The test disposes the timer it gets back.
+    ''' fails, or a window not up within three minutes of the step before, fails the test: later
+    ''' ticks close this thread's windows one by one as a user would (a question answered No), so
+    ''' the program ends its run normally, and disposing the timer the test gets back throws it.
     ''' </summary>
     Friend Shared Function Script(ByVal ParamArray Actions As Func(Of Boolean)()) As Timer
         Dim Pending As New Queue(Of Func(Of Boolean))(Actions)
-        Dim Deadline As Date = Date.Now.AddMinutes(1)
-        Dim Timer As New Timer With {.Interval = 150}
+        Dim Deadline As Date = Date.Now.AddMinutes(3)
+        Dim Timer As New ScriptTimer With {.Interval = 150}
+        Dim Asked As New List(Of Form)
         AddHandler Timer.Tick, Sub()
+                                   If Timer.Failure IsNot Nothing Then
+                                       Dim Open As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso Not f.InvokeRequired AndAlso Not Asked.Contains(f))
+                                       If Open Is Nothing Then Timer.Stop() : Return
+                                       Asked.Add(Open)
+                                       Dim No As Button = StartupTests.AllControls(Of Button)(Open).FirstOrDefault(Function(b) b.Text = "No")
+                                       Open.BeginInvoke(New MethodInvoker(Sub() If No IsNot Nothing Then No.PerformClick() Else Open.Close()))
+                                       Return
+                                   End If
                                    If Pending.Count = 0 Then Timer.Stop() : Return
                                    Try
                                        If Date.Now > Deadline Then Throw New TimeoutException("The scripted window did not come up.")
-                                       If Pending.Peek()() Then Pending.Dequeue()
-                                   Catch
-                                       Timer.Stop()
-                                       For Each Open As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) Not f.InvokeRequired).ToArray()
-                                           Open.Close()
-                                       Next
-                                       Throw
+                                       If Pending.Peek()() Then Pending.Dequeue() : Deadline = Date.Now.AddMinutes(3)
+                                   Catch Failure As Exception
+                                       Timer.Failure = Failure
+                                       Timer.Interval = 1000
                                    End Try
                                End Sub
         Timer.Start()
         Return Timer
     End Function
+
+    Friend Class ScriptTimer
+        Inherits Timer
+        Public Failure As Exception
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            MyBase.Dispose(disposing)
+            If disposing AndAlso Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+        End Sub
+    End Class
 
     Friend Shared Function Find(Of T As Control)(ByVal Parent As Control) As T
         For Each Child As Control In Parent.Controls

@@ -53,4 +53,15 @@ Public Class DesktopTests
         End Using
     End Sub
 
+    ' A desktop disposed before any plan reached it is disposed with its outline, which never
+    ' drew one.
+    <Fact>
+    Public Sub DesktopWithoutAPlanIsDisposed()
+        Dim Product As New Product(Product.GetResourceGroups(Assembly.Load("Renvetro")))
+        Product.SerialNumber = New Renvetro.Editions.SerialHelper(Function(Code) False, "Renvetro")
+        Dim Desktop As New Desktop(New Renvetro.Core.Windows.Application(Product))
+        Desktop.Dispose()
+        Assert.True(Desktop.IsDisposed)
+    End Sub
+
 End Class

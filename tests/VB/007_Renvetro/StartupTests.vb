@@ -126,9 +126,11 @@ Public Class StartupTests
         Return Item.Title
     End Function
 
-    ' The desktop closed as its user closes it; a question about unsaved changes answered No.
+    ' The desktop closed as its user closes it, once no other message loop runs (a message posted
+    ' lets one whose window has gone end); a question about unsaved changes answered No.
     Friend Shared Function Closes() As Boolean
         Dim Desktop = OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        If ActivatorTests.Loops() > 1 Then Desktop.BeginInvoke(New MethodInvoker(AddressOf Desktop.Refresh)) : Return False
         Desktop.BeginInvoke(New MethodInvoker(AddressOf Desktop.Close))
         Return True
     End Function

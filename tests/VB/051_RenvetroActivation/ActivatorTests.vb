@@ -13,8 +13,9 @@ Public Class ActivatorTests
     ''' Plays the user: every tick runs the first action whose window is up, until none are left.
     ''' Clicks are posted, so a message box they open is answered by a later tick. An action that
     ''' fails, or a window not up within three minutes of the step before, fails the test: later
-    ''' ticks close this thread's windows one by one as a user would (a question answered No), so
-    ''' the program ends its run normally, and disposing the timer the test gets back throws it.
+    ''' ticks close this thread's windows from the top, each once the one above is gone (the desktop
+    ''' once no other loop runs), as a user would (a question answered No), so the program ends its
+    ''' run normally, and disposing the timer the test gets back throws the failure.
     ''' </summary>
     Friend Shared Function Script(ByVal ParamArray Actions As Func(Of Boolean)()) As Timer
         Dim Pending As New Queue(Of Func(Of Boolean))(Actions)
@@ -23,8 +24,10 @@ Public Class ActivatorTests
         Dim Asked As New List(Of Form)
         AddHandler Timer.Tick, Sub()
                                    If Timer.Failure IsNot Nothing Then
-                                       Dim Open As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso Not f.InvokeRequired AndAlso Not Asked.Contains(f))
+                                       Dim Open As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso Not f.InvokeRequired)
                                        If Open Is Nothing Then Timer.Stop() : Return
+                                       If Not Open.Modal AndAlso Loops() > 1 Then Open.BeginInvoke(New MethodInvoker(AddressOf Open.Refresh)) : Return
+                                       If Asked.Contains(Open) Then Return
                                        Asked.Add(Open)
                                        Dim No As Button = StartupTests.AllControls(Of Button)(Open).FirstOrDefault(Function(b) b.Text = "No")
                                        Open.BeginInvoke(New MethodInvoker(Sub() If No IsNot Nothing Then No.PerformClick() Else Open.Close()))
@@ -66,6 +69,13 @@ Public Class ActivatorTests
         Dim Button As Button = Window.Controls.Find("WizardNavigator", True)(0).Controls(0).Controls.OfType(Of Button).Single(Function(b) b.Text = Text)
         Window.BeginInvoke(New MethodInvoker(AddressOf Button.PerformClick))
         Return True
+    End Function
+
+    ' The message loops this tick runs in: the program's own and one for each modal window above
+    ' it, which ends only after its window has gone. Under Mono a desktop closed inside another
+    ' loop ends that loop instead of its own, and the program waits for ever.
+    Friend Shared Function Loops() As Integer
+        Return New Diagnostics.StackTrace().GetFrames().Count(Function(f) f.GetMethod().Name = "RunLoop" AndAlso f.GetMethod().DeclaringType Is GetType(Application))
     End Function
 
     Friend Shared Function MessageBox() As Form

@@ -209,6 +209,9 @@ Public Class ImportDocument
         For Each Item As IDocumentAction In List
             Item.Run(E)
         Next
+        For Each Node As IOutlineNode In DocSelection.NodeSelector.SelectedItems
+            AddToOutline(Document.ContentModel.Data.RelationshipGroups(Document.OutlineId), Node)
+        Next
         If E.DelayedInstructions.Count > 0 Then
             For Each Item As IDelayedInstruction In E.DelayedInstructions
                 If TypeOf (Item) Is SelectItemInstruction Then
@@ -321,11 +324,45 @@ Public Class ImportDocument
 
         ' Depth-first: a node is added before its children, and each child follows its own
         ' profile entry.
+        ImportedItems(ContextItem.LongID) = DataitemOut
         ListOfData.Add(DataitemOut)
         For Each Childnode As Renvetro.Data.IOutlineNode In ContextItem.Nodes
             AddDataItems(ListOfData, Childnode)
         Next
     End Sub
+
+    ''' <summary>
+    ''' An imported item that the current outline lacks is placed in it: under the item that holds
+    ''' it in the opened file once that item stands in the outline, else at the outline's end. Its
+    ''' children follow it.
+    ''' </summary>
+    Private Sub AddToOutline(ByVal Relations As IRelationNodeCollection, ByVal Node As IOutlineNode)
+        Dim Item As IDataItem = ImportedItems(Node.LongID)
+        If Relations.SelectSingleNodeByLongID(Item.LongID) Is Nothing Then
+            Dim Source As RelationNode = Nothing, Parent As RelationNode = Nothing
+            For Each Group As IRelationNodeCollection In ImportContentModel.Data.RelationshipGroups
+                If Source Is Nothing Then Source = Group.SelectSingleNodeByLongID(Node.LongID)
+            Next
+            If Source IsNot Nothing AndAlso Source.ParentNode IsNot Nothing Then
+                Dim ParentId As String = Source.ParentNode.LongID
+                If ImportedItems.ContainsKey(ParentId) Then ParentId = ImportedItems(ParentId).LongID
+                Parent = Relations.SelectSingleNodeByLongID(ParentId)
+            End If
+            If Parent Is Nothing Then
+                Relations.Add(Item.ID, Item.DataGroup.ID)
+            Else
+                Parent.AppendChild(New RelationNode(Item.ID, Item.DataGroup.ID), False)
+            End If
+        End If
+        For Each Child As IOutlineNode In Node.Nodes
+            AddToOutline(Relations, Child)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Each imported item as it stands in the current plan, by its LongID in the opened file.
+    ''' </summary>
+    Private ImportedItems As New Dictionary(Of String, IDataItem)
 
     Public Property StartupInfo As Object Implements IImportOption.StartupInfo
     Private _ImportedItemId As String

@@ -101,12 +101,14 @@ Partial Public Class Desktop
 
     ''' <summary>
     ''' Navigation raised by Application (the jump to what an import added) goes to the navigation
-    ''' controller once the outlines are drawn anew with the imported items. Everything else goes to
-    ''' the wizard, and a step the wizard cannot find is shown directly by the WizardView.
+    ''' controller, titled with the item's title, once the outlines are drawn anew with the imported
+    ''' items. Everything else goes to the wizard, and a step the wizard cannot find is shown
+    ''' directly by the WizardView.
     ''' </summary>
     Public Sub NavigationHandler(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs) Implements IView.NavigationHandler
         If Sender Is Application Then
             LoadDocument()
+            If TypeOf FindDataItem(EventArgs.Key) Is ITitle Then EventArgs.Title = CType(FindDataItem(EventArgs.Key), ITitle).Title
             NavigationController.OnNavigate(EventArgs)
         Else
             Try

@@ -20,7 +20,8 @@ Public Class ImportWizardTests
     End Function
 
     ' J21: the import wizard, keyed "Document" with a plan file as the program starts it, lists
-    ' that plan's items; the one checked is added to the current plan as a new user item.
+    ' that plan's items; the one checked is added to the current plan as a new user item, in the
+    ' outline under the section that holds it in the other plan.
     <Fact>
     Public Sub CheckedItemOfAnotherPlanIsAddedToTheCurrentPlan()
         Dim source As String = Path.GetTempFileName()
@@ -50,6 +51,7 @@ Public Class ImportWizardTests
         Dim added As Fenbetix.TopicItem = CType(model.Data.DataGroups("Topics")("Pricing"), Fenbetix.TopicItem)
         Assert.Equal("<P>Ours</P>", added.Text)
         Assert.True(added.IsUserAdded)
+        Assert.Equal("Sections/PlanBody", model.Data.RelationshipGroups("Main").SelectSingleNodeByLongID("Topics/Pricing").ParentNode.LongID)
         File.Delete(source)
         File.Delete(target)
     End Sub
@@ -87,24 +89,26 @@ Public Class ImportWizardTests
                 End Function}
     End Function
 
-    ' Issue 16.5: a sheet imported from Excel is listed at once in All Items, and the jump to it
-    ' shows its page.
+    ' Issue 16.5: a sheet imported from Excel is listed at once in All Items and the document
+    ' outline, and the jump to it shows its page under its title.
     <Fact>
     Public Sub ImportedTableIsListedAtOnceAndShown()
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
         Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
-        Dim Listed As Boolean, Shown As String = Nothing
+        Dim Listed, Outlined As Boolean, Shown As String = Nothing
         StartupTests.RunProgram({}, New Func(Of Boolean)() {AddressOf StartupTests.StartsAPlan}.Concat(ImportSteps("Excel", Workbook())).Concat({
             Function()
                 Dim Item = CType(Desktop().DocumentContext.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument).ContentModel.Data.DataGroups("Tables").Cast(Of PlanItem).Single(Function(i) i.Title = "Budget")
                 Listed = StartupTests.AllControls(Of Renvetro.Outline.AllItemsAllTypes)(Desktop()).First().GetNodeById("Tables/" & Item.ID) IsNot Nothing
-                Shown = CType(CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage).DataItem, PlanItem).Title
+                Outlined = StartupTests.AllControls(Of Renvetro.Outline.DocumentOutline)(Desktop()).First().GetNodeById("Tables/" & Item.ID) IsNot Nothing
+                Shown = CType(CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage).DataItem, PlanItem).Title & "|" & Desktop().Controls.Find("LabelTitle", True)(0).Text
                 Application.ExitThread()
                 Return True
             End Function}).ToArray())
 
         Assert.True(Listed)
-        Assert.Equal("Budget", Shown)
+        Assert.True(Outlined)
+        Assert.Equal("Budget|Budget", Shown)
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
@@ -118,7 +122,8 @@ Public Class ImportWizardTests
         Dim Addin As String = Path.GetTempFileName(), NotAddin As String = Path.GetTempFileName()
         File.WriteAllText(Addin, "<AddIn FamilyId=""Plan"" Version=""11""><AddIn.ResourceFactory><Product /></AddIn.ResourceFactory>" &
             "<AddIn.SupportedFamilyIds><ListOf Type=""System.String"">Plan</ListOf></AddIn.SupportedFamilyIds><AddIn.SupportedVersions><ListOf Type=""System.String"">11</ListOf></AddIn.SupportedVersions>" &
-            "<DocumentActions><UpdateTitle ItemKey=""Topics/ExecutiveSummary"" Title=""Summary at a Glance"" /></DocumentActions></AddIn>")
+            "<DocumentActions><UpdateTitle ItemKey=""Topics/ExecutiveSummary"" Title=""Summary at a Glance"" />" &
+            "<MergeDataItems><TopicItem ID=""Milestones"" Title=""Milestones""><TopicItem.DataGroup><DataGroupEnum ID=""Topics"" /></TopicItem.DataGroup></TopicItem></MergeDataItems></DocumentActions></AddIn>")
         File.WriteAllText(NotAddin, "not planning data")
         Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
         Dim Window = Function() StartupTests.OpenForm(Of WizardForm)()
@@ -126,7 +131,7 @@ Public Class ImportWizardTests
                          ActivatorTests.Find(Of TextBox)(Window()).Text = Name
                          Return ActivatorTests.Click(Window(), "Next >")
                      End Function
-        Dim Refused As New List(Of String), Title As String = Nothing
+        Dim Refused As New List(Of String), Title As String = Nothing, Merged As String = Nothing
         StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan, ImportSteps("Addin", Addin)(0), ImportSteps("Addin", Addin)(1),
             Function() ActivatorTests.Find(Of Renvetro.Wizard.Views.SelectFile)(Window()) IsNot Nothing AndAlso Choose(Addin),
             Function() ActivatorTests.Find(Of Renvetro.Wizard.Views.FinishImport)(Window()) IsNot Nothing AndAlso ActivatorTests.Click(Window(), "< Back"),
@@ -140,11 +145,13 @@ Public Class ImportWizardTests
             ImportSteps("Addin", Addin)(2),
             Function()
                 Title = CType(CType(Desktop().DocumentContext.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument).ContentModel.Data.DataGroups("Topics")("ExecutiveSummary"), PlanItem).Title
+                Merged = CType(CType(Desktop().DocumentContext.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument).ContentModel.Data.DataGroups("Topics")("Milestones"), PlanItem)?.Title
                 Return StartupTests.Closes()
             End Function, AddressOf StartupTests.AnswersNo)
 
         Assert.Equal({"You must select a file containing planning data to continue.", "You must select a file containing planning data to continue."}, Refused)
         Assert.Equal("Summary at a Glance", Title)
+        Assert.Equal("Milestones", Merged)
         File.Delete(Addin)
         File.Delete(NotAddin)
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)

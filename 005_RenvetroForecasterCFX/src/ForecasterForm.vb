@@ -34,8 +34,7 @@ Public Class ForecasterForm
             Next
         End If
         ForecasterControl1.RangeItem.Save()
-        ' Hidden, not closed, so the form can be shown again.
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click

@@ -51,7 +51,7 @@ Public Class ForecasterTests
 
     ' J9: the table editor's forecaster command opens the forecaster on the selected row; a 10%
     ' growth rate grows each month from the one before (rounded), and OK saves the row into the
-    ' workbook.
+    ' workbook; the window that opened it is enabled again (issue 21.2).
     <Fact>
     Public Sub ForecasterAppliesAGrowthRateToTheRowAndSavesIt()
         Dim model As SpreadsheetModel = OpenForecastWorkbook()
@@ -76,6 +76,7 @@ Public Class ForecasterTests
                                    End Sub
             timer.Start()
             command.Execute()
+            Assert.True(form.Enabled)
         End Using
         Dim widgets As Row = model.CurrentWorkbook.GetRangeItem("db_forecast").Rows(0)
         Assert.Equal(New String() {"Widgets", "0", "100", "110", "121", "133", "146", "161", "177", "195", "215", "237", "261", "287"}, _

@@ -2,7 +2,8 @@
 # Starts one of the programs under Mono by name: main, launcher, resources, samples,
 # funders.
 # Build first (./test.sh builds everything). Starts Xvfb where DISPLAY is unset, and the local
-# services stand-in on 127.0.0.1:8731 where nothing answers there; both stop when the program ends.
+# services stand-in on 127.0.0.1:8731 where nothing answers there; both stop when the program ends
+# (for the launcher, when the main program it started ends).
 set -u
 cd "$(dirname "$0")"
 name=${1:-main}; shift || true
@@ -28,4 +29,14 @@ if ! (exec 3<>/dev/tcp/127.0.0.1/8731) 2>/dev/null; then
   started+=($!)
   for i in $(seq 50); do (exec 3<>/dev/tcp/127.0.0.1/8731) 2>/dev/null && break; sleep 0.2; done
 fi
-MONO_IOMAP=all mono "$exe" "$@"
+# What the installer writes, where nothing is registered for the product (Renvetro, as 007's
+# Properties.xml names it): the program that opens its plans, which the launcher starts, and its version.
+main=$PWD/007_Renvetro/src/bin/Debug/Renvetro.exe
+MAIN=$main csharp -e 'var k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@"Software\Contoso Labs\CoreX\Renvetro");
+  if (k.GetValue("CommandLine") == null) { var p = Environment.GetEnvironmentVariable("MAIN");
+    k.SetValue("CommandLine", p); k.SetValue("Version", System.Reflection.AssemblyName.GetAssemblyName(p).Version.ToString()); }
+  k.Close();'
+MONO_IOMAP=all mono "$exe" "$@"; status=$?
+# The launcher hands the plan on to the main program: the display and the services stay up for it.
+if [ "$name" = launcher ]; then while pgrep -f "$main" >/dev/null; do sleep 1; done; fi
+exit $status

@@ -81,6 +81,19 @@ Public Class DashboardWindow
     End Sub
 
     ''' <summary>
+    ''' The components outlive the window (the feature shows them again in its next window): the
+    ''' shown one leaves the window before the window disposes its controls, and its events no
+    ''' longer reach this window.
+    ''' </summary>
+    Private Sub DashboardWindow_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        Me.Panel2.Controls.Clear()
+        If (TypeOf Me.CurrentDashboardComponent Is Renvetro.Views.INavigator) Then
+            RemoveHandler CType(Me.CurrentDashboardComponent, Renvetro.Views.INavigator).Navigate, NavigateEvent
+        End If
+        Me.CurrentDashboardComponent = Nothing
+    End Sub
+
+    ''' <summary>
     ''' The window does not outlive its document.
     ''' </summary>
     Private Sub Document_OnClose(ByVal sender As Object, ByVal e As System.EventArgs) Handles Document.OnClose

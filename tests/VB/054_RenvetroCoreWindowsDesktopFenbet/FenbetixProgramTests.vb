@@ -44,6 +44,28 @@ Public Class FenbetixProgramTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' Issue 21 item 3 from the program's start: Tools > Dashboard opens the dashboard again after
+    ' it was closed (a second and a third time), each time with the plan's chart drawn.
+    <Fact>
+    Public Sub DashboardOpensAgainAfterItWasClosed()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Charts As New List(Of String)
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       For Each Time As Integer In {1, 2, 3}
+                           MenuItem("Dashboard...").PerformClick()
+                           Dim Window = StartupTests.OpenForm(Of DashboardWindow)()
+                           Charts.Add(CType(Window.Controls.Find("Chart3", True)(0), Renvetro.Charts.CFX.Windows.Forms.ChartEditor).Title)
+                           Window.Close()
+                       Next
+                       Return True
+                   End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal({"Sales by Year", "Sales by Year", "Sales by Year"}, Charts)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
     ' J14 from the program's start: the main page's "More" link opens Sales plan vs actual, whose
     ' monthly Actuals chart is drawn from the seed plan's Actual table.
     <Fact>

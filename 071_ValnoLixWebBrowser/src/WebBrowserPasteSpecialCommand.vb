@@ -14,7 +14,11 @@ Public Class WebBrowserPasteSpecialCommand
 
     Public Function Enabled() As Boolean _
                         Implements Views.ICommand.Enabled
-        Return _webBrowser.ActiveXInstance.document.queryCommandEnabled("paste")
+        Try
+            Return CBool(_webBrowser.Document.DomDocument.queryCommandEnabled("paste"))
+        Catch
+            Return False
+        End Try
     End Function
 
     Public Function Enabled(ByVal args As Object) As Boolean _

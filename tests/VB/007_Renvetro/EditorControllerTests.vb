@@ -136,7 +136,7 @@ Public Class EditorControllerTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
         Dim Hidden As Boolean, Legend As Boolean = True
         ' The item of the shown page's toolbars or of its editor's context menu that runs Command.
-        Dim Run = Sub(Editor As Control, Command As String) CType(Desktop().CurrentView, Control).Controls.OfType(Of ToolStripPanel).SelectMany(Function(p) p.Controls.OfType(Of ToolStrip)).Concat({Editor.ContextMenuStrip}.OfType(Of ToolStrip)).SelectMany(Function(t) MenuItems(t.Items)).FirstOrDefault(Function(i) Command.Equals(i.Tag))?.PerformClick()
+        Dim Run = Sub(Editor As Control, Command As String) CType(Desktop().CurrentView, Control).Controls.OfType(Of ToolStrip).Concat({Editor.ContextMenuStrip}.OfType(Of ToolStrip)).SelectMany(Function(t) MenuItems(t.Items)).FirstOrDefault(Function(i) Command.Equals(i.Tag))?.PerformClick()
         StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
                    Function()
                        If Desktop() Is Nothing Then Return False

@@ -46,16 +46,19 @@ Namespace Renvetro.Core.Editor
                 Factory = New Renvetro.Tables.Windows.Forms.ToolStripFactory : MenuFactory = New Renvetro.Tables.Windows.Forms.ContextMenuFactory
             ElseIf TypeOf _Controller Is Charts.ChartEditorController Then
                 Factory = New Renvetro.Charts.Windows.Forms.ToolstripFactory : MenuFactory = New Renvetro.Charts.Windows.Forms.ContextMenuFactory
+            ElseIf TypeOf _Controller Is TreeCharts.TreeChartEditorController Then
+                ' The tree chart editor shows its toolbar itself, above its tree (072 WrappedTreeview).
+                Factory = Nothing : MenuFactory = New Renvetro.TreeCharts.Windows.Forms.ContextMenuFactory
             Else
                 Return
             End If
-            Dim ToolStrips As List(Of ToolStrip) = Factory.GetDefaultToolStrips(), Menus As List(Of ContextMenuStrip) = MenuFactory.GetDefaultContextMenus()
+            Dim ToolStrips As List(Of ToolStrip) = If(Factory Is Nothing, New List(Of ToolStrip), Factory.GetDefaultToolStrips()), Menus As List(Of ContextMenuStrip) = MenuFactory.GetDefaultContextMenus()
             View.ContextMenuStrip = Menus(0)
-            Dim Panel As New ToolStripPanel With {.Dock = DockStyle.Top}
-            For Each Strip As ToolStrip In ToolStrips
-                Panel.Controls.Add(Strip)
+            ' Each strip docks at the top in a row of its own, the first uppermost, so none hides
+            ' another's buttons.
+            For Each Strip As ToolStrip In Enumerable.Reverse(ToolStrips)
+                Controls.Add(Strip)
             Next
-            Controls.Add(Panel)
             _Controller.ToolStripController = New Renvetro.Editor.Windows.Forms.ToolStripController(_Controller.Commands, ToolStrips, Menus)
             AddHandler _Controller.EditorView.SelectionChange, AddressOf _Controller.ToolStripController.NotifySelectionChange
         End Sub

@@ -72,9 +72,8 @@ namespace C1.C1Preview
                 pd.PrintPage += (s, e) =>
                 {
                     var g = e.Graphics;
-                    g.PageUnit = GraphicsUnit.Pixel;
-                    g.TranslateTransform(-e.PageSettings.HardMarginX * g.DpiX / 100, -e.PageSettings.HardMarginY * g.DpiY / 100);
-                    g.ScaleTransform(g.DpiX / 72, g.DpiY / 72);
+                    g.PageUnit = GraphicsUnit.Point;
+                    g.TranslateTransform(-e.PageSettings.HardMarginX * 72 / 100f, -e.PageSettings.HardMarginY * 72 / 100f);
                     GdiRenderer.Draw(g, pages[index]);
                     index++;
                     e.HasMorePages = index <= last;
@@ -126,8 +125,8 @@ namespace C1.C1Preview
         }
 
         /// <summary>
-        /// Draws a page on a graphics whose world unit is the point (pixel page unit, scaled);
-        /// fonts are made in pixels of the point size so the scaling applies to them too.
+        /// Draws a page on a graphics whose world unit is the point (point page unit, or pixels
+        /// scaled); fonts are made in pixels of the point size so they take the world unit too.
         /// </summary>
         internal static void Draw(Graphics g, Page page)
         {

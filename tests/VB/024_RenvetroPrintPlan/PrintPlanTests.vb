@@ -2,6 +2,7 @@ Imports System.Drawing.Printing
 Imports System.IO
 Imports System.Linq
 Imports System.Reflection
+Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports Renvetro.Core.Product
 Imports Xunit
@@ -72,6 +73,41 @@ Public Class PrintPlanTests
         End Using
         Assert.StartsWith("%!PS", File.ReadAllText(Printed))
         File.Delete(Printed)
+    End Sub
+
+    ' Issue 22.1: File > Print of a new plan prints its pages at the size and place the preview
+    ' gives them (the layout's points on the printer's page): each printed page runs from its
+    ' header an inch below the sheet's top down past the sheet's middle to its footer (as the
+    ' PostScript's page bounding boxes show), not one heading enlarged off the page.
+    <Fact>
+    Public Sub PrintedPagesHoldTheirLayoutAtItsSize()
+        Dim Product As New Product(Product.GetResourceGroups(Assembly.Load("Renvetro")))
+        Product.SerialNumber = New Renvetro.Editions.SerialHelper(Function(Code) False, "Renvetro")
+        Dim App As New Renvetro.Core.Windows.Application(Product)
+        Dim Context = CType(GetType(Renvetro.Core.Windows.Application).GetField("_DocumentContext", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(App), Renvetro.Document.DocumentContext)
+        Assert.True(Context.CreateDocument(String.Empty))
+        Dim Dialog = Function() OpenForm(Of Renvetro.Core.Publish.Windows.Forms.PrintSelectedItemsDialog)()
+        Dim Printed As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ps")
+        Using ActivatorTests.Script(
+                  Function()
+                      If Dialog() Is Nothing Then Return False
+                      Dim Settings = CType(Dialog().GetType().GetField("_printerSettings", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialog()), PrinterSettings)
+                      Settings.PrintToFile = True
+                      Settings.PrintFileName = Printed
+                      Return Click(Dialog(), "Print_Button")
+                  End Function)
+            App.Print()
+        End Using
+        Dim Ps As String = File.ReadAllText(Printed)
+        File.Delete(Printed)
+
+        Dim Height As Integer = CInt(Regex.Match(Ps, "%%DocumentMedia: \S+ \d+ (\d+)").Groups(1).Value)
+        Dim Pages = Regex.Matches(Ps, "%%PageBoundingBox: \d+ (\d+) \d+ (\d+)").Cast(Of Match)().ToArray()
+        Assert.Equal(3, Pages.Length)
+        For Each Page As Match In Pages
+            Assert.InRange(CInt(Page.Groups(2).Value), Height - 108, Height - 36)
+            Assert.InRange(CInt(Page.Groups(1).Value), 0, Height \ 2)
+        Next
     End Sub
 
 End Class

@@ -11,6 +11,7 @@ using System.Text;
 using PdfSharp.Drawing;
 using PdfSharp.Fonts;
 using PdfSharp.Pdf;
+using PdfSharp.Pdf.IO;
 
 namespace C1.C1Preview.Export
 {
@@ -84,8 +85,22 @@ namespace C1.C1Preview.Export
                         }
                     }
             }
+            // PDFsharp's zlib streams lack their Adler-32 trailer: saved, read back and given it.
+            var saved = new MemoryStream();
+            pdf.Save(saved, false);
+            pdf = PdfReader.Open(saved, PdfDocumentOpenMode.Modify);
+            foreach (var d in pdf.Internals.GetAllObjects().OfType<PdfDictionary>())
+                if (d.Stream != null && d.Elements.GetName("/Filter") == "/FlateDecode")
+                    d.Stream.Value = d.Stream.Value.Concat(Adler32(d.Stream.UnfilteredValue)).ToArray();
             pdf.Save(stream, false);
             Progress(1);
+        }
+
+        private static byte[] Adler32(byte[] data)
+        {
+            uint a = 1, b = 0;
+            foreach (var x in data) { a = (a + x) % 65521; b = (b + a) % 65521; }
+            return new[] { (byte)(b >> 8), (byte)b, (byte)(a >> 8), (byte)a };
         }
     }
 
@@ -396,7 +411,7 @@ namespace C1.C1Preview.Export
                     body.AppendFormat("\\sectd{0}\\pgwsxn{1}\\pghsxn{2}\\marglsxn{3}\\margrsxn{4}\\margtsxn{5}\\margbsxn{6}{7}\n",
                         ps.Landscape ? "\\lndscpsxn" : "", Tw(pw), Tw(ph), Tw(ml), Tw(mr),
                         Tw(Unit.Pt(ps.TopMargin, ph, 10, 72)), Tw(Unit.Pt(ps.BottomMargin, ph, 10, 72)),
-                        child.PageNumberingChange != null ? "\\pgnrestart\\pgnstarts" + child.PageNumberingChange.Value : "");
+                        n == 0 && child.PageNumberingChange != null ? "\\pgnrestart\\pgnstarts" + child.PageNumberingChange.Value : "");
                     if (pl != null && pl.PageHeader != null) { body.Append("{\\header "); Obj(body, pl.PageHeader, root, 0, false, true); body.Append("}\n"); }
                     if (pl != null && pl.PageFooter != null) { body.Append("{\\footer "); Obj(body, pl.PageFooter, root, 0, false, true); body.Append("}\n"); }
                 }
@@ -511,7 +526,7 @@ namespace C1.C1Preview.Export
             }
             double tw = Math.Max(72, Unit.Pt(t.Width, _width, p.Font.Size, _width) - indent);
             if (tw > _width - indent) tw = _width - indent;
-            var widths = Layout.ColumnWidths(t, tw, p);
+            var widths = Layout.ColumnWidths(t, tw, _width, p);
             var grid = t.Style.GridLines.Top;
             string border = grid != null && grid.Pt > 0
                 ? string.Concat(new[] { "t", "l", "b", "r" }.Select(s => "\\clbrdr" + s + "\\brdrs\\brdrw" + Math.Max(1, Tw(grid.Pt)))) : "";

@@ -187,7 +187,8 @@ namespace C1.C1Preview
                 var content = Stack(segments[si].Value, cw, root);
                 if (content.H <= Eps && content.Items.Count == 0) continue;
                 var first = segments[si].Value[0].PageNumberingChange;
-                if (first != null && first.Mode == PageNumberingChangeModeEnum.Reset) pageNo = first.Value - 1;
+                // Reset sets the numbering back to normal: pages numbered by their place in the document, from Value.
+                if (first != null && first.Mode == PageNumberingChangeModeEnum.Reset) pageNo = pages.Count + first.Value - 1;
 
                 double pos = 0;
                 while (pos < content.H - Eps || pos == 0)
@@ -278,7 +279,7 @@ namespace C1.C1Preview
             double pt = s.Padding.Top.ToPoints(w, fs, 0), pb = s.Padding.Bottom.ToPoints(w, fs, 0);
             double cw = Math.Max(1, w - pl - pr);
             Box content;
-            if (o is RenderTable) content = LayTable((RenderTable)o, cw, p);
+            if (o is RenderTable) content = LayTable((RenderTable)o, cw, p, avail);
             else if (o is RenderText) content = LayText(Expand(((RenderText)o).Text), cw, p);
             else if (o is RenderRichText) content = LayText(RtfToText(((RenderRichText)o).Rtf), cw, p);
             else if (o is RenderParagraph) content = LayParagraph((RenderParagraph)o, cw, p);
@@ -507,12 +508,12 @@ namespace C1.C1Preview
         }
 
         /// <summary>Widths of a table's columns, as the layout gives them (for the RTF writer).</summary>
-        internal static double[] ColumnWidths(RenderTable t, double tw, TextProps tp)
+        internal static double[] ColumnWidths(RenderTable t, double tw, double container, TextProps tp)
         {
             var l = new Layout(GdiMeasurer.Instance, new HashSet<RenderObject>(), null);
             TableCell[,] anchor; TextProps[,] props; double[,,] pad;
             l.Prepare(t, tw, tp, out anchor, out props, out pad);
-            return l.ColWidths(t, tw, tp, anchor, props, pad);
+            return l.ColWidths(t, tw, container, tp, anchor, props, pad);
         }
 
         private void Prepare(RenderTable t, double tw, TextProps tp, out TableCell[,] anchor, out TextProps[,] props, out double[,,] pad)
@@ -540,8 +541,8 @@ namespace C1.C1Preview
                 }
         }
 
-        /// <summary>Set widths first; the other columns by their content, or share what is left.</summary>
-        private double[] ColWidths(RenderTable t, double tw, TextProps tp, TableCell[,] anchor, TextProps[,] props, double[,,] pad)
+        /// <summary>Set widths first (a percentage is of the table's container); the other columns by their content, or share what is left.</summary>
+        private double[] ColWidths(RenderTable t, double tw, double container, TextProps tp, TableCell[,] anchor, TextProps[,] props, double[,,] pad)
         {
             int nr = t.Rows.Count, nc = t.Cols.Count;
             var cwid = new double[nc];
@@ -550,7 +551,7 @@ namespace C1.C1Preview
             for (int c = 0; c < nc; c++)
             {
                 var u = t.Cols[c].Width;
-                double v = u == null || u.IsAuto ? 0 : u.ToPoints(tw, tp.Font.Size, 0);
+                double v = u == null || u.IsAuto ? 0 : u.ToPoints(container, tp.Font.Size, 0);
                 if (v > 0) { cwid[c] = v; continue; }
                 auto[c] = true;
                 for (int r = 0; r < nr; r++)
@@ -579,14 +580,14 @@ namespace C1.C1Preview
             return cwid;
         }
 
-        private Box LayTable(RenderTable t, double tw, TextProps tp)
+        private Box LayTable(RenderTable t, double tw, TextProps tp, double container)
         {
             var b = new Box { W = tw };
             int nr = t.Rows.Count, nc = t.Cols.Count;
             if (nr == 0 || nc == 0) return b;
             TableCell[,] anchor; TextProps[,] props; double[,,] pad;
             Prepare(t, tw, tp, out anchor, out props, out pad);
-            var cwid = ColWidths(t, tw, tp, anchor, props, pad);
+            var cwid = ColWidths(t, tw, container, tp, anchor, props, pad);
             b.W = Math.Min(tw, cwid.Sum());
 
             // Cells, then row heights.

@@ -228,12 +228,13 @@ namespace DravoTec.WinForms
                     tempGalleryType = m_attrs.galleryType;
                 }
 
-                // When saving, the stored gallery is reactivated so the active type and its
-                // ambient match what was written. The raised depth keeps SetAttribute from
-                // prompting during this.
+                // When reading, the stored gallery is reactivated with its engine (a built-in
+                // gallery's as choosing it gives) so the active type and its ambient match what was
+                // read. The raised depth keeps SetAttribute from prompting during this.
                 if (!loading)
                 {
                     m_activationDepth++;
+                    if ((int)tempGallery <= 20) ResolveGalleryType(tempGallery, out tempGalleryType, out _);
                     ActivateGallery(tempGallery, (int)tempGallery, tempGalleryType, tempGalleryType as IGalleryTypeEx, true);
                     AmbientUtils.SetAmbient(m_attrs.galleryType, Ambient);
                     m_activationDepth--;

@@ -57,6 +57,41 @@ Public Class ChartPropertiesTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' Issue 21.7 from the program's start: the Sales by Year page, its series made areas in its
+    ' custom format, is left and shown again (the chart then comes from the saved format); a colour
+    ' set chosen for its item, as Edit > Properties does, is drawn at once in the custom format,
+    ' and so again when the page is left and shown again.
+    <Fact>
+    Public Sub ColourSetIsDrawnAtOnceInTheCustomFormat()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim AtOnce As String = Nothing, Returned As String = Nothing
+        Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Dim Tree = Function() StartupTests.AllControls(Of Renvetro.Outline.DocumentOutline)(Desktop()).First().Controls.OfType(Of TreeView).First()
+        Dim Page = Function() CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage)
+        Dim Chart = Function() CType(CType(Page().Editor, ChartEditor).InternalImplementationObject, DravoTec.WinForms.Chart)
+        Dim Look = Function() String.Join(",", Chart().Palette, Chart().AllSeries.Gallery, CType(Page().Editor, ChartEditor).UseCustomFormat)
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Tree().SelectedNode = Tree().Nodes(2).Nodes(1)
+                       CType(Page().Editor, ChartEditor).UseCustomFormat = True
+                       Chart().AllSeries.Gallery = DravoTec.WinForms.Gallery.Area
+                       Tree().SelectedNode = Tree().Nodes(1)
+                       Tree().SelectedNode = Tree().Nodes(2).Nodes(1)
+                       CType(Page().DataItem, Renvetro.Data.Fenbetix.ChartItem).ChartColorSet = Renvetro.Data.Fenbetix.ChartItem.ChartColorSets.EarthTones
+                       AtOnce = Look()
+                       Tree().SelectedNode = Tree().Nodes(1)
+                       Tree().SelectedNode = Tree().Nodes(2).Nodes(1)
+                       Returned = Look()
+                       Return True
+                   End Function,
+                   AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+
+        Assert.Equal("DravoTec6.EarthTones,Area,True", AtOnce)
+        Assert.Equal("DravoTec6.EarthTones,Area,True", Returned)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
     ' Issue 14.8: each colour set a chart item can choose (ChartColors 1 to 10, as the chart editor
     ' controller applies it) draws the chart's bar in its own colour.
     <Fact>

@@ -139,10 +139,12 @@ Partial Public Class Desktop
     End Sub
 
     ''' <summary>
-    ''' An outline's Properties and Notes work on the plan item of the node they name.
+    ''' An outline's Properties and Notes work on the plan item of the node they name. Properties
+    ''' saves the page shown first and takes the item as the plan now holds it, not the node's copy.
     ''' </summary>
     Private Sub Outline_Properties(ByVal sender As Object, ByVal e As ItemActionEventArgs) Handles DocumentOutline.Properties
-        _Commands(CommandId_Properties).Execute(e.Node.GetDataItem())
+        Save_CurrentView()
+        _Commands(CommandId_Properties).Execute(FindDataItem(e.Node.LongID))
     End Sub
 
     Private Sub Outline_Notes(ByVal sender As Object, ByVal e As ItemActionEventArgs) Handles DocumentOutline.Notes

@@ -58,27 +58,39 @@ Public Class ChartPropertiesTests
     End Sub
 
     ' Issue 21.7 from the program's start: the Sales by Year page, its series made areas in its
-    ' custom format, is left and shown again (the chart then comes from the saved format); a colour
-    ' set chosen for its item, as Edit > Properties does, is drawn at once in the custom format,
-    ' and so again when the page is left and shown again.
+    ' custom format, gets the colour set Earth tones from Edit > Properties; after OK the chart is
+    ' drawn at once in that colour set and still in its custom format, and so again when the page
+    ' is left and shown again.
     <Fact>
     Public Sub ColourSetIsDrawnAtOnceInTheCustomFormat()
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
-        Dim AtOnce As String = Nothing, Returned As String = Nothing
+        Dim AtOnce As String = Nothing, Returned As String = Nothing, Closed As Boolean
         Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
         Dim Tree = Function() StartupTests.AllControls(Of Renvetro.Outline.DocumentOutline)(Desktop()).First().Controls.OfType(Of TreeView).First()
         Dim Page = Function() CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage)
         Dim Chart = Function() CType(CType(Page().Editor, ChartEditor).InternalImplementationObject, DravoTec.WinForms.Chart)
         Dim Look = Function() String.Join(",", Chart().Palette, Chart().AllSeries.Gallery, CType(Page().Editor, ChartEditor).UseCustomFormat)
+        Dim Dialog = Function() Application.OpenForms.OfType(Of Renvetro.Data.Fenbetix.Windows.Forms.ChartItemPropertiesDialog).FirstOrDefault()
         StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
                    Function()
                        If Desktop() Is Nothing Then Return False
                        Tree().SelectedNode = Tree().Nodes(2).Nodes(1)
                        CType(Page().Editor, ChartEditor).UseCustomFormat = True
                        Chart().AllSeries.Gallery = DravoTec.WinForms.Gallery.Area
-                       Tree().SelectedNode = Tree().Nodes(1)
-                       Tree().SelectedNode = Tree().Nodes(2).Nodes(1)
-                       CType(Page().DataItem, Renvetro.Data.Fenbetix.ChartItem).ChartColorSet = Renvetro.Data.Fenbetix.ChartItem.ChartColorSets.EarthTones
+                       Desktop().BeginInvoke(New MethodInvoker(Sub()
+                                                                   StartupTests.MenuItem(Desktop(), "Properties").PerformClick()
+                                                                   Closed = True
+                                                               End Sub))
+                       Return True
+                   End Function,
+                   Function()
+                       If Dialog() Is Nothing Then Return Closed
+                       StartupTests.AllControls(Of ComboBox)(Dialog()).First().SelectedValue = Renvetro.Data.Fenbetix.ChartItem.ChartColorSets.EarthTones
+                       Dialog().AcceptButton.PerformClick()
+                       Return True
+                   End Function,
+                   Function()
+                       If Not Closed Then Return False
                        AtOnce = Look()
                        Tree().SelectedNode = Tree().Nodes(1)
                        Tree().SelectedNode = Tree().Nodes(2).Nodes(1)

@@ -7,15 +7,15 @@ Imports Xunit
 Public Class EditorPageTests
 
     Private Shared Function Desktop() As Renvetro.Core.Windows.Desktop.Desktop
-        Return StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Return DesktopPagesTests.Desktop()
     End Function
 
     Private Shared Function Tree() As TreeView
-        Return StartupTests.AllControls(Of Renvetro.Outline.DocumentOutline)(Desktop()).First().Controls.OfType(Of TreeView).First()
+        Return DesktopPagesTests.Tree()
     End Function
 
     Private Shared Function Page() As Renvetro.Core.Editor.EditorPage
-        Return CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage)
+        Return DesktopPagesTests.Page()
     End Function
 
     ' Posts a click on the item of the desktop's menus named Name.

@@ -20,16 +20,22 @@ Public Class PrintPlanTests
         Return True
     End Function
 
-    ' J19: File > Print of a new plan, as the program reaches it (the product's Print.xml names
-    ' the printer): the items chosen in the dialog are previewed through the C1 stand-in, then the
-    ' entire plan is printed to a file.
-    <Fact>
-    Public Sub ChosenItemsArePreviewedAndThePlanIsPrintedToAFile()
+    ' The product's application with a new plan open, as the program starts one.
+    Private Shared Function NewPlan() As Renvetro.Core.Windows.Application
         Dim Product As New Product(Product.GetResourceGroups(Assembly.Load("Renvetro")))
         Product.SerialNumber = New Renvetro.Editions.SerialHelper(Function(Code) False, "Renvetro")
         Dim App As New Renvetro.Core.Windows.Application(Product)
         Dim Context = CType(GetType(Renvetro.Core.Windows.Application).GetField("_DocumentContext", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(App), Renvetro.Document.DocumentContext)
         Assert.True(Context.CreateDocument(String.Empty))
+        Return App
+    End Function
+
+    ' J19: File > Print of a new plan, as the program reaches it (the product's Print.xml names
+    ' the printer): the items chosen in the dialog are previewed through the C1 stand-in, then the
+    ' entire plan is printed to a file.
+    <Fact>
+    Public Sub ChosenItemsArePreviewedAndThePlanIsPrintedToAFile()
+        Dim App As Renvetro.Core.Windows.Application = NewPlan()
         Dim Dialog = Function() OpenForm(Of Renvetro.Core.Publish.Windows.Forms.PrintSelectedItemsDialog)()
 
         Dim Previewed As String = Nothing
@@ -81,11 +87,7 @@ Public Class PrintPlanTests
     ' PostScript's page bounding boxes show), not one heading enlarged off the page.
     <Fact>
     Public Sub PrintedPagesHoldTheirLayoutAtItsSize()
-        Dim Product As New Product(Product.GetResourceGroups(Assembly.Load("Renvetro")))
-        Product.SerialNumber = New Renvetro.Editions.SerialHelper(Function(Code) False, "Renvetro")
-        Dim App As New Renvetro.Core.Windows.Application(Product)
-        Dim Context = CType(GetType(Renvetro.Core.Windows.Application).GetField("_DocumentContext", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(App), Renvetro.Document.DocumentContext)
-        Assert.True(Context.CreateDocument(String.Empty))
+        Dim App As Renvetro.Core.Windows.Application = NewPlan()
         Dim Dialog = Function() OpenForm(Of Renvetro.Core.Publish.Windows.Forms.PrintSelectedItemsDialog)()
         Dim Printed As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ps")
         Using ActivatorTests.Script(

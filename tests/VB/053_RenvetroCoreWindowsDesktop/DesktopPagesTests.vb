@@ -6,15 +6,15 @@ Imports Xunit
 <Collection("Wizard windows")>
 Public Class DesktopPagesTests
 
-    Private Shared Function Desktop() As Renvetro.Core.Windows.Desktop.Desktop
+    Friend Shared Function Desktop() As Renvetro.Core.Windows.Desktop.Desktop
         Return StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
     End Function
 
-    Private Shared Function Tree() As TreeView
+    Friend Shared Function Tree() As TreeView
         Return StartupTests.AllControls(Of Renvetro.Outline.DocumentOutline)(Desktop()).First().Controls.OfType(Of TreeView).First()
     End Function
 
-    Private Shared Function Page() As Renvetro.Core.Editor.EditorPage
+    Friend Shared Function Page() As Renvetro.Core.Editor.EditorPage
         Return CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage)
     End Function
 

@@ -152,6 +152,9 @@ Public Class Application
     Private Sub RestoreWindow_Restore(ByVal sender As Object, ByVal e As RestoreWindow.RestoreEventArgs)
         ' Setting Cancel reports to the restore window that the file could not be opened.
         e.Cancel = Not DocumentContext.OpenDocumentFrom(e.Filename, "Restore")
+        ' The restored plan is opened without a file name and is held in no plan file, so it counts
+        ' as unsaved: closing it (Exit, Open, New, a recent file) asks to save it first.
+        If Not e.Cancel Then DocumentContext.CurrentDocument.IsDirty = True
     End Sub
 
     Public Sub SecurePlan() 

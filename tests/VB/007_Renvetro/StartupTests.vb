@@ -263,6 +263,61 @@ Public Class StartupTests
         File.Delete(Backup)
     End Sub
 
+    ' Issue 26 item 2: a saved plan (D2 80,000) backed up at 90,000, changed to 11,111 and
+    ' restored shows 90,000 on the desktop; File > Exit asks to save it, as any unsaved plan, and
+    ' the program ends on No.
+    <Fact>
+    Public Sub RestoredPlanIsAskedToBeSavedOnExit()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Plan As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".bpdx")
+        Dim Backup As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Renvetro", "Backups", Path.GetFileName(Plan))
+        Dim Restored As Object = Nothing, Asked As Object = Nothing
+        Dim Desktop = Function() OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Dim Window = Function() OpenForm(Of Renvetro.Core.Windows.RestoreWindow)()
+        Dim D2 = Function(Value As Object)
+                     Dim Sales = Workbook(Desktop()).GetRangeItem("db_sales")
+                     If Value IsNot Nothing Then Sales.Rows(1).Cells(3).Value = Value : Workbook(Desktop()).SaveRangeItem(Sales)
+                     Return Sales.Rows(1).Cells(3).Value
+                 End Function
+        Dim Choose = Sub(Text As String) Desktop().BeginInvoke(New MethodInvoker(AddressOf MenuItem(Desktop(), Text).PerformClick))
+        RunProgram({}, AddressOf StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Desktop().DocumentContext.SaveAs(Plan)
+                       D2(90000.0) : Choose("Backup")
+                       Return True
+                   End Function,
+                   Function()
+                       If ActivatorTests.MessageBox() Is Nothing Then Return False
+                       ActivatorTests.MessageBox().Close()
+                       D2(11111.0) : Choose("Restore...")
+                       Return True
+                   End Function,
+                   Function()
+                       If Window() Is Nothing Then Return False
+                       Dim List As ListView = Window().Controls.Find("ListView1", True)(0)
+                       List.Items.Cast(Of ListViewItem).First(Function(i) i.Text = Path.GetFileName(Plan)).Selected = True
+                       Window().BeginInvoke(New MethodInvoker(AddressOf CType(Window().Controls.Find("ButtonRestore", True)(0), Button).PerformClick))
+                       Return True
+                   End Function,
+                   Function()
+                       If Window() IsNot Nothing OrElse ActivatorTests.Loops() > 1 Then Desktop().BeginInvoke(New MethodInvoker(AddressOf Desktop().Refresh)) : Return False
+                       Restored = D2(Nothing) : Choose("Exit")
+                       Return True
+                   End Function,
+                   Function()
+                       If ActivatorTests.MessageBox() Is Nothing Then Return False
+                       Asked = D2(Nothing)
+                       Return AnswersNo()
+                   End Function)
+
+        Assert.Equal(90000.0, CDbl(Restored))
+        Assert.Equal(90000.0, CDbl(Asked))
+        Assert.Null(Desktop())
+        File.Delete(Plan)
+        File.Delete(Backup)
+    End Sub
+
     ' A program closed by its user stops its auto backup, so no timer keeps the closed desktop
     ' and its plan backing up after the program has ended.
     <Fact>

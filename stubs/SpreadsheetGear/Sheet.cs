@@ -374,14 +374,15 @@ namespace SpreadsheetGear
             return FormulaRenderer.ToFormulaString((IFormulaRenderingWorkbook)Book.ParseWb, ptgs);
         }
 
-        /// <summary>Copies one cell's contents and/or format, moving relative references.</summary>
+        /// <summary>Copies one cell's contents and/or format, moving relative references. From another
+        /// workbook (Clip's copy of the destination's), the format is the destination's style of that index.</summary>
         internal void CopyCell(int sr, int sc, Sheet dest, int dr, int dc, PasteType type)
         {
             var src = Get(sr, sc);
             if (type == PasteType.All || type == PasteType.Formats)
             {
                 var st = StyleAt(sr, sc);
-                if (src != null || dest.Get(dr, dc) != null || st.Index != 0) dest.Make(dr, dc).CellStyle = st;
+                if (src != null || dest.Get(dr, dc) != null || st.Index != 0) dest.Make(dr, dc).CellStyle = dest.Book == Book ? st : dest.Book.X.GetCellStyleAt(st.Index);
             }
             if (type == PasteType.Formats) { Book.Touch(); return; }
             if (src == null || src.CellType == N.CellType.Blank) dest.ClearAt(dr, dc, true, false);

@@ -49,4 +49,35 @@ Public Class TableEditorTypingTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' Issue 26.1: on "Sales Forecast", Edit > Cut (Ctrl+X) on B3 and Edit > Paste (Ctrl+V) on C3, over
+    ' the locked total in C4, move B3's value there; Edit > Undo takes back the paste, then the cut.
+    <Fact>
+    Public Sub CutAndPasteOnTheTablePageMoveTheValueAndUndoStepsBack()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        Dim Clicks = Sub(Name As String) StartupTests.AllControls(Of MenuStrip)(Desktop()).First().Items.OfType(Of ToolStripMenuItem).First(Function(m) m.Name = "EditToolStripMenuItem").DropDownItems(Name & "ToolStripMenuItem").PerformClick()
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+                   Function()
+                       If Desktop() Is Nothing Then Return False
+                       Dim Tree As TreeView = StartupTests.AllControls(Of Renvetro.Outline.DocumentOutline)(Desktop()).First().Controls.OfType(Of TreeView).First()
+                       Tree.SelectedNode = Tree.Nodes(2).Nodes(0)
+                       Dim View = CType(CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage).Editor, Renvetro.Tables.SSGear.Windows.Forms.TableEditor).WorkbookView
+                       Dim Cells = Function() {View.ActiveWorksheet.Cells("B3").Value, View.ActiveWorksheet.Cells("C3").Value}
+                       View.Focus()
+                       View.RangeSelection = View.ActiveWorksheet.Cells("B3")
+                       Clicks("Cut")
+                       View.RangeSelection = View.ActiveWorksheet.Cells("C3")
+                       Clicks("Paste")
+                       Dim Pasted = Cells()
+                       Clicks("Undo")
+                       Dim Unpasted = Cells()
+                       Clicks("Undo")
+                       Assert.Equal({Nothing, 20000.0}, Pasted)
+                       Assert.Equal({Nothing, 26000.0}, Unpasted)
+                       Assert.Equal({20000.0, 26000.0}, Cells())
+                       Return StartupTests.Closes()
+                   End Function, AddressOf StartupTests.AnswersNo)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
 End Class

@@ -210,8 +210,8 @@ Namespace Windows.Forms
 					Dim clipBoardColCount As Integer
 					' Rows are counted by splitting on carriage returns, and columns by splitting
 					' the first row on tabs. For example, "a<Tab>b<CR><LF>c<Tab>d" gives 2 rows
-					' and 2 columns.
-					clipBoardRowCount = Clipboard.GetText().Split(ControlChars.Cr).Length
+					' and 2 columns; a line end after the last row, as a copied range has, starts none.
+					clipBoardRowCount = Clipboard.GetText().TrimEnd(ControlChars.Cr, ControlChars.Lf).Split(ControlChars.Cr).Length
 					If clipBoardRowCount < 1 Then
 						clipBoardRowCount = 1
 					End If

@@ -103,10 +103,13 @@ namespace SpreadsheetGear.Windows.Forms
     }
 
     /// <summary>Copy and paste: the clipboard gets the shown text, tab-separated; pasting that same
-    /// text back pastes from the copied cells (formulas and formats), other text is entered as typed.</summary>
+    /// text back into the workbook copied from pastes the copied cells (formulas and formats) as they
+    /// were at the copy, kept on a copy of that workbook so that a cut's clear leaves them; other text
+    /// is entered as typed.</summary>
     internal static class Clip
     {
         private static IRange _source;
+        private static Book _book;
         private static string _text;
 
         internal static void Copy(IRange range)
@@ -120,7 +123,8 @@ namespace SpreadsheetGear.Windows.Forms
                 lines.Add(string.Join("\t", cells));
             }
             _text = string.Join("\r\n", lines) + "\r\n";
-            _source = range;
+            _book = r.S.Book;
+            _source = new Area(new Book(_book.Set, _book.Snapshot(), "").Sheets[r.S.Index], r.R1, r.C1, r.R2, r.C2);
             try { Clipboard.SetText(_text); } catch { }
         }
 
@@ -128,7 +132,7 @@ namespace SpreadsheetGear.Windows.Forms
         {
             string text = null;
             try { if (Clipboard.ContainsText()) text = Clipboard.GetText(); } catch { }
-            if (_source != null && (text == null || text == _text)) { _source.Copy(range[0, 0], type, PasteOperation.None, false, false); return; }
+            if (_source != null && ((Area)range).S.Book == _book && (text == null || text == _text)) { _source.Copy(range[0, 0], type, PasteOperation.None, false, false); return; }
             if (string.IsNullOrEmpty(text) || type == PasteType.Formats) return;
             var r = (Area)range;
             var lines = text.Replace("\r\n", "\n").TrimEnd('\n').Split('\n');

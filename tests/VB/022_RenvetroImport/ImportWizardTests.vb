@@ -157,4 +157,41 @@ Public Class ImportWizardTests
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' Issue 26.3: a plan whose Sales Forecast was edited (its block saved as the table editor saves
+    ' it) and saved, then File > Import of it into a new plan, all items, "Yes to All" to overwrite
+    ' them: the overwritten Sales Forecast holds the saved plan's figures, not the new plan's.
+    <Fact>
+    Public Sub OverwritingTableBringsItsFigures()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+        Dim E1 As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".bpdx"), Sales As String = Nothing
+        Dim Desktop = Function() StartupTests.OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
+            Function()
+                If Desktop() Is Nothing Then Return False
+                Dim Range As Renvetro.Tables.RangeItem = StartupTests.Workbook(Desktop()).GetRangeItem("db_sales")
+                Range.Rows(1).Cells(1).Value = 55000.0 : Range.Rows(1).Cells(2).Value = 30000.0
+                Range.Save()
+                Desktop().DocumentContext.CurrentDocument.Save(E1)
+                Return True
+            End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
+        Dim Steps = ImportSteps("Document", E1)
+        StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan, Steps(0), Steps(1),
+            Function()
+                Dim Ask As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) TypeOf f Is Renvetro.Document.YesNoAll AndAlso f.Visible)
+                If Ask Is Nothing Then Return Steps(2)()
+                Ask.BeginInvoke(New MethodInvoker(AddressOf CType(Ask.Controls.Find("YesAllB", True)(0), Button).PerformClick))
+                Return True
+            End Function, Steps(2),
+            Function()
+                With StartupTests.Workbook(Desktop()).GetRangeItem("db_sales").Rows(1)
+                    Sales = .Cells(1).Value & "/" & .Cells(2).Value
+                End With
+                Return StartupTests.Closes()
+            End Function, AddressOf StartupTests.AnswersNo)
+
+        File.Delete(E1)
+        Assert.Equal("55000/30000", Sales)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
+    End Sub
+
 End Class

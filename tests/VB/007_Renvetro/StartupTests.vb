@@ -215,63 +215,16 @@ Public Class StartupTests
     End Function
 
     ' J4: a saved plan backed up from the File menu and restored from the Restore window, which
-    ' comes up with a backup chosen and ready to restore, in place of the open plan.
+    ' comes up with a backup chosen and ready to restore, in place of the open plan. Backed up at
+    ' D2 90,000 and changed to 11,111, the restored plan shows 90,000; File > Exit asks to save it,
+    ' as any unsaved plan, and the program ends on No (issue 26 item 2).
     <Fact>
     Public Sub PlanIsBackedUpFromTheMenuAndRestored()
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
         Dim Plan As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".bpdx")
         Dim Backup As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Renvetro", "Backups", Path.GetFileName(Plan))
         Dim Box As String = Nothing, Offered As String = Nothing, Ready As Boolean, Changed As Object = Nothing, Restored As Object = Nothing
-        Dim Desktop = Function() OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
-        Dim Window = Function() OpenForm(Of Renvetro.Core.Windows.RestoreWindow)()
-        RunProgram({}, AddressOf StartsAPlan,
-                   Function()
-                       If Desktop() Is Nothing Then Return False
-                       Desktop().DocumentContext.SaveAs(Plan)
-                       Desktop().BeginInvoke(New MethodInvoker(AddressOf MenuItem(Desktop(), "Backup").PerformClick))
-                       Return True
-                   End Function,
-                   Function()
-                       If ActivatorTests.MessageBox() Is Nothing Then Return False
-                       Box = ActivatorTests.MessageBox().Text
-                       ActivatorTests.MessageBox().Close()
-                       Changed = Desktop().DocumentContext.CurrentDocument
-                       Desktop().BeginInvoke(New MethodInvoker(AddressOf MenuItem(Desktop(), "Restore...").PerformClick))
-                       Return True
-                   End Function,
-                   Function()
-                       If Window() Is Nothing Then Return False
-                       Dim List As ListView = Window().Controls.Find("ListView1", True)(0)
-                       Dim Restore As Button = Window().Controls.Find("ButtonRestore", True)(0)
-                       Ready = Restore.Enabled
-                       Dim Item As ListViewItem = List.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = Path.GetFileName(Plan))
-                       If Item IsNot Nothing Then Offered = Item.Text : Item.Selected = True
-                       Window().BeginInvoke(New MethodInvoker(Sub() If Ready Then Restore.PerformClick() Else Window().Close()))
-                       Return True
-                   End Function,
-                   Function()
-                       If Window() IsNot Nothing Then Return False
-                       Restored = Desktop().DocumentContext.CurrentDocument
-                       Return Closes()
-                   End Function, AddressOf AnswersNo)
-
-        Assert.Equal("Backup", Box)
-        Assert.Equal(Path.GetFileName(Plan), Offered)
-        Assert.True(Ready)
-        Assert.NotSame(Changed, Restored)
-        File.Delete(Plan)
-        File.Delete(Backup)
-    End Sub
-
-    ' Issue 26 item 2: a saved plan (D2 80,000) backed up at 90,000, changed to 11,111 and
-    ' restored shows 90,000 on the desktop; File > Exit asks to save it, as any unsaved plan, and
-    ' the program ends on No.
-    <Fact>
-    Public Sub RestoredPlanIsAskedToBeSavedOnExit()
-        Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
-        Dim Plan As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".bpdx")
-        Dim Backup As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Renvetro", "Backups", Path.GetFileName(Plan))
-        Dim Restored As Object = Nothing, Asked As Object = Nothing
+        Dim RestoredD2 As Object = Nothing, Asked As Object = Nothing
         Dim Desktop = Function() OpenForm(Of Renvetro.Core.Windows.Desktop.Desktop)()
         Dim Window = Function() OpenForm(Of Renvetro.Core.Windows.RestoreWindow)()
         Dim D2 = Function(Value As Object)
@@ -289,20 +242,27 @@ Public Class StartupTests
                    End Function,
                    Function()
                        If ActivatorTests.MessageBox() Is Nothing Then Return False
+                       Box = ActivatorTests.MessageBox().Text
                        ActivatorTests.MessageBox().Close()
+                       Changed = Desktop().DocumentContext.CurrentDocument
                        D2(11111.0) : Choose("Restore...")
                        Return True
                    End Function,
                    Function()
                        If Window() Is Nothing Then Return False
                        Dim List As ListView = Window().Controls.Find("ListView1", True)(0)
-                       List.Items.Cast(Of ListViewItem).First(Function(i) i.Text = Path.GetFileName(Plan)).Selected = True
-                       Window().BeginInvoke(New MethodInvoker(AddressOf CType(Window().Controls.Find("ButtonRestore", True)(0), Button).PerformClick))
+                       Dim Restore As Button = Window().Controls.Find("ButtonRestore", True)(0)
+                       Ready = Restore.Enabled
+                       Dim Item As ListViewItem = List.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = Path.GetFileName(Plan))
+                       List.SelectedItems.Clear()
+                       If Item IsNot Nothing Then Offered = Item.Text : Item.Selected = True
+                       Window().BeginInvoke(New MethodInvoker(Sub() If Ready Then Restore.PerformClick() Else Window().Close()))
                        Return True
                    End Function,
                    Function()
                        If Window() IsNot Nothing OrElse ActivatorTests.Loops() > 1 Then Desktop().BeginInvoke(New MethodInvoker(AddressOf Desktop().Refresh)) : Return False
-                       Restored = D2(Nothing) : Choose("Exit")
+                       Restored = Desktop().DocumentContext.CurrentDocument
+                       RestoredD2 = D2(Nothing) : Choose("Exit")
                        Return True
                    End Function,
                    Function()
@@ -311,7 +271,11 @@ Public Class StartupTests
                        Return AnswersNo()
                    End Function)
 
-        Assert.Equal(90000.0, CDbl(Restored))
+        Assert.Equal("Backup", Box)
+        Assert.Equal(Path.GetFileName(Plan), Offered)
+        Assert.True(Ready)
+        Assert.NotSame(Changed, Restored)
+        Assert.Equal(90000.0, CDbl(RestoredD2))
         Assert.Equal(90000.0, CDbl(Asked))
         Assert.Null(Desktop())
         File.Delete(Plan)

@@ -30,6 +30,25 @@ Public Class PrintPlanTests
         Return App
     End Function
 
+    ' File > Print of the whole plan, to a file as chosen in the Printer Settings dialog: what was printed.
+    Private Shared Function PrintsToAFile(ByVal App As Renvetro.Core.Windows.Application) As String
+        Dim Dialog = Function() OpenForm(Of Renvetro.Core.Publish.Windows.Forms.PrintSelectedItemsDialog)()
+        Dim Printed As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ps")
+        Using ActivatorTests.Script(
+                  Function()
+                      If Dialog() Is Nothing Then Return False
+                      Dim Settings = CType(Dialog().GetType().GetField("_printerSettings", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialog()), PrinterSettings)
+                      Settings.PrintToFile = True
+                      Settings.PrintFileName = Printed
+                      Return Click(Dialog(), "Print_Button")
+                  End Function)
+            App.Print()
+        End Using
+        Dim Ps As String = File.ReadAllText(Printed)
+        File.Delete(Printed)
+        Return Ps
+    End Function
+
     ' J19: File > Print of a new plan, as the program reaches it (the product's Print.xml names
     ' the printer): the items chosen in the dialog are previewed through the C1 stand-in, then the
     ' entire plan is printed to a file.
@@ -65,20 +84,7 @@ Public Class PrintPlanTests
         Assert.Contains("My Plan Title", Previewed)
         Assert.DoesNotContain("Executive Summary", Previewed)
 
-        Dim Printed As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ps")
-        Using ActivatorTests.Script(
-                  Function()
-                      If Dialog() Is Nothing Then Return False
-                      ' As chosen in the Printer Settings dialog: print to a file.
-                      Dim Settings = CType(Dialog().GetType().GetField("_printerSettings", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialog()), PrinterSettings)
-                      Settings.PrintToFile = True
-                      Settings.PrintFileName = Printed
-                      Return Click(Dialog(), "Print_Button")
-                  End Function)
-            App.Print()
-        End Using
-        Assert.StartsWith("%!PS", File.ReadAllText(Printed))
-        File.Delete(Printed)
+        Assert.StartsWith("%!PS", PrintsToAFile(App))
     End Sub
 
     ' Issue 22.1: File > Print of a new plan prints its pages at the size and place the preview
@@ -88,20 +94,7 @@ Public Class PrintPlanTests
     <Fact>
     Public Sub PrintedPagesHoldTheirLayoutAtItsSize()
         Dim App As Renvetro.Core.Windows.Application = NewPlan()
-        Dim Dialog = Function() OpenForm(Of Renvetro.Core.Publish.Windows.Forms.PrintSelectedItemsDialog)()
-        Dim Printed As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ps")
-        Using ActivatorTests.Script(
-                  Function()
-                      If Dialog() Is Nothing Then Return False
-                      Dim Settings = CType(Dialog().GetType().GetField("_printerSettings", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialog()), PrinterSettings)
-                      Settings.PrintToFile = True
-                      Settings.PrintFileName = Printed
-                      Return Click(Dialog(), "Print_Button")
-                  End Function)
-            App.Print()
-        End Using
-        Dim Ps As String = File.ReadAllText(Printed)
-        File.Delete(Printed)
+        Dim Ps As String = PrintsToAFile(App)
 
         Dim Height As Integer = CInt(Regex.Match(Ps, "%%DocumentMedia: \S+ \d+ (\d+)").Groups(1).Value)
         Dim Pages = Regex.Matches(Ps, "%%PageBoundingBox: \d+ (\d+) \d+ (\d+)").Cast(Of Match)().ToArray()

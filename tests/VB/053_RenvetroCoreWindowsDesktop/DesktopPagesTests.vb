@@ -19,7 +19,7 @@ Public Class DesktopPagesTests
     End Function
 
     ' Posts a click on the button named Name in the open window of type T, once it is up.
-    Private Shared Function Clicks(Of T As Form)(ByVal Name As String) As Boolean
+    Friend Shared Function Clicks(Of T As Form)(ByVal Name As String) As Boolean
         Dim Window As T = StartupTests.OpenForm(Of T)()
         If Window Is Nothing Then Return False
         Window.BeginInvoke(New MethodInvoker(AddressOf CType(Window.Controls.Find(Name, True)(0), Button).PerformClick))

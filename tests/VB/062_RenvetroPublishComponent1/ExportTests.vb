@@ -6,17 +6,22 @@ Imports Xunit
 
 Public Class PublishExportTests
 
-    ' J20: a new plan exported as the export wizard does it (its publish document from the print
-    ' helper, handed with the file name to the factory's PDF and HTML providers): the PDF is written
-    ' and the HTML page holds the plan's topic and its text.
-    <Fact>
-    Public Sub PlanIsExportedToPdfAndHtml()
+    ' A new plan, as the product's application creates one.
+    Private Shared Function NewPlan() As Renvetro.Document.Fenbetix.IPlanDocument
         Dim Product As New Product(Product.GetResourceGroups(Assembly.Load("Renvetro")))
         Product.SerialNumber = New Renvetro.Editions.SerialHelper(Function(Code) False, "Renvetro")
         Dim App As New Renvetro.Core.Windows.Application(Product)
         Dim Context = CType(GetType(Renvetro.Core.Windows.Application).GetField("_DocumentContext", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(App), Renvetro.Document.DocumentContext)
         Assert.True(Context.CreateDocument(String.Empty))
-        Dim Plan = CType(Context.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument)
+        Return CType(Context.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument)
+    End Function
+
+    ' J20: a new plan exported as the export wizard does it (its publish document from the print
+    ' helper, handed with the file name to the factory's PDF and HTML providers): the PDF is written
+    ' and the HTML page holds the plan's topic and its text.
+    <Fact>
+    Public Sub PlanIsExportedToPdfAndHtml()
+        Dim Plan = NewPlan()
         With CType(Plan.ContentModel.Data.DataGroups("Topics")("ExecutiveSummary"), Renvetro.Data.Fenbetix.TopicItem)
             .Text = "<p>Our bakery</p><ul><li>Bread</li><li>Cakes</li></ul>"
             .Save()
@@ -39,12 +44,7 @@ Public Class PublishExportTests
     ' A new plan with Sales Forecast B2 = 55000 exported to PDF as the export wizard does it: the text
     ' drawn on each page. Every compressed stream of the file is read with its Adler-32 checksum.
     Private Shared Function PdfPagesOfANewPlan() As String()
-        Dim Product As New Product(Product.GetResourceGroups(Assembly.Load("Renvetro")))
-        Product.SerialNumber = New Renvetro.Editions.SerialHelper(Function(Code) False, "Renvetro")
-        Dim App As New Renvetro.Core.Windows.Application(Product)
-        Dim Context = CType(GetType(Renvetro.Core.Windows.Application).GetField("_DocumentContext", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(App), Renvetro.Document.DocumentContext)
-        Assert.True(Context.CreateDocument(String.Empty))
-        Dim Plan = CType(Context.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument)
+        Dim Plan = NewPlan()
         With Plan.SpreadsheetModel.CurrentWorkbook
             Dim Range As Renvetro.Tables.RangeItem = .GetRangeItem("db_sales")
             Range.Rows(1).Cells(1).Value = 55000.0

@@ -38,10 +38,10 @@ namespace DravoTec.WinForms
             if (hasEmptyLabels && Ambient.ScaleInfo.m_nNumMark != Ambient.ScaleInfo.m_pointCount)
             {
                 int count = Ambient.ScaleInfo.m_nNumMark;
-                // The loop runs from 0 through m_nNumMark inclusive, so it reads m_nNumMark + 1
-                // labels starting at scrollOffset. The count it starts from is m_nNumMark, not
-                // m_nNumMark + 1.
-                for (int i = 0; i <= Ambient.ScaleInfo.m_nNumMark; i++)
+                // The loop runs from 0 up to m_nNumMark exclusive, so it reads m_nNumMark
+                // labels starting at scrollOffset. The count it starts from is m_nNumMark as
+                // well.
+                for (int i = 0; i < Ambient.ScaleInfo.m_nNumMark; i++)
                 {
                     if (customLabels[scrollOffset + i].Length == 0)
                         count--;
@@ -92,8 +92,8 @@ namespace DravoTec.WinForms
             if (visibleOnly)
             {
                 paintMark.m_firstPoint = Ambient.ScaleInfo.m_nScrollPos;
-                // The visible range ends at m_nNumMark - 1 no matter what the scroll position is.
-                paintMark.m_lastPoint = Ambient.ScaleInfo.m_nNumMark - 1;
+                // The visible range covers m_nNumMark points starting at the scroll position.
+                paintMark.m_lastPoint = Ambient.ScaleInfo.m_nScrollPos + Ambient.ScaleInfo.m_nNumMark - 1;
             }
             else
             {

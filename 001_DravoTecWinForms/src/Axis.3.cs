@@ -553,9 +553,9 @@ namespace DravoTec.WinForms {
                 values = graph.X;
                 count = graph.Points;
             } else {
-                // X values are used only for a data scale that is not already using X data.
+                // X values are used only for a data scale on a chart that supplies X data.
                 // Otherwise the provider gets null values.
-                values = (IsDataScale() && !si.m_bUseXData) ? si.m_data.X : null;
+                values = (IsDataScale() && si.m_bUseXData) ? si.m_data.X : null;
                 count = Ambient.ScaleInfo.m_pointCount;
             }
 

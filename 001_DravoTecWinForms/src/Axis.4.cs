@@ -95,7 +95,7 @@ namespace DravoTec.WinForms
 				{
 					if (embeddedScrollBar.IsHit(detector.m_xDetect, detector.m_yDetect))
 					{
-						return AxisPaint.Before;
+						return AxisPaint.Detected;
 					}
 				}
 				else

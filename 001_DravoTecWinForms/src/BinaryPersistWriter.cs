@@ -318,10 +318,11 @@ namespace DravoTec.WinForms
                     }
                 }
 
-                string ns = type.Namespace;
+                string ns = type.Namespace ?? string.Empty;
                 this.writer.Write( ns );
                 // FullName begins with the namespace, so removing it leaves the remainder with its
-                // leading dot, e.g. "A.B.C" in "A.B" gives ".C". This needs a non-null namespace.
+                // leading dot, e.g. "A.B.C" in "A.B" gives ".C". A type outside any namespace uses
+                // an empty namespace and keeps its whole name.
                 string typeName = type.FullName.Substring( ns.Length );
                 this.writer.Write( typeName );
             }

@@ -96,10 +96,13 @@ namespace DravoTec.WinForms
             // stays false and ReleaseHighlight does nothing.
             if (!this.highlightAttributes.Enabled) return;                        
             ihighlightmanager.ShowHighlightedObject(uiObject, System.Windows.Forms.MouseButtons.Right);
-            this.highlightActive = true;            
             // The lock taken here is balanced by Lock(-1) in ReleaseHighlight. highlightActive
-            // guarantees that it is released only once.
-            ihighlightmanager.Lock(1);                        
+            // guarantees that it is taken and released only once.
+            if (!this.highlightActive)
+            {
+                ihighlightmanager.Lock(1);
+            }
+            this.highlightActive = true;
             this.highlightState.g = true;
         }
 

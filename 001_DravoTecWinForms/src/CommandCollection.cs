@@ -656,9 +656,11 @@ namespace DravoTec.WinForms
                             {
                                 int child = (int)sub.Current;
                                 int childPos = getCommandIndexFromID(child);
-                                // Each child ID is assumed to resolve to a created command in this
-                                // collection.
-                                ICommand popped = commands[childPos];
+                                // Unknown child IDs are skipped, and unread child slots are
+                                // created on demand.
+                                if (childPos == -1)
+                                    continue;
+                                ICommand popped = this.GetCommand(childPos);
                                 if (0 != (popped.State & CommandStates.Checked))
                                 {
                                     poppedPos = childPos;
@@ -1008,8 +1010,8 @@ namespace DravoTec.WinForms
         /// <param name="index">The index in the destination array where copying starts.</param>
         public void CopyTo(Command[] items, int index)
         {
-            // This copies the whole backing array, including null and unused slots beyond Count.
-            this.commands.CopyTo(items, index);
+            // This copies the used slots only, up to Count.
+            Array.Copy(this.commands, 0, items, index, this.commandsCount);
         }
 
         /// <summary>
@@ -1035,7 +1037,7 @@ namespace DravoTec.WinForms
 
         void ICollection.CopyTo(Array array, int index)
         {
-            this.commands.CopyTo(array, index);
+            Array.Copy(this.commands, 0, array, index, this.commandsCount);
         }
 
         bool ICollection.IsSynchronized

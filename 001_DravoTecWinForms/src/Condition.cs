@@ -285,6 +285,7 @@ namespace DravoTec.WinForms
 			: this()
 		{
 			this.condition = new Condition(from, to);
+			this.condition.owner = this;
 			Color = color;
 		}
 

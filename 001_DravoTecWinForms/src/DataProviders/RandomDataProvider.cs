@@ -22,6 +22,7 @@ namespace DravoTec.WinForms.DataProviders
         private RandomDataStyles styles;
         private bool fromValues;
         private bool dateRowHeading;
+        private Axis xAxis;
         private struct AxisRange
         {
             private double minimum;
@@ -56,6 +57,7 @@ namespace DravoTec.WinForms.DataProviders
                 this.minimum = min;
                 this.sampleCount = points;
                 this.isSampled = sampled;
+                this.samples = null;
             }
             public double GetSampledValue(Random random, double previous, int index, bool narrow, bool fromValue)
             {
@@ -220,7 +222,8 @@ namespace DravoTec.WinForms.DataProviders
             // follow the NegativeValues style.
             this.valueRange.Initialize((Axis)globalAttributes.axisY, points, false, (this.styles & RandomDataStyles.NegativeValues) > RandomDataStyles.None);
             this.xValueRange = default(RandomDataProvider.AxisRange);
-            this.xValueRange.Initialize((Axis)globalAttributes.axisX, points, true, (this.styles & RandomDataStyles.NegativeValues) > RandomDataStyles.None);
+            this.xAxis = (Axis)globalAttributes.axisX;
+            this.xValueRange.Initialize(this.xAxis, points, true, (this.styles & RandomDataStyles.NegativeValues) > RandomDataStyles.None);
             this.galleryDesign = (IGalleryDesign)globalAttributes.galleryType.GetAttr(globalAttributes.galleryIndex, GalleryAttribute.DesignObject, 0, null);
             if (this.galleryDesign != null)
             {
@@ -241,6 +244,7 @@ namespace DravoTec.WinForms.DataProviders
                 if (desiredPoints != -1)
                 {
                     this.pointCount = desiredPoints;
+                    this.xValueRange.Initialize(this.xAxis, this.pointCount, true, (this.styles & RandomDataStyles.NegativeValues) > RandomDataStyles.None);
                 }
             }
             // Starts before the first item, so the first MoveNext moves to position 0.
@@ -300,14 +304,14 @@ namespace DravoTec.WinForms.DataProviders
                 }
                 else
                 {
-                    if ((this.styles & RandomDataStyles.XValues) != RandomDataStyles.None)
-                    {
-                        fieldMapCollection.Add(new FieldMap(RandomDataProvider.GetFieldName(fieldIndex++), FieldUsage.XValue));
-                    }
                     if ((this.styles & RandomDataStyles.Labels) != RandomDataStyles.None)
                     {
                         fieldMapCollection.Add(new FieldMap("Label", FieldUsage.Label));
                         fieldIndex++;
+                    }
+                    if ((this.styles & RandomDataStyles.XValues) != RandomDataStyles.None)
+                    {
+                        fieldMapCollection.Add(new FieldMap(RandomDataProvider.GetFieldName(fieldIndex++), FieldUsage.XValue));
                     }
                     int series = 0;
                     while (series < this.seriesCount)
@@ -395,7 +399,7 @@ namespace DravoTec.WinForms.DataProviders
                 PropertyDescriptor[] array = new PropertyDescriptor[this.seriesCount];
                 for (int i = 0; i < this.seriesCount; i++)
                 {
-                    array[i] = new RandomDataProvider.RandomFieldDescriptor(string.Concat(this.crossTabHeading, " ", i), null, i);
+                    array[i] = new RandomDataProvider.RandomFieldDescriptor(string.Concat(this.crossTabHeading, " ", i), typeof(double), i);
                 }
                 return new PropertyDescriptorCollection(array);
             }
@@ -436,7 +440,11 @@ namespace DravoTec.WinForms.DataProviders
         int IDataProviderEx.Points
         {
             get => this.pointCount;
-            set => this.pointCount = value;
+            set
+            {
+                this.pointCount = value;
+                this.xValueRange.Initialize(this.xAxis, value, true, (this.styles & RandomDataStyles.NegativeValues) > RandomDataStyles.None);
+            }
         }
         PropertyDescriptorCollection IDataProvider.GetItemProperties()
         {

@@ -146,14 +146,14 @@ namespace DravoTec.WinForms.DataProviders {
             // row.
             if (allStrings || hasColumnNames) {
                 nextLine = reader.ReadLine();
-                length = nextLine.Length;
+                length = nextLine == null ? 0 : nextLine.Length;
                 position = 0;
                 column = 0;
                 if (hasLegend) {
                     this.ParseField(nextLine, length, ref position, true);
                     column++;
                 }
-                while (column < columnCount) {
+                while (nextLine != null && column < columnCount) {
                     flags = this.ParseField(nextLine, length, ref position, true);
                     type = this.GetFieldType(flags);
                     TextColumnDescriptor header = (TextColumnDescriptor)columns[column];
@@ -264,6 +264,7 @@ namespace DravoTec.WinForms.DataProviders {
                 if (c == '\\') {
                     if (inQuotes) {
                         this.buffer.Append("\\");
+                        count++;
                     } else {
                         escaped = !escaped;
                         if (escaped) {
@@ -299,6 +300,7 @@ namespace DravoTec.WinForms.DataProviders {
                         this.buffer[count - 1] = '\t';
                     } else {
                         this.buffer.Append('t');
+                        count++;
                     }
                     numeric = false;
                 } else if (c != '\n' || count != 0) {

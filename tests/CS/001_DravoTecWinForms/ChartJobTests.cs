@@ -33,6 +33,12 @@ namespace Renvetro.Tests
                 Assert.Equal("Costs", chart.Series[1].Text);
                 Assert.Equal("Feb", chart.AxisX.Labels[1]);
             }
+            // An escaped quote after a plain 't' lands in its own place.
+            using (Chart chart = new Chart { Size = new Size(400, 300) })
+            {
+                chart.DataSource = new TextProvider(new StringReader("\tSales\nBat\\\"s\t10\n"));
+                Assert.Equal("Bat\"s", chart.AxisX.Labels[0]);
+            }
         }
 
         // J10 export to text: the written table reads back through the text provider unchanged.

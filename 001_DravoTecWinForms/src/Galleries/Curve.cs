@@ -147,10 +147,10 @@ namespace DravoTec.WinForms.Galleries{
 
 			if (!this.mCurveDetecting) {
 				// double.MaxValue marks a null value here. A null adds no knot during collection.
-				if (pm.m_dValue == double.MaxValue) // null
+				bool hasValue = pm.m_dValue != double.MaxValue;
+				if (!hasValue && pm.m_currentPoint != pm.m_lastPoint) // null
 					return;
-				bool hasValue = true;
-				if (pm.m_hiddenCount != 0) {
+				if (pm.m_hiddenCount != 0 && hasValue) {
 					bool newSegment;
 					if (pm.m_hidden) {
 						newSegment = this.IsPainting(pm, true);
@@ -177,7 +177,8 @@ namespace DravoTec.WinForms.Galleries{
 					this.mLast = this.mMarkerCount;
 					this.mMarkerCount++;
 				}
-				pm.m_nValues++;
+				if (pm.m_dValue != double.MaxValue)
+					pm.m_nValues++;
 				if (pm.m_currentPoint == pm.m_lastPoint) {
 					this.IsPainting(pm, true);
 					this.mCurveDetecting = true;

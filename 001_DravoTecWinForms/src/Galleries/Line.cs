@@ -67,7 +67,7 @@ namespace DravoTec.WinForms.Galleries
 			}
 			// Segments that are clipped are still drawn for any gallery other than Lines; for
 			// Lines only unclipped points are joined.
-			if (A_1.m_bPaint && (A_1.m_clippedFlags == Outside.None || A_1.m_attributesThis.gallery != Gallery.Lines))
+			if (A_1.m_bPaint && !A_1.m_hidden && (A_1.m_clippedFlags == Outside.None || A_1.m_attributesThis.gallery != Gallery.Lines))
 			{
 				DrawClippedLine(A_1, x, y, m_detectMarkerX, m_detectMarkerY);
 			}

@@ -343,7 +343,7 @@ namespace DravoTec.WinForms.Galleries {
             } else {
                 // In descending order the blend ends are swapped, so each legend entry still
                 // matches its band colour.
-                this.InitColorBlender(pm.m_attributesThis.alternateColor, pm.m_attributesThis.color, count);
+                this.InitColorBlender(pm.m_attributesThis.alternateColor.IsEmpty ? ChartUtil.b(pm.m_attributesThis.color, 0f) : pm.m_attributesThis.alternateColor, pm.m_attributesThis.color, count);
             }
         }
 

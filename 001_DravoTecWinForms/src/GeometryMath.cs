@@ -78,10 +78,11 @@ namespace DravoTec.WinForms
 			// translate
 			X_ -= Center_X;
 			Y_ -= Center_Y;
-			// On either axis the tangent is zero or undefined, so the larger half axis is returned
-			// instead of a computed radius. This includes the center itself (0,0).
+			// On either axis the tangent is zero or undefined, so the half axis along that axis
+			// minus the distance is returned instead. At the center itself (0,0) the larger half
+			// axis is returned.
 			if (X_ == 0 || Y_ == 0)
-				return Math.Max(Size_Half_Width1, Size_Half_Width2);
+				return X_ == 0 && Y_ == 0 ? Math.Max(Size_Half_Width1, Size_Half_Width2) : (X_ == 0 ? Size_Half_Width2 - Math.Abs(Y_) : Size_Half_Width1 - Math.Abs(X_));
 			// Atan gives an angle in (-90, 90) degrees, which loses the quadrant. The radius
 			// formula only uses squared sine and cosine, so the quadrant does not change the
 			// result.

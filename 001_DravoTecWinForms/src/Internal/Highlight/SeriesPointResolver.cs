@@ -226,7 +226,7 @@ namespace DravoTec.WinForms.Internal.Highlight
 				this.firstSeries = num;
 				this.seriesEnd = num + num2;
 			}
-			if ( chart != null && point == -1 )
+			if ( chart != null && series != -1 && point == -1 )
 			{
 				// With series -1 this indexes Series[-1], so only a real series should reach this
 				// branch.

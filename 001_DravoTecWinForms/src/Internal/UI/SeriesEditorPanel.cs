@@ -366,10 +366,10 @@ namespace DravoTec.WinForms.Internal.UI
 
             m_fillMode = m_s.FillMode;
             m_colPoint = m_s.Color;
-            // An empty series color is replaced by the first default series color, so that
-            // previews have something to draw with.
+            // An empty series color is replaced by the series' own default color (the first one
+            // when all series are edited), so that previews have something to draw with.
             if (m_colPoint.IsEmpty)
-                m_colPoint = m_amb.GetDefaultSeriesColor(0);
+                m_colPoint = m_amb.GetDefaultSeriesColor(m_idx < 0 ? 0 : m_idx);
 
             m_colAltPoint = m_s.AlternateColor;
             enPoint = m_s.Gallery;

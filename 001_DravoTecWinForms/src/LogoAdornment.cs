@@ -120,7 +120,7 @@ namespace DravoTec.WinForms {
 		internal void RemoveContainer() {
 			MoveControls(container, frame.Container);
 			container.Dispose();
-			frame.Controls = frame.Controls;
+			frame.Controls = frame.Container.Controls;
 			frame.RecalcLayout (null, LayoutFlag.FullLayout);
 		}
 

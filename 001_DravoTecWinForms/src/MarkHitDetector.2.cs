@@ -43,8 +43,8 @@ namespace DravoTec.WinForms {
 				if (!IsMulti(DravoTec.WinForms.Internal.MultiFlag.Gallery) && m_scaleInfo.m_visibleSeriesCount == seriesCount) {
 					// When every series is visible and there is no per-series gallery, each cell
 					// holds the same number of required series, so the cell index maps to a series
-					// by division.
-					m_currentSeries = z / m_currentAttributes.GetReqSeries();
+					// by multiplication.
+					m_currentSeries = z * m_currentAttributes.GetReqSeries();
 				} else {
 					int visibleIndex = 0;
 					int start = 0;

@@ -92,9 +92,9 @@ namespace DravoTec.WinForms
 
 			if((_iFlags & RealTimeFlags.ListMode) != 0)
 			{
-				// Before the buffer wraps, appended values are addressed from the end of the
-				// current point count.
-				res = bufferFull ? index : _data.Points - index - 1;
+				// Before the buffer wraps, appended values follow the points that were there
+				// before BeginAddData, in the order given.
+				res = bufferFull ? index : _basePoints + index;
 			}
 			else if((_iFlags & RealTimeFlags.TreeMode) != 0 && bufferFull)
 			{
@@ -278,7 +278,7 @@ namespace DravoTec.WinForms
 				if(listMode)
 					_head = (head + _added) % _bufferSize;
 				else
-					_head = (head + _bufferSize - _added) % _bufferSize;
+					_head = (head + _bufferSize - _added % _bufferSize) % _bufferSize;
 			}
 
 			var invalidate = true;
@@ -308,7 +308,7 @@ namespace DravoTec.WinForms
 					for(int i = 0; i < _added; i++)
 					{
 						_ambient.InvalidatePoint(index, _ambient.GlobalAttributes.typeProp, true, scrollLabels, acc);
-						index++;
+						index = _bufferSize != 0 ? (index + 1) % _bufferSize : index + 1;
 					}
 				}
 				else if(bufferFull)

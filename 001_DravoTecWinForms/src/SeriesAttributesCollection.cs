@@ -288,9 +288,9 @@ namespace DravoTec.WinForms
 					{
 						int visibleSeries = sci.m_visibleSeriesCount;
 						int istart = sci.m_firstSeries, last = sci.m_lastSeries;
-						// The loop stops at last without visiting it, so the final series in the
-						// range is never checked for empty text.
-						for (int i=istart; i!=last;i+=sci.m_seriesSign)
+						// The loop runs through last inclusive, so every series in the range is
+						// checked for empty text.
+						for (int i=istart; i!=last+sci.m_seriesSign;i+=sci.m_seriesSign)
 						{
 							if (String.IsNullOrEmpty (this[i].Text))
 								visibleSeries -= 1;

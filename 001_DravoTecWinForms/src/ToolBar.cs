@@ -286,7 +286,7 @@ namespace DravoTec.WinForms
 			ChartUtil.GetShadowColors(backColor, out darkColor, out lightColor);
 			gdi = new CommandPaint();
 			gdi.painterBack = this;
-			gdi.brushBack = new SolidBrush(Color.Red);
+			gdi.brushBack = new SolidBrush(backColor);
 			gdi.penSeparatorDark = null;
 			gdi.penSeparatorLight = null;
 			gdi.fontText = Font;
@@ -842,6 +842,7 @@ namespace DravoTec.WinForms
 				items = new ToolBarItem[position + 1];
 				InitEmptyItems(items, 0, position + 1);
 				items[position] = item;
+				SetItems(items);
 				return;
 			}
 

@@ -99,9 +99,9 @@ namespace DravoTec.WinForms
                 if (this.toolBar != value)
                 {
                     this.toolBar = value;
-                    // Before attachment commandIndex holds the pending id, which is why it is fed
-                    // back into CommandId here.
-                    this.CommandId = this.commandIndex;
+                    // Before attachment commandIndex holds the pending id; once attached it holds a
+                    // collection index, so the bound command's own id is used instead.
+                    this.CommandId = this.command != null ? this.command.ID : this.commandIndex;
                 }
             }
         }

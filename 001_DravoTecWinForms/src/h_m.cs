@@ -57,14 +57,16 @@ namespace DravoTec.WinForms
 		private void OnClick(object sender, CommandsEventArgs e)
 		{
 			nPushID = e.nID;
+			popup = false;
 			this.Refresh();
 			this.RaiseSelectionChanged(System.EventArgs.Empty);
 		}
 
 		protected override void OnMouseDown(MouseEventArgs e)
 		{
-			// Each press toggles the popup state, so the second press only closes it and pushes
-			// nothing.
+			// Each press toggles the popup state, so a press while the list is open only closes it
+			// and pushes nothing. Picking an entry clears the state (OnClick), so the next press
+			// opens the list again.
 			popup = !popup;
 			if (!popup)
 				return;
@@ -234,7 +236,7 @@ namespace DravoTec.WinForms
 					nIndex = nSubCommand;
 
 				int nListCommand;
-				if(nIndex <= subCount)
+				if(nIndex < subCount)
 					nListCommand = cmdsSub[nIndex];
 				else
 					nListCommand = -1;

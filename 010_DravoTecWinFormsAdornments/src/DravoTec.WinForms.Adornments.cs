@@ -623,7 +623,7 @@ namespace DravoTec.WinForms.Adornments
 		void IAdornment.GetInternalOffset( IAdornment sender, DockArea userArea, out int o, out int s)
 		{
 			// Docked panels along vertical areas use the top and height of vertBar. Horizontal
-			// areas use its left and width.
+			// areas use the left and width of horzBar.
 			if (AdornmentHelper.IsVertical(userArea))
 			{
 				o = painterBase.vertBar.Top;
@@ -631,8 +631,8 @@ namespace DravoTec.WinForms.Adornments
 			}
 			else
 			{
-				o = painterBase.vertBar.Left;
-				s = painterBase.vertBar.Width;
+				o = painterBase.horzBar.Left;
+				s = painterBase.horzBar.Width;
 			}
 		}
 
@@ -955,7 +955,7 @@ namespace DravoTec.WinForms.Adornments
 					}
 					else
 					{
-						dummyRect.Width = dummyRect.Left - surroundingrect.Left + surroundingrect.Width;
+						dummyRect.Width = surroundingrect.Left - dummyRect.Left + surroundingrect.Width;
 
 						dummyRect.Width += painterBase.panelInset.Left;
 
@@ -987,7 +987,7 @@ namespace DravoTec.WinForms.Adornments
 					}
 					else
 					{
-						dummyRect.Height = dummyRect.Top - surroundingrect.Top + surroundingrect.Height;
+						dummyRect.Height = surroundingrect.Top - dummyRect.Top + surroundingrect.Height;
 
 						dummyRect.Height += painterBase.panelInset.Top;
 

@@ -126,7 +126,7 @@ namespace DravoTec.WinForms.Adornments
 		AdornmentFlags IAdornment.Draw( AdornmentItem item, IGraphicsEx gx, ref Rectangle r, ref AdornmentInfo ai, ref PaintInfo pi )
 		{
 			Color clr = ai.clrBack;
-			if ( clr.IsEmpty )
+			if ( clr.IsEmpty && ai.host != null )
 				clr = ( (IAmbientDisplay) ai.host.FrameAmbient ).GetElementColor( ElementColor.BackColor );
 
 			if ( image == null ) {
@@ -213,7 +213,7 @@ namespace DravoTec.WinForms.Adornments
 				// Matrix33 scales alpha, so the watermark draws at 40% opacity.
 				cm.Matrix33 = 0.4f;
 				ia.SetColorMatrix(cm,ColorMatrixFlag.Default,ColorAdjustType.Bitmap);
-				gx.DrawImage( image, new Rectangle( x, y, rcImage.Width, rcImage.Height ), 0, 0, rcImage.Width, rcImage.Height, GraphicsUnit.Pixel, ia);
+				gx.DrawImage( image, new Rectangle( x, y, rcImage.Width, rcImage.Height ), rcImage.X, rcImage.Y, rcImage.Width, rcImage.Height, GraphicsUnit.Pixel, ia);
 				return AdornmentFlags.Painted;
 				#endregion
 			} 
@@ -285,6 +285,7 @@ namespace DravoTec.WinForms.Adornments
 			GraphicsEx gx = new GraphicsEx( g );
 			AdornmentInfo ai = default( AdornmentInfo );
 			ai.clrExternal = clrExternal;
+			ai.clrBack = clrExternal;
 			PaintInfo pi = default( PaintInfo );
 			pi.adornment = this;
 			pi.gx = gx;

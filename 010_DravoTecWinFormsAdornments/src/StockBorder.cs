@@ -252,9 +252,10 @@ namespace DravoTec.WinForms.Adornments {
                 bp = this.primaryLayout;
             }
 
-            // Any non-zero cell returns its own frame size at this point, using the mask frame
-            // when the chosen sheet has no image for it.
-            if (cell != 0) {
+            // Any non-zero cell other than an edge or the middle returns its own frame size at this
+            // point, using the mask frame when the chosen sheet has no image for it.
+            if (cell != 0 && cell != BorderCell.Top && cell != BorderCell.Bottom && cell != BorderCell.Left
+                && cell != BorderCell.Right && cell != BorderCell.Middle) {
                 if (bp[cell].Image == null) {
                     return this.secondaryLayout[cell].Bounds.Size;
                 }
@@ -266,7 +267,7 @@ namespace DravoTec.WinForms.Adornments {
 
             // An edge size is the larger width and the larger height of the two corners that bound
             // it; cells without a known corner pair give 0x0.
-            if ((int)cell > 512) {
+            if (cell == BorderCell.Bottom || cell == BorderCell.Left || cell == BorderCell.Right) {
                 if (cell == BorderCell.Bottom) {
                     corner1 = BorderCell.BottomLeft;
                     corner2 = BorderCell.BottomRight;

@@ -102,7 +102,7 @@ namespace DravoTec.WinForms.Adornments
 			if (BorderSheet == null)
 				BorderSheet = new SpriteSheet();
 			MaskSheet = SpriteSheet.Load(resources, mask);
-			// Cloning reads BorderSheet.parts, which is null for an empty sheet.
+			// An empty border sheet has no cells, so the clone has none either.
 			if (MaskSheet == null)
 				MaskSheet = new SpriteSheet(BorderSheet, mask);
 		}
@@ -207,7 +207,7 @@ namespace DravoTec.WinForms.Adornments
 		/// <param name="b">The b.</param>
 		public SpriteSheet(SpriteSheet lib, Bitmap b)
 			:
-			this((Rectangle[])lib.parts.Clone(), b)
+			this(lib.parts == null ? null : (Rectangle[])lib.parts.Clone(), b)
 		{
 		}
 
@@ -283,8 +283,10 @@ namespace DravoTec.WinForms.Adornments
 		{
 			// Slots 0-14 keep the sheet's own cells and slots 15-22 take the style's cells. The
 			// style must supply at most 8 cells, and the sheet at most 23, or Array.Copy throws.
+			// An empty sheet has no cells of its own to keep.
 			Rectangle[] newParts = new Rectangle[23];
-			Array.Copy(parts, 0, newParts, 0, parts.Length);
+			if (parts != null)
+				Array.Copy(parts, 0, newParts, 0, parts.Length);
 			Array.Copy(lib.Cells, 0, newParts, 15, lib.Cells.Length);
 			last = overBitmap ? lib.MaskImage : lib.BorderImage;
 			parts = newParts;
@@ -339,7 +341,7 @@ namespace DravoTec.WinForms.Adornments
 			{
 				// A pixel-by-pixel copy is slow, but it preserves the source's transparency
 				// exactly. The source must contain the whole bounds rectangle.
-				for (int xd = 0; xd < width; xd++)
+				for (int xd = 0; xd < width && mainX + xd < dstBitmap.Width; xd++)
 				{
 					for (int yd = 0; yd < height; yd++)
 					{
@@ -372,8 +374,8 @@ namespace DravoTec.WinForms.Adornments
 		public bool DrawCell(BorderCell cnt, bool tile)
 		{
 			SpriteFrame src = this[cnt];
-			// Out-of-range or missing cells count as success, so that loading carries on.
-			if (src.Image == null)
+			// Out-of-range, missing or empty cells count as success, so that loading carries on.
+			if (src.Image == null || src.Bounds.Width <= 0 || src.Bounds.Height <= 0)
 				return true;
 
 			Size bitmapSize = src.Bounds.Size;

@@ -88,29 +88,39 @@ namespace Renvetro.Data.Fenbetix.Excel {
                 MyProject.Computer.FileSystem.DeleteFile(tFileName);
             }
 
-            object data = NewLateBinding.LateGet(objExcel, null, "workbooks", new object[0], null, null, null);
+            object wbook = null;
+            try {
+                object data = NewLateBinding.LateGet(objExcel, null, "workbooks", new object[0], null, null, null);
 
-            object[] __params = new object[] { fileName };
-            bool[] copyBack = new bool[] { true };
-            // The copy-back flags let the late-bound call write a changed argument back, which is
-            // then read into the local variable.
-            object wbook = NewLateBinding.LateGet(data, null, "open", __params, null, null, copyBack);
-            if (copyBack[0]) {
-                fileName = (string)Conversions.ChangeType(__params[0], typeof(string));
+                object[] __params = new object[] { fileName };
+                bool[] copyBack = new bool[] { true };
+                // The copy-back flags let the late-bound call write a changed argument back, which is
+                // then read into the local variable.
+                wbook = NewLateBinding.LateGet(data, null, "open", __params, null, null, copyBack);
+                if (copyBack[0]) {
+                    fileName = (string)Conversions.ChangeType(__params[0], typeof(string));
+                }
+
+                // save a copy of the workbook in a temp location
+                __params = new object[] { tFileName, 56 };
+                copyBack = new bool[] { true, false };
+                NewLateBinding.LateCall(wbook, null, "saveas", __params, null, null, copyBack, true);
+                if (copyBack[0]) {
+                    tFileName = (string)Conversions.ChangeType(__params[0], typeof(string));
+                }
             }
-
-            // save a copy of the workbook in a temp location
-            __params = new object[] { tFileName, 56 };
-            copyBack = new bool[] { true, false };
-            NewLateBinding.LateCall(wbook, null, "saveas", __params, null, null, copyBack, true);
-            if (copyBack[0]) {
-                tFileName = (string)Conversions.ChangeType(__params[0], typeof(string));
+            finally {
+                try {
+                    if (wbook != null) {
+                        NewLateBinding.LateCall(wbook, null, "close", new object[0], null, null, null, true);
+                    }
+                }
+                finally {
+                    // Quits the application it started so no background instance stays running after the
+                    // copy is saved or the attempt fails.
+                    NewLateBinding.LateCall(objExcel, null, "quit", new object[0], null, null, null, true);
+                }
             }
-
-            NewLateBinding.LateCall(wbook, null, "close", new object[0], null, null, null, true);
-            // Quits the application it started so no background instance stays running after the
-            // copy is saved.
-            NewLateBinding.LateCall(objExcel, null, "quit", new object[0], null, null, null, true);
 
             return tFileName;
         }

@@ -24,7 +24,7 @@ namespace Renvetro.Data.Fenbetix.Excel {
             // whole worksheet named by ID, which needs the workbook given in the constructor.
             get {
                 //If there are not blocks in the collection than add one for the entire Worksheet
-                if (base.Tableblocks.Count == 0) {
+                if (base.Tableblocks.Count == 0 && _workbook != null) {
                     base.Tableblocks.Add(_workbook.GetRangeItem(ID, true));
                 }
                 return base.Tableblocks;

@@ -32,6 +32,9 @@ namespace Renvetro.Tests
                 var table = Assert.IsType<TableItemExcel>(tables[0]);
                 Assert.Equal("Sales", table.ID);
                 Assert.Equal("ImportedFromExcel", table.LastSavedID);
+                // A copy of the table is read back from its XML into a table item without a workbook.
+                var copy = (TableItemExcel)table.Clone();
+                Assert.Equal(2, copy.Tableblocks[0].Rows.Count);
                 // The import keeps a sheet as a plain table item read back from its XML.
                 var plain = new Renvetro.Data.Fenbetix.TableItem();
                 plain.Deserialize(table.Serialize());

@@ -31,6 +31,7 @@ namespace RENVETRO.Core.Helpers.AttachedProperties
 
             if (value)
             {
+                control.PreviewMouseUp -= HandleLeftClick;
                 control.PreviewMouseUp += HandleLeftClick;
             }
             else
@@ -38,8 +39,24 @@ namespace RENVETRO.Core.Helpers.AttachedProperties
                 control.PreviewMouseUp -= HandleLeftClick;
             }
 
-            // Added on every change, so the handlers are removed on the first Unloaded; an element
-            // loaded again does not open on left click.
+            // The handlers are removed on Unloaded and attached again on Loaded, so an element
+            // loaded again still opens on left click.
+            control.Unloaded -= FrameworkElement_Unloaded;
+            control.Unloaded += FrameworkElement_Unloaded;
+            control.Loaded -= FrameworkElement_Loaded;
+            control.Loaded += FrameworkElement_Loaded;
+        }
+
+        private static void FrameworkElement_Loaded(object sender, RoutedEventArgs e)
+        {
+            if (sender is not FrameworkElement control || !GetUseLeftButton(control))
+            {
+                return;
+            }
+
+            control.PreviewMouseUp -= HandleLeftClick;
+            control.PreviewMouseUp += HandleLeftClick;
+            control.Unloaded -= FrameworkElement_Unloaded;
             control.Unloaded += FrameworkElement_Unloaded;
         }
 

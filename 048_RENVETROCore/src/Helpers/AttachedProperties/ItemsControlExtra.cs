@@ -41,11 +41,27 @@ namespace RENVETRO.Core.Helpers.AttachedProperties
             // Any earlier subscription is removed first, so setting the value to true twice never
             // leaves two handlers on the same source.
             DetachAutoScroll(ic);
+            ic.Loaded -= OnAutoScrollLoaded;
+            ic.Unloaded -= OnAutoScrollUnloaded;
 
             if (e.NewValue is bool b && b)
             {
                 AttachAutoScroll(ic);
+                ic.Loaded += OnAutoScrollLoaded;
+                ic.Unloaded += OnAutoScrollUnloaded;
             }
+        }
+
+        private static void OnAutoScrollUnloaded(object sender, RoutedEventArgs e)
+        {
+            if (sender is ItemsControl ic) DetachAutoScroll(ic);
+        }
+
+        private static void OnAutoScrollLoaded(object sender, RoutedEventArgs e)
+        {
+            if (sender is not ItemsControl ic || !GetAutoScrollNewItemIntoView(ic)) return;
+            DetachAutoScroll(ic);
+            AttachAutoScroll(ic);
         }
 
         /// <summary>

@@ -56,6 +56,8 @@ namespace RENVETRO.Core.Helpers.AttachedProperties
             if (item.Icon is not Path path)
             {
                 path = new Path();
+                path.Style = item.GetValue(IconStyleProperty) as Style;
+                path.SetCurrentValue(Shape.FillProperty, item.GetValue(IconFillProperty) as Brush);
                 item.Icon = path;
             }
             // SetCurrentValue keeps any style setter or binding on Data intact. A null geometry
@@ -66,8 +68,8 @@ namespace RENVETRO.Core.Helpers.AttachedProperties
         private static void OnIconStyleChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
             if (d is not MenuItem item) return;
-            // The style only applies if an icon already exists, so IconGeometry is expected to be
-            // set before IconStyle or IconFill.
+            // The style only applies here if an icon already exists; a Path created later by
+            // IconGeometry picks up IconStyle and IconFill when it is created.
             if (item.Icon is Shape shape)
             {
                 shape.Style = e.NewValue as Style;
@@ -79,8 +81,8 @@ namespace RENVETRO.Core.Helpers.AttachedProperties
             if (d is not MenuItem item) return;
             if (item.Icon is Shape shape)
             {
-                // The default black fill never reaches the Path unless a value is set, because the
-                // callback runs only on change.
+                // The default black fill is applied when the Path is created; this callback runs
+                // only on change.
                 shape.SetCurrentValue(Shape.FillProperty, e.NewValue as Brush);
             }
         }

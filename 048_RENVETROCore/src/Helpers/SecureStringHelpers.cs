@@ -40,7 +40,7 @@ namespace RENVETRO.Core.Helpers
                 ptrSecond = Marshal.SecureStringToBSTR(second);
 
                 // Characters are UTF-16, 2 bytes each, so character i sits at byte offset i * 2.
-                var charSize = Marshal.SizeOf<char>();
+                var charSize = sizeof(char);
                 var diff = 0;
 
                 for (var i = 0; i < first.Length; i++)
@@ -87,12 +87,12 @@ namespace RENVETRO.Core.Helpers
             try
             {
                 ptrSecure = Marshal.SecureStringToBSTR(secure);
-                var charSize = Marshal.SizeOf<char>();
+                var charSize = sizeof(char);
                 var diff = 0;
 
                 for (var i = 0; i < secure.Length; i++)
                 {
-                    var charSecure = Marshal.ReadInt16(ptrSecure, i * charSize);
+                    var charSecure = (char)Marshal.ReadInt16(ptrSecure, i * charSize);
                     diff |= charSecure ^ plain[i];
                 }
 

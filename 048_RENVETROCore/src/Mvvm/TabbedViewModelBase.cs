@@ -69,7 +69,6 @@ public class TabbedViewModelBase : RegionViewModelBase
 
     protected override void DefineCommands()
     {
-        base.DefineCommands();
     }
 
     protected override void DefineEvents()

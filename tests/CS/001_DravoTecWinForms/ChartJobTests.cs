@@ -19,7 +19,7 @@ namespace Renvetro.Tests
             return chart;
         }
 
-        // J10 text data provider: columns become series, rows points, the first column labels;
+        // Text data provider: columns become series, rows points, the first column labels;
         // an empty cell is a hidden point.
         [Fact]
         public void TextProviderFillsSeriesPointsAndLabels()
@@ -41,7 +41,7 @@ namespace Renvetro.Tests
             }
         }
 
-        // J10 export to text: the written table reads back through the text provider unchanged.
+        // Export to text: the written table reads back through the text provider unchanged.
         [Fact]
         public void TextExportReadsBack()
         {
@@ -59,7 +59,7 @@ namespace Renvetro.Tests
             }
         }
 
-        // J10 export to bitmap and hit test: each bar is drawn in its series' colour (a colour
+        // Export to bitmap and hit test: each bar is drawn in its series' colour (a colour
         // set on a series wins over the palette) and a hit test on it names its series and point;
         // the margin outside the plot is no object.
         [Fact]
@@ -88,7 +88,7 @@ namespace Renvetro.Tests
             }
         }
 
-        // J10 export to metafile, as the dashboard, Cash Pilot and printing ask for it (Wmf): where
+        // Export to metafile, as the dashboard, Cash Pilot and printing ask for it (Wmf): where
         // no metafile encoder is had (Mono) the chart still comes out as a picture of its size.
         [Fact]
         public void MetafileExportGivesAPicture()

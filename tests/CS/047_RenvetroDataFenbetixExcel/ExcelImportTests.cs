@@ -7,7 +7,7 @@ namespace Renvetro.Tests
 {
     public class ExcelImportTests
     {
-        // Import of Excel sheets (J21): each worksheet of an .xls becomes a table item whose one
+        // Import of Excel sheets: each worksheet of an .xls becomes a table item whose one
         // block holds the sheet's used range, and the outline lists the sheets.
         [Fact]
         public void WorksheetsBecomeTables()

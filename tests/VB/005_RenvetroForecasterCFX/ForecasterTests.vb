@@ -49,9 +49,9 @@ Public Class ForecasterTests
         Return New SpreadsheetModel(New XLSDocument(path))
     End Function
 
-    ' J9: the table editor's forecaster command opens the forecaster on the selected row; a 10%
+    ' The table editor's forecaster command opens the forecaster on the selected row; a 10%
     ' growth rate grows each month from the one before (rounded), and OK saves the row into the
-    ' workbook; the window that opened it is enabled again (issue 21.2).
+    ' workbook; the window that opened it is enabled again.
     <Fact>
     Public Sub ForecasterAppliesAGrowthRateToTheRowAndSavesIt()
         Dim model As SpreadsheetModel = OpenForecastWorkbook()

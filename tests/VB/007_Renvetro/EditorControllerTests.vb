@@ -32,7 +32,7 @@ Public Class EditorControllerTests
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Editor, {New KeyEventArgs(Keys.Enter)})
     End Sub
 
-    ' J9 and J10 from the program's start: a cell of the seed table typed in its page's table
+    ' From the program's start: a cell of the seed table typed in its page's table
     ' editor, and the chart page then draws the new value and the recalculated total.
     <Fact>
     Public Sub TableCellTypedIsDrawnOnTheChartPage()
@@ -55,7 +55,7 @@ Public Class EditorControllerTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' J13 from the program's start: the table's options opened on the table item, the currency
+    ' From the program's start: the table's options opened on the table item, the currency
     ' changed and applied; the plan's table setting, the table page's cells and the chart page take the new symbol.
     <Fact>
     Public Sub CurrencyChangedInTheTableOptionsIsShownInTheTable()
@@ -97,7 +97,7 @@ Public Class EditorControllerTests
         Return Items.Cast(Of ToolStripItem).SelectMany(Function(i) {i}.Concat(If(TypeOf i Is ToolStripDropDownItem, MenuItems(CType(i, ToolStripDropDownItem).DropDownItems), {})))
     End Function
 
-    ' J12 from the program's start: Tools, Options, Printing opens the plan body's section
+    ' From the program's start: Tools, Options, Printing opens the plan body's section
     ' settings; a headings font chosen there is kept in the open plan's section on OK.
     <Fact>
     Public Sub PrintingOptionsKeepTheSectionsHeadingsFont()
@@ -129,7 +129,7 @@ Public Class EditorControllerTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 14 item 1 from the program's start: the table page's context menu hides the chosen
+    ' From the program's start: the table page's context menu hides the chosen
     ' cell's column, and the chart page's toolbar hides its legend.
     <Fact>
     Public Sub TableAndChartPagesRunTheirEditorsMenuAndToolbar()
@@ -156,7 +156,7 @@ Public Class EditorControllerTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 14 item 2 from the program's start: with the table page shown and its grid focused,
+    ' From the program's start: with the table page shown and its grid focused,
     ' Edit, Cut clears the chosen cell, so the total drops, and Edit, Undo brings it back.
     <Fact>
     Public Sub EditMenuCutsAndUndoesInTheTablePage()

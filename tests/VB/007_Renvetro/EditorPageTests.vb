@@ -52,7 +52,7 @@ Public Class EditorPageTests
                 Select s.Name & "." & i.Name).ToArray()
     End Function
 
-    ' Issue 21.1 from the program's start: with the editor of the topic, table, chart and an
+    ' From the program's start: with the editor of the topic, table, chart and an
     ' inserted org chart's page focused, the Edit menu opens, each entry enabled as that editor's
     ' command says, and the program goes on.
     <Fact>
@@ -82,7 +82,7 @@ Public Class EditorPageTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 21.4 from the program's start: an org chart inserted from the menu has the tree chart
+    ' From the program's start: an org chart inserted from the menu has the tree chart
     ' editor's context menu, whose Insert puts a name under the chosen box; the editor's toolbar
     ' shows all its buttons.
     <Fact>
@@ -113,7 +113,7 @@ Public Class EditorPageTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 21.6 from the program's start: every button of the toolbars of the topic, table and
+    ' From the program's start: every button of the toolbars of the topic, table and
     ' chart pages is in sight.
     <Fact>
     Public Sub EveryToolbarButtonOfTheTopicTableAndChartPagesIsShown()

@@ -23,7 +23,7 @@ Public Class ResourcesSamplesHelpTests
         Return True
     End Function
 
-    ' I17.1: Tools > Resources is 003's browser on the home page installed beside the program, with
+    ' Tools > Resources is 003's browser on the home page installed beside the program, with
     ' the product's serial for the redirect service. (Under Mono its window never finishes loading
     ' the page, so the test reads what the program joined instead of clicking.)
     <Fact>
@@ -46,7 +46,7 @@ Public Class ResourcesSamplesHelpTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' I17.2: the start screen's samples link lists the catalogue the local services offer; a search
+    ' The start screen's samples link lists the catalogue the local services offer; a search
     ' narrows it and the sample found opens as the plan.
     <Fact>
     Public Sub StartScreenSamplesAreListedSearchedAndOpened()
@@ -104,7 +104,7 @@ Public Class ResourcesSamplesHelpTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' I17.3: Help > Contents, from a program started in another folder, opens the help page installed
+    ' Help > Contents, from a program started in another folder, opens the help page installed
     ' beside the program, and the help's visits go to the session's usage log.
     <Fact>
     Public Sub HelpOpensThePageBesideTheProgramAndLogsToTheSession()

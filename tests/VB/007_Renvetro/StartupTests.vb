@@ -21,7 +21,7 @@ Public Class StartupTests
         Return Nodes.Cast(Of TreeNode).SelectMany(Function(n) {n.Text}.Concat(Texts(n.Nodes)))
     End Function
 
-    ' P1 and J1: the program's start, as its users run it, with the product's resources as it
+    ' The program's start, as its users run it, with the product's resources as it
     ' embeds them: the trial's activation gate passed with Later, the start screen's template
     ' chosen, and the desktop shown with the new plan's outline.
     <Fact>
@@ -143,7 +143,7 @@ Public Class StartupTests
         Return True
     End Function
 
-    ' J2 and J3: a new plan with a section renamed, saved as one package with its workbook and
+    ' A new plan with a section renamed, saved as one package with its workbook and
     ' closed; then opened again from the command line with the new title, and saved in place.
     <Fact>
     Public Sub PlanIsSavedClosedAndOpenedFromTheCommandLineWithItsWorkbook()
@@ -183,7 +183,7 @@ Public Class StartupTests
         File.Delete(Plan)
     End Sub
 
-    ' J9 and J10 on a new plan: the seed table's page shows its definition from the seed workbook,
+    ' On a new plan: the seed table's page shows its definition from the seed workbook,
     ' whose total is computed, and the seed chart's page draws it from that table's range.
     <Fact>
     Public Sub NewPlanShowsTheSeedTableAndChartPages()
@@ -214,10 +214,10 @@ Public Class StartupTests
         Return AllControls(Of ToolStrip)(Desktop).SelectMany(Function(m) m.Items.OfType(Of ToolStripMenuItem)).SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text.Replace("&", "") = Text)
     End Function
 
-    ' J4: a saved plan backed up from the File menu and restored from the Restore window, which
+    ' A saved plan backed up from the File menu and restored from the Restore window, which
     ' comes up with a backup chosen and ready to restore, in place of the open plan. Backed up at
     ' D2 90,000 and changed to 11,111, the restored plan shows 90,000; File > Exit asks to save it,
-    ' as any unsaved plan, and the program ends on No (issue 26 item 2).
+    ' as any unsaved plan, and the program ends on No.
     <Fact>
     Public Sub PlanIsBackedUpFromTheMenuAndRestored()
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)

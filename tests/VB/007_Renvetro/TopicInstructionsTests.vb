@@ -7,7 +7,7 @@ Imports Xunit
 <Collection("Wizard windows")>
 Public Class TopicInstructionsTests
 
-    ' J8 from the program's start: the new plan's topic page shows the topic's instructions and
+    ' From the program's start: the new plan's topic page shows the topic's instructions and
     ' examples, and pasting the example adds it to the topic's text.
     <Fact>
     Public Sub TopicPageShowsInstructionsAndPastesTheExample()

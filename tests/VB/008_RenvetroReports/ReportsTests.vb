@@ -63,7 +63,7 @@ Public Class ReportsTests
         Return plan
     End Function
 
-    ' J22: the Reports dialog of the product's Reports.xml lists the plan's sections and the item
+    ' The Reports dialog of the product's Reports.xml lists the plan's sections and the item
     ' reports, starts on the report asked for, and hands the chosen report's outline to the
     ' printer and exporter: Monthly Tables (032) holds only the table with monthly views.
     <Fact>
@@ -101,7 +101,7 @@ Public Class ReportsTests
         Assert.Equal({"Print Monthly Tables(Sales)", "Preview Introduction(Executive Summary)", "Export Introduction(Executive Summary)"}, Printer.Handed)
     End Sub
 
-    ' J22: All Tables keeps only the sections that hold tables, without numbers, and puts the
+    ' All Tables keeps only the sections that hold tables, without numbers, and puts the
     ' tables the outline leaves out into one appendix section named after the report.
     <Fact>
     Public Sub AllItemsReportKeepsSectionsWithItemsAndAppendsTheRest()
@@ -119,7 +119,7 @@ Public Class ReportsTests
         Assert.Equal("Appendix", CType(Plan.ContentModel.Data.DataGroups("Sections")("Appendix"), PlanItem).Title)
     End Sub
 
-    ' J22 from the program's start: Reports from the Desktop's menu on a new plan with a table
+    ' From the program's start: Reports from the Desktop's menu on a new plan with a table
     ' imported from Excel previews the All Tables report (the seed table and the imported one,
     ' not the topics) and hands it to the export wizard.
     <Fact>

@@ -7,7 +7,7 @@ Imports Xunit
 
 Public Class PublishChartTests
 
-    ' J19/J20: the seed plan's chart "Sales by Year", drawn from its table range, is published as a
+    ' The seed plan's chart "Sales by Year", drawn from its table range, is published as a
     ' picture in its section: in the publish document, and so in the HTML page and the Word file.
     <Fact>
     Public Sub SeedChartIsPublishedAsAPicture()

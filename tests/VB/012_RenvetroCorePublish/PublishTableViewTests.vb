@@ -3,7 +3,7 @@ Imports Xunit
 
 Public Class PublishTableViewTests
 
-    ' J12/J19: the monthly tables view chosen for a section (057) reaches its tables; an appendix
+    ' The monthly tables view chosen for a section (057) reaches its tables; an appendix
     ' view of a table whose definition lists no appendix columns falls back to its print columns.
     <Fact>
     Public Sub AppendixViewWithoutAppendixColumnsKeepsThePrintColumns()

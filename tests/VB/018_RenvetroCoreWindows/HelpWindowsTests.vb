@@ -10,7 +10,7 @@ Public Class HelpWindowsTests
         Desktop.BeginInvoke(New MethodInvoker(AddressOf Item.PerformClick))
     End Sub
 
-    ' J18 from the program's start, on its trial: Help > About shows no serial and the version
+    ' From the program's start, on its trial: Help > About shows no serial and the version
     ' that Check for Updates shows; Help > Upgrade Product refuses a serial the product cannot
     ' verify and stays open, and leaves no upgrade behind when cancelled; each window is disposed.
     <Fact>
@@ -71,7 +71,7 @@ Public Class HelpWindowsTests
                        Return True
                    End Function,
                    AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
-        ' Issue 14.6: the program disposes the dialogs it closed, leaving none to the finalizer.
+        ' The program disposes the dialogs it closed, leaving none to the finalizer.
         Assert.True(Shown.TrueForAll(Function(f) f.IsDisposed))
 
         Assert.Equal("", Serial)

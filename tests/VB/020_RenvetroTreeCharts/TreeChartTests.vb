@@ -19,7 +19,7 @@ Public Class TreeChartTests
         Return String.Join(",", nodes.Cast(Of TreeChartNode).Select(Function(n) n.Title & If(n.Nodes.Count > 0, "(" & Shape(n.Nodes) & ")", "")))
     End Function
 
-    ''' <summary>J11: an org chart edited through the editor's commands and painted to an image.</summary>
+    ''' <summary>An org chart edited through the editor's commands and painted to an image.</summary>
     <Fact>
     Public Sub OrgChartIsEditedInTheEditorAndPaintedToAnImage()
         Dim model As New TreeChartModel

@@ -68,7 +68,7 @@ Public Class ChartDefinitionsTests
         Return item
     End Function
 
-    ' J10, definition side: the plan's charts are read from the "Chart Definitions" range
+    ' Definition side: the plan's charts are read from the "Chart Definitions" range
     ' (header skipped, format XML applied, a bad row dropped, alternate views grouped), and a
     ' renamed chart is saved back into its own row.
     <Fact>

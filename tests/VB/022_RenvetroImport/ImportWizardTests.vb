@@ -19,7 +19,7 @@ Public Class ImportWizardTests
         Return New Renvetro.Document.DataType With {.Id = Id, .Name = Id, .SmallImage = New Drawing.Bitmap(16, 16), .CanBecomeUserAdded = Id = "Topics"}
     End Function
 
-    ' J21: the import wizard, keyed "Document" with a plan file as the program starts it, lists
+    ' The import wizard, keyed "Document" with a plan file as the program starts it, lists
     ' that plan's items; the one checked is added to the current plan as a new user item, in the
     ' outline under the section that holds it in the other plan.
     <Fact>
@@ -89,7 +89,7 @@ Public Class ImportWizardTests
                 End Function}
     End Function
 
-    ' Issue 16.5: a sheet imported from Excel is listed at once in All Items and the document
+    ' A sheet imported from Excel is listed at once in All Items and the document
     ' outline, and the jump to it shows its page under its title.
     <Fact>
     Public Sub ImportedTableIsListedAtOnceAndShown()
@@ -112,7 +112,7 @@ Public Class ImportWizardTests
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' J21 from the program's start: File > Import's add-in option reads the chosen add-in file
+    ' From the program's start: File > Import's add-in option reads the chosen add-in file
     ' through the product (an AddIn with the document's actions) and applies it to the current
     ' plan on Finish; a file that holds no planning data, chosen after going back from a good one,
     ' keeps the user on the file page with the product's message.
@@ -157,7 +157,7 @@ Public Class ImportWizardTests
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 26.3: a plan whose Sales Forecast was edited (its block saved as the table editor saves
+    ' A plan whose Sales Forecast was edited (its block saved as the table editor saves
     ' it) and saved, then File > Import of it into a new plan, all items, "Yes to All" to overwrite
     ' them: the overwritten Sales Forecast holds the saved plan's figures, not the new plan's.
     <Fact>

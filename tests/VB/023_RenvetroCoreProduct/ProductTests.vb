@@ -64,7 +64,7 @@ Public Class ProductTests
         End Sub
     End Class
 
-    ' J1: a new plan is made through the document context from the product's resources: the
+    ' A new plan is made through the document context from the product's resources: the
     ' document class for new plans, its seed, the item types and the product's stamp.
     <Fact>
     Public Sub NewPlanIsCreatedFromTheProductsResources()

@@ -49,7 +49,7 @@ Public Class PrintPlanTests
         Return Ps
     End Function
 
-    ' J19: File > Print of a new plan, as the program reaches it (the product's Print.xml names
+    ' File > Print of a new plan, as the program reaches it (the product's Print.xml names
     ' the printer): the items chosen in the dialog are previewed through the C1 stand-in, then the
     ' entire plan is printed to a file.
     <Fact>
@@ -87,7 +87,7 @@ Public Class PrintPlanTests
         Assert.StartsWith("%!PS", PrintsToAFile(App))
     End Sub
 
-    ' Issue 22.1: File > Print of a new plan prints its pages at the size and place the preview
+    ' File > Print of a new plan prints its pages at the size and place the preview
     ' gives them (the layout's points on the printer's page): each printed page runs from its
     ' header an inch below the sheet's top down past the sheet's middle to its footer (as the
     ' PostScript's page bounding boxes show), not one heading enlarged off the page.

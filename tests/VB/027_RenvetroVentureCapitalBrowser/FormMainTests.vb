@@ -30,7 +30,7 @@ Public Class FormMainTests
         Box.SelectedIndex = Box.Items.Cast(Of Object).ToList().FindIndex(Function(i) i.ToString() = Text)
     End Sub
 
-    ' J31: the funders database is loaded and narrowed by location, industry, stage and need;
+    ' The funders database is loaded and narrowed by location, industry, stage and need;
     ' "Flexible" entries match any location or stage.
     <Fact>
     Public Sub LoadsFundersAndFiltersThem()
@@ -54,7 +54,7 @@ Public Class FormMainTests
         End Using
     End Sub
 
-    ' I17.4: the example program (027 example) opens FormMain on the database named on its command line.
+    ' The example program (027 example) opens FormMain on the database named on its command line.
     <Fact>
     Public Sub ExampleProgramOpensTheDatabaseOnItsCommandLine()
         Dim File As String = Path.GetTempFileName()

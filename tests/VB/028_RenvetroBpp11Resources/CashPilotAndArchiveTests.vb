@@ -33,7 +33,7 @@ Public Class CashPilotAndArchiveTests
         Return plan
     End Function
 
-    ' J15 Cash Pilot: the what-if shows the plan's cash charts, saves a changed input into the
+    ' Cash Pilot: the what-if shows the plan's cash charts, saves a changed input into the
     ' plan's settings at once and Reset puts the opening values back.
     <Fact>
     Public Sub CashPilotSavesWhatIfInputsAndResetRestoresThem()
@@ -68,7 +68,7 @@ Public Class CashPilotAndArchiveTests
         plan.Close()
     End Sub
 
-    ' J15 Archive and Roll Forward, Open Archive: after Yes the plan is archived as it stood, the
+    ' Archive and Roll Forward, Open Archive: after Yes the plan is archived as it stood, the
     ' roll-forward action then changes the plan, the archive is saved in the package and the
     ' Open Archive window lists it again from the reopened plan.
     <Fact>
@@ -120,7 +120,7 @@ Public Class CashPilotAndArchiveTests
         reopened.Close()
     End Sub
 
-    ' Issue 15 item 6: an archive kept in a plan that was saved and opened again is saved as Open
+    ' An archive kept in a plan that was saved and opened again is saved as Open
     ' Archive saves it ("<guid>.temp") and opened by the program from its command line with its
     ' own figures; the copy is used up.
     <Fact>
@@ -162,7 +162,7 @@ Public Class CashPilotAndArchiveTests
         Desktop.BeginInvoke(New MethodInvoker(AddressOf Item.PerformClick))
     End Sub
 
-    ' J15 from the program's start, on a new plan from the seed: Tools > Cash Pilot charts the
+    ' From the program's start, on a new plan from the seed: Tools > Cash Pilot charts the
     ' cash that the seed's workbook computes from the plan's settings (collections after 60
     ' days on a quarter of the sales on credit); Tools > Archive and Roll Forward keeps an
     ' archive, moves the starting year on and shifts the sales a year to the left (the total's

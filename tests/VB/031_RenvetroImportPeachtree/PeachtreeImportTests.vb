@@ -16,7 +16,7 @@ Public Class PeachtreeImportTests
         Environment.SetEnvironmentVariable("PEACHTREE_COMPANY_FOLDER", folder)
     End Sub
 
-    ' J21: a forecast built from Peachtree through the import wizard: the chosen fiscal year's
+    ' A forecast built from Peachtree through the import wizard: the chosen fiscal year's
     ' invoices (sales shown negative in Peachtree, cost of sales per line, by inventory item's
     ' description) and expense-account ledger rows fill the plan's first year, sales raised by the
     ' growth rate typed in the wizard; the next open year's rows go to the later years.

@@ -42,7 +42,7 @@ Public Class SecurePlanTests
         Return True
     End Function
 
-    ' J27: File > Send To > SecurePlan: sign up, a wrong password refused with the service's reason,
+    ' File > Send To > SecurePlan: sign up, a wrong password refused with the service's reason,
     ' log in, and the current plan uploaded to the account.
     <Fact>
     Public Sub SignUpLogInAndUploadThePlan()

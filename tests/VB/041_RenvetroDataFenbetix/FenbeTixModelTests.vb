@@ -17,7 +17,7 @@ Public Class FenbeTixModelTests
         "<RelationshipGroups><Relationships ID=""Main""><RelationNode ID=""Sections/PlanBody"">" & _
         "<RelationNode ID=""Topics/Market""/><RelationNode ID=""Tables/Sales""/></RelationNode></Relationships></RelationshipGroups></FenbeTix>"
 
-    ' J2/J3: a plain XML plan is opened into items, settings and outline; a topic, a setting and a
+    ' A plain XML plan is opened into items, settings and outline; a topic, a setting and a
     ' table block changed and saved are in the file when it is opened again.
     <Fact>
     Public Sub PlainPlanIsOpenedEditedSavedAndReadBack()
@@ -63,7 +63,7 @@ Public Class FenbeTixModelTests
         "<topics><planstringitem id=""Market""><title>Market</title><qualifiers/><value>&lt;P&gt;Old plan&lt;/P&gt;</value></planstringitem></topics>" & _
         "<relationships><parentchild id=""Market"" parentid="""" type=""topic"" order=""1""/></relationships></fenbetix>"
 
-    ' J2/J3: an old lower-case plan is converted on open, read like a current one, and still opens
+    ' An old lower-case plan is converted on open, read like a current one, and still opens
     ' with its settings and outline after it is saved.
     <Fact>
     Public Sub LowerCasePlanIsConvertedOnOpenAndReopensAfterSave()

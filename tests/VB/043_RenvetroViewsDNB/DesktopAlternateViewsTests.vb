@@ -6,7 +6,7 @@ Imports Xunit
 <Collection("Wizard windows")>
 Public Class DesktopAlternateViewsTests
 
-    ' Issue 8 from the program's start: a section's page has no view tabs; the seed chart's page
+    ' From the program's start: a section's page has no view tabs; the seed chart's page
     ' shows the views of its group as tabs below it, and a click on the other tab shows that view.
     <Fact>
     Public Sub ChartPageTabsSwitchToTheOtherView()

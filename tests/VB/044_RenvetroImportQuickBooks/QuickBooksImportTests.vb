@@ -98,7 +98,7 @@ Public Class QuickBooksImportTests
             .SalesActualID = "db_sales_actual", .COGSActualID = "db_cogs_actual", .ExpensesActualID = "db_expenses_actual"}
     End Function
 
-    ' J21: accounting actuals from QuickBooks through the import wizard's "Actual" choice: the
+    ' Accounting actuals from QuickBooks through the import wizard's "Actual" choice: the
     ' company's monthly profit and loss fills the Actual sales, cost of sales and expense tables
     ' from the plan's start, and the plan is marked as using accounting data.
     <Fact>
@@ -118,7 +118,7 @@ Public Class QuickBooksImportTests
         Assert.Equal(True, accounting.Value)
     End Sub
 
-    ' J21: on the seed plan, an account that matches no row label gets a new row with its
+    ' On the seed plan, an account that matches no row label gets a new row with its
     ' figures in the monthly table and its Actual twin: the named ranges grow.
     <Fact>
     Public Sub AnAccountWithNoMatchingRowGetsANewRowInTheSeedPlan()
@@ -153,7 +153,7 @@ Public Class QuickBooksImportTests
         Assert.Equal("Widgets|200|", String.Join("|", {CStr(widgets.Cells(0).Value), CStr(widgets.Cells(3).Value), CStr(widgets.Cells(13).Value)}))
     End Sub
 
-    ' J21: with no company open in QuickBooks the import stops with QuickBooks' message, writes
+    ' With no company open in QuickBooks the import stops with QuickBooks' message, writes
     ' nothing and leaves the plan's accounting flag as it was.
     <Fact>
     Public Sub WithNoCompanyOpenTheUserIsToldAndNothingIsImported()
@@ -167,7 +167,7 @@ Public Class QuickBooksImportTests
         Assert.Equal(False, accounting.Value)
     End Sub
 
-    ' J21 from the program's start: on a new plan, File > Import lists QuickBooks; its "Actual"
+    ' From the program's start: on a new plan, File > Import lists QuickBooks; its "Actual"
     ' choice fills the seed plan's monthly Actual tables from the plan's start month, as numbers,
     ' and marks the plan as using accounting data.
     <Fact>

@@ -33,7 +33,7 @@ Public Class DataServicesTests
         Return setting
     End Function
 
-    ' J5: a setting's wizard step is enabled while the setting's qualifiers hold and follows the
+    ' A setting's wizard step is enabled while the setting's qualifiers hold and follows the
     ' facts as they change; the settings step's status follows the settings being validated, and
     ' an action waits for a fact to take a value.
     <Fact>

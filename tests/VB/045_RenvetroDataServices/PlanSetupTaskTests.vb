@@ -15,7 +15,7 @@ Public Class PlanSetupTaskTests
         Return True
     End Function
 
-    ' J7 and J13 from the program's start: Next from Home shows the Plan Setup task with the
+    ' From the program's start: Next from Home shows the Plan Setup task with the
     ' plan's title; the title typed there is kept in the plan's settings when the task is passed.
     <Fact>
     Public Sub PlanSetupTaskShowsAndKeepsThePlansSetting()

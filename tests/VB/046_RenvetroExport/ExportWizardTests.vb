@@ -33,7 +33,7 @@ Public Class ExportWizardTests
         End Using
     End Sub
 
-    ' J20: the Export command opens the product's export wizard (Export.xml); the PDF option
+    ' The Export command opens the product's export wizard (Export.xml); the PDF option
     ' chosen, its steps follow (what to export, the file, finish), and Finish writes the PDF.
     <Fact>
     Public Sub ChosenOptionWritesThePdf()
@@ -49,7 +49,7 @@ Public Class ExportWizardTests
         File.Delete(Pdf)
     End Sub
 
-    ' J20: the publish XML, Excel and chart image options of the product's export wizard on the
+    ' The publish XML, Excel and chart image options of the product's export wizard on the
     ' seed plan: the XML holds the plan's chart, the workbook keeps its sheets less the program's
     ' definitions, and the chart "Sales by Year" is written as a picture into the folder chosen.
     <Fact>
@@ -84,7 +84,7 @@ Public Class ExportWizardTests
         Directory.Delete(Folder, True)
     End Sub
 
-    ' J19/J20 from the program's start: on the desktop of a new plan, File > Print Preview shows
+    ' From the program's start: on the desktop of a new plan, File > Print Preview shows
     ' the plan with its table's cells, and File > Export writes it as a .docx holding the picture of its chart.
     <Fact>
     Public Sub DesktopMenusPreviewAndExportThePlan()

@@ -52,7 +52,7 @@ Public Class ChartEditorTests
         Return New SpreadsheetModel(New XLSDocument(path))
     End Function
 
-    ' J10: the chart editor controller shows a chart item from its definition's table range (bar),
+    ' The chart editor controller shows a chart item from its definition's table range (bar),
     ' switches to the line alternate view, takes the item's colour set, shows a pie and a
     ' combination, and the chart's image is made.
     <Fact>

@@ -7,7 +7,7 @@ Imports Xunit
 <Collection("Wizard windows")>
 Public Class ChartPropertiesTests
 
-    ' Issue 14.7 from the program's start: on the Sales by Year page in its custom format, the
+    ' From the program's start: on the Sales by Year page in its custom format, the
     ' chart's Custom Properties shows the chart's settings; an area look chosen there is kept in
     ' the chart item's custom format when another item is chosen, and drawn when it comes back.
     <Fact>
@@ -57,7 +57,7 @@ Public Class ChartPropertiesTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 21.7 from the program's start: the Sales by Year page, its series made areas in its
+    ' From the program's start: the Sales by Year page, its series made areas in its
     ' custom format, gets the colour set Earth tones from Edit > Properties; after OK the chart is
     ' drawn at once in that colour set and still in its custom format, and so again when the page
     ' is left and shown again.
@@ -104,7 +104,7 @@ Public Class ChartPropertiesTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 14.8: each colour set a chart item can choose (ChartColors 1 to 10, as the chart editor
+    ' Each colour set a chart item can choose (ChartColors 1 to 10, as the chart editor
     ' controller applies it) draws the chart's bar in its own colour.
     <Fact>
     Public Sub EachColourSetDrawsInItsOwnColours()

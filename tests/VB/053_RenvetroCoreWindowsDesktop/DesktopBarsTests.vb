@@ -13,7 +13,7 @@ Public Class DesktopBarsTests
         Return Items(StartupTests.AllControls(Of ToolStrip)(Desktop).SelectMany(Function(s) s.Items.Cast(Of ToolStripItem))).First(Function(i) i.Name = Name)
     End Function
 
-    ' J7 from the program's start: an item chosen in All Items shows its page; Full Screen on the
+    ' From the program's start: an item chosen in All Items shows its page; Full Screen on the
     ' navigation bar hides the task pane and the outline and brings them back; Home on the toolbar
     ' shows the home page under its title; Next Task moves on and Previous Task comes back; Tools >
     ' Options > Desktop opens the desktop options.

@@ -13,7 +13,7 @@ Public Class DesktopItemCommandsTests
         Return StartupTests.AllControls(Of MenuStrip)(Desktop()).SelectMany(Function(m) m.Items.OfType(Of ToolStripMenuItem)).SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text.Replace("&", "") = Text)
     End Function
 
-    ' J8 from the program's start: the table chosen in the outline, Edit > Properties opens the
+    ' From the program's start: the table chosen in the outline, Edit > Properties opens the
     ' properties dialog of the table's data group, as its command factory makes it.
     <Fact>
     Public Sub PropertiesFromTheMenuOpenTheDialogOfTheChosenItemsGroup()

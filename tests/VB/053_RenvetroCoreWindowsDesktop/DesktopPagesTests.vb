@@ -26,7 +26,7 @@ Public Class DesktopPagesTests
         Return True
     End Function
 
-    ' Issue 14.3: an organizational chart inserted from the Insert menu opens on its data group's
+    ' An organizational chart inserted from the Insert menu opens on its data group's
     ' page, in the tree chart editor; a name inserted there is drawn and kept when the page is left.
     <Fact>
     Public Sub InsertedOrgChartOpensInItsEditorAndKeepsANameInserted()
@@ -69,7 +69,7 @@ Public Class DesktopPagesTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 14.4: once the chart page's Lines tab is clicked (which leaves the chart to be saved),
+    ' Once the chart page's Lines tab is clicked (which leaves the chart to be saved),
     ' the next outline choice shows its own page, the outline stays on it, and All Items still
     ' lists the saved chart.
     <Fact>
@@ -97,7 +97,7 @@ Public Class DesktopPagesTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 14.5: another plan opened while the Sales Forecast page is shown: the page leaves
+    ' Another plan opened while the Sales Forecast page is shown: the page leaves
     ' before its plan closes, and the program goes on with the plan opened.
     <Fact>
     Public Sub PlanOpenedWhileTheTablePageIsShownReplacesIt()

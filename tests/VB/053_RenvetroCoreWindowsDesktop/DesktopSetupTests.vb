@@ -13,7 +13,7 @@ Public Class DesktopSetupTests
         Return Desktop().DocumentContext.CurrentDocument.ContentModel.Data.SettingGroups("PlanSettings")("AnnualDetail")
     End Function
 
-    ' J13 from the program's start: Setup on the toolbar opens the plan's setup window on the new
+    ' From the program's start: Setup on the toolbar opens the plan's setup window on the new
     ' plan; the annual detail chosen there is kept in the plan's settings when the window finishes.
     <Fact>
     Public Sub SetupFromTheToolbarKeepsTheSettingChanged()
@@ -44,7 +44,7 @@ Public Class DesktopSetupTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' J7 from the program's start: the table chosen in All Items' list of one type shows its page,
+    ' From the program's start: the table chosen in All Items' list of one type shows its page,
     ' and Tools, Options, Item opens the options of the table's data group.
     <Fact>
     Public Sub TableChosenInAllItemsOfItsTypeOpensItsPageAndOptionsFromTheMenu()

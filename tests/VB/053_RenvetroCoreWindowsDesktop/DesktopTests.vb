@@ -9,7 +9,7 @@ Imports Xunit
 
 Public Class DesktopTests
 
-    ' J7: the desktop is built from the product's menu and toolbar lists, shows a new plan's
+    ' The desktop is built from the product's menu and toolbar lists, shows a new plan's
     ' outline and counted tasks, and an item status chosen from the navigation bar reaches the plan item.
     <Fact>
     Public Sub ItemStatusChosenOnTheDesktopReachesThePlanItem()

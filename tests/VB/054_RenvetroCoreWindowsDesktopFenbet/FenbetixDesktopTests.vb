@@ -12,7 +12,7 @@ Public Class FenbetixDesktopTests
         Return Parent.Controls.Find(Name, True).OfType(Of T).First()
     End Function
 
-    ' J8: a topic's instructions are edited as text, and its examples are stepped through, each
+    ' A topic's instructions are edited as text, and its examples are stepped through, each
     ' pasted as shown, with the sample link only for an example that names a sample.
     <Fact>
     Public Sub InstructionsAreEditedAndExamplesSteppedAndPasted()
@@ -56,7 +56,7 @@ Public Class FenbetixDesktopTests
         "<Setting ID=""TemplateIncludeTopics""><Value Type=""System.Boolean"">True</Value></Setting></PlanInfo>" &
         "</SettingGroups></FenbeTix>"
 
-    ' J16: Save as Template offers the plan's title; left without topic text, the plan's topics
+    ' Save as Template offers the plan's title; left without topic text, the plan's topics
     ' are emptied and the choices are kept in the plan for next time.
     <Fact>
     Public Sub SaveAsTemplateWithoutTopicTextEmptiesTopicsAndKeepsTheChoices()
@@ -136,7 +136,7 @@ Public Class FenbetixDesktopTests
         Return plan
     End Function
 
-    ' J14: the dashboard, run as its feature, shows its main page with each chart drawn from the
+    ' The dashboard, run as its feature, shows its main page with each chart drawn from the
     ' plan's workbook under the plan's chart definition, in the panel the page gives that chart.
     <Fact>
     Public Sub DashboardShowsItsMainChartsFromThePlansWorkbook()
@@ -171,7 +171,7 @@ Public Class FenbetixDesktopTests
         "<Setting ID=""Reviewed""><Value Type=""System.Boolean"">false</Value></Setting>" &
         "</PlanSettings><TableSettings ID=""TableSettings""/><PlanInfo ID=""PlanInfo""/></SettingGroups></FenbeTix>"
 
-    ' J13: the table wizard walks intro, the table's settings (its ready-check setting qualifies),
+    ' The table wizard walks intro, the table's settings (its ready-check setting qualifies),
     ' the guided steps while wizard mode is on or else the spreadsheet, the review while a review
     ' is offered, and the preview; each step's page is named after the table.
     <Fact>

@@ -18,7 +18,7 @@ Public Class FenbetixProgramTests
         Return Items.First(Function(i) i.Text.Replace("&", "") = Text)
     End Function
 
-    ' J14 from the program's start: Tools > Dashboard opens the dashboard on its main page, with
+    ' From the program's start: Tools > Dashboard opens the dashboard on its main page, with
     ' the new plan's chart drawn from the plan's workbook.
     <Fact>
     Public Sub DashboardOpensFromItsMenuWithThePlansChart()
@@ -44,7 +44,7 @@ Public Class FenbetixProgramTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 21 item 3 from the program's start: Tools > Dashboard opens the dashboard again after
+    ' From the program's start: Tools > Dashboard opens the dashboard again after
     ' it was closed (a second and a third time), each time with the plan's chart drawn.
     <Fact>
     Public Sub DashboardOpensAgainAfterItWasClosed()
@@ -66,7 +66,7 @@ Public Class FenbetixProgramTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' J14 from the program's start: the main page's "More" link opens Sales plan vs actual, whose
+    ' From the program's start: the main page's "More" link opens Sales plan vs actual, whose
     ' monthly Actuals chart is drawn from the seed plan's Actual table.
     <Fact>
     Public Sub DashboardPlanVsActualShowsTheActualChart()
@@ -98,7 +98,7 @@ Public Class FenbetixProgramTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 15 item 5 from the program's start: Import on Sales plan vs actual runs the product's
+    ' From the program's start: Import on Sales plan vs actual runs the product's
     ' QuickBooks import ("Actual" choice) into the plan, and the page's monthly Actuals chart is
     ' drawn again with the imported sales.
     <Fact>
@@ -145,7 +145,7 @@ Public Class FenbetixProgramTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' J16 from the program's start: File > Save As Template asks the template's title and writes
+    ' From the program's start: File > Save As Template asks the template's title and writes
     ' the template among the user's templates.
     <Fact>
     Public Sub SaveAsTemplateFromItsMenuWritesTheTemplate()
@@ -182,7 +182,7 @@ Public Class FenbetixProgramTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' J13 from the program's start: Next walks the new plan's table task through its table
+    ' From the program's start: Next walks the new plan's table task through its table
     ' wizard's pages, the introduction, the spreadsheet and the preview of the table, then the
     ' currency, forecast grid and industry profile steps.
     <Fact>

@@ -5,7 +5,7 @@ Imports Xunit
 
 Public Class EnumListTests
 
-    ' I15 item 1: the lists of the Printing options' General page (page breaking, orientation,
+    ' The lists of the Printing options' General page (page breaking, orientation,
     ' table view) are labelled from the library's own resources, one entry per member.
     <Fact>
     Public Sub PrintingChoicesAreListedWithTheirLabels()

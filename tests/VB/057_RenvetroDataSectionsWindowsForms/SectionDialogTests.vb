@@ -37,7 +37,7 @@ Public Class SectionDialogTests
         timer.Start()
     End Sub
 
-    ' J12: the sections command opens the page asked for; fonts, the table style and the section's
+    ' The sections command opens the page asked for; fonts, the table style and the section's
     ' defaults (header, footer, margins, numbering) are kept in the plan on OK, and changes are
     ' put back on Cancel.
     <Fact>
@@ -83,7 +83,7 @@ Public Class SectionDialogTests
         End Try
     End Sub
 
-    ' I15 item 2: an edit on one section, kept through a change of page, stays on that section
+    ' An edit on one section, kept through a change of page, stays on that section
     ' (the strip still shows it) when another section is picked from the strip.
     <Fact>
     Public Sub EachSectionKeepsItsOwnEdits()

@@ -30,7 +30,7 @@ Public Class PackagedPlanDocumentTests
         Return Path.Combine(Path.GetTempPath(), "PackagedPlan-" & Guid.NewGuid().ToString("N") & extension)
     End Function
 
-    ' J2/J3: a new plan from the seeds is saved as one package (Fenbetix.xml and Workbook.xls) and
+    ' A new plan from the seeds is saved as one package (Fenbetix.xml and Workbook.xls) and
     ' opened again, without any seed, with its own data and its own workbook.
     <Fact>
     Public Sub PlanIsSavedAsOnePackageAndOpenedWithItsWorkbook()
@@ -60,7 +60,7 @@ Public Class PackagedPlanDocumentTests
         opened.Close()
     End Sub
 
-    ' J3 (Archive and Roll Forward): an archived copy keeps the plan as it was, is written into
+    ' Archive and Roll Forward: an archived copy keeps the plan as it was, is written into
     ' the same package under its key and read back from it.
     <Fact>
     Public Sub ArchiveIsWrittenIntoThePackageAndReadBack()
@@ -81,7 +81,7 @@ Public Class PackagedPlanDocumentTests
         opened.Close()
     End Sub
 
-    ' J2: a file that is no plan is refused; without a Jet provider it can't be a legacy plan.
+    ' A file that is no plan is refused; without a Jet provider it can't be a legacy plan.
     <Fact>
     Public Sub FileThatIsNoPlanIsRefusedAsNotLegacy()
         Dim file As String = TempFile(".bpd")

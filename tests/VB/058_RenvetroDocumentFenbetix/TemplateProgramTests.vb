@@ -7,7 +7,7 @@ Imports Xunit
 <Collection("Wizard windows")>
 Public Class TemplateProgramTests
 
-    ' Issue 15 item 7 from the program's start: a plan saved with File > Save As Template (table
+    ' From the program's start: a plan saved with File > Save As Template (table
     ' numbers included) and started again from that template on the start screen has the
     ' template's Sales Forecast figures, not the seed's.
     <Fact>

@@ -72,7 +72,7 @@ Public Class DocumentOutlineTests
         Return String.Join(",", s)
     End Function
 
-    ' J7: the Desktop's outline of a plan: an item inserted through the insert dialog, renamed,
+    ' The Desktop's outline of a plan: an item inserted through the insert dialog, renamed,
     ' moved up, demoted into a section, promoted back, and deleted; each change reaches the plan's
     ' relationships and the tree, and a topic, which cannot hold items, takes no demotion.
     <Fact>

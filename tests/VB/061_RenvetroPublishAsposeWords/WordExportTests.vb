@@ -21,7 +21,7 @@ Public Class WordExportTests
         Return Plan
     End Function
 
-    ' J20: the plan exported as the Word options do it (the factory's providers, given the publish
+    ' The plan exported as the Word options do it (the factory's providers, given the publish
     ' document and the file name): the RTF holds the topic's text, the .docx its numbered heading,
     ' the table of contents listing it, and its text.
     <Fact>
@@ -48,7 +48,7 @@ Public Class WordExportTests
         File.Delete(Rtf) : File.Delete(Docx)
     End Sub
 
-    ' J12/J20: the table style chosen for a section (057's Tables page) reaches the .docx: Word's
+    ' The table style chosen for a section (057's Tables page) reaches the .docx: Word's
     ' post-processing gives the seed's table in that section the look of Colorful 2 (maroon head).
     <Fact>
     Public Sub SectionTableStyleIsGivenToTheDocxTable()

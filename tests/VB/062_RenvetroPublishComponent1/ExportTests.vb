@@ -16,7 +16,7 @@ Public Class PublishExportTests
         Return CType(Context.CurrentDocument, Renvetro.Document.Fenbetix.IPlanDocument)
     End Function
 
-    ' J20: a new plan exported as the export wizard does it (its publish document from the print
+    ' A new plan exported as the export wizard does it (its publish document from the print
     ' helper, handed with the file name to the factory's PDF and HTML providers): the PDF is written
     ' and the HTML page holds the plan's topic and its text.
     <Fact>
@@ -62,7 +62,7 @@ Public Class PublishExportTests
         End Using
     End Function
 
-    ' Issue 22.2: a column's width in percent is a share of the space the table stands in (062's
+    ' A column's width in percent is a share of the space the table stands in (062's
     ' RenderTableFactory scales it by the table's own percentage), so the Sales Forecast figures
     ' keep to one line in the PDF.
     <Fact>
@@ -73,7 +73,7 @@ Public Class PublishExportTests
         Assert.Contains("($112,000) Tj", Pages(2))
     End Sub
 
-    ' Issue 22.3: the PDF's footers number its pages 1, 2, 3 as they follow in the document, and
+    ' The PDF's footers number its pages 1, 2, 3 as they follow in the document, and
     ' its compressed streams read without a checksum error.
     <Fact>
     Public Sub PdfPagesAreNumberedInTurnAndTheirStreamsRead()

@@ -4,7 +4,7 @@ Imports Xunit
 
 Public Class PowerPointExportTests
 
-    ' J20: the plan exported as the PowerPoint option does it; PowerPoint is reached through
+    ' The plan exported as the PowerPoint option does it; PowerPoint is reached through
     ' CreateObject. The saved slides are read back: a title slide, then the topic with its text.
     <Fact>
     Public Sub PlanIsExportedToPowerPoint()

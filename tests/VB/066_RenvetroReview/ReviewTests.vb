@@ -15,7 +15,7 @@ Public Class ReviewTests
         End Sub
     End Class
 
-    ' J23: the Review window shows each enabled review passed or failed, from its facts; a failed
+    ' The Review window shows each enabled review passed or failed, from its facts; a failed
     ' review offers its help, and a fact that changes while shown turns the review around.
     <Fact>
     Public Sub ReviewsAreShownPassedOrFailedFromTheirFacts()
@@ -48,7 +48,7 @@ Public Class ReviewTests
         Assert.Equal("<p><b>Result:</b> Cash stays positive.</p>", After)
     End Sub
 
-    ' J23 from the program's start: Review on a new plan shows the shipped review, failed until
+    ' From the program's start: Review on a new plan shows the shipped review, failed until
     ' the plan holds actual results.
     <Fact>
     Public Sub ReviewFromItsMenuShowsThePlansReview()

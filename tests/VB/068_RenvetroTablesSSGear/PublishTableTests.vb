@@ -6,7 +6,7 @@ Imports Xunit
 
 Public Class PublishTableTests
 
-    ' J19/J20: the seed plan's table "Sales Forecast", published in its section's default view
+    ' The seed plan's table "Sales Forecast", published in its section's default view
     ' (Plan Body: the definition's print columns), carries its cells into the HTML page (the C1
     ' document that the preview and the PDF render) and into the .docx.
     <Fact>

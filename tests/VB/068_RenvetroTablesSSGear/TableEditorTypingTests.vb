@@ -20,7 +20,7 @@ Public Class TableEditorTypingTests
         Return True
     End Function
 
-    ' Issue 21.5: on the table page "Sales Forecast", letters typed into a cell go into it (not to
+    ' On the table page "Sales Forecast", letters typed into a cell go into it (not to
     ' the menu's mnemonics), Tab commits and moves right, Return commits and moves down.
     <Fact>
     Public Sub LettersTypedOnTheTablePageGoIntoTheCells()
@@ -49,7 +49,7 @@ Public Class TableEditorTypingTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' Issue 26.1: on "Sales Forecast", Edit > Cut (Ctrl+X) on B3 and Edit > Paste (Ctrl+V) on C3, over
+    ' On "Sales Forecast", Edit > Cut (Ctrl+X) on B3 and Edit > Paste (Ctrl+V) on C3, over
     ' the locked total in C4, move B3's value there; Edit > Undo takes back the paste, then the cut.
     <Fact>
     Public Sub CutAndPasteOnTheTablePageMoveTheValueAndUndoStepsBack()

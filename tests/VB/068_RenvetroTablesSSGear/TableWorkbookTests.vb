@@ -80,7 +80,7 @@ Public Class TableWorkbookTests
         Return result
     End Function
 
-    ' J9: the table's definition is read from the "Table Definitions" sheet; its block is read as a
+    ' The table's definition is read from the "Table Definitions" sheet; its block is read as a
     ' RangeItem with computed formulas; a cell saved back recomputes the row and the total; a
     ' formula typed over is reset from the table's template; the currency symbol is changed.
     <Fact>
@@ -112,7 +112,7 @@ Public Class TableWorkbookTests
         Assert.Equal("€", workbook.CurrencySymbol)
     End Sub
 
-    ' J9: the table editor shows the table's block; Insert Rows on a middle row of an insert block
+    ' The table editor shows the table's block; Insert Rows on a middle row of an insert block
     ' adds a zeroed row copied from the row above, marked as a middle row, and the view and the
     ' total follow; Delete Rows removes a middle row again.
     <Fact>
@@ -147,7 +147,7 @@ Public Class TableWorkbookTests
         End Using
     End Sub
 
-    ' J17: find and replace reaches the tables through the workbook's IReplace: by default whole
+    ' Find and replace reaches the tables through the workbook's IReplace: by default whole
     ' cells whatever their case; with partial matching, parts of cells in the given case.
     <Fact>
     Public Sub ReplaceInTablesMatchesWholeCellsOrPartsInCase()

@@ -54,7 +54,7 @@ Public Class TextEditorTests
         Assert.Equal({1, 1, 2, 3, 4, 4, 5, 6, 7, 7}, {6, 8, 10, 12, 14, 16, 18, 24, 36, 72}.Select(Function(pt) WebBrowserFontSizeCommand.GetHTMLSize(pt)).ToArray())
     End Sub
 
-    ' J32: the editor's Find and Replace is the plan's own, on the editor's browser; replace-all
+    ' The editor's Find and Replace is the plan's own, on the editor's browser; replace-all
     ' rewrites a topic's HTML, which it computes without the browser.
     <Fact>
     Public Sub FindAndReplaceOfTheEditorReplacesInTheTopicsHtml()

@@ -8,7 +8,7 @@ Imports Xunit
 <Collection("Wizard windows")>
 Public Class ForecastGridTests
 
-    ' J13: a forecast grid page shows the plan's rows under its month columns; an edit goes
+    ' A forecast grid page shows the plan's rows under its month columns; an edit goes
     ' back to the plan's table and is saved, and Insert Row adds a row to the table.
     <Fact>
     Public Sub GridEditsAreSavedAndRowsInserted()

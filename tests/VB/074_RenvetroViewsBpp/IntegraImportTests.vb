@@ -16,7 +16,7 @@ Public Class IntegraImportTests
         Return Result
     End Function
 
-    ' J13: the industry comparison: a search finds the industry, its sales ranges come from the
+    ' The industry comparison: a search finds the industry, its sales ranges come from the
     ' product's IndustryReports.xml, the profile sets the plan beside the industry, and Import
     ' writes the industry's ratios into the plan's table.
     <Fact>

@@ -24,7 +24,7 @@ Public Class TaskPaneStepsTests
         Return CType(Desktop().CurrentView, Control)
     End Function
 
-    ' J13 from the program's start: on a new plan, the task pane's Currency step changes the
+    ' From the program's start: on a new plan, the task pane's Currency step changes the
     ' workbook's currency symbol and, on Next, the plan's setting, and an edit on its Sales Forecast Grid step reaches the table
     ' once the page is saved, as on closing.
     <Fact>
@@ -49,7 +49,7 @@ Public Class TaskPaneStepsTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' I15 item 3: a value typed into the Sales Forecast Grid step and committed with Return
+    ' A value typed into the Sales Forecast Grid step and committed with Return
     ' reaches the workbook, and the program goes on.
     <Fact>
     Public Sub ForecastGridEditCommittedWithReturnReachesTheWorkbook()
@@ -74,7 +74,7 @@ Public Class TaskPaneStepsTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
-    ' I15 item 4: the task pane's Industry Profile step: the industry picked shows its figures
+    ' The task pane's Industry Profile step: the industry picked shows its figures
     ' beside the plan's ratios from the workbook, and Import writes them into the plan's workbook.
     <Fact>
     Public Sub IndustryProfileStepComparesAndImportsTheIndustry()

@@ -15,7 +15,7 @@ Public Class XamlishTests
         Return NewFactory().GetObject(XmlReader.Create(New StringReader(markup)))
     End Function
 
-    ' J5: resource markup is read into objects through the markup services, and written back in
+    ' Resource markup is read into objects through the markup services, and written back in
     ' the form the services read again.
     <Fact>
     Public Sub MarkupIsReadIntoObjectsAndWrittenBack()

@@ -668,16 +668,16 @@ namespace DravoTec.WinForms.Internal
 				gx.DrawImage(normalImage, r, xSrc, 0, wImage, hImage, GraphicsUnit.Pixel, imageAttrs[0]);
 			}
 		}
-		static Color Brighter(Color A_0, int fBrighter)
+		static Color Brighter(Color color, int fBrighter)
 		{
 			// Blends each channel toward white by fBrighter/255: 255 keeps the color, 0 gives
 			// white. Example: R=100, fBrighter=128 gives 100*128/255 + 127 = 50 + 127 = 177.
 			// fBrighter outside 0..255 can push a channel out of range and make FromArgb throw.
-			return Color.FromArgb(A_0.R * fBrighter / 255 + 255 - fBrighter, A_0.G * fBrighter / 255 + 255 - fBrighter, A_0.B * fBrighter / 255 + 255 - fBrighter);
+			return Color.FromArgb(color.R * fBrighter / 255 + 255 - fBrighter, color.G * fBrighter / 255 + 255 - fBrighter, color.B * fBrighter / 255 + 255 - fBrighter);
 		}
-		static SolidBrush CreateBrightBrush(Color A_0, int fBrighter)
+		static SolidBrush CreateBrightBrush(Color color, int fBrighter)
 		{
-			return new SolidBrush(PaintXP.Brighter(A_0, fBrighter));
+			return new SolidBrush(PaintXP.Brighter(color, fBrighter));
 		}
 		static	Color DisabledColor(Color clrIcon)
 		{

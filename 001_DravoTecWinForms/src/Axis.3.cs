@@ -461,7 +461,7 @@ namespace DravoTec.WinForms {
         }
 
         [Editor("DravoTec.Designer.CfxCollectionEditor,DravoTec.Designer, Version=7.0.2664.18405", typeof(UITypeEditor))]
-        [EldevexDescription("Axis.CustomGridLines")]
+        [SfxDescription("Axis.CustomGridLines")]
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Content)]
         public CustomGridLineCollection CustomGridLines {
             get {
@@ -475,7 +475,7 @@ namespace DravoTec.WinForms {
         }
 
         [Editor("DravoTec.Designer.CfxCollectionEditor,DravoTec.Designer, Version=7.0.2664.18405", typeof(UITypeEditor))]
-        [EldevexDescription("Axis.Sections")]
+        [SfxDescription("Axis.Sections")]
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Content)]
         public AxisSectionCollection Sections {
             get {

@@ -67,7 +67,7 @@ namespace DravoTec.WinForms
         /// <include file='doc.xml' path='doc/prop[@name="Condition.From"]/*' />
         [DefaultValue(double.NegativeInfinity)]
         [NotifyParentProperty(true)]
-        [EldevexDescription("Condition.From")]
+        [SfxDescription("Condition.From")]
         public double From
         {
             get
@@ -82,7 +82,7 @@ namespace DravoTec.WinForms
         }
 
         /// <include file='doc.xml' path='doc/prop[@name="Condition.FromOpen"]/*' />
-        [EldevexDescription("Condition.FromOpen")]
+        [SfxDescription("Condition.FromOpen")]
         [DefaultValue(false)]
         [NotifyParentProperty(true)]
         public bool FromOpen
@@ -101,7 +101,7 @@ namespace DravoTec.WinForms
         /// <include file='doc.xml' path='doc/prop[@name="Condition.To"]/*' />
         [NotifyParentProperty(true)]
         [DefaultValue(double.PositiveInfinity)]
-		[EldevexDescription("Condition.To")]
+		[SfxDescription("Condition.To")]
 		public double To
 		{
 			get
@@ -116,7 +116,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <include file='doc.xml' path='doc/prop[@name="Condition.ToOpen"]/*' />
-		[EldevexDescription("Condition.ToOpen")]
+		[SfxDescription("Condition.ToOpen")]
 		[DefaultValue(false)]
 		[NotifyParentProperty(true)]
 		public bool ToOpen
@@ -135,7 +135,7 @@ namespace DravoTec.WinForms
 		/// <include file='doc.xml' path='doc/prop[@name="Condition.Inverse"]/*' />
 		[NotifyParentProperty(true)]
 		[DefaultValue(false)]
-		[EldevexDescription("Condition.Inverse")]
+		[SfxDescription("Condition.Inverse")]
 		public bool Inverse
 		{
 			get
@@ -150,7 +150,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <include file='doc.xml' path='doc/prop[@name="Condition.Active"]/*' />
-		[EldevexDescription("Condition.Active")]
+		[SfxDescription("Condition.Active")]
 		[DefaultValue(true)]
 		[NotifyParentProperty(true)]
 		public bool Active
@@ -169,7 +169,7 @@ namespace DravoTec.WinForms
 		/// <include file='doc.xml' path='doc/prop[@name="Condition.DataElement"]/*' />
 		[NotifyParentProperty(true)]
 		[DefaultValue(DataElement.YValue)]
-		[EldevexDescription("Condition.DataElement")]
+		[SfxDescription("Condition.DataElement")]
 		public DataElement DataElement
 		{
 			get
@@ -373,7 +373,7 @@ namespace DravoTec.WinForms
 
 		/// <include file='doc.xml' path='doc/prop[@name="ConditionalAttributes.Condition"]/*' />
 		[DesignerSerializationVisibility(DesignerSerializationVisibility.Content)]
-		[EldevexDescription("ConditionalAttributes.Condition")]
+		[SfxDescription("ConditionalAttributes.Condition")]
 		public Condition Condition
 		{
 			get
@@ -389,7 +389,7 @@ namespace DravoTec.WinForms
 		[NotifyParentProperty(true)]
 		[TypeConverter(typeof(SeriesIndexConverter))]
 		[DefaultValue(-1)]
-		[EldevexDescription("ConditionalAttributes.Series")]
+		[SfxDescription("ConditionalAttributes.Series")]
 		public int Series
 		{
 			get

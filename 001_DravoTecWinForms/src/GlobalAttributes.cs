@@ -784,7 +784,7 @@ namespace DravoTec.WinForms
         /// <summary>
         /// This property is used to get or set if all series are to be stacked.
         /// </summary>
-        [EldevexDescription("GlobalAttributes.Stacked")]
+        [SfxDescription("GlobalAttributes.Stacked")]
         [NotifyParentProperty(true)]
         [DefaultValue(Stacked.No)]
         public Stacked Stacked
@@ -808,7 +808,7 @@ namespace DravoTec.WinForms
         /// <summary>
         /// This property is used to get or set a <see cref="DravoTec.WinForms.Gallery"/> of all series.
         /// </summary>
-        [EldevexDescription("GlobalAttributes.Gallery")]
+        [SfxDescription("GlobalAttributes.Gallery")]
         [NotifyParentProperty(true)]
         [RefreshProperties(RefreshProperties.All)]
         public Gallery Gallery
@@ -845,7 +845,7 @@ namespace DravoTec.WinForms
         /// </summary>
         [NotifyParentProperty(true)]
         [DefaultValue(false)]
-        [EldevexDescription("GlobalAttributes.MultipleColors")]
+        [SfxDescription("GlobalAttributes.MultipleColors")]
         public bool MultipleColors
         {
             get

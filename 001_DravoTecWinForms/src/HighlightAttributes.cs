@@ -473,7 +473,7 @@ namespace DravoTec.WinForms {
 		}
 		
 		// Properties
-		[NotifyParentProperty(true), EldevexDescriptionAttribute("HighlightAttributes.Enabled"), DefaultValue(true)]
+		[NotifyParentProperty(true), SfxDescriptionAttribute("HighlightAttributes.Enabled"), DefaultValue(true)]
 		public bool Enabled
 		{
 			get {
@@ -498,7 +498,7 @@ namespace DravoTec.WinForms {
 		}
 		
 		// Properties
-		[NotifyParentProperty(true), DefaultValue(true), EldevexDescriptionAttribute("HighlightAttributes.Dimmed")]
+		[NotifyParentProperty(true), DefaultValue(true), SfxDescriptionAttribute("HighlightAttributes.Dimmed")]
 		public bool Dimmed
 		{
 			get {
@@ -515,7 +515,7 @@ namespace DravoTec.WinForms {
 		}
 		
 		// Properties
-		[NotifyParentProperty(true), DefaultValue(false), EldevexDescriptionAttribute("HighlightAttributes.IgnorePointAttributes")]
+		[NotifyParentProperty(true), DefaultValue(false), SfxDescriptionAttribute("HighlightAttributes.IgnorePointAttributes")]
 		public bool IgnorePointAttributes
 		{
 			get {
@@ -532,7 +532,7 @@ namespace DravoTec.WinForms {
 		}
 		
 		// Properties
-		[EldevexDescriptionAttribute("HighlightAttributes.Speed"), NotifyParentProperty(true), DefaultValue(HighlightSpeed.Normal)]
+		[SfxDescriptionAttribute("HighlightAttributes.Speed"), NotifyParentProperty(true), DefaultValue(HighlightSpeed.Normal)]
 		public HighlightSpeed Speed
 		{
 			get {

@@ -709,7 +709,7 @@ namespace DravoTec.WinForms {
     [
     System.ComponentModel.NotifyParentProperty(true),
     System.ComponentModel.DefaultValue(true),
-    Internal.EldevexDescriptionAttribute("Pane.Visible")
+    Internal.SfxDescriptionAttribute("Pane.Visible")
     ]
     public bool Visible {
       get {
@@ -736,7 +736,7 @@ namespace DravoTec.WinForms {
     ///<summary>Gets the primary vertical axis.</summary>    
     [
     System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content),
-    Internal.EldevexDescriptionAttribute("Pane.AxisY")
+    Internal.SfxDescriptionAttribute("Pane.AxisY")
     ]
     public AxisY AxisY {
       get {
@@ -748,7 +748,7 @@ namespace DravoTec.WinForms {
     [
     System.ComponentModel.NotifyParentProperty(true),
     System.ComponentModel.DefaultValue(1d),
-    Internal.EldevexDescriptionAttribute("Pane.Proportion")
+    Internal.SfxDescriptionAttribute("Pane.Proportion")
     ]
     public double Proportion {
       get {
@@ -765,7 +765,7 @@ namespace DravoTec.WinForms {
     [
     System.ComponentModel.NotifyParentProperty(true),
     System.ComponentModel.DefaultValue(-1),
-    Internal.EldevexDescriptionAttribute("Pane.Separation")
+    Internal.SfxDescriptionAttribute("Pane.Separation")
     ]
     public int Separation {
       get {
@@ -782,7 +782,7 @@ namespace DravoTec.WinForms {
     [
     System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content),
     System.ComponentModel.TypeConverter(typeof(System.ComponentModel.ExpandableObjectConverter)),
-    Internal.EldevexDescriptionAttribute("Pane.Title"),
+    Internal.SfxDescriptionAttribute("Pane.Title"),
     System.ComponentModel.NotifyParentProperty(true)
     ]
     public Title Title {
@@ -827,7 +827,7 @@ namespace DravoTec.WinForms {
     }
 
     ///<summary>Gets or sets the pane's BackColor.</summary>
-    [Internal.EldevexDescriptionAttribute("Pane.BackColor")]
+    [Internal.SfxDescriptionAttribute("Pane.BackColor")]
     public Color BackColor {
       get {
         return m_backColor.Get(m_ambient);

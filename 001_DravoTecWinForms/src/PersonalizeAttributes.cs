@@ -122,7 +122,7 @@ namespace DravoTec.WinForms
             return "Personalization Attributes";
         }
 
-        [NotifyParentProperty(true), DefaultValue((string)null), EldevexDescription("PersonalizeAttributes.Name")]
+        [NotifyParentProperty(true), DefaultValue((string)null), SfxDescription("PersonalizeAttributes.Name")]
         public string Name
         {
             get
@@ -135,7 +135,7 @@ namespace DravoTec.WinForms
             }
         }
 
-        [DefaultValue(false), NotifyParentProperty(true), EldevexDescription("PersonalizeAttributes.AutoLoad")]
+        [DefaultValue(false), NotifyParentProperty(true), SfxDescription("PersonalizeAttributes.AutoLoad")]
         public bool AutoLoad
         {
             get
@@ -148,7 +148,7 @@ namespace DravoTec.WinForms
             }
         }
 
-        [DefaultValue(false), NotifyParentProperty(true), EldevexDescription("PersonalizeAttributes.AutoSave")]
+        [DefaultValue(false), NotifyParentProperty(true), SfxDescription("PersonalizeAttributes.AutoSave")]
         public bool AutoSave
         {
             get
@@ -161,7 +161,7 @@ namespace DravoTec.WinForms
             }
         }
 
-        [DefaultValue(true), EldevexDescription("PersonalizeAttributes.EnableRestore"), NotifyParentProperty(true)]
+        [DefaultValue(true), SfxDescription("PersonalizeAttributes.EnableRestore"), NotifyParentProperty(true)]
         public bool EnableRestore
         {
             get
@@ -186,7 +186,7 @@ namespace DravoTec.WinForms
             }
         }
 
-        [EldevexDescription("PersonalizeAttributes.Enabled"), DefaultValue(true), NotifyParentProperty(true)]
+        [SfxDescription("PersonalizeAttributes.Enabled"), DefaultValue(true), NotifyParentProperty(true)]
         public bool Enabled
         {
             get

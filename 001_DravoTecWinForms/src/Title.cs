@@ -692,7 +692,7 @@ namespace DravoTec.WinForms
 		}
 
 		[NotifyParentProperty(true)]
-		[EldevexDescription("Title.TextColor")]
+		[SfxDescription("Title.TextColor")]
 		public Color TextColor
 		{
 			get
@@ -707,7 +707,7 @@ namespace DravoTec.WinForms
 		}
 
 		[NotifyParentProperty(true)]
-		[EldevexDescription("Title.Text")]
+		[SfxDescription("Title.Text")]
 		[DefaultValue(null)]
 		public string Text
 		{
@@ -722,7 +722,7 @@ namespace DravoTec.WinForms
 			}
 		}
 
-		[EldevexDescription("Title.BackColor")]
+		[SfxDescription("Title.BackColor")]
 		[NotifyParentProperty(true)]
 		public Color BackColor
 		{
@@ -738,7 +738,7 @@ namespace DravoTec.WinForms
 		}
 
 		[NotifyParentProperty(true)]
-		[EldevexDescription("Title.Alignment")]
+		[SfxDescription("Title.Alignment")]
 		public StringAlignment Alignment
 		{
 			get
@@ -753,7 +753,7 @@ namespace DravoTec.WinForms
 		}
 
 		[NotifyParentProperty(true)]
-		[EldevexDescription("Title.LineAlignment")]
+		[SfxDescription("Title.LineAlignment")]
 		public StringAlignment LineAlignment
 		{
 			get
@@ -768,7 +768,7 @@ namespace DravoTec.WinForms
 		}
 
 		[NotifyParentProperty(true)]
-		[EldevexDescription("Title.Font")]
+		[SfxDescription("Title.Font")]
 		public Font Font
 		{
 			get
@@ -796,7 +796,7 @@ namespace DravoTec.WinForms
 			}
 		}
 
-		[EldevexDescription("Title.Separation")]
+		[SfxDescription("Title.Separation")]
 		[DefaultValue(2)]
 		[NotifyParentProperty(true)]
 		public int Separation
@@ -814,7 +814,7 @@ namespace DravoTec.WinForms
 
 		[NotifyParentProperty(true)]
 		[DefaultValue(0)]
-		[EldevexDescription("Title.Indentation")]
+		[SfxDescription("Title.Indentation")]
 		public int Indentation
 		{
 			get
@@ -828,7 +828,7 @@ namespace DravoTec.WinForms
 			}
 		}
 
-		[EldevexDescription("Title.RichText")]
+		[SfxDescription("Title.RichText")]
 		[NotifyParentProperty(true)]
 		[DefaultValue(false)]
 		public bool RichText

@@ -431,7 +431,7 @@ namespace DravoTec.WinForms.Adornments
 			}
 		}
 
-		[EldevexDescription("ImageBorder.Color")]
+		[SfxDescription("ImageBorder.Color")]
 		[NotifyParentProperty(true)]
 		public Color Color
 		{
@@ -450,7 +450,7 @@ namespace DravoTec.WinForms.Adornments
 			}
 		}
 
-		[EldevexDescription("ImageBorder.Type")]
+		[SfxDescription("ImageBorder.Type")]
 		[NotifyParentProperty(true)]
 		[DefaultValue(ImageBorderType.RoundedShadow)]
 		[DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]

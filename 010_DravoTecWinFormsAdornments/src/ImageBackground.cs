@@ -83,7 +83,7 @@ namespace DravoTec.WinForms.Adornments
 		}
 		#endregion
 		#region Properties
-		[EldevexDescription("ImageBackground.Mode")]
+		[SfxDescription("ImageBackground.Mode")]
 		[DefaultValue(ImageMode.Stretch)]
 		[NotifyParentProperty(true)]
 		public ImageMode Mode {
@@ -95,7 +95,7 @@ namespace DravoTec.WinForms.Adornments
 					host.OnAdornmentDirty( false, false );
 			}
 		}
-		[EldevexDescription("ImageBackground.Image")]
+		[SfxDescription("ImageBackground.Image")]
 		[DefaultValue(null)]
 		[NotifyParentProperty(true)]
 		public Image Image {
@@ -109,7 +109,7 @@ namespace DravoTec.WinForms.Adornments
 					host.OnAdornmentDirty( false, false );
 			}
 		}
-		[EldevexDescription("ImageBackground.BackColor")]
+		[SfxDescription("ImageBackground.BackColor")]
 		[NotifyParentProperty(true)]
 		public Color BackColor
 		{

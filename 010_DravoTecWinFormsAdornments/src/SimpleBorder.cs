@@ -329,7 +329,7 @@ namespace DravoTec.WinForms.Adornments
 			}
 		}
 
-		[EldevexDescription("SimpleBorder.Color")]
+		[SfxDescription("SimpleBorder.Color")]
 		[DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
 		[NotifyParentProperty(true)]
 		public Color Color
@@ -355,7 +355,7 @@ namespace DravoTec.WinForms.Adornments
 		}
 
 		[DefaultValue(false)]
-		[EldevexDescription("SimpleBorder.InternalOpposite")]
+		[SfxDescription("SimpleBorder.InternalOpposite")]
 		public bool InternalOpposite
 		{
 			get
@@ -372,7 +372,7 @@ namespace DravoTec.WinForms.Adornments
 			}
 		}
 
-		[EldevexDescription("SimpleBorder.Type")]
+		[SfxDescription("SimpleBorder.Type")]
 		[DefaultValue(SimpleBorderType.Color)]
 		[NotifyParentProperty(true)]
 		[DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]

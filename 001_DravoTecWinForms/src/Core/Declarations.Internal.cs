@@ -561,12 +561,6 @@ namespace DravoTec.WinForms.Internal
 		public SfxDescriptionAttribute(string key) : base(key) { }
 	}
 
-	[AttributeUsage(AttributeTargets.All)]
-	public sealed class EldevexDescriptionAttribute : DescriptionAttribute
-	{
-		public EldevexDescriptionAttribute(string key) : base(key) { }
-	}
-
 	public enum ElementColor
 	{
 		Pane,

@@ -669,7 +669,7 @@ namespace DravoTec.WinForms.Galleries{
 			return "Curve";
 		}
 
-		[EldevexDescription("Curve.Native")]
+		[SfxDescription("Curve.Native")]
 		[NotifyParentProperty(true)]
 		[DefaultValue(true)]
 		public bool Native {
@@ -685,7 +685,7 @@ namespace DravoTec.WinForms.Galleries{
 		}
 
 		[DefaultValue(0.5f)]
-		[EldevexDescription("Curve.Tension")]
+		[SfxDescription("Curve.Tension")]
 		[NotifyParentProperty(true)]
 		public float Tension {
 			get {

@@ -427,7 +427,7 @@ namespace DravoTec.WinForms.Galleries {
 
         #region (ShowContourLines)
 
-        [EldevexDescription(
+        [SfxDescription(
             "Surface.ShowContourLines"
         )]
         [DefaultValue(false)]
@@ -443,7 +443,7 @@ namespace DravoTec.WinForms.Galleries {
 
         #region (ShowGridlines)
 
-        [EldevexDescription(
+        [SfxDescription(
             "Surface.ShowGridLines"
         )]
         [DefaultValue(false)]
@@ -479,7 +479,7 @@ namespace DravoTec.WinForms.Galleries {
 
         #region (Step)
 
-        [EldevexDescription(
+        [SfxDescription(
             "Surface.Step"
         )]
         [NotifyParentProperty(true)]

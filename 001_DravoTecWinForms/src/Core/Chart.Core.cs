@@ -348,10 +348,7 @@ namespace DravoTec.WinForms
 
 		internal Axis[] GetAxes(bool all)
 		{
-			ArrayList list = new ArrayList();
-			list.Add(axisX);
-			list.Add(axisY);
-			return (Axis[])list.ToArray(typeof(Axis));
+			return new Axis[] { axisX, axisY };
 		}
 
 		internal void GetSeriesDisplayIndexes(int series, out int first, out int last)

@@ -82,8 +82,7 @@ namespace DravoTec.WinForms
 
 		public ValueFormat Clone()
 		{
-			ValueFormat f = (ValueFormat)MemberwiseClone();
-			return f;
+			return (ValueFormat)MemberwiseClone();
 		}
 
 		void IPersistable.Serialize(bool saving, IPersistBase persist)

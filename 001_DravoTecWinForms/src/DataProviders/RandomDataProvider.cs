@@ -220,9 +220,9 @@ namespace DravoTec.WinForms.DataProviders
             this.valueRange = default(RandomDataProvider.AxisRange);
             // Y values walk freely while x-values are sampled and sorted per point, and both
             // follow the NegativeValues style.
-            this.valueRange.Initialize((Axis)globalAttributes.axisY, points, false, (this.styles & RandomDataStyles.NegativeValues) > RandomDataStyles.None);
+            this.valueRange.Initialize(globalAttributes.axisY, points, false, (this.styles & RandomDataStyles.NegativeValues) > RandomDataStyles.None);
             this.xValueRange = default(RandomDataProvider.AxisRange);
-            this.xAxis = (Axis)globalAttributes.axisX;
+            this.xAxis = globalAttributes.axisX;
             this.xValueRange.Initialize(this.xAxis, points, true, (this.styles & RandomDataStyles.NegativeValues) > RandomDataStyles.None);
             this.galleryDesign = (IGalleryDesign)globalAttributes.galleryType.GetAttr(globalAttributes.galleryIndex, GalleryAttribute.DesignObject, 0, null);
             if (this.galleryDesign != null)

@@ -35,7 +35,7 @@ Public Class PublishChartNodeFactory
   ''' </summary>
   Public Overrides Function CreatePublishNode(ByVal item As IDataItem) As PublishNode
     Try
-      Dim id As String = CType(item, Fact.ISimpleFact).ID
+      Dim id As String = item.ID
       Return CreateChartNode(item, ChartDefinitions(id), CType(item, ITitle).Title)
     Catch
       Return Nothing
@@ -44,7 +44,7 @@ Public Class PublishChartNodeFactory
 
   Private Function CreateChartNode(ByVal item As IDataItem, ByVal chartDef As ChartDefinition, ByVal title As String) As PublishChartNode
     Dim chartItem As ChartItem = TryCast(item, ChartItem)
-    Dim node As New PublishChartNode(CType(item, Fact.ISimpleFact).ID, title, item.GetType.Name)
+    Dim node As New PublishChartNode(item.ID, title, item.GetType.Name)
     Dim range As RangeItem = SpreadsheetModel.CurrentWorkbook.GetRangeItem(chartDef.DataSourceRange, False)
     ApplyChartSettings(chartItem)
     Dim display As IDisplayChart = CType(PublishChart, IDisplayChart)
@@ -91,7 +91,7 @@ Public Class PublishChartNodeFactory
 
   Private Function CreatePublishNodeAlternateView(ByVal item As IDataItem, ByVal alternateViewID As String) As PublishNode
     Try
-      Dim baseDef As ChartDefinition = ChartDefinitions(CType(item, Fact.ISimpleFact).ID)
+      Dim baseDef As ChartDefinition = ChartDefinitions(item.ID)
       Dim chartDef As ChartDefinition = Nothing
       Dim baseView As IAlternateView = TryCast(baseDef, IAlternateView)
       If baseView IsNot Nothing AndAlso baseView.AlternateViews IsNot Nothing Then

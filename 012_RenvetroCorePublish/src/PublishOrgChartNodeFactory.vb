@@ -21,7 +21,7 @@ Public Class PublishOrgChartNodeFactory
   End Sub
 
   Public Overrides Function CreatePublishNode(ByVal item As Data.IDataItem) As PublishNode
-    Dim node As New PublishOrgChartNode(CType(item, Fact.ISimpleFact).ID, _
+    Dim node As New PublishOrgChartNode(item.ID, _
       CType(item, ITitle).Title, item.GetType.Name)
     If PublishTreeChart IsNot Nothing Then
       If OrgChartSettingsWrapper IsNot Nothing Then PublishTreeChart.Font = OrgChartSettingsWrapper.DefaultFont.Font

@@ -17,7 +17,7 @@ Public Class PublishSectionNodeFactory
 
   Public Overrides Function CreatePublishNode(ByVal item As Data.IDataItem) As PublishNode
     Dim si As SectionItem = item
-    Dim sectionNode As New PublishSectionNode(CType(item, Fact.ISimpleFact).ID, _
+    Dim sectionNode As New PublishSectionNode(item.ID, _
       CType(item, ITitle).Title, item.GetType.Name)
     sectionNode.IncludeSection = si.IncludeSection
     sectionNode.PageBreaking = si.PageBreaking

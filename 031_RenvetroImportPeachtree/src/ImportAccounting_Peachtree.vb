@@ -44,7 +44,7 @@ Public Class ImportAccounting_Peachtree
 
             With CType(Accounting, IEditableObject)
                 .BeginEdit()
-                CType(Accounting, ISimpleFact).Value = True
+                Accounting.Value = True
                 .EndEdit()
             End With
 

@@ -190,7 +190,7 @@ Partial Public Class Desktop
         CleanupCurrentItem()
         NavigationController.CurrentId = Nothing
         If DocumentType IsNot Nothing Then
-            RemoveHandler CType(DocumentType, INotifyPropertyChanged).PropertyChanged, AddressOf DocumentType_PropertyChanged
+            RemoveHandler DocumentType.PropertyChanged, AddressOf DocumentType_PropertyChanged
             DocumentType = Nothing
         End If
         If Document Is Nothing Then Return
@@ -217,11 +217,11 @@ Partial Public Class Desktop
 
         With Document.ContentModel.Data.SettingGroups
             If .Contains("PlanSettings") AndAlso .Item("PlanSettings").Contains("DocumentType") Then
-                DocumentType = TryCast(.Item("PlanSettings").Item("DocumentType"), SettingItem)
+                DocumentType = .Item("PlanSettings").Item("DocumentType")
             End If
         End With
         If DocumentType IsNot Nothing Then
-            AddHandler CType(DocumentType, INotifyPropertyChanged).PropertyChanged, AddressOf DocumentType_PropertyChanged
+            AddHandler DocumentType.PropertyChanged, AddressOf DocumentType_PropertyChanged
         End If
         LoadTaskWizard()
     End Sub

@@ -27,7 +27,7 @@ namespace DravoTec.WinForms {
             condition = HighlightCondition.GreaterThan;
             }
 
-        void IPersistable.Serialize(bool loading, IPersistBase storage) {
+        void IPersistable.Serialize(bool saving, IPersistBase storage) {
             // One method both reads and writes: the ref fields are filled when loading and written
             // when saving, with the third argument as the default.
             storage.Serialize("Series", ref series, -3);

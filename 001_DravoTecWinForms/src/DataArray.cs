@@ -43,17 +43,17 @@ namespace DravoTec.WinForms {
         /// <summary>
         /// The DataArray's internal serialization. For internal use only.
         /// </summary>
-        /// <param name="loading"><b>True</b>, if the <see cref="DataArray"/> is being loaded.</param>
+        /// <param name="saving"><b>True</b>, if the <see cref="DataArray"/> is being saved.</param>
         /// <param name="storage">The <see cref="IPersistBase"/> object doing the serialization.</param>
-        void IPersistable.Serialize(bool loading, IPersistBase storage) {
+        void IPersistable.Serialize(bool saving, IPersistBase storage) {
             // Stores points as a jagged array: the first index is the series, the second the
             // point.
             points = (double[][])storage.Serialize("Data", points, null, ObjFlags.Array);
             storage.Serialize("IsXValue", ref isXValue, false);
             storage.Serialize("Shared", ref @shared, false);
-            // The counts are rebuilt from points only when saving. Loading leaves seriesCount and
+            // The counts are rebuilt from points only when loading. Saving leaves seriesCount and
             // pointCount as they were, and the point count is taken from the first series alone.
-            if(!loading) {
+            if(!saving) {
                 if(points != null && points.Length > 0) {
                     this.seriesCount = points.Length;
                     this.pointCount = points[0].Length;

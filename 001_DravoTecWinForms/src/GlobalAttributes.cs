@@ -109,9 +109,9 @@ namespace DravoTec.WinForms
         /// <summary>
         /// Serializes the class or load a serialized state.
         /// </summary>
-        /// <param name="loading">True if this is a loading operation</param>
+        /// <param name="saving">True if this is a saving operation</param>
         /// <param name="persister">SerializationInfo object used to hold data either when saving or loading</param>
-        void IPersistable.Serialize(bool loading, IPersistBase persister)
+        void IPersistable.Serialize(bool saving, IPersistBase persister)
         {
             uint flags = 0;
             IGalleryType tempGalleryType = null;
@@ -132,10 +132,10 @@ namespace DravoTec.WinForms
                         m_attrs.multiMask = (MultiFlag)persister.Serialize(
                             null, m_attrs.multiMask, (MultiFlag)0);
                     }
-                    m_attrs.border.Serialize(loading, persister);
+                    m_attrs.border.Serialize(saving, persister);
                     m_attrs.borderEffect = (BorderEffect)persister.Serialize(
                         null, m_attrs.borderEffect, BorderEffect.Dark);
-                    m_attrs.line.Serialize(loading, persister);
+                    m_attrs.line.Serialize(saving, persister);
                 }
                 else
                 {
@@ -188,7 +188,7 @@ namespace DravoTec.WinForms
 
             if (persister.OpenElement("PointLabels"))
             {
-                m_attrs.pointLabels.Serialize(loading, persister);
+                m_attrs.pointLabels.Serialize(saving, persister);
                 persister.CloseElement();
             }
 
@@ -231,7 +231,7 @@ namespace DravoTec.WinForms
                 // When reading, the stored gallery is reactivated with its engine (a built-in
                 // gallery's as choosing it gives) so the active type and its ambient match what was
                 // read. The raised depth keeps SetAttribute from prompting during this.
-                if (!loading)
+                if (!saving)
                 {
                     m_activationDepth++;
                     if ((int)tempGallery <= 20) ResolveGalleryType(tempGallery, out tempGalleryType, out _);

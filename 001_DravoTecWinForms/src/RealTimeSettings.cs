@@ -39,7 +39,7 @@ namespace DravoTec.WinForms
 			_ambient = data.Ambient;
 		}
 
-		void Internal.IPersistable.Serialize(bool loading, Internal.IPersistBase archive)
+		void Internal.IPersistable.Serialize(bool saving, Internal.IPersistBase archive)
 		{
 			archive.Serialize("BufferSize", ref _bufferSize);
 			archive.Serialize("BufferHead", ref _head);
@@ -480,7 +480,7 @@ namespace DravoTec.WinForms
 			Update(3, 10, Internal.RandomFlags.Invalidate);
 		}
 
-		void Internal.IPersistable.Serialize(bool loading, Internal.IPersistBase archive)
+		void Internal.IPersistable.Serialize(bool saving, Internal.IPersistBase archive)
 		{
 			_styles = (RandomDataStyles)archive.Serialize("RandomDataStyles", _styles, RandomDataStyles.None);
 		}

@@ -99,7 +99,7 @@ namespace DravoTec.WinForms
 			UpdateMargin();
 		}
 
-		void IPersistable.Serialize(bool loading, IPersistBase persist)
+		void IPersistable.Serialize(bool saving, IPersistBase persist)
 		{
 			FileContents contents = (FileContents)persist.FileContents;
 			if ((contents & FileContents.General) != 0)

@@ -54,7 +54,7 @@ namespace DravoTec.WinForms.Internal
 		public LineCap startCap;
 		public LineCap endCap;
 
-		public void Serialize(bool loading, IPersistBase persister)
+		public void Serialize(bool saving, IPersistBase persister)
 		{
 			persister.Serialize("Width", ref width, (short)1);
 			persister.Serialize("Color", ref color);
@@ -70,7 +70,7 @@ namespace DravoTec.WinForms.Internal
 		public Color textColor;
 		public bool visible;
 
-		public void Serialize(bool loading, IPersistBase persister)
+		public void Serialize(bool saving, IPersistBase persister)
 		{
 			persister.Serialize("Visible", ref visible, false);
 			persister.Serialize("TextColor", ref textColor);

@@ -1112,7 +1112,7 @@ namespace DravoTec.WinForms.Internal
 
 	public interface IPersistable
 	{
-		void Serialize(bool loading, IPersistBase storage);
+		void Serialize(bool saving, IPersistBase storage);
 	}
 
 	public interface IRequiresAmbient

@@ -67,7 +67,7 @@ namespace DravoTec.WinForms {
 		}
 		
 		// Methods
-		void DravoTec.WinForms.Internal.IPersistable.Serialize(bool reading, DravoTec.WinForms.Internal.IPersistBase persist) {
+		void DravoTec.WinForms.Internal.IPersistable.Serialize(bool saving, DravoTec.WinForms.Internal.IPersistBase persist) {
 			// Only the bits in PersistedMask (Dimmed, Enabled, SkipPointAttributes) are saved. On
 			// reading, the runtime bits MouseCaptured, Ignoring, Hovered and Transitioning come
 			// back cleared.

@@ -64,7 +64,7 @@ namespace DravoTec.WinForms {
       m_index = index;
     }
 
-    void Internal.IPersistable.Serialize(bool bReading, Internal.IPersistBase persist) {
+    void Internal.IPersistable.Serialize(bool saving, Internal.IPersistBase persist) {
       FileContents fileContents = (FileContents)persist.FileContents;
 
       // The defaults passed here are used when a value is missing on read, and they keep values

@@ -24,7 +24,7 @@ namespace DravoTec.WinForms.Galleries
 			mIAmbient = ambient;
 		}
 
-		void IPersistable.Serialize(bool forLoad, IPersistBase persist)
+		void IPersistable.Serialize(bool saving, IPersistBase persist)
 		{
 			persist.Serialize("Overlap", ref this.overlap, false);
 		}

@@ -71,7 +71,7 @@ namespace DravoTec.WinForms.Galleries
 			mIAmbient = ambient;
 		}
 
-		void IPersistable.Serialize(bool forLoad, IPersistBase persist)
+		void IPersistable.Serialize(bool saving, IPersistBase persist)
 		{
 			persist.Serialize("MaximumBubbleSize", ref maximumBubbleSize, DefaultBubbleSize);
 		}

@@ -32,7 +32,7 @@ namespace DravoTec.WinForms.Galleries {
             this.ambient = ambient;
         }
 
-        void IPersistable.Serialize(bool bLoading, IPersistBase pb) {
+        void IPersistable.Serialize(bool saving, IPersistBase pb) {
             pb.Serialize("ShowContourLines", ref this.showContourLines, false);
             pb.Serialize("ShowGridLines", ref this.showGridLines, false);
             this.colors = (Color[])pb.Serialize("Colors", this.colors, null, ObjFlags.Array | ObjFlags.Color);

@@ -4,7 +4,7 @@ Imports Renvetro.Factory
 ''' <summary>Allows an xml reference to a feature to be specified.  When this object is triggered the first time then, this object will determine the type of feature and launch it.
 ''' </summary>
 <DefaultProperty("Xml")>
-Public Class a
+Public Class FeatureReference
 	Implements Feature.IFeature
 	Implements Views.INavigator
 

@@ -207,7 +207,7 @@ Public Class RangeItem
 				Return Me.Serialize()
 			End If
 		End Get
-		Set(ByVal value As Object)	'	Bug 39
+		Set(ByVal value As Object)
 			Dim vNum As Double
 			' A Boolean, or a value that parses as a Double, replaces the block with a single 1x1
 			' cell.

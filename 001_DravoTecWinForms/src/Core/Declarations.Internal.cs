@@ -561,12 +561,6 @@ namespace DravoTec.WinForms.Internal
 		public SfxDescriptionAttribute(string key) : base(key) { }
 	}
 
-	[AttributeUsage(AttributeTargets.All)]
-	public sealed class EldevexDescriptionAttribute : DescriptionAttribute
-	{
-		public EldevexDescriptionAttribute(string key) : base(key) { }
-	}
-
 	public enum ElementColor
 	{
 		Pane,
@@ -1118,7 +1112,7 @@ namespace DravoTec.WinForms.Internal
 
 	public interface IPersistable
 	{
-		void Serialize(bool loading, IPersistBase storage);
+		void Serialize(bool saving, IPersistBase storage);
 	}
 
 	public interface IRequiresAmbient

@@ -32,7 +32,7 @@ namespace DravoTec.WinForms.Galleries {
             this.ambient = ambient;
         }
 
-        void IPersistable.Serialize(bool bLoading, IPersistBase pb) {
+        void IPersistable.Serialize(bool saving, IPersistBase pb) {
             pb.Serialize("ShowContourLines", ref this.showContourLines, false);
             pb.Serialize("ShowGridLines", ref this.showGridLines, false);
             this.colors = (Color[])pb.Serialize("Colors", this.colors, null, ObjFlags.Array | ObjFlags.Color);
@@ -427,7 +427,7 @@ namespace DravoTec.WinForms.Galleries {
 
         #region (ShowContourLines)
 
-        [EldevexDescription(
+        [SfxDescription(
             "Surface.ShowContourLines"
         )]
         [DefaultValue(false)]
@@ -443,7 +443,7 @@ namespace DravoTec.WinForms.Galleries {
 
         #region (ShowGridlines)
 
-        [EldevexDescription(
+        [SfxDescription(
             "Surface.ShowGridLines"
         )]
         [DefaultValue(false)]
@@ -479,7 +479,7 @@ namespace DravoTec.WinForms.Galleries {
 
         #region (Step)
 
-        [EldevexDescription(
+        [SfxDescription(
             "Surface.Step"
         )]
         [NotifyParentProperty(true)]

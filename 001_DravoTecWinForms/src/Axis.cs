@@ -370,7 +370,7 @@ namespace DravoTec.WinForms
 					e.bContinue = true;
 				break;
 			case CommandId.Font:
-				Font = ChartUtil.ChangeFont (Font, ref cancel);
+				Font = ChartUtil.EditFont (Font, ref cancel);
 				break;
 			case CommandId.Options:
 				cancel = false;

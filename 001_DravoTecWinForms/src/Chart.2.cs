@@ -133,11 +133,11 @@ namespace DravoTec.WinForms {
                 // When disposing, the adornments are released and set to null. Otherwise the
                 // defaults are put back, border first and then background.
                 if (disposing) {
-                    ChartUtil.a((object)Background);
+                    ChartUtil.SafeDispose((object)Background);
                     Background = null;
-                    ChartUtil.a((object)Border);
+                    ChartUtil.SafeDispose((object)Border);
                     Border = null;
-                    ChartUtil.a((object)adornment);
+                    ChartUtil.SafeDispose((object)adornment);
                     adornment = null;
                 } else {
                     SetDefaultBorder();
@@ -190,7 +190,7 @@ namespace DravoTec.WinForms {
             // data source settings
             if ((changes & AttributeChanges.q) != 0) {
                 if (disposing)
-                    ChartUtil.a((object)dataSourceSettings);
+                    ChartUtil.SafeDispose((object)dataSourceSettings);
                 dataSourceSettings = null;
             }
 
@@ -217,17 +217,17 @@ namespace DravoTec.WinForms {
             // On a horizontal chart the pixel axes swap roles, so x and y are exchanged for both
             // corners before they are ordered.
             if (sn.m_bHorizontal) {
-                ChartUtil.a(ref x, ref y);
-                ChartUtil.a(ref x1, ref y1);
+                ChartUtil.Swap(ref x, ref y);
+                ChartUtil.Swap(ref x1, ref y1);
             }
 
             // The corners are put in order so each axis gets min below max. A vertical chart wants
             // x ascending, and a horizontal one reverses the comparison. For example, vertical
             // x=300 and x1=100 become x=100 and x1=300.
             if (sn.m_bHorizontal ? x < x1 : x > x1)
-                ChartUtil.a(ref x, ref x1);
+                ChartUtil.Swap(ref x, ref x1);
             if (sn.m_bHorizontal ? y < y1 : y > y1)
-                ChartUtil.a(ref y, ref y1);
+                ChartUtil.Swap(ref y, ref y1);
 
             // The zoom of every axis happens inside a single BeginUpdate/EndUpdate pair.
             // OnUserZoom is raised only after the update has ended.

@@ -458,7 +458,7 @@ namespace DravoTec.WinForms
             // on-screen direction of each axis.
             if (this.sn.m_bHorizontal)
             {
-                DravoTec.WinForms.ChartUtil.a(ref scrollStep, ref lScroll);
+                DravoTec.WinForms.ChartUtil.Swap(ref scrollStep, ref lScroll);
             }
             if (scrollStep != 0)
             {

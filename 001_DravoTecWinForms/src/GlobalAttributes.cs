@@ -142,9 +142,9 @@ namespace DravoTec.WinForms
                     // The named path edits a copy of the flags. The copy is written back once,
                     // after both elements have been read or written.
                     flags = (uint)m_attrs.flags;
-                    flags = ChartUtil.a(persister, "Horizontal", flags,
+                    flags = ChartUtil.UpdateStyleAttribute(persister, "Horizontal", flags,
                         (uint)AttributesFlags.Horizontal, false, true);
-                    flags = ChartUtil.a(persister, "MultipleColors", flags,
+                    flags = ChartUtil.UpdateStyleAttribute(persister, "MultipleColors", flags,
                        (uint)AttributesFlags.EachBar, false, true);
 
                     if (persister.OpenElement("Border"))
@@ -157,11 +157,11 @@ namespace DravoTec.WinForms
                             "Effect", m_attrs.borderEffect, BorderEffect.Dark);
                         // Visible defaults to true here, unlike the other flags, which default to
                         // false.
-                        flags = ChartUtil.a(persister, "Visible", flags,
+                        flags = ChartUtil.UpdateStyleAttribute(persister, "Visible", flags,
                             (uint)AttributesFlags.Visible, true, false);
-                        flags = ChartUtil.a(persister, "UseForLines", flags,
+                        flags = ChartUtil.UpdateStyleAttribute(persister, "UseForLines", flags,
                             (uint)AttributesFlags.DrawLines, false, true);
-                        flags = ChartUtil.a(persister, "BetweenSegments", flags,
+                        flags = ChartUtil.UpdateStyleAttribute(persister, "BetweenSegments", flags,
                             (uint)AttributesFlags.DrawBetweenSegments, false, true);
                         persister.CloseElement();
                     }

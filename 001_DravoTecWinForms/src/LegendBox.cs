@@ -479,7 +479,7 @@ namespace DravoTec.WinForms
 					break;
                 case CommandId.Font:
 
-                    Font = ChartUtil.UpdateFont(this.Font, ref dirty);
+                    Font = ChartUtil.EditFont(this.Font, ref dirty);
 					break;
             }
         }

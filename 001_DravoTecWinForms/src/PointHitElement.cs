@@ -213,7 +213,7 @@ namespace DravoTec.WinForms
                 case CommandId.Font:
                     {
                         Font font = (Font)GetAttributeValue(Internal.AttributeCode.PointLabels_Font);
-                        Font font2 = ChartUtil.a(font, ref closeMenu);
+                        Font font2 = ChartUtil.EditFont(font, ref closeMenu);
                         // Writes only when the font helper returned a different instance, so a
                         // cancelled or unchanged choice leaves the attributes untouched.
                         if (font2 != font)
@@ -337,7 +337,7 @@ namespace DravoTec.WinForms
             {
                 // On horizontal charts x and y are swapped so the rest of the code can treat y as
                 // the value axis.
-                ChartUtil.a(ref x, ref y);
+                ChartUtil.Swap(ref x, ref y);
             }
             AxisX axisX = null;
             AxisY axisY = null;
@@ -387,7 +387,7 @@ namespace DravoTec.WinForms
             ScaleInfoBase scaleInfoRO = ambient.ScaleInfo;
             if (scaleInfoRO.m_bHorizontal)
             {
-                ChartUtil.a(ref x, ref y);
+                ChartUtil.Swap(ref x, ref y);
             }
             AxisX axisX = null;
             AxisY axisY = null;

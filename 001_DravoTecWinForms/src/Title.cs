@@ -117,8 +117,8 @@ namespace DravoTec.WinForms
 				}
 				else
 				{
-					flags = (TitleFlags)(int)ChartUtil.a(persist, "PlotAreaOnly", (uint)flags, 1u, true, true);
-					flags = (TitleFlags)(int)ChartUtil.a(persist, "RichText", (uint)flags, 16u, false, true);
+					flags = (TitleFlags)(int)ChartUtil.UpdateStyleAttribute(persist, "PlotAreaOnly", (uint)flags, 1u, true, true);
+					flags = (TitleFlags)(int)ChartUtil.UpdateStyleAttribute(persist, "RichText", (uint)flags, 16u, false, true);
 				}
 				persist.Serialize("Indentation", ref indentation, DefaultIndentation);
 				persist.Serialize("Separation", ref separation, DefaultSeparation);
@@ -178,10 +178,10 @@ namespace DravoTec.WinForms
 						return;
 					}
 					Color currentColor = TextColor;
-					TextColor = ChartUtil.a(currentColor.A, ambient.GetPaletteColor(args.nID2));
+					TextColor = ChartUtil.ApplyAlpha(currentColor.A, ambient.GetPaletteColor(args.nID2));
 					return;
 				}
-				Font = ChartUtil.a(Font, ref handled);
+				Font = ChartUtil.EditFont(Font, ref handled);
 				return;
 			}
 			// handled is cleared before editing starts so the caller's own handling of the command
@@ -522,8 +522,8 @@ namespace DravoTec.WinForms
 					rect.Height -= indent;
 				}
 				// For vertical titles the indent is applied along the height, then the rectangle
-				// is passed to ChartUtil.a before drawing.
-				ChartUtil.a(ref rect);
+				// is passed to ChartUtil.RotateRectangle before drawing.
+				ChartUtil.RotateRectangle(ref rect);
 			}
 			else if (alignment == StringAlignment.Near)
 			{
@@ -570,7 +570,7 @@ namespace DravoTec.WinForms
 			// axes; layout passes false and gets text axes.
 			if (transpose && IsVertical)
 			{
-				ChartUtil.a(ref result);
+				ChartUtil.SwapSize(ref result);
 			}
 			return result;
 		}
@@ -589,7 +589,7 @@ namespace DravoTec.WinForms
 			{
 				Size size = MeasureTitle(gx, false);
 				maxWidth = Math.Max(maxWidth, size.Width);
-				ChartUtil.a(ref rect, repaintFlags & rpf, size.Height);
+				ChartUtil.GetRowRect(ref rect, repaintFlags & rpf, size.Height);
 			}
 		}
 
@@ -666,7 +666,7 @@ namespace DravoTec.WinForms
 		{
 			get
 			{
-				return ChartUtil.a(dock);
+				return ChartUtil.IsVerticalDock(dock);
 			}
 		}
 

@@ -11,22 +11,18 @@ namespace DravoTec.WinForms
 	/// <summary>Small helpers the chart's parts share: swapping, disposing, fonts, colours, flags.</summary>
 	internal static class ChartUtil
 	{
-		internal static void Swap<T>(ref T a1, ref T a2) { T t = a1; a1 = a2; a2 = t; }
-
 		/// <summary>Swaps two values.</summary>
-		internal static void a<T>(ref T a1, ref T a2) { T t = a1; a1 = a2; a2 = t; }
+		internal static void Swap<T>(ref T a1, ref T a2) { T t = a1; a1 = a2; a2 = t; }
 
 		internal static double Clamp(double value, double min, double max) { return Math.Max(min, Math.Min(max, value)); }
 
 		/// <summary>Disposes an object when it is disposable.</summary>
-		internal static void a(object o)
+		internal static void SafeDispose(object o)
 		{
 			IDisposable d = o as IDisposable;
 			if (d != null)
 				d.Dispose();
 		}
-
-		internal static void SafeDispose(object o) { a(o); }
 
 		/// <summary>Disposes a font and clears the reference; a shared font is left alone.</summary>
 		internal static void a(ref Font font, bool owned)
@@ -37,20 +33,17 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Swaps width and height.</summary>
-		internal static void a(ref Size size) { size = new Size(size.Height, size.Width); }
-		internal static void SwapSize(ref Size size) { a(ref size); }
+		internal static void SwapSize(ref Size size) { size = new Size(size.Height, size.Width); }
 
 		/// <summary>Turns a rectangle on its side (width and height swap around its top left).</summary>
-		internal static void a(ref Rectangle rect) { rect = new Rectangle(rect.X, rect.Y, rect.Height, rect.Width); }
-		internal static void RotateRectangle(ref Rectangle rect) { a(ref rect); }
+		internal static void RotateRectangle(ref Rectangle rect) { rect = new Rectangle(rect.X, rect.Y, rect.Height, rect.Width); }
 
 		/// <summary>True for the side dock areas, where bars stand vertically.</summary>
-		internal static bool a(DockArea dock) { return IsVerticalDock(dock); }
 		internal static bool IsVerticalDock(DockArea dock) { return dock == DockArea.Left || dock == DockArea.Right; }
 		internal static bool IsHorizontalDock(DockArea dock) { return dock == DockArea.Top || dock == DockArea.Bottom; }
 
 		/// <summary>Grows the margins that a row of the given size takes on the side the flags name.</summary>
-		internal static void a(ref Rectangle rect, RepaintFlags side, int size)
+		internal static void GetRowRect(ref Rectangle rect, RepaintFlags side, int size)
 		{
 			if ((side & RepaintFlags.MarginLeft) != 0) rect.X += size;
 			if ((side & RepaintFlags.MarginTop) != 0) rect.Y += size;
@@ -58,15 +51,12 @@ namespace DravoTec.WinForms
 			if ((side & RepaintFlags.MarginBottom) != 0) rect.Height += size;
 		}
 
-		internal static void GetRowRect(ref Rectangle rect, RepaintFlags side, int size) { a(ref rect, side, size); }
-
 		internal static int MulDiv(int value, int numerator, int denominator)
 		{
 			return denominator == 0 ? 0 : (int)Math.Round((long)value * numerator / (double)denominator);
 		}
 
 		internal static Color ApplyAlpha(byte alpha, Color color) { return color.IsEmpty ? color : Color.FromArgb(alpha, color); }
-		internal static Color a(byte alpha, Color color) { return ApplyAlpha(alpha, color); }
 
 		/// <summary>A colour made lighter (positive) or darker (negative) by a fraction.</summary>
 		internal static Color b(Color color, float amount)
@@ -144,13 +134,11 @@ namespace DravoTec.WinForms
 		internal static DateTime GetDateFromValue(double value) { return DateTime.FromOADate(value); }
 		internal static double FromSDateTime(DateTime date) { return date.ToOADate(); }
 
-		internal static bool c(string s) { return string.IsNullOrEmpty(s); }
-
 		/// <summary>The legend text as an info string shows it.</summary>
 		internal static string a(CultureInfo culture, string text, GetInfoStringFlag flag) { return text; }
 
 		/// <summary>Reads or writes one flag bit as a named boolean.</summary>
-		internal static uint a(IPersistBase persist, string name, uint flags, uint bit, bool defaultValue, bool omitDefault)
+		internal static uint UpdateStyleAttribute(IPersistBase persist, string name, uint flags, uint bit, bool defaultValue, bool omitDefault)
 		{
 			bool value = (flags & bit) != 0;
 			persist.Serialize(name, ref value, defaultValue);
@@ -159,16 +147,11 @@ namespace DravoTec.WinForms
 
 		internal static uint SerializeFlag(IPersistBase persist, string name, uint flags, int bit, bool defaultValue, bool omitDefault)
 		{
-			return a(persist, name, flags, (uint)bit, defaultValue, omitDefault);
-		}
-
-		internal static uint UpdateStyleAttribute(IPersistBase persist, string name, uint flags, uint bit, bool defaultValue, bool omitDefault)
-		{
-			return a(persist, name, flags, bit, defaultValue, omitDefault);
+			return UpdateStyleAttribute(persist, name, flags, (uint)bit, defaultValue, omitDefault);
 		}
 
 		/// <summary>Lets the user pick a font; cancel leaves the font as it was.</summary>
-		internal static Font a(Font font, ref bool handled)
+		internal static Font EditFont(Font font, ref bool handled)
 		{
 			using (FontDialog dlg = new FontDialog()) {
 				dlg.Font = font;
@@ -176,10 +159,6 @@ namespace DravoTec.WinForms
 				return dlg.ShowDialog() == DialogResult.OK ? dlg.Font : font;
 			}
 		}
-
-		internal static Font EditFont(Font font, ref bool handled) { return a(font, ref handled); }
-		internal static Font ChangeFont(Font font, ref bool handled) { return a(font, ref handled); }
-		internal static Font UpdateFont(Font font, ref bool dirty) { return a(font, ref dirty); }
 
 		/// <summary>Fills a combo box with the names of an enumeration.</summary>
 		internal static void a(ComboBox combo, Type enumType)

@@ -50,7 +50,7 @@ namespace DravoTec.WinForms.DataProviders
                 {
                     // Keeps the pair ordered so that range below is never negative when the axis
                     // has Min and Max reversed.
-                    ChartUtil.a(ref min, ref max);
+                    ChartUtil.Swap(ref min, ref max);
                 }
                 this.range = max - min;
                 this.maximum = max;
@@ -250,7 +250,7 @@ namespace DravoTec.WinForms.DataProviders
             // Starts before the first item, so the first MoveNext moves to position 0.
             this.position = -1;
         }
-        private bool IsCrossTab => !ChartUtil.c(this.crossTabHeading);
+        private bool IsCrossTab => !string.IsNullOrEmpty(this.crossTabHeading);
 
         /// <summary>
         /// With no field map, builds one from the random-data styles, or returns null when no style

@@ -327,7 +327,7 @@ namespace DravoTec.WinForms.Galleries {
             pm.m_firstSeries = count - 1;
             pm.m_lastSeries = 0;
             if (ascending) {
-                ChartUtil.a(ref pm.m_firstSeries, ref pm.m_lastSeries);
+                ChartUtil.Swap(ref pm.m_firstSeries, ref pm.m_lastSeries);
             }
             if (ascending) {
                 pm.m_seriesSign = 1;

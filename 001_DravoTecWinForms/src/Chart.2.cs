@@ -82,9 +82,9 @@ namespace DravoTec.WinForms {
 
             // axes
             if ((changes & (AttributeChanges.b | AttributeChanges.c)) != 0) {
-                // Titles, texts and axes all go through this.e(true) and skip nothing, so every
+                // Titles, texts and axes all go through this.GetAxes(true) and skip nothing, so every
                 // axis it returns is reset, including those not yet laid out.
-                Axis[] axes = this.e(true);
+                Axis[] axes = this.GetAxes(true);
                 for (int i = 0; i < axes.Length; ++i) {
                     Axis axis = axes[i];
                     if ((changes & AttributeChanges.b) != 0)
@@ -108,7 +108,7 @@ namespace DravoTec.WinForms {
                 if (seriesAttributes != null)
                     seriesAttributes.ClearText();
 
-                Axis[] axes = this.e(true);
+                Axis[] axes = this.GetAxes(true);
                 for (int i = 0; i < axes.Length; ++i) {
                     axes[i].t();
                 }
@@ -233,7 +233,7 @@ namespace DravoTec.WinForms {
             // OnUserZoom is raised only after the update has ended.
             BeginUpdate();
 
-            Axis[] axes = this.e(true);
+            Axis[] axes = this.GetAxes(true);
             for (int i = 0; i < axes.Length; ++i) {
                 Axis axis = axes[i];
                 if (axis == null)
@@ -292,7 +292,7 @@ namespace DravoTec.WinForms {
             if (adornment != null) {
                 adornment.Host = this;
             }
-            this.d(BackgroundRepaintFlags);
+            this.Repaint(BackgroundRepaintFlags);
         }
 
         internal void SetBorderAdornment(DravoTec.WinForms.Internal.IAdornment adornment) {
@@ -300,7 +300,7 @@ namespace DravoTec.WinForms {
             if (adornment != null) {
                 adornment.Host = this;
             }
-            this.f();
+            this.Repaint(DravoTec.WinForms.Internal.RepaintFlags.Layout);
         }
 
         void SetDefaultBackground() {
@@ -383,7 +383,7 @@ namespace DravoTec.WinForms {
                 // Turning antialiasing off keeps text smoothing unless the NoTextSmoothing style
                 // is set.
                 smoothFlags = value ? FullSmoothing : (this.b(ChartStyles.NoTextSmoothing) ? NoSmoothing : TextSmoothing);
-                this.d(AntialiasingRepaintFlags);
+                this.Repaint(AntialiasingRepaintFlags);
             }
         }
 
@@ -427,8 +427,8 @@ namespace DravoTec.WinForms {
                         globalAttributes.WarnOfGalleryChange = false;
                         globalAttributes.ActivateGallery((Gallery)gallery, index, galleryType, value as DravoTec.WinForms.Internal.IGalleryTypeEx, false);
                         globalAttributes.WarnOfGalleryChange = true;
-                        this.a(GalleryPendingFlags);
-                        this.d(GalleryRepaintFlags);
+                        this.SetRepaintFlags(GalleryPendingFlags);
+                        this.Repaint(GalleryRepaintFlags);
                         if (IsDesignMode) {
                             RandomData.Update();
                         }
@@ -449,13 +449,13 @@ namespace DravoTec.WinForms {
                 DravoTec.WinForms.Internal.RepaintFlags er = ExtraStyleRepaintFlags;
                 ChartStyles mq = extraStyles;
                 this.a(value);
-                // Only a change in the structure or scaling style bits triggers this.e(). Any
+                // Only a change in the structure or scaling style bits triggers a full repaint. Any
                 // other style bit just repaints.
                 if ((extraStyles & StructureStyle) != (mq & StructureStyle) || (extraStyles & ScalingStyle) != (mq & ScalingStyle)) {
-                    this.e();
+                    this.Repaint(DravoTec.WinForms.Internal.RepaintFlags.Everything);
                 }
                 if (er != 0) {
-                    this.d(er);
+                    this.Repaint(er);
                 }
             }
         }

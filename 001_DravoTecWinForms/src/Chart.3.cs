@@ -240,15 +240,15 @@ namespace DravoTec.WinForms
             // recalculates as well when asked to.
             if (!layout)
             {
-                this.d(RepaintFlags.LocationX | RepaintFlags.Repaint | RepaintFlags.ContainerHook);
+                this.Repaint(RepaintFlags.LocationX | RepaintFlags.Repaint | RepaintFlags.ContainerHook);
                 return;
             }
-            this.d(recalc ? (RepaintFlags.Recalc | RepaintFlags.Bubble) : RepaintFlags.Bubble);
+            this.Repaint(recalc ? (RepaintFlags.Recalc | RepaintFlags.Bubble) : RepaintFlags.Bubble);
         }
 
         void IAdornmentHost.RecalcLayout(bool recalc)
         {
-            this.d(recalc ? (RepaintFlags.Recalc | RepaintFlags.Bubble) : RepaintFlags.Bubble);
+            this.Repaint(recalc ? (RepaintFlags.Recalc | RepaintFlags.Bubble) : RepaintFlags.Bubble);
         }        
         #endregion
 
@@ -297,18 +297,18 @@ namespace DravoTec.WinForms
             {
                 case LayoutClientState.Layout:
                     this.chartHost.SetBounds(args.m_rect.X, args.m_rect.Y, args.m_rect.Width, args.m_rect.Height);
-                    this.d(RepaintFlags.Repaint | RepaintFlags.Layout);
+                    this.Repaint(RepaintFlags.Repaint | RepaintFlags.Layout);
                     return;
                 case LayoutClientState.PreLayout:
-                    this.d(RepaintFlags.Everything);
+                    this.Repaint(RepaintFlags.Everything);
                     return;
                 case LayoutClientState.PreLayoutPaint:
-                    this.d(RepaintFlags.Layout);
+                    this.Repaint(RepaintFlags.Layout);
                     // The print flag tells the layout pass that the target is a printer.
-                    this.a(args.m_gx, ((args.m_flags & LayoutFlag.Print) != 0), ref args.m_rect);
+                    this.UpdateScaleInfo(args.m_gx, ((args.m_flags & LayoutFlag.Print) != 0), ref args.m_rect);
                     return;
                 case LayoutClientState.LayoutPaint:
-                    this.d(RepaintFlags.Layout);
+                    this.Repaint(RepaintFlags.Layout);
                     return;
             }
         }
@@ -502,7 +502,7 @@ namespace DravoTec.WinForms
             // update is queued after that.
             this.frame.HasSize = true;
             base.OnResize(e);
-            this.d(RepaintFlags.Bubble);
+            this.Repaint(RepaintFlags.Bubble);
         }
 
         protected override void OnPaint(PaintEventArgs e)
@@ -629,7 +629,31 @@ namespace DravoTec.WinForms
         /// <param name="stream"></param>
         public void Export(FileFormat format, Stream stream)
         {
-            this.a(format, stream);
+            switch (format)
+            {
+                case FileFormat.Text:
+                    this.a(stream, new UTF8Encoding(false));
+                    break;
+                case FileFormat.Bitmap:
+                    using (Bitmap bmp = this.RenderBitmap(null))
+                        bmp.Save(stream, ImageFormat.Png);
+                    break;
+                case FileFormat.Metafile:
+                    // Where there is no metafile encoder (Mono), the picture is written as PNG, as GDI+ does.
+                    using (Bitmap bmp = this.RenderBitmap(null))
+                        bmp.Save(stream, Array.Exists(ImageCodecInfo.GetImageEncoders(), c => c.FormatID == ImageFormat.Emf.Guid) ? ImageFormat.Emf : ImageFormat.Png);
+                    break;
+                case FileFormat.Xml:
+                    {
+                        XmlPersistWriter writer = new XmlPersistWriter(stream, System.Globalization.CultureInfo.InvariantCulture, PersFlags.Serialize);
+                        writer.Start(this, "CHARTFX", PersFlags.Serialize);
+                        ((IPersistable)this).Serialize(true, writer);
+                        writer.Dispose();
+                        break;
+                    }
+                default:
+                    throw new InvalidEnumArgumentException("format", (int)format, typeof(FileFormat));
+            }
         }
 
         public void Export(FileFormat format)
@@ -652,11 +676,11 @@ namespace DravoTec.WinForms
                     stream.Close();
                     break;
                 case FileFormat.Metafile:
-                    Metafile metaFile = this.b(null);
+                    Metafile metaFile = this.RenderMetafile(null);
                     ChartUtil.a(this, 14, metaFile.GetHenhmetafile());
                     break;
                 case FileFormat.Bitmap:
-                    Bitmap bitmap = this.d(null);
+                    Bitmap bitmap = this.RenderBitmap(null);
                     // The data object is handed over before the bitmap is disposed, with copy set
                     // to true so that the clipboard keeps the image after exit.
                     Clipboard.SetDataObject(new DataObject(DataFormats.Bitmap, bitmap), true);

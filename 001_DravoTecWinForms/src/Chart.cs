@@ -40,7 +40,7 @@ namespace DravoTec.WinForms
 			// Negative row or col (no specific series or point) is treated as 0 for lookups; %S
 			// and %N still print the raw values.
 			IData data = chartData; int j = Math.Max(row,0); int ii = Math.Max(col,0);
-			SeriesAttributes sa = this.e(j);
+			SeriesAttributes sa = this.GetSeriesAttributes(j);
 			Axis axisX = sa.AxisX, axisY = sa.AxisY;
 			ValueFormat formatX = axisX.q(), formatY = axisY.q();
 			Gallery gallery = sa.Gallery;
@@ -143,7 +143,7 @@ namespace DravoTec.WinForms
 								valuesAt = j;
 								// With MultiFlag.Gallery, the group instead starts at the first
 								// series in the unbroken run of series sharing this gallery.
-								while(valuesAt > 0 && this.e(valuesAt - 1).Gallery == gallery)
+								while(valuesAt > 0 && this.GetSeriesAttributes(valuesAt - 1).Gallery == gallery)
 									valuesAt--;
 							}
 						}

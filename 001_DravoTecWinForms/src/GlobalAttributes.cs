@@ -577,7 +577,7 @@ namespace DravoTec.WinForms
                 // This walks back from the chosen series to the first series of its old
                 // multi-series group. It stops after oldNumSeries - 1 steps, at series 0, or at
                 // the first series whose gallery differs.
-                while ((i < oldNumSeries) && (i <= series) && (m_chart.e(series - i).Gallery == oldGallery))
+                while ((i < oldNumSeries) && (i <= series) && (m_chart.GetSeriesAttributes(series - i).Gallery == oldGallery))
                 {
                     firstSeries--;
                     i++;
@@ -604,7 +604,7 @@ namespace DravoTec.WinForms
                     int checkSeries = firstSeries;
                     for (i = 0; i < numSeries; i++)
                     {
-                        if (m_chart.e(checkSeries).Gallery != oldGallery)
+                        if (m_chart.GetSeriesAttributes(checkSeries).Gallery != oldGallery)
                         {
                             // One series in the range uses another gallery, so the group cannot
                             // grow.
@@ -617,7 +617,7 @@ namespace DravoTec.WinForms
                 int currentSeries = firstSeries;
                 for (i = 0; i < numSeries; i++)
                 {
-                    m_chart.e(currentSeries).a(gallery, galleryIndex, newGalleryType, newGalleryTypeEx);
+                    m_chart.GetSeriesAttributes(currentSeries).a(gallery, galleryIndex, newGalleryType, newGalleryTypeEx);
                     currentSeries++;
                 }
 
@@ -625,7 +625,7 @@ namespace DravoTec.WinForms
                 for (; i < oldNumSeries; i++)
                 {
                     // Series left over from the old group go back to lines, using gallery index 1.
-                    m_chart.e(currentSeries).a(Gallery.Lines, 1, null, null);
+                    m_chart.GetSeriesAttributes(currentSeries).a(Gallery.Lines, 1, null, null);
                     currentSeries++;
                 }
             }

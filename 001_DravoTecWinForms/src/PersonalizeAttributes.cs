@@ -231,7 +231,7 @@ namespace DravoTec.WinForms
             }
             this.chart.Export(FileFormat.BinaryTemplate, this.stream);
             this.chart.ClearStateFlags();
-            this.chart.d(RepaintFlags.dpW);
+            this.chart.Repaint(RepaintFlags.dpW);
         }
 
         public bool Save()

@@ -73,7 +73,7 @@ namespace DravoTec.WinForms
         {
             if (chart != null)
             {
-                chart.d(flags);
+                chart.Repaint(flags);
             }
         }
 

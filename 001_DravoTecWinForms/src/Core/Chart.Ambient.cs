@@ -55,7 +55,7 @@ namespace DravoTec.WinForms
 		void IAmbientDisplay.Repaint() { Repaint(RepaintFlags.Invalidate); }
 		CultureInfo IAmbientDisplay.Culture { get { return Culture; } }
 		bool IAmbientDisplay.DesignMode { get { return DesignMode; } }
-		void IAmbientDisplay.UpdateScaleInfo(IGraphicsEx graphics, bool printing, Rectangle rect) { a(graphics, printing, ref rect); }
+		void IAmbientDisplay.UpdateScaleInfo(IGraphicsEx graphics, bool printing, Rectangle rect) { UpdateScaleInfo(graphics, printing, ref rect); }
 		ICommand IAmbientDisplay.GetCommand(CommandId id) { return Commands == null ? null : Commands[(int)id]; }
 		void IAmbientDisplay.ShowPropertiesDialog(object context, int page) { ShowPropertiesDialog(context, page); }
 		bool IAmbientDisplay.HasExtensions { get { return extensions != null; } }
@@ -78,7 +78,7 @@ namespace DravoTec.WinForms
 		}
 
 		void IAmbient.AfterUserChange() { Dirty = true; }
-		void IAmbient.ReloadLegendBox() { d(RepaintFlags.UpdateLegend | RepaintFlags.Layout); }
+		void IAmbient.ReloadLegendBox() { Repaint(RepaintFlags.UpdateLegend | RepaintFlags.Layout); }
 		AttributesBase IAmbient.GlobalAttributes { get { return globalAttributes.Attributes; } }
 		bool IAmbient.RightToLeft { get { return RightToLeft == RightToLeft.Yes; } }
 

@@ -196,7 +196,7 @@ namespace DravoTec.WinForms
 		public Color PlotAreaColor
 		{
 			get { return plotAreaColor.IsEmpty ? ((IAmbientDisplay)this).GetElementColor(ElementColor.Background) : plotAreaColor; }
-			set { plotAreaColor = value; d(RepaintFlags.Invalidate); }
+			set { plotAreaColor = value; Repaint(RepaintFlags.Invalidate); }
 		}
 
 		public string Palette
@@ -210,7 +210,7 @@ namespace DravoTec.WinForms
 				catch (Exception ex) when (ex is MissingManifestResourceException || ex is NullReferenceException || ex is ArgumentException) {
 					globalPalette = null;
 				}
-				d(RepaintFlags.Invalidate);
+				Repaint(RepaintFlags.Invalidate);
 			}
 		}
 
@@ -251,7 +251,7 @@ namespace DravoTec.WinForms
 		public void EndUpdate()
 		{
 			if (updateLock > 0 && --updateLock == 0)
-				d(RepaintFlags.Everything);
+				Repaint(RepaintFlags.Everything);
 		}
 
 		public void CancelUpdate() { if (updateLock > 0) updateLock--; }
@@ -260,12 +260,11 @@ namespace DravoTec.WinForms
 
 		#region Repaint and layout
 
-		internal void Repaint(RepaintFlags flags) { d(flags); }
-		void IAmbient.Repaint(RepaintFlags flags) { d(flags); }
+		void IAmbient.Repaint(RepaintFlags flags) { Repaint(flags); }
 		ScaleInfoBase IAmbientDisplay.ScaleInfo { get { return sn; } }
 
 		/// <summary>Queues the updates asked for and repaints the chart when not in an update.</summary>
-		internal void d(RepaintFlags flags)
+		internal void Repaint(RepaintFlags flags)
 		{
 			sn.m_pendingUpdates |= flags;
 			if (updateLock == 0) {
@@ -273,10 +272,10 @@ namespace DravoTec.WinForms
 			}
 		}
 
-		void IFrameAmbient.UpdateMargin(RepaintFlags flags) { d(flags | RepaintFlags.Layout); }
+		void IFrameAmbient.UpdateMargin(RepaintFlags flags) { Repaint(flags | RepaintFlags.Layout); }
 
 		internal void SetRepaintFlags(RepaintFlags flags) { sn.m_pendingUpdates |= flags; }
-		internal void UpdateLayout(RepaintFlags flags) { d(flags); }
+		internal void UpdateLayout(RepaintFlags flags) { Repaint(flags); }
 
 		/// <summary>Applies the pending updates before a paint.</summary>
 		internal void a(IGraphicsEx gx, bool recalc)
@@ -285,13 +284,11 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Lays out the chart in a rectangle (printing when print is set).</summary>
-		internal void a(IGraphicsEx gx, bool print, ref Rectangle rect)
+		internal void UpdateScaleInfo(IGraphicsEx gx, bool print, ref Rectangle rect)
 		{
 			sn.m_rcControl = new RECT(rect.Left, rect.Top, rect.Right, rect.Bottom);
 			sn.m_rcChart = sn.m_rcControl;
 		}
-
-		internal void f() { d(RepaintFlags.Layout); }
 
 		/// <summary>Releases the chart's tools (legend, bars, highlight) on reset or dispose.</summary>
 		void a(bool disposing)
@@ -302,22 +299,15 @@ namespace DravoTec.WinForms
 			}
 		}
 
-		void OnSizeChanged() { d(RepaintFlags.Layout | RepaintFlags.Invalidate); }
-
-		/// <summary>Whether the user may make a change.</summary>
-		internal bool a(AllowChanges change) { return IsChangeAllowed(change); }
+		void OnSizeChanged() { Repaint(RepaintFlags.Layout | RepaintFlags.Invalidate); }
 
 		/// <summary>Repaints after the updates the flags name.</summary>
-		public void Refresh(RepaintFlags flags) { d(flags); Refresh(); }
-		internal void e() { d(RepaintFlags.Everything); }
-		internal void a(RepaintFlags flags) { sn.m_pendingUpdates |= flags; }
+		public void Refresh(RepaintFlags flags) { Repaint(flags); Refresh(); }
 
 		/// <summary>Sets the chart styles that the extra style flags carry.</summary>
 		internal void a(ChartStyles styles) { extraStyles = styles; sn.m_chartStyleMask = styles; }
 
 		internal bool b(ChartStyles style) { return (extraStyles & style) != 0; }
-
-		internal bool bl() { return DesignMode; }
 
 		internal void OnUserScroll(AxisEventArgs args) { }
 		internal void OnUserZooming(UserZoomingEventArgs args) { }
@@ -333,10 +323,8 @@ namespace DravoTec.WinForms
 
 		#region Series and axes
 
-		internal SeriesAttributes GetSeriesAttributes(int series) { return e(series); }
-
 		/// <summary>The attributes a series paints with: its own, or the chart's for a series without any.</summary>
-		internal SeriesAttributes e(int series)
+		internal SeriesAttributes GetSeriesAttributes(int series)
 		{
 			if (series >= 0 && series < seriesAttributes.Count)
 				return seriesAttributes[series];
@@ -344,8 +332,6 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Every axis of the chart.</summary>
-		internal Axis[] e(bool all) { return GetAxes(all); }
-
 		internal Axis[] GetAxes(bool all)
 		{
 			ArrayList list = new ArrayList();
@@ -369,7 +355,7 @@ namespace DravoTec.WinForms
 		internal void a(int series, int commandId)
 		{
 			Dirty = true;
-			d(RepaintFlags.UpdateSeries);
+			Repaint(RepaintFlags.UpdateSeries);
 		}
 
 		/// <summary>The text of a tool tip or legend item for a point.</summary>
@@ -378,6 +364,7 @@ namespace DravoTec.WinForms
 			return BuildLegendText(format as string, hitType, series, point, flag, "\n");
 		}
 
+		/// <summary>Whether the user may make a change.</summary>
 		internal bool IsChangeAllowed(AllowChanges change) { return sn.IsChangeAllowed(change); }
 		internal bool AllowAny(AllowChanges change) { return sn.IsChangeAllowed(change); }
 
@@ -494,34 +481,6 @@ namespace DravoTec.WinForms
 
 		#region Export and import
 
-		/// <summary>Writes the chart in a file format to a stream.</summary>
-		void a(FileFormat format, Stream stream)
-		{
-			switch (format) {
-				case FileFormat.Text:
-					a(stream, new UTF8Encoding(false));
-					break;
-				case FileFormat.Bitmap:
-					using (Bitmap bmp = d(null))
-						bmp.Save(stream, ImageFormat.Png);
-					break;
-				case FileFormat.Metafile:
-					// Where there is no metafile encoder (Mono), the picture is written as PNG, as GDI+ does.
-					using (Bitmap bmp = d(null))
-						bmp.Save(stream, Array.Exists(ImageCodecInfo.GetImageEncoders(), c => c.FormatID == ImageFormat.Emf.Guid) ? ImageFormat.Emf : ImageFormat.Png);
-					break;
-				case FileFormat.Xml: {
-					XmlPersistWriter writer = new XmlPersistWriter(stream, CultureInfo.InvariantCulture, PersFlags.Serialize);
-					writer.Start(this, "CHARTFX", PersFlags.Serialize);
-					((IPersistable)this).Serialize(true, writer);
-					writer.Dispose();
-					break;
-				}
-				default:
-					throw new InvalidEnumArgumentException("format", (int)format, typeof(FileFormat));
-			}
-		}
-
 		/// <summary>
 		/// Writes the data as text in the layout the text provider reads: a header row of the
 		/// series' names after an empty cell, then a row per point with its label and the
@@ -553,7 +512,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Renders the chart to a bitmap of the export size (or the control's size).</summary>
-		internal Bitmap d(object options)
+		internal Bitmap RenderBitmap(object options)
 		{
 			Size size = exportImageSize.IsEmpty ? Size : exportImageSize;
 			if (size.Width <= 0 || size.Height <= 0)
@@ -564,7 +523,7 @@ namespace DravoTec.WinForms
 			return bmp;
 		}
 
-		internal Metafile b(object options)
+		internal Metafile RenderMetafile(object options)
 		{
 			Size size = exportImageSize.IsEmpty ? Size : exportImageSize;
 			using (Graphics refG = CreateGraphics()) {
@@ -576,9 +535,6 @@ namespace DravoTec.WinForms
 				return mf;
 			}
 		}
-
-		internal Image RenderBitmap(object options) { return d(options); }
-		internal Image RenderMetafile(object options) { return b(options); }
 
 		/// <summary>Reads a chart from a file in a file format.</summary>
 		public void Import(FileFormat format, string fileName)
@@ -604,7 +560,7 @@ namespace DravoTec.WinForms
 				default:
 					throw new InvalidEnumArgumentException("format", (int)format, typeof(FileFormat));
 			}
-			d(RepaintFlags.Everything);
+			Repaint(RepaintFlags.Everything);
 		}
 
 		#endregion

@@ -127,7 +127,7 @@ namespace DravoTec.WinForms
 		void Changed()
 		{
 			if (suspended == 0 && chart != null)
-				chart.d(RepaintFlags.Data | RepaintFlags.Invalidate);
+				chart.Repaint(RepaintFlags.Data | RepaintFlags.Invalidate);
 		}
 
 		public void SuspendUpdate() { suspended++; }

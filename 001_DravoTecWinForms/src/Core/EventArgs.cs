@@ -109,7 +109,7 @@ namespace DravoTec.WinForms
 		public void Clear()
 		{
 			items.Clear();
-			chart.d(RepaintFlags.Invalidate);
+			chart.Repaint(RepaintFlags.Invalidate);
 		}
 	}
 }

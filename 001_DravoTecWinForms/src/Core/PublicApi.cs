@@ -99,7 +99,7 @@ namespace DravoTec.WinForms
 
 		internal DataGrid(Chart chart) { this.chart = chart; }
 
-		public bool Visible { get { return visible; } set { visible = value; chart.d(RepaintFlags.Layout); } }
+		public bool Visible { get { return visible; } set { visible = value; chart.Repaint(RepaintFlags.Layout); } }
 		public bool ReadOnly { get; set; }
 		public bool ShowMarkers { get; set; }
 		public bool XValuesAsHeaders { get; set; }
@@ -163,7 +163,7 @@ namespace DravoTec.WinForms
 		public CultureInfo Culture
 		{
 			get { return culture ?? CultureInfo.CurrentCulture; }
-			set { culture = value; d(RepaintFlags.Layout); }
+			set { culture = value; Repaint(RepaintFlags.Layout); }
 		}
 
 		public DataGrid DataGrid

@@ -88,9 +88,9 @@ namespace DravoTec.WinForms.Internal.UI
             PointHitElement _item = data as PointHitElement;
             if (_item != null)
             {
-                // When bl() is true, the chart's own series object is edited; otherwise a new
+                // When IsDesignMode is true, the chart's own series object is edited; otherwise a new
                 // SeriesAttributes for that index is used.
-                m_s = m_ch.bl() ? m_ch.Series[_item.SeriesIndex()] : new SeriesAttributes(m_ch, _item.SeriesIndex());
+                m_s = m_ch.IsDesignMode ? m_ch.Series[_item.SeriesIndex()] : new SeriesAttributes(m_ch, _item.SeriesIndex());
                 m_idx = _item.SeriesIndex();
             }
             else
@@ -328,7 +328,7 @@ namespace DravoTec.WinForms.Internal.UI
             if (m_idx != -1)
                 FindCommon(self);
 
-            m_ch.d(ApplyRepaintFlags);
+            m_ch.Repaint(ApplyRepaintFlags);
 		}
 
         /// <summary>
@@ -438,7 +438,7 @@ namespace DravoTec.WinForms.Internal.UI
 
             // Whether the gallery can be changed depends on the chart allowing it, with separate
             // flags for all series and for one series.
-            cbGallery.Enabled = m_ch.a(m_idx == -1 ? AllSeriesGalleryChange : SeriesGalleryChange);
+            cbGallery.Enabled = m_ch.IsChangeAllowed(m_idx == -1 ? AllSeriesGalleryChange : SeriesGalleryChange);
 
             RefreshControls();
             RefreshFillControls();

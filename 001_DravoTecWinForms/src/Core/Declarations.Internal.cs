@@ -371,14 +371,7 @@ namespace DravoTec.WinForms.Internal
 
 	internal class ControlFactory
 	{
-		public static Label j(object r, string p1) { return default(Label); }
-		public static CheckBox f(object r, string p1) { return default(CheckBox); }
-		internal static CommandDropDown a(object r, string p1, CommandCollection commands, int p3, object p4) { return default(CommandDropDown); }
-		public static NumericUpDown b(object r, string p1) { return default(NumericUpDown); }
-		public static ComboBox jf(object r, string p1) { return default(ComboBox); }
-		internal static CommandComboBox a(object r, string p1, CommandCollection commands, int p3, int p4, int p5) { return default(CommandComboBox); }
-		public static RadioButton e(object r, string p1) { return default(RadioButton); }
-		public static GroupBox a(object r, string p1, Control[] p2) { return default(GroupBox); }
+		public static ComboBox CreateComboBox(object rtTable, string p1) { return default(ComboBox); }
 		public static CommandComboBox CreateCommandCombo(object rtTable, string p1, CommandCollection commands, int p3, int p4, int p5) { return default(CommandComboBox); }
 		public static Label CreateLabel(object rtTable, string p1) { return default(Label); }
 		public static CheckBox CreateCheckBox(object rtTable, string p1) { return default(CheckBox); }

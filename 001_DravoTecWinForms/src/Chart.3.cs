@@ -211,7 +211,7 @@ namespace DravoTec.WinForms
                     return null;
                 }
 
-                dataprovider = this.DataSourceSettings.b();
+                dataprovider = this.DataSourceSettings.GetDataProvider();
 
                 if (dataprovider == null)
                 {

@@ -246,7 +246,7 @@ namespace DravoTec.WinForms
 						case 't':
 							// Totals are fetched lazily on first use and cached for the rest of
 							// the mask; Chart.Hidden marks "not yet fetched".
-							if(DataValues.b(totalSeries))
+							if(DataValues.IsNull(totalSeries))
 								totalSeries = data.GetSeriesTotal(j, out totalSeriesX, out totalSeriesY);
 							if(pp == 't')
 								sb.Append(formatY.FormatNumber(totalSeries));
@@ -268,7 +268,7 @@ namespace DravoTec.WinForms
 						// POINT TOTAL
 						case 'P':
 						case 'T':
-							if(DataValues.b(totalPoint))
+							if(DataValues.IsNull(totalPoint))
 								totalPoint = data.GetPointTotal(ii, out totalPointX, out totalPointY);
 							if(pp == 'T')
 								sb.Append(formatY.FormatNumber(totalPoint));

@@ -204,7 +204,7 @@ namespace DravoTec.WinForms
                 m_attrs.markerShape = (MarkerShape)persister.Serialize("MarkerShape", m_attrs.markerShape, MarkerShape.Marble);
                 m_attrs.barShape = (BarShape)persister.Serialize("BarShape", m_attrs.barShape, BarShape.Rectangle);
                 persister.Serialize("Picture", ref m_attrs.image);
-                m_attrs.link = Link.a(persister, m_attrs.link);
+                m_attrs.link = Link.Deserialize(persister, m_attrs.link);
                 m_attrs.stacked = (Stacked)persister.Serialize("Stacked", m_attrs.stacked, Stacked.No);
                 persister.Serialize("MarkerStep", ref m_attrs.markerStep, (short)1);
 
@@ -774,7 +774,7 @@ namespace DravoTec.WinForms
                 {
                     m_attrs.SetFlag(AttributesFlags.Horizontal, value);
                     Ambient.ScaleInfo.m_bHorizontal = ComputeHorizontal();
-                    base.a(RepaintFlags.ClearAreaX | RepaintFlags.ClearAreaY | RepaintFlags.ClearGrids | RepaintFlags.ClearAreas |
+                    base.NotifyChanged(RepaintFlags.ClearAreaX | RepaintFlags.ClearAreaY | RepaintFlags.ClearGrids | RepaintFlags.ClearAreas |
                         RepaintFlags.UpdateChart | RepaintFlags.Everything | RepaintFlags.BkInformation | RepaintFlags.RedrawControls |
                         RepaintFlags.DisplayMode | RepaintFlags.UpdateGallery | RepaintFlags.UpdateSeries);
                 }
@@ -800,7 +800,7 @@ namespace DravoTec.WinForms
                 if (m_attrs.stacked != value)
                 {
                     SetAttribute(AttributeCode.Stacked, value);
-                    base.a(RepaintFlags.Everything | RepaintFlags.UpdateScaleY);
+                    base.NotifyChanged(RepaintFlags.Everything | RepaintFlags.UpdateScaleY);
                 }
             }
         }
@@ -858,7 +858,7 @@ namespace DravoTec.WinForms
                 // repaints.
                 m_attrs.SetFlag(AttributesFlags.EachBar, value);
                 Ambient.ReloadLegendBox();
-                base.a(RepaintFlags.UpdateChart | RepaintFlags.Everything | RepaintFlags.UpdateColors |
+                base.NotifyChanged(RepaintFlags.UpdateChart | RepaintFlags.Everything | RepaintFlags.UpdateColors |
                     RepaintFlags.UpdateLegend | RepaintFlags.UpdateScaleX);
             }
         }

@@ -136,7 +136,7 @@ namespace DravoTec.WinForms
                 // Assumes series is a valid index here; with series -1 this indexer receives -1.
                 chart.Series[series].SetAttribute(code, value);
             }
-            else if (chart.AllSeries.n())
+            else if (chart.AllSeries.Visible)
             {
                 // Color is written per point only when the chart-wide condition holds; otherwise
                 // it is written to the series.
@@ -494,7 +494,7 @@ namespace DravoTec.WinForms
                 ScaleInfoBase scaleInfoRO = ambient.ScaleInfo;
                 // Single-series galleries, charts whose series all fall at or under the chart-wide
                 // count, or a missing series highlight immediately by point across all series.
-                if ((scaleInfoRO.m_dwTypeProp & GalleryProp.OneSeries) != 0 || scaleInfoRO.m_seriesCount <= chart.AllSeries.i() || series < 0)
+                if ((scaleInfoRO.m_dwTypeProp & GalleryProp.OneSeries) != 0 || scaleInfoRO.m_seriesCount <= chart.AllSeries.GetIndex() || series < 0)
                 {
                     args.Mode = Internal.Highlight.HighlightModes.Immediate;
                     series = -1;

@@ -107,7 +107,7 @@ namespace DravoTec.WinForms
 				dock = (DockArea)persist.Serialize("Dock", (Enum)dock, (Enum)DefaultDock);
 				alignment = (StringAlignment)persist.Serialize("Alignment", (Enum)alignment, (Enum)alignmentDefault);
 				lineAlignment = (StringAlignment)persist.Serialize("LineAlignment", (Enum)lineAlignment, (Enum)lineAlignmentDefault);
-				link = Link.a(persist, link);
+				link = Link.Deserialize(persist, link);
 				// When bit 2 of the persist flags is set, the flags are read as separate
 				// PlotAreaOnly and RichText values with bits 1 and 16; otherwise they go as a
 				// single Flags enum.

@@ -135,10 +135,10 @@ namespace DravoTec.WinForms.Adornments
 					int width = -rcEdge.Width;
 					int height = -rcEdge.Height;
 
-					// For a dock area where k.a holds, the edge band takes the computed width;
+					// For a side dock area (Left or Right), the edge band takes the computed width;
 					// otherwise it takes the height. On Left the band is pushed to the right side
 					// of rc, on Top to the bottom side.
-					if (k.a (da))
+					if (ChartUtil.IsVerticalDock (da))
 					{
 						if (da == DockArea.Left)
 						{
@@ -165,7 +165,7 @@ namespace DravoTec.WinForms.Adornments
 						int internalRight;
 
 						info.adornmentOutside.GetInternalOffset (this, da, out internalLeft, out internalRight);
-						if (k.a (da))
+						if (ChartUtil.IsVerticalDock (da))
 						{
 							rcOut.Y -= internalLeft;
 							rcOut.Height += internalLeft + internalRight;
@@ -182,7 +182,7 @@ namespace DravoTec.WinForms.Adornments
 					// The band's thickness is taken off rc here, after drawing, so the caller
 					// receives the area left over. On Right and Bottom the origin also moves past
 					// the band.
-					if (k.a (da))
+					if (ChartUtil.IsVerticalDock (da))
 					{
 						if (da == DockArea.Right)
 						{
@@ -230,7 +230,7 @@ namespace DravoTec.WinForms.Adornments
 			bool bFill = (info.dockBorder == DockBorder.External) && (info.clrBack != info.clrExternal) && (info.clrBack != Color.Transparent);
 			if (!info.bNoBack || (bFill && (((int) paintInfo.paintBar & 4) != 0)))
 			{
-				k.a (ref paintInfo, ref rc, paintInfo.adornmentBack, info.clrBack);
+				ChartUtil.DrawBackground (paintInfo.gx, ref rc, paintInfo.adornmentBack, info.clrBack);
 			}
 
 			return AdornmentFlags.Drawn;
@@ -283,7 +283,7 @@ namespace DravoTec.WinForms.Adornments
 
 		/// <summary>
 		/// The offset is one pixel for each outer or inner layer the border has, so a raised border
-		/// gives 2 and a flat colour border gives 1. Where k.b holds, the end offset is one less.
+		/// gives 2 and a flat colour border gives 1. On the far sides (Right and Bottom) the end offset is one less.
 		/// </summary>
 		void IAdornment.GetInternalOffset (IAdornment adornment, DockArea dockArea, out int offsetStart, out int offsetEnd)
 		{
@@ -301,7 +301,7 @@ namespace DravoTec.WinForms.Adornments
 
 			offsetStart = offset;
 			offsetEnd = offset;
-			if (k.b (dockArea))
+			if (ChartUtil.IsFarDock (dockArea))
 			{
 				offsetEnd--;
 			}

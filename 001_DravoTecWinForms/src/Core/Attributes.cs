@@ -608,19 +608,8 @@ namespace DravoTec.WinForms
 			SetAttribute(AttributeCode.Gallery, gallery);
 		}
 
-		internal void a(RepaintFlags flags) { NotifyChanged(flags); }
-
-		/// <summary>The gallery objects that draw a gallery.</summary>
-		internal void a(Gallery gallery, out IGalleryType galleryType, out IGalleryTypeEx galleryTypeEx)
-		{
-			((Chart)Ambient).AllSeries.ResolveGalleryType(gallery, out galleryType, out galleryTypeEx);
-		}
-
-		/// <summary>Whether the series is shown.</summary>
-		internal bool n() { return Visible; }
-
 		/// <summary>The series' index.</summary>
-		internal int i() { return index; }
+		internal int GetIndex() { return index; }
 
 		internal PointLabelOrganizer PointLabelOrganizer { get { return ((Chart)Ambient).AllSeries.PointLabelOrganizer; } }
 

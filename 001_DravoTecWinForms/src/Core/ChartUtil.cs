@@ -42,6 +42,9 @@ namespace DravoTec.WinForms
 		internal static bool IsVerticalDock(DockArea dock) { return dock == DockArea.Left || dock == DockArea.Right; }
 		internal static bool IsHorizontalDock(DockArea dock) { return dock == DockArea.Top || dock == DockArea.Bottom; }
 
+		/// <summary>True for the far dock areas (right and bottom).</summary>
+		internal static bool IsFarDock(DockArea dock) { return dock == DockArea.Right || dock == DockArea.Bottom; }
+
 		/// <summary>Grows the margins that a row of the given size takes on the side the flags name.</summary>
 		internal static void GetRowRect(ref Rectangle rect, RepaintFlags side, int size)
 		{

@@ -140,9 +140,6 @@ namespace DravoTec.WinForms
 
 		public static bool IsNull(double value) { return value == Chart.Hidden; }
 
-		/// <summary>True for the hidden marker (used for "not computed yet").</summary>
-		internal static bool b(double value) { return value == Chart.Hidden; }
-
 		/// <summary>A value that can be drawn: hidden points count as zero.</summary>
 		internal static double ToValidValue(double value) { return IsNull(value) ? 0 : value; }
 
@@ -362,12 +359,12 @@ namespace DravoTec.WinForms.Internal
 		}
 
 		/// <summary>The provider for the current data source.</summary>
-		internal IDataProvider b() { return DetectDataProvider(dataSource, chart); }
+		internal IDataProvider GetDataProvider() { return DetectDataProvider(dataSource, chart); }
 
 		public void Apply(object source)
 		{
 			dataSource = source;
-			IDataProvider provider = b();
+			IDataProvider provider = GetDataProvider();
 			if (provider != null)
 				Read(provider);
 		}

@@ -52,20 +52,4 @@ namespace DravoTec.WinForms.Adornments
 		Sunken,
 		SunkenInner
 	}
-
-
-	/// <summary>Dock-area tests and background filling shared by the borders.</summary>
-	internal static class k
-	{
-		/// <summary>True for the side areas, where a band's thickness is its width.</summary>
-		internal static bool a(DockArea area) { return area == DockArea.Left || area == DockArea.Right; }
-
-		/// <summary>True for the far areas (right and bottom).</summary>
-		internal static bool b(DockArea area) { return area == DockArea.Right || area == DockArea.Bottom; }
-
-		internal static void a(ref PaintInfo paintInfo, ref Rectangle rc, IAdornment background, Color color)
-		{
-			ChartUtil.DrawBackground(paintInfo.gx, ref rc, background, color);
-		}
-	}
 }

@@ -112,15 +112,6 @@ namespace DravoTec.WinForms
 	}
 }
 
-namespace DravoTec.WinForms.DataProviders
-{
-	internal partial class RandomDataProvider
-	{
-		/// <summary>How the column being read is used.</summary>
-		internal FieldUsage m() { return currentUsage; }
-	}
-}
-
 namespace DravoTec.WinForms.Internal
 {
 	public sealed partial class PaintXP

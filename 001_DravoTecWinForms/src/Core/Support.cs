@@ -164,12 +164,10 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Reads or writes a link, creating one when a stream holds it.</summary>
-		internal static Link a(IPersistBase persist, Link link)
+		internal static Link Deserialize(IPersistBase persist, Link link)
 		{
 			return (Link)persist.Serialize("Link", link, "Link", ObjFlags.None);
 		}
-
-		internal static Link Deserialize(IPersistBase persist, Link link) { return a(persist, link); }
 
 		void IPersistable.Serialize(bool saving, IPersistBase persist)
 		{

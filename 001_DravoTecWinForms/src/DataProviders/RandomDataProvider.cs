@@ -155,7 +155,7 @@ namespace DravoTec.WinForms.DataProviders
                 TypeCode typeCode = this.typeCode;
                 // Every field read while the current usage is Label becomes a text label, except
                 // date fields, which still produce dates.
-                if (provider.m() == FieldUsage.Label && typeCode != TypeCode.DateTime)
+                if (provider.currentUsage == FieldUsage.Label && typeCode != TypeCode.DateTime)
                 {
                     typeCode = TypeCode.String;
                 }

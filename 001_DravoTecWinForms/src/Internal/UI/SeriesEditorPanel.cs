@@ -458,7 +458,7 @@ namespace DravoTec.WinForms.Internal.UI
                 // Built-in galleries numbered up to 20 come from AllSeries; higher numbers are
                 // resolved through the chart extensions, which also return the type number to
                 // query.
-                m_ch.AllSeries.a(enPoint, out _igt, out _igte);
+                m_ch.AllSeries.ResolveGalleryType(enPoint, out _igt, out _igte);
                 _wnp = (int) enPoint;
             }
             else

@@ -125,7 +125,7 @@ namespace DravoTec.WinForms {
                 if (personalizeAttributes != null && disposing)
                     personalizeAttributes.Dispose();
                 highlightState = null;
-                this.a(disposing);
+                this.ReleaseTools(disposing);
             }
 
             // background and border
@@ -154,7 +154,7 @@ namespace DravoTec.WinForms {
                 // The commands are recreated only when the chart is not disposing. The toolbars
                 // are then handed the new commands so they do not keep the disposed ones.
                 if (!disposing) {
-                    this.b(false, false, false);
+                    this.CreateCommands(false, false, false);
                     if (mainToolBar != null)
                         ((DravoTec.WinForms.Internal.IToolBar)mainToolBar).Commands = commands;
                     if (altToolBar != null)
@@ -172,7 +172,7 @@ namespace DravoTec.WinForms {
                     extensions.CopyTo(list, 0);
 
                     // remove all extensions without calling the Dispose method
-                    extensions.a(false);
+                    extensions.RemoveAll(false);
 
                     for (int i = 0; i < list.Length; ++i) {
                         IDisposable disposable = list[i] as IDisposable;
@@ -182,7 +182,7 @@ namespace DravoTec.WinForms {
                 } else {
                     // When the chart is not disposing, the collection handles removal itself, with
                     // true passed instead of false.
-                    extensions.a(true);
+                    extensions.RemoveAll(true);
                 }
                 extensions = null;
             }
@@ -382,7 +382,7 @@ namespace DravoTec.WinForms {
             set {
                 // Turning antialiasing off keeps text smoothing unless the NoTextSmoothing style
                 // is set.
-                smoothFlags = value ? FullSmoothing : (this.b(ChartStyles.NoTextSmoothing) ? NoSmoothing : TextSmoothing);
+                smoothFlags = value ? FullSmoothing : (this.HasExtraStyle(ChartStyles.NoTextSmoothing) ? NoSmoothing : TextSmoothing);
                 this.Repaint(AntialiasingRepaintFlags);
             }
         }
@@ -418,11 +418,11 @@ namespace DravoTec.WinForms {
                     var galleryType = value as DravoTec.WinForms.Internal.IGalleryType;
                     if (galleryType != null) {
                         int index = 0;
-                        int gallery = Extensions.d(galleryType);
+                        int gallery = Extensions.GetBuiltInGallery(galleryType);
                         // A value of 0 means the gallery type is not a built-in one, so it is
                         // registered through the extensions and its index is recorded.
                         if (gallery == 0)
-                            gallery = extensions.a(galleryType, out index);
+                            gallery = extensions.AddGalleryType(galleryType, out index);
                         // warn of the change
                         globalAttributes.WarnOfGalleryChange = false;
                         globalAttributes.ActivateGallery((Gallery)gallery, index, galleryType, value as DravoTec.WinForms.Internal.IGalleryTypeEx, false);
@@ -448,7 +448,7 @@ namespace DravoTec.WinForms {
             set {
                 DravoTec.WinForms.Internal.RepaintFlags er = ExtraStyleRepaintFlags;
                 ChartStyles mq = extraStyles;
-                this.a(value);
+                this.SetExtraStyles(value);
                 // Only a change in the structure or scaling style bits triggers a full repaint. Any
                 // other style bit just repaints.
                 if ((extraStyles & StructureStyle) != (mq & StructureStyle) || (extraStyles & ScalingStyle) != (mq & ScalingStyle)) {

@@ -172,7 +172,7 @@ namespace DravoTec.WinForms
         #region IAmbientDisplay interface implementation
         void IAmbientDisplay.ShowContextMenu(Point location, IUIObject uiObject, bool flag)
         {
-            this.chartHost.a(location, uiObject, flag);
+            this.chartHost.ShowContextMenu(location, uiObject, flag);
         }
         #endregion
 
@@ -186,7 +186,7 @@ namespace DravoTec.WinForms
         #region IDataAmbient interface implementation
         void IDataAmbient.InvalidatePoint(int point, GalleryProp galleryProp, bool layout, bool repaint, int series)
         {
-            this.chartHost.a(point, galleryProp, layout, repaint, series);
+            this.chartHost.InvalidatePoint(point, galleryProp, layout, repaint, series);
             if (ChartCommands.IsBarVisible(this.dataGrid))
             {
                 this.dataGrid.Repaint();
@@ -195,7 +195,7 @@ namespace DravoTec.WinForms
 
         void IDataAmbient.ScrollPlotArea(int amount, bool horizontal, bool relative)
         {
-            this.chartHost.a(amount, horizontal, relative);
+            this.chartHost.ScrollPlotArea(amount, horizontal, relative);
         }
 
         PropertyDescriptorCollection IDataAmbient.CurrentDataSourceColumns
@@ -316,27 +316,27 @@ namespace DravoTec.WinForms
 
         #region IMouseEventSink Members
 
-        void IMouseEventSink.a(HitTestEventArgs e)
+        void IMouseEventSink.MouseDown(HitTestEventArgs e)
         {
             OnMouseDown(e);
         }
 
-        void IMouseEventSink.b(HitTestEventArgs e)
+        void IMouseEventSink.MouseUp(HitTestEventArgs e)
         {
             OnMouseUp(e);
         }
 
-        void IMouseEventSink.c(HitTestEventArgs e)
+        void IMouseEventSink.MouseMove(HitTestEventArgs e)
         {
             OnMouseMove(e);
         }
 
-        void IMouseEventSink.d(HitTestEventArgs e)
+        void IMouseEventSink.MouseClick(HitTestEventArgs e)
         {
             OnMouseClick(e);
         }
 
-        void IMouseEventSink.e(HitTestEventArgs e)
+        void IMouseEventSink.MouseDoubleClick(HitTestEventArgs e)
         {
             OnMouseDoubleClick(e);
         }
@@ -365,14 +365,14 @@ namespace DravoTec.WinForms
         {
             // A keyboard extension that reports handling of the focus change stops the base event
             // from being raised.
-            if (extensions != null && extensions.a(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.SetFocus, new object[] { true }))
+            if (extensions != null && extensions.InvokeMethod(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.SetFocus, new object[] { true }))
                 return;
             base.OnGotFocus(e);
         }
 
         protected override void OnLostFocus(System.EventArgs e)
         {
-            if (extensions != null && extensions.a(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.SetFocus, new object[] { false }))
+            if (extensions != null && extensions.InvokeMethod(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.SetFocus, new object[] { false }))
                 return;
             base.OnLostFocus(e);
         }
@@ -405,7 +405,7 @@ namespace DravoTec.WinForms
 
             // An extension that consumes the key blocks the base KeyDown event, the highlight
             // handling and the scrolling.
-            if (extensions != null && extensions.a(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.KeyDown, new object[] { e }))
+            if (extensions != null && extensions.InvokeMethod(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.KeyDown, new object[] { e }))
                 return;
 
             base.OnKeyDown(e);
@@ -474,7 +474,7 @@ namespace DravoTec.WinForms
 
         protected override void OnKeyUp(KeyEventArgs e)
         {
-            if (extensions != null && extensions.a(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.KeyUp, new object[] { e }))
+            if (extensions != null && extensions.InvokeMethod(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.KeyUp, new object[] { e }))
                 return;
             base.OnKeyUp(e);
 
@@ -523,7 +523,7 @@ namespace DravoTec.WinForms
             // only when Recalc and Bubble are both pending.
             if ((this.sn.m_pendingUpdates & RepaintFlags.Bubble) != 0)
             {
-                this.a(gx, (this.sn.m_pendingUpdates & (RepaintFlags.Recalc | RepaintFlags.Bubble)) == (RepaintFlags.Recalc | RepaintFlags.Bubble));
+                this.ApplyPendingUpdates(gx, (this.sn.m_pendingUpdates & (RepaintFlags.Recalc | RepaintFlags.Bubble)) == (RepaintFlags.Recalc | RepaintFlags.Bubble));
             }
 
             frame.Paint(gx, ref rect, PaintBar.Frame | PaintBar.Client);
@@ -632,7 +632,7 @@ namespace DravoTec.WinForms
             switch (format)
             {
                 case FileFormat.Text:
-                    this.a(stream, new UTF8Encoding(false));
+                    this.ExportText(stream, new UTF8Encoding(false));
                     break;
                 case FileFormat.Bitmap:
                     using (Bitmap bmp = this.RenderBitmap(null))
@@ -664,7 +664,7 @@ namespace DravoTec.WinForms
                     MemoryStream stream = new MemoryStream();
                     // The text is written as little-endian UTF-16 with no byte order mark, which
                     // matches Encoding.Unicode on the decode below.
-                    this.a(stream, new UnicodeEncoding(false, false));
+                    this.ExportText(stream, new UnicodeEncoding(false, false));
                     // GetBuffer returns the whole backing array, which can be longer than the
                     // written length, so the text may end in trailing zero characters. The encoder
                     // writes no byte order mark, so no marker character starts the text.
@@ -677,7 +677,7 @@ namespace DravoTec.WinForms
                     break;
                 case FileFormat.Metafile:
                     Metafile metaFile = this.RenderMetafile(null);
-                    ChartUtil.a(this, 14, metaFile.GetHenhmetafile());
+                    ChartUtil.CopyMetafileToClipboard(this, 14, metaFile.GetHenhmetafile());
                     break;
                 case FileFormat.Bitmap:
                     Bitmap bitmap = this.RenderBitmap(null);

@@ -171,7 +171,7 @@ namespace DravoTec.WinForms
 							if(pLegendText == null || pLegendText.Length == 0)
 								skipSeparators = true;
 							else
-								sb.Append(ChartUtil.a(ci, pLegendText, flag));
+								sb.Append(ChartUtil.FormatLegendText(ci, pLegendText, flag));
 							break;
 
 						// POINT LEGEND
@@ -191,7 +191,7 @@ namespace DravoTec.WinForms
 							if(pLegendText == null || pLegendText.Length == 0)
 								skipSeparators = true;
 							else
-								sb.Append(ChartUtil.a(ci, pLegendText, flag));
+								sb.Append(ChartUtil.FormatLegendText(ci, pLegendText, flag));
 							break;
 
 						case 'k':
@@ -202,7 +202,7 @@ namespace DravoTec.WinForms
 								if(pLegendText == null || pLegendText.Length == 0)
 									skipSeparators = true;
 								else
-									sb.Append(ChartUtil.a(ci, pLegendText, flag));
+									sb.Append(ChartUtil.FormatLegendText(ci, pLegendText, flag));
 							}
 							// %k advances its own counter whether or not Y legends exist.
 							yLegendAt++;
@@ -299,12 +299,12 @@ namespace DravoTec.WinForms
 							// attributes stored at series -1 for that column.
 							if(pointAttributes != null)
 							{
-								PointAttributes point = pointAttributes.a(j, ii);
+								PointAttributes point = pointAttributes.GetOrCreate(j, ii);
 								if(point != null)
 									colText = point.Text;
 								if(colText == null)
 								{
-									point = pointAttributes.a(-1, ii);
+									point = pointAttributes.GetOrCreate(-1, ii);
 									if(point != null)
 										colText = point.Text;
 								}
@@ -356,7 +356,7 @@ namespace DravoTec.WinForms
 
 		internal static string GetResourceString(string name)
 		{
-			ResourceManager resourceManager = a("CfxStrings", (Type)null);
+			ResourceManager resourceManager = CreateResourceManager("CfxStrings", (Type)null);
 			ResourceSet resourceSet = resourceManager.GetResourceSet(Thread.CurrentThread.CurrentUICulture,true,true);
 			string rets  = resourceSet.GetString(name);
 			resourceSet.Close();
@@ -381,7 +381,7 @@ namespace DravoTec.WinForms
 			}
 			// The resource set is loaded on first lookup.
 			if(resourceSet == null)
-				this.a4();
+				this.LoadStringTable();
 			return resourceSet.GetString(name);
 		}
 	#endregion Props

@@ -556,7 +556,7 @@ namespace DravoTec.WinForms
             {
                 Command command = commands[toAddStart + i];
                 if ((command.Style & CommandStyles.Selector) != 0)
-                    command.SubCommands.c(toAddStart + i);
+                    command.SubCommands.InitSelector(toAddStart + i);
             }
 
             return mergeId;

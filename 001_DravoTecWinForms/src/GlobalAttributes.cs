@@ -98,8 +98,8 @@ namespace DravoTec.WinForms
                 ((IDisposable)m_attrsTemp).Dispose();
             }
 
-            ChartUtil.a(ref m_attrs.pointLabels.font, false);
-            ChartUtil.a(ref m_attrs.markerFont, true);
+            ChartUtil.DisposeFont(ref m_attrs.pointLabels.font, false);
+            ChartUtil.DisposeFont(ref m_attrs.markerFont, true);
             // Dropping the array releases the cached gallery engines.
             m_arrayGallery = null;
         }
@@ -279,7 +279,7 @@ namespace DravoTec.WinForms
             {
                 // With fallback set, the value is resolved through the base lookup for global
                 // scope. Without it, only the value stored here is returned.
-                return base.a(attributeCode, -1, -1, this);
+                return base.GetAttribute(attributeCode, -1, -1, this);
             }
             return m_attrs.GetAttribute(attributeCode);
         }
@@ -309,7 +309,7 @@ namespace DravoTec.WinForms
                     string sMsg = string.Format(Ambient.Culture, Ambient.GetStringFromTable("ChangeGlobalProp"), attributeCode);
                     string sTitle = Ambient.GetStringFromTable("Warning");
                     if (MessageBox.Show(sMsg, sTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question,
-                        MessageBoxDefaultButton.Button1, m_chart.aj()) != DialogResult.Yes)
+                        MessageBoxDefaultButton.Button1, m_chart.GetMessageBoxOptions()) != DialogResult.Yes)
                     {
                         return false;
                     }
@@ -338,7 +338,7 @@ namespace DravoTec.WinForms
             {
                 GalleryTypeEx.Activate(galleryIndex, false, -1, m_chart);
             }
-            a(gallery, galleryIndex, galleryType, galleryTypeEx);
+            SetGallery(gallery, galleryIndex, galleryType, galleryTypeEx);
             // This copies the resolved gallery state into m_attrs so that reads through
             // GetAttribute see the active gallery.
             SetActiveGallery();
@@ -367,7 +367,7 @@ namespace DravoTec.WinForms
 
             if (activate)
             {
-                a(gallery, (int)gallery, galleryType, galleryType as IGalleryTypeEx);
+                SetGallery(gallery, (int)gallery, galleryType, galleryType as IGalleryTypeEx);
                 SetActiveGallery();
             }
         }
@@ -484,7 +484,7 @@ namespace DravoTec.WinForms
             // index.
             if ((int)gallery > 20)
             {
-                newGalleryType = m_chart.Extensions.a((int)gallery, out galleryIndex);
+                newGalleryType = m_chart.Extensions.GetGalleryType((int)gallery, out galleryIndex);
             }
             else
             {
@@ -617,7 +617,7 @@ namespace DravoTec.WinForms
                 int currentSeries = firstSeries;
                 for (i = 0; i < numSeries; i++)
                 {
-                    m_chart.GetSeriesAttributes(currentSeries).a(gallery, galleryIndex, newGalleryType, newGalleryTypeEx);
+                    m_chart.GetSeriesAttributes(currentSeries).SetGallery(gallery, galleryIndex, newGalleryType, newGalleryTypeEx);
                     currentSeries++;
                 }
 
@@ -625,14 +625,14 @@ namespace DravoTec.WinForms
                 for (; i < oldNumSeries; i++)
                 {
                     // Series left over from the old group go back to lines, using gallery index 1.
-                    m_chart.GetSeriesAttributes(currentSeries).a(Gallery.Lines, 1, null, null);
+                    m_chart.GetSeriesAttributes(currentSeries).SetGallery(Gallery.Lines, 1, null, null);
                     currentSeries++;
                 }
             }
             else if (series != -1)
             {
                 // A single-series change touches only the requesting series.
-                attrs.a(gallery, galleryIndex, newGalleryType, newGalleryTypeEx);
+                attrs.SetGallery(gallery, galleryIndex, newGalleryType, newGalleryTypeEx);
             }
 
             // A group change that moves away from an XY global gallery while X values exist

@@ -51,12 +51,12 @@ namespace DravoTec.WinForms
                 {
                     if (series != -1)
                     {
-                        attributes[contextCount++] = pointAttrsRO.a(series, point);
+                        attributes[contextCount++] = pointAttrsRO.GetOrCreate(series, point);
                     }
 
                     // Index -1 selects the point's attributes shared by every series; it is added
                     // even when series is -1.
-                    attributes[contextCount++] = pointAttrsRO.a(-1, point);
+                    attributes[contextCount++] = pointAttrsRO.GetOrCreate(-1, point);
                 }
 
                 if (seriesAttrsRO != null)
@@ -101,7 +101,7 @@ namespace DravoTec.WinForms
                     return result;
                 }
             }
-            return ((PointAttributes)chart.AllSeries).a(code, series, point, this);
+            return ((PointAttributes)chart.AllSeries).GetAttribute(code, series, point, this);
         }
 
         /// <summary>
@@ -180,7 +180,7 @@ namespace DravoTec.WinForms
                         {
                             // The submenu item index is offset from a fixed base before being
                             // passed as the gallery value.
-                            chart.a(series, 29481 + args.nID2);
+                            chart.SetSeriesGallery(series, 29481 + args.nID2);
                             return;
                         }
                     case CommandId.BringSeriesToFront:
@@ -233,7 +233,7 @@ namespace DravoTec.WinForms
                         // this id are ignored.
                         if (args.nNotify == Internal.CommandEventNotify.Click)
                         {
-                            chart.a(series, args.nID2);
+                            chart.SetSeriesGallery(series, args.nID2);
                         }
                         return;
                     }
@@ -290,7 +290,7 @@ namespace DravoTec.WinForms
                         }
                         if (this.point >= 0)
                         {
-                            return chart.a(chart.ToolTipFormat, this.hitType, series, this.point, GetInfoStringFlag.Title);
+                            return chart.GetInfoString(chart.ToolTipFormat, this.hitType, series, this.point, GetInfoStringFlag.Title);
                         }
                         return null;
                     }
@@ -370,7 +370,7 @@ namespace DravoTec.WinForms
             }
             // Paired with the call in EndMouseTrack; the label organizer is suspended only for the
             // duration of the drag.
-            chart.AllSeries.PointLabelOrganizer.c();
+            chart.AllSeries.PointLabelOrganizer.Suspend();
             if (scaleInfoRO.m_bUseXData)
             {
                 return UITrackDirection.Horizontal | UITrackDirection.Vertical;
@@ -443,7 +443,7 @@ namespace DravoTec.WinForms
                 {
                     text = axisY.q().FormatNumber(num);
                 }
-                chart.DrawWindow.a(text);
+                chart.DrawWindow.ShowText(text);
             }
             // When X can move the point, the whole chart is repainted. With Y only, just the
             // point's neighbourhood is invalidated, including the segment before it for connected
@@ -464,9 +464,9 @@ namespace DravoTec.WinForms
             this.trackBounds = Rectangle.Empty;
             if (scaleInfoRO.IsStyle(ChartStyles.ToolTips))
             {
-                chart.DrawWindow.m();
+                chart.DrawWindow.Hide();
             }
-            chart.AllSeries.PointLabelOrganizer.e();
+            chart.AllSeries.PointLabelOrganizer.Resume();
         }
 
         bool DravoTec.WinForms.Internal.Highlight.IHighlightObject.IsHighlight(Chart sender, object contextData, Internal.Highlight.HighlightEventArgs args)
@@ -481,7 +481,7 @@ namespace DravoTec.WinForms
             // highlight settings say to ignore them.
             if (chart.ShouldSerializePoint() && !chart.Highlight.IgnorePointAttributes)
             {
-                PointAttributes pointAttributes = chart.Points.a(series, point);
+                PointAttributes pointAttributes = chart.Points.GetOrCreate(series, point);
                 if (pointAttributes != null)
                 {
                     args.Resolver = new Internal.Highlight.PointAttributesResolver(chart, pointAttributes);

@@ -328,7 +328,7 @@ namespace DravoTec.WinForms
 		internal bool HasAttribute(AttributeCode code) { return values.ContainsKey(code); }
 
 		/// <summary>The value for a point of a series, through the chart's lookup order.</summary>
-		internal object a(AttributeCode code, int series, int point, object context)
+		internal object GetAttribute(AttributeCode code, int series, int point, object context)
 		{
 			Chart chart = ambient as Chart;
 			if (chart != null && point >= 0 && chart.pointAttributes != null) {
@@ -600,7 +600,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Sets the series' gallery (and its gallery objects).</summary>
-		internal void a(Gallery gallery, int galleryIndex, IGalleryType galleryType, IGalleryTypeEx galleryTypeEx)
+		internal void SetGallery(Gallery gallery, int galleryIndex, IGalleryType galleryType, IGalleryTypeEx galleryTypeEx)
 		{
 			this.galleryIndex = galleryIndex;
 			this.galleryType = galleryType;

@@ -186,7 +186,7 @@ namespace DravoTec.WinForms
 		{
 			get {
 				if (commands == null)
-					b(false, false, false);
+					CreateCommands(false, false, false);
 				return commands;
 			}
 		}
@@ -278,7 +278,7 @@ namespace DravoTec.WinForms
 		internal void UpdateLayout(RepaintFlags flags) { Repaint(flags); }
 
 		/// <summary>Applies the pending updates before a paint.</summary>
-		internal void a(IGraphicsEx gx, bool recalc)
+		internal void ApplyPendingUpdates(IGraphicsEx gx, bool recalc)
 		{
 			sn.m_pendingUpdates = RepaintFlags.None;
 		}
@@ -291,7 +291,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Releases the chart's tools (legend, bars, highlight) on reset or dispose.</summary>
-		void a(bool disposing)
+		void ReleaseTools(bool disposing)
 		{
 			if (disposing && notice != null) {
 				notice.Detach();
@@ -305,16 +305,16 @@ namespace DravoTec.WinForms
 		public void Refresh(RepaintFlags flags) { Repaint(flags); Refresh(); }
 
 		/// <summary>Sets the chart styles that the extra style flags carry.</summary>
-		internal void a(ChartStyles styles) { extraStyles = styles; sn.m_chartStyleMask = styles; }
+		internal void SetExtraStyles(ChartStyles styles) { extraStyles = styles; sn.m_chartStyleMask = styles; }
 
-		internal bool b(ChartStyles style) { return (extraStyles & style) != 0; }
+		internal bool HasExtraStyle(ChartStyles style) { return (extraStyles & style) != 0; }
 
 		internal void OnUserScroll(AxisEventArgs args) { }
 		internal void OnUserZooming(UserZoomingEventArgs args) { }
 		internal void OnUserZoom(EventArgs args) { }
 		internal void OnAttributesChanged(EventArgs args) { }
 
-		internal MessageBoxOptions aj()
+		internal MessageBoxOptions GetMessageBoxOptions()
 		{
 			return RightToLeft == RightToLeft.Yes ? MessageBoxOptions.RtlReading | MessageBoxOptions.RightAlign : 0;
 		}
@@ -351,15 +351,15 @@ namespace DravoTec.WinForms
 			return attributeCode == AttributeCode.Gallery;
 		}
 
-		/// <summary>Runs a command on a series (from its context menu).</summary>
-		internal void a(int series, int commandId)
+		/// <summary>Takes a gallery the user chose for a series (-1 for all series): marks the chart changed and repaints the series.</summary>
+		internal void SetSeriesGallery(int series, int gallery)
 		{
 			Dirty = true;
 			Repaint(RepaintFlags.UpdateSeries);
 		}
 
 		/// <summary>The text of a tool tip or legend item for a point.</summary>
-		internal string a(object format, HitType hitType, int series, int point, GetInfoStringFlag flag)
+		internal string GetInfoString(object format, HitType hitType, int series, int point, GetInfoStringFlag flag)
 		{
 			return BuildLegendText(format as string, hitType, series, point, flag, "\n");
 		}
@@ -373,7 +373,7 @@ namespace DravoTec.WinForms
 		#region Commands, resources and licence
 
 		/// <summary>Creates the chart's command collection from its command table.</summary>
-		internal void b(bool initBars, bool merge, bool reserved)
+		internal void CreateCommands(bool initBars, bool merge, bool reserved)
 		{
 			ChartCommands.EnsureCommandUi();
 			commands = new CommandCollection();
@@ -409,13 +409,13 @@ namespace DravoTec.WinForms
 
 		internal ResourceSet GetResources(string name, Type type) { return GetResourceSet(name, type); }
 
-		static ResourceManager a(string name, Type type)
+		static ResourceManager CreateResourceManager(string name, Type type)
 		{
 			return new ResourceManager("DravoTec.WinForms." + name, typeof(Chart).Assembly);
 		}
 
 		/// <summary>Loads the chart's string table on first lookup.</summary>
-		internal void a4()
+		internal void LoadStringTable()
 		{
 			resourceSet = GetResourceSet("CfxStrings", null) ?? new ResourceSet(new MemoryStream(EmptyResources()));
 		}
@@ -486,7 +486,7 @@ namespace DravoTec.WinForms
 		/// series' names after an empty cell, then a row per point with its label and the
 		/// series' values, separated by tabs.
 		/// </summary>
-		void a(Stream stream, Encoding encoding)
+		void ExportText(Stream stream, Encoding encoding)
 		{
 			StreamWriter w = new StreamWriter(stream, encoding);
 			CultureInfo ci = CultureInfo.InvariantCulture;

@@ -28,7 +28,7 @@ namespace DravoTec.WinForms.Internal
 		}
 
 		/// <summary>Shows the context menu of the object at a point.</summary>
-		internal void a(Point location, IUIObject uiObject, bool flag)
+		internal void ShowContextMenu(Point location, IUIObject uiObject, bool flag)
 		{
 			ICommandCollection commands = chart.Commands;
 			if (commands != null && uiObject != null)
@@ -36,14 +36,14 @@ namespace DravoTec.WinForms.Internal
 		}
 
 		/// <summary>Repaints after a point changed; a layout change repaints all.</summary>
-		internal void a(int point, GalleryProp galleryProp, bool layout, bool repaint, int series)
+		internal void InvalidatePoint(int point, GalleryProp galleryProp, bool layout, bool repaint, int series)
 		{
 			if (layout || repaint)
 				Invalidate();
 		}
 
 		/// <summary>Scrolls the plot area by an amount of points.</summary>
-		internal void a(int amount, bool horizontal, bool relative)
+		internal void ScrollPlotArea(int amount, bool horizontal, bool relative)
 		{
 			Axis axis = horizontal ? (Axis)chart.AxisX : chart.AxisY;
 			if (axis != null)
@@ -68,31 +68,31 @@ namespace DravoTec.WinForms.Internal
 		protected override void OnMouseDown(MouseEventArgs e)
 		{
 			base.OnMouseDown(e);
-			((IMouseEventSink)chart).a(new HitTestEventArgs(e, this, ((IHitTest)this).HitTest(e.X, e.Y)));
+			((IMouseEventSink)chart).MouseDown(new HitTestEventArgs(e, this, ((IHitTest)this).HitTest(e.X, e.Y)));
 		}
 
 		protected override void OnMouseUp(MouseEventArgs e)
 		{
 			base.OnMouseUp(e);
-			((IMouseEventSink)chart).b(new HitTestEventArgs(e, this, ((IHitTest)this).HitTest(e.X, e.Y)));
+			((IMouseEventSink)chart).MouseUp(new HitTestEventArgs(e, this, ((IHitTest)this).HitTest(e.X, e.Y)));
 		}
 
 		protected override void OnMouseMove(MouseEventArgs e)
 		{
 			base.OnMouseMove(e);
-			((IMouseEventSink)chart).c(new HitTestEventArgs(e, this, ((IHitTest)this).HitTest(e.X, e.Y)));
+			((IMouseEventSink)chart).MouseMove(new HitTestEventArgs(e, this, ((IHitTest)this).HitTest(e.X, e.Y)));
 		}
 
 		protected override void OnMouseClick(MouseEventArgs e)
 		{
 			base.OnMouseClick(e);
-			((IMouseEventSink)chart).d(new HitTestEventArgs(e, this, ((IHitTest)this).HitTest(e.X, e.Y)));
+			((IMouseEventSink)chart).MouseClick(new HitTestEventArgs(e, this, ((IHitTest)this).HitTest(e.X, e.Y)));
 		}
 
 		protected override void OnMouseDoubleClick(MouseEventArgs e)
 		{
 			base.OnMouseDoubleClick(e);
-			((IMouseEventSink)chart).e(new HitTestEventArgs(e, this, ((IHitTest)this).HitTest(e.X, e.Y)));
+			((IMouseEventSink)chart).MouseDoubleClick(new HitTestEventArgs(e, this, ((IHitTest)this).HitTest(e.X, e.Y)));
 		}
 	}
 }

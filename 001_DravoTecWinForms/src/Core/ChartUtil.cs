@@ -25,7 +25,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Disposes a font and clears the reference; a shared font is left alone.</summary>
-		internal static void a(ref Font font, bool owned)
+		internal static void DisposeFont(ref Font font, bool owned)
 		{
 			if (font != null && owned)
 				font.Dispose();
@@ -62,7 +62,7 @@ namespace DravoTec.WinForms
 		internal static Color ApplyAlpha(byte alpha, Color color) { return color.IsEmpty ? color : Color.FromArgb(alpha, color); }
 
 		/// <summary>A colour made lighter (positive) or darker (negative) by a fraction.</summary>
-		internal static Color b(Color color, float amount)
+		internal static Color ChangeBrightness(Color color, float amount)
 		{
 			if (amount == 0f)
 				amount = color.GetBrightness() > 0.5f ? -0.3f : 0.3f;
@@ -82,7 +82,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>The colour a border effect gives a series colour.</summary>
-		internal static Color a(BorderEffect effect, Color color)
+		internal static Color GetBorderEffectColor(BorderEffect effect, Color color)
 		{
 			switch (effect) {
 				case BorderEffect.Dark: return ControlPaint.Dark(color);
@@ -127,7 +127,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>The depth of a series in a 3D view.</summary>
-		internal static int a(int depth, int series, int seriesCount)
+		internal static int GetSeriesDepth(int depth, int series, int seriesCount)
 		{
 			return seriesCount <= 0 ? 0 : depth * series / seriesCount;
 		}
@@ -138,7 +138,7 @@ namespace DravoTec.WinForms
 		internal static double FromSDateTime(DateTime date) { return date.ToOADate(); }
 
 		/// <summary>The legend text as an info string shows it.</summary>
-		internal static string a(CultureInfo culture, string text, GetInfoStringFlag flag) { return text; }
+		internal static string FormatLegendText(CultureInfo culture, string text, GetInfoStringFlag flag) { return text; }
 
 		/// <summary>Reads or writes one flag bit as a named boolean.</summary>
 		internal static uint UpdateStyleAttribute(IPersistBase persist, string name, uint flags, uint bit, bool defaultValue, bool omitDefault)
@@ -163,22 +163,6 @@ namespace DravoTec.WinForms
 			}
 		}
 
-		/// <summary>Fills a combo box with the names of an enumeration.</summary>
-		internal static void a(ComboBox combo, Type enumType)
-		{
-			combo.Items.Clear();
-			foreach (string name in Enum.GetNames(enumType))
-				combo.Items.Add(name);
-		}
-
-		/// <summary>Fills a combo box with the numbers from first to last.</summary>
-		internal static void a(ComboBox combo, int first, int last)
-		{
-			combo.Items.Clear();
-			for (int i = first; i <= last; i++)
-				combo.Items.Add(i.ToString(CultureInfo.CurrentCulture));
-		}
-
 		internal static void DrawPaletteItem(Graphics g, Rectangle bounds, string text, bool selected)
 		{
 			using (Brush back = new SolidBrush(selected ? SystemColors.Highlight : SystemColors.Window))
@@ -188,7 +172,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Puts an enhanced metafile on the clipboard; there is no clipboard for it here.</summary>
-		internal static bool a(Control owner, int format, IntPtr handle) { return false; }
+		internal static bool CopyMetafileToClipboard(Control owner, int format, IntPtr handle) { return false; }
 
 		internal static DrawItemCmdEventArgs AdjustDrawItemEventArgs(DrawItemEventArgs e, object commands, int item)
 		{

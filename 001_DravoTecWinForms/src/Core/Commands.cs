@@ -74,7 +74,7 @@ namespace DravoTec.WinForms.Internal
 		int IndexOf(int id);
 		void Add(int id);
 		void Clear();
-		void c(int commandIndex);
+		void InitSelector(int commandIndex);
 		void Insert(int index, int id);
 		void RemoveAt(int index);
 		IEnumerator GetEnumerator();
@@ -143,7 +143,7 @@ namespace DravoTec.WinForms.Internal
 		public void Add(int id) { subCommands.Add(id); }
 		public void Add(CommandId id) { subCommands.Add((int)id); }
 		public void Clear() { subCommands.Clear(); }
-		void ISubCommandList.c(int commandIndex) { SelectedIndex = 0; }
+		void ISubCommandList.InitSelector(int commandIndex) { SelectedIndex = 0; }
 		void ISubCommandList.Insert(int index, int id) { subCommands.Insert(index, id); }
 		void ISubCommandList.RemoveAt(int index) { subCommands.RemoveAt(index); }
 		IEnumerator ISubCommandList.GetEnumerator() { return subCommands.GetEnumerator(); }

@@ -1069,11 +1069,11 @@ namespace DravoTec.WinForms.Internal
 
 	public interface IMouseEventSink
 	{
-		void a(HitTestEventArgs e);
-		void b(HitTestEventArgs e);
-		void c(HitTestEventArgs e);
-		void d(HitTestEventArgs e);
-		void e(HitTestEventArgs e);
+		void MouseDown(HitTestEventArgs e);
+		void MouseUp(HitTestEventArgs e);
+		void MouseMove(HitTestEventArgs e);
+		void MouseClick(HitTestEventArgs e);
+		void MouseDoubleClick(HitTestEventArgs e);
 	}
 
 	public interface IPaintDCHost
@@ -1473,8 +1473,8 @@ namespace DravoTec.WinForms.Internal
 
 	public class PointLabelOrganizer
 	{
-		public void c() { }
-		public void e() { }
+		public void Suspend() { }
+		public void Resume() { }
 	}
 
 
@@ -1869,7 +1869,7 @@ namespace DravoTec.WinForms.Internal
 
 	public class DateParser
 	{
-		public static bool a(string token, string dateFormat, CultureInfo culture, out DateTime date) { date = default(DateTime); return default(bool); }
+		public static bool TryParse(string token, string dateFormat, CultureInfo culture, out DateTime date) { date = default(DateTime); return default(bool); }
 	}
 
 

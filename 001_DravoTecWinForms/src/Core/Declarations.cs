@@ -290,8 +290,8 @@ namespace DravoTec.WinForms
 
 	public class ToolTipWindow
 	{
-		public void a(string text) { }
-		public void m() { }
+		public void ShowText(string text) { }
+		public void Hide() { }
 	}
 
 	public class HighlightStateInfo

@@ -83,13 +83,13 @@ namespace DravoTec.WinForms
 		public int Count { get { return items.Count; } }
 
 		/// <summary>The attributes of a point of every series.</summary>
-		public PointAttributes this[int point] { get { return a(-1, point); } }
+		public PointAttributes this[int point] { get { return GetOrCreate(-1, point); } }
 
 		/// <summary>The attributes of a point of a series.</summary>
-		public PointAttributes this[int series, int point] { get { return a(series, point); } }
+		public PointAttributes this[int series, int point] { get { return GetOrCreate(series, point); } }
 
 		/// <summary>The attributes of a point, created on first use.</summary>
-		internal PointAttributes a(int series, int point)
+		internal PointAttributes GetOrCreate(int series, int point)
 		{
 			long key = ((long)series << 32) | (uint)point;
 			PointAttributes pa = (PointAttributes)items[key];

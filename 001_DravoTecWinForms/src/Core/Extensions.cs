@@ -39,7 +39,7 @@ namespace DravoTec.WinForms
 		internal void CopyTo(object[] list, int index) { items.CopyTo(list, index); }
 
 		/// <summary>The built-in gallery a gallery type is, or 0 for an added one.</summary>
-		internal static int d(IGalleryType galleryType)
+		internal static int GetBuiltInGallery(IGalleryType galleryType)
 		{
 			if (galleryType is Galleries.Line) return (int)Gallery.Lines;
 			if (galleryType is Galleries.Bar) return (int)Gallery.Bar;
@@ -57,7 +57,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Adds a gallery type and gives its gallery number.</summary>
-		internal int a(IGalleryType galleryType, out int index)
+		internal int AddGalleryType(IGalleryType galleryType, out int index)
 		{
 			index = items.IndexOf(galleryType);
 			if (index < 0)
@@ -66,7 +66,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>The gallery type an added gallery number stands for.</summary>
-		internal IGalleryType a(int gallery, out int galleryIndex)
+		internal IGalleryType GetGalleryType(int gallery, out int galleryIndex)
 		{
 			galleryIndex = 0;
 			int i = gallery - FirstCustomGallery;
@@ -74,7 +74,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Removes every extension, disposing them when asked.</summary>
-		internal void a(bool dispose)
+		internal void RemoveAll(bool dispose)
 		{
 			if (dispose)
 				foreach (object o in items) {
@@ -86,7 +86,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Passes a keyboard call to the extensions that take it; true when one handled it.</summary>
-		internal bool a(ExtensionTarget target, IKeyboardXMethod method, object[] args)
+		internal bool InvokeMethod(ExtensionTarget target, IKeyboardXMethod method, object[] args)
 		{
 			return false;
 		}

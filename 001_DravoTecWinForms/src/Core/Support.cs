@@ -224,8 +224,21 @@ namespace DravoTec.WinForms.Internal
 	/// <summary>Fills combo boxes and hooks drop-downs of the properties pages.</summary>
 	internal static class ControlListExtensions
 	{
-		internal static void SetList(this ComboBox combo, Type enumType) { ChartUtil.a(combo, enumType); }
-		internal static void SetList(this ComboBox combo, int first, int last) { ChartUtil.a(combo, first, last); }
+		/// <summary>Fills a combo box with the names of an enumeration.</summary>
+		internal static void SetList(this ComboBox combo, Type enumType)
+		{
+			combo.Items.Clear();
+			foreach (string name in Enum.GetNames(enumType))
+				combo.Items.Add(name);
+		}
+
+		/// <summary>Fills a combo box with the numbers from first to last.</summary>
+		internal static void SetList(this ComboBox combo, int first, int last)
+		{
+			combo.Items.Clear();
+			for (int i = first; i <= last; i++)
+				combo.Items.Add(i.ToString(CultureInfo.CurrentCulture));
+		}
 
 		/// <summary>Fills a combo box with strings of the chart's table named by a mask and a number.</summary>
 		internal static void SetList(this ComboBox combo, IAmbient ambient, string mask, int count)

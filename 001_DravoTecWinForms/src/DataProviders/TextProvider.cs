@@ -348,7 +348,7 @@ namespace DravoTec.WinForms.DataProviders {
             if (token == null) {
                 return typeof(string);
             }
-            if (DateParser.a(token, dateFormat, culture, out date)) {
+            if (DateParser.TryParse(token, dateFormat, culture, out date)) {
                 return typeof(System.DateTime);
             }
             return typeof(string);

@@ -144,7 +144,7 @@ namespace DravoTec.WinForms.Galleries {
             Point3D[] pts3 = new Point3D[4];
             Point3D[] gPts3 = new Point3D[8];
             int sign = pmBase.m_lastSeries < pmBase.m_firstSeries ? -1 : 1;
-            int z = pmBase.m_p3DMarker.z + ChartUtil.a(pmBase.m_zDist, pmBase.m_currentSeries, pmBase.m_scaleInfo.m_seriesCount);
+            int z = pmBase.m_p3DMarker.z + ChartUtil.GetSeriesDepth(pmBase.m_zDist, pmBase.m_currentSeries, pmBase.m_scaleInfo.m_seriesCount);
             // The far edge of the cell, one series away in depth. The sign follows the direction
             // in which the series run.
             int z2 = z - sign * (pmBase.m_zDist + pmBase.m_zDist / pmBase.m_scaleInfo.m_seriesCount + 1);
@@ -256,7 +256,7 @@ namespace DravoTec.WinForms.Galleries {
                 if (alt.IsEmpty) {
                     // Without an alternate colour, a second colour is derived from the main one so
                     // that the blend has two ends.
-                    alt = ChartUtil.b(current, 0f);
+                    alt = ChartUtil.ChangeBrightness(current, 0f);
                 }
 
                 this.colorBlender = new ColorBlender(current, alt, intervals);
@@ -343,7 +343,7 @@ namespace DravoTec.WinForms.Galleries {
             } else {
                 // In descending order the blend ends are swapped, so each legend entry still
                 // matches its band colour.
-                this.InitColorBlender(pm.m_attributesThis.alternateColor.IsEmpty ? ChartUtil.b(pm.m_attributesThis.color, 0f) : pm.m_attributesThis.alternateColor, pm.m_attributesThis.color, count);
+                this.InitColorBlender(pm.m_attributesThis.alternateColor.IsEmpty ? ChartUtil.ChangeBrightness(pm.m_attributesThis.color, 0f) : pm.m_attributesThis.alternateColor, pm.m_attributesThis.color, count);
             }
         }
 

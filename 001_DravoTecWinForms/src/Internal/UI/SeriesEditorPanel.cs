@@ -194,14 +194,14 @@ namespace DravoTec.WinForms.Internal.UI
             groupAppearence = ControlFactory.CreateGroupBox(_r, "groupBorder", new System.Windows.Forms.Control[] { cbBorderStyle, cbBorderColor, lbBorderWeight, lbBorderStyle, lbBorderColor, cbBorderWeight, lbBorderEffect, cbBorderEffect, checkBorder });
 
 
-            ChartUtil.a(cbMarkerShape, typeof(DravoTec.WinForms.MarkerShape));
-			ChartUtil.a(cbPattern, typeof(System.Drawing.Drawing2D.HatchStyle));
-			ChartUtil.a(cbBorderStyle, typeof(System.Drawing.Drawing2D.DashStyle));
+            cbMarkerShape.SetList(typeof(DravoTec.WinForms.MarkerShape));
+			cbPattern.SetList(typeof(System.Drawing.Drawing2D.HatchStyle));
+			cbBorderStyle.SetList(typeof(System.Drawing.Drawing2D.DashStyle));
 			// The last DashStyle value, Custom, is removed so that only predefined dash patterns
 			// can be chosen. This keeps each item's index equal to its DashStyle value.
 			cbBorderStyle.Items.RemoveAt(cbBorderStyle.Items.Count - 1);
-			ChartUtil.a(cbBorderWeight, 1, 5);
-			ChartUtil.a(cbBorderEffect, typeof(DravoTec.WinForms.BorderEffect));
+			cbBorderWeight.SetList(1, 5);
+			cbBorderEffect.SetList(typeof(DravoTec.WinForms.BorderEffect));
 
 			cbMarkerShape.DrawMode		= DrawMode.OwnerDrawFixed;
 			cbPattern.DrawMode			= DrawMode.OwnerDrawFixed;
@@ -260,7 +260,7 @@ namespace DravoTec.WinForms.Internal.UI
 
             // A gallery change goes through the chart, with -1 applying it to all series.
             if (self.Gallery != enPoint)
-                m_ch.a(m_idx, (int) enPoint);
+                m_ch.SetSeriesGallery(m_idx, (int) enPoint);
 
             // Fill colors are written only for a single series. RefreshFillControls keeps those
             // pickers disabled when all series are edited.
@@ -462,7 +462,7 @@ namespace DravoTec.WinForms.Internal.UI
                 _wnp = (int) enPoint;
             }
             else
-                _igt = m_ch.Extensions.a((int) enPoint, out _wnp);
+                _igt = m_ch.Extensions.GetGalleryType((int) enPoint, out _wnp);
 
             m_gp = _igt.GetProperties(_wnp);
 		}
@@ -538,7 +538,7 @@ namespace DravoTec.WinForms.Internal.UI
             if (m_borderEffect == BorderEffect.None)
                 _col = m_colBorder;
             else
-                _col = ChartUtil.a(m_borderEffect, _col);
+                _col = ChartUtil.GetBorderEffectColor(m_borderEffect, _col);
 
             Pen pen = new Pen(_col, width)
             {

@@ -216,7 +216,7 @@ namespace DravoTec.WinForms {
 
             // On a horizontal chart the pixel axes swap roles, so x and y are exchanged for both
             // corners before they are ordered.
-            if (sn.m_bHorizontal) {
+            if (scaleInfo.m_bHorizontal) {
                 ChartUtil.Swap(ref x, ref y);
                 ChartUtil.Swap(ref x1, ref y1);
             }
@@ -224,9 +224,9 @@ namespace DravoTec.WinForms {
             // The corners are put in order so each axis gets min below max. A vertical chart wants
             // x ascending, and a horizontal one reverses the comparison. For example, vertical
             // x=300 and x1=100 become x=100 and x1=300.
-            if (sn.m_bHorizontal ? x < x1 : x > x1)
+            if (scaleInfo.m_bHorizontal ? x < x1 : x > x1)
                 ChartUtil.Swap(ref x, ref x1);
-            if (sn.m_bHorizontal ? y < y1 : y > y1)
+            if (scaleInfo.m_bHorizontal ? y < y1 : y > y1)
                 ChartUtil.Swap(ref y, ref y1);
 
             // The zoom of every axis happens inside a single BeginUpdate/EndUpdate pair.
@@ -251,7 +251,7 @@ namespace DravoTec.WinForms {
                     // When the x axis shows point indexes rather than x data or dates, the range
                     // is narrowed to the whole indexes it covers. For example, 2.3 to 7.8 becomes
                     // 3 to 7.
-                    if (!sn.m_bUseXData && !axis.LabelsFormat.IsDateTime) {
+                    if (!scaleInfo.m_bUseXData && !axis.LabelsFormat.IsDateTime) {
                         min = GeometryMath.CeilingTolerant(min);
                         max = GeometryMath.FloorTolerant(max);
                     }
@@ -329,7 +329,7 @@ namespace DravoTec.WinForms {
 
             // The flags are merged into the pending set. Nothing already pending is ever cleared
             // here.
-            sn.m_pendingUpdates |= flags;
+            scaleInfo.m_pendingUpdates |= flags;
         }
 
         /// <summary>Fills the shared list of sub-palette names once.</summary>

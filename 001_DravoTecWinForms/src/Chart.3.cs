@@ -277,7 +277,7 @@ namespace DravoTec.WinForms
             {
                 chartHost.Invalidate(rect);
             }
-            sn.m_pendingUpdates |= RepaintFlags.ContainerHook;
+            scaleInfo.m_pendingUpdates |= RepaintFlags.ContainerHook;
         }
 
         object IContainerX.Window
@@ -387,7 +387,7 @@ namespace DravoTec.WinForms
             base.OnMouseWheel(e);
             // In a vertical chart, wheeling up (positive delta) lowers the X scroll position. In a
             // horizontal chart, where the axes are swapped, it raises it.
-            if (!this.sn.m_bHorizontal)
+            if (!this.scaleInfo.m_bHorizontal)
             {
                 this.AxisX.ScrollPosition -= e.Delta / wheelDelta;
             }
@@ -433,10 +433,10 @@ namespace DravoTec.WinForms
                 case Keys.PageDown:
                     // A page is the number of marks shown divided by the axis step. For example,
                     // 20 marks at step 2 gives 10 positions. The cast truncates toward zero.
-                    scrollStep = (int)(this.sn.m_nNumMark / this.AxisX.CurrentStep);
+                    scrollStep = (int)(this.scaleInfo.m_nNumMark / this.AxisX.CurrentStep);
                     break;
                 case Keys.PageUp:
-                    scrollStep = -(int)(this.sn.m_nNumMark / this.AxisX.CurrentStep);
+                    scrollStep = -(int)(this.scaleInfo.m_nNumMark / this.AxisX.CurrentStep);
                     break;
                 case Keys.Home:
                     scrollStep = -this.AxisX.ScrollPosition;
@@ -456,7 +456,7 @@ namespace DravoTec.WinForms
             }
             // In a horizontal chart the steps are exchanged, so that arrow keys follow the
             // on-screen direction of each axis.
-            if (this.sn.m_bHorizontal)
+            if (this.scaleInfo.m_bHorizontal)
             {
                 DravoTec.WinForms.ChartUtil.Swap(ref scrollStep, ref lScroll);
             }
@@ -521,9 +521,9 @@ namespace DravoTec.WinForms
 
             // Pending bubble updates are applied before the frame paints. Recalculation happens
             // only when Recalc and Bubble are both pending.
-            if ((this.sn.m_pendingUpdates & RepaintFlags.Bubble) != 0)
+            if ((this.scaleInfo.m_pendingUpdates & RepaintFlags.Bubble) != 0)
             {
-                this.ApplyPendingUpdates(gx, (this.sn.m_pendingUpdates & (RepaintFlags.Recalc | RepaintFlags.Bubble)) == (RepaintFlags.Recalc | RepaintFlags.Bubble));
+                this.ApplyPendingUpdates(gx, (this.scaleInfo.m_pendingUpdates & (RepaintFlags.Recalc | RepaintFlags.Bubble)) == (RepaintFlags.Recalc | RepaintFlags.Bubble));
             }
 
             frame.Paint(gx, ref rect, PaintBar.Frame | PaintBar.Client);

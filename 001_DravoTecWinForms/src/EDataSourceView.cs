@@ -149,7 +149,7 @@ namespace DravoTec.WinForms {
 
         private int _fileVersion;
         
-        private System.Globalization.CultureInfo _c;
+        private System.Globalization.CultureInfo _culture;
         
         private string _name;
         
@@ -163,7 +163,7 @@ namespace DravoTec.WinForms {
             _writer = new StreamWriter(textWriter, System.Text.Encoding.UTF8);
             this._flags = PersFlags.Serialize | flags;
             _content = new System.Text.StringBuilder(256);
-            _c = ((c == null) ? System.Globalization.CultureInfo.CurrentCulture : c);
+            _culture = ((c == null) ? System.Globalization.CultureInfo.CurrentCulture : c);
             
             #region "S.CS _stack"
             _stack = new ElementStack();
@@ -205,12 +205,12 @@ namespace DravoTec.WinForms {
             if ((name == null)) {
                 // A null name writes bare escaped text, used for the body of a simple-typed
                 // collection item.
-                WriteLine(String.Format(_c, "{0}", System.Security.SecurityElement.Escape(val.ToString())));
+                WriteLine(String.Format(_culture, "{0}", System.Security.SecurityElement.Escape(val.ToString())));
             }
             else {
                 // Element names are upper-cased in the writer's culture. Inside a flattened object
                 // the prefix is prepended, giving names like "AXISMIN".
-                WriteLine(String.Format(_c, "<{2}{0}>{1}</{2}{0}>", name.ToUpper(_c), System.Security.SecurityElement.Escape(val.ToString()), _prefix));
+                WriteLine(String.Format(_culture, "<{2}{0}>{1}</{2}{0}>", name.ToUpper(_culture), System.Security.SecurityElement.Escape(val.ToString()), _prefix));
             }
             return true;
         }
@@ -278,8 +278,8 @@ namespace DravoTec.WinForms {
             int start = _content.Length;
             string fontName = String.Empty;
             this._content.Append('\t', _indent++);
-            fontName = name.ToUpper(this._c);
-            _content.Append(string.Format(this._c, "<{0}>\r\n", fontName));
+            fontName = name.ToUpper(this._culture);
+            _content.Append(string.Format(this._culture, "<{0}>\r\n", fontName));
             string Name = font.Name;
             float Size = font.Size;
             bool Bold = font.Bold;
@@ -350,10 +350,10 @@ namespace DravoTec.WinForms {
 
         System.Globalization.CultureInfo IPersistBase.Culture{
             get {
-                return this._c;
+                return this._culture;
             }
             set {
-                this._c = value;
+                this._culture = value;
             }
         }
         
@@ -389,7 +389,7 @@ namespace DravoTec.WinForms {
             }
             elmName = elmName.ToUpper();
             this._content.Append('\t', this._indent++);
-            string strBuf = string.Format(_c, "<{0}{1}>\r\n", elmName, elmContent);
+            string strBuf = string.Format(_culture, "<{0}{1}>\r\n", elmName, elmContent);
             _content.Append(strBuf);
             _stack.Push(new ElementRecord(elmName, strBuf));
             
@@ -433,7 +433,7 @@ namespace DravoTec.WinForms {
             }
             bool opened = false;
             if (elmName != null) {
-                elmName = elmName.ToUpper(_c);
+                elmName = elmName.ToUpper(_culture);
             }
             // Flatten and NoTag write the object's members straight into the enclosing element
             // with no wrapper element of their own.
@@ -446,10 +446,10 @@ namespace DravoTec.WinForms {
                     // The assembly is only written for types outside this writer's assembly, so
                     // the reader can resolve foreign types.
                     if (((objFlags & DravoTec.WinForms.Internal.ObjFlags.WithAssembly) != 0) && ((object)assemb != (object)GetType().Assembly)) {
-                        strBuf += string.Format(_c, " type=\"{0}\" assembly=\"{1}\"", objType, GetAssemblyName(assemb));
+                        strBuf += string.Format(_culture, " type=\"{0}\" assembly=\"{1}\"", objType, GetAssemblyName(assemb));
                     }
                     else {
-                        strBuf += string.Format(_c, " type=\"{0}\"", (objType));
+                        strBuf += string.Format(_culture, " type=\"{0}\"", (objType));
                     }
                 }
                 DoOpenElement(elmName, strBuf);
@@ -525,18 +525,18 @@ namespace DravoTec.WinForms {
                             // If the list gives no indexes for an item, the running position is
                             // used for every index attribute.
                             int value = (indexes != null) ? indexes[n] : i;
-                            attrs.Append(string.Format(this._c, " {0}=\"{1}\"", attrName[n], value));
+                            attrs.Append(string.Format(this._culture, " {0}=\"{1}\"", attrName[n], value));
                         }
                         this.Serialize("ITEM", name, (string)null, attrs.ToString(), flags);
                     }
                     else {
                         if ((objFlags & DravoTec.WinForms.Internal.ObjFlags.Indexed) != 0) {
-                            attrs.Append(string.Format(this._c, " index=\"{0}\"", i));
+                            attrs.Append(string.Format(this._culture, " index=\"{0}\"", i));
                         }
                         if (AssemblyNameFormatter.IsSimpleType(type)) {
                             System.ComponentModel.TypeConverter tc = System.ComponentModel.TypeDescriptor.GetConverter(type);
                             this.DoOpenElement("ITEM", attrs.ToString());
-                            this.SaveAttribute(null, tc.ConvertTo(null, this._c, name, typeof(string)), null);
+                            this.SaveAttribute(null, tc.ConvertTo(null, this._culture, name, typeof(string)), null);
                             // A simple item is passed false, so it is never removed; an empty
                             // value still leaves a self-closing ITEM.
                             DoCloseElement(false);

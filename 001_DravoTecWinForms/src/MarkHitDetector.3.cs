@@ -10,9 +10,9 @@ namespace DravoTec.WinForms {
         public bool DetectMarkBounds(Point point, bool locateMarker, out Rectangle bounds, bool useControlRect) {
             ScaleInfoBase base2 = this.m_scaleInfo;
             int num3 = base2.m_xyDist;
-            // Unless yz is set, the per-point distance from the X axis replaces the uniform
+            // Unless m_uniformSpacing is set, the per-point distance from the X axis replaces the uniform
             // spacing.
-            if (!this.yz) {
+            if (!this.m_uniformSpacing) {
                 num3 = this.m_axisX.GetDistance(num3, this.m_currentPoint);
             }
             int cx;

@@ -50,7 +50,7 @@ namespace DravoTec.WinForms
 		internal LicenseChecker licenseChecker;
 		internal Hashtable localizedStrings;
 		internal ResourceSet resourceSet;
-		internal ScaleInfoBase sn;
+		internal ScaleInfoBase scaleInfo;
 		internal DockableFrame frame;
 		internal ChartHost chartHost;
 		internal HighlightAttributes highlightAttributes;
@@ -84,7 +84,7 @@ namespace DravoTec.WinForms
 		public Chart()
 		{
 			SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.UserPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.ResizeRedraw, true);
-			sn = new ChartScaleInfo(this);
+			scaleInfo = new ChartScaleInfo(this);
 			frame = new DockableFrame(this);
 			dataValues = chartData = new DataValues(this);
 			axisX = new AxisX();
@@ -238,7 +238,7 @@ namespace DravoTec.WinForms
 		}
 
 		internal DockableFrame Frame { get { return frame; } }
-		internal ScaleInfoBase ScaleInfo { get { return sn; } }
+		internal ScaleInfoBase ScaleInfo { get { return scaleInfo; } }
 		internal LicenseChecker License { get { return licenseChecker; } }
 		internal ToolTipWindow DrawWindow { get; } = new ToolTipWindow();
 		internal bool IsInitializingFromDesignerOutput { get; set; }
@@ -261,12 +261,12 @@ namespace DravoTec.WinForms
 		#region Repaint and layout
 
 		void IAmbient.Repaint(RepaintFlags flags) { Repaint(flags); }
-		ScaleInfoBase IAmbientDisplay.ScaleInfo { get { return sn; } }
+		ScaleInfoBase IAmbientDisplay.ScaleInfo { get { return scaleInfo; } }
 
 		/// <summary>Queues the updates asked for and repaints the chart when not in an update.</summary>
 		internal void Repaint(RepaintFlags flags)
 		{
-			sn.m_pendingUpdates |= flags;
+			scaleInfo.m_pendingUpdates |= flags;
 			if (updateLock == 0) {
 				Invalidate(true);
 			}
@@ -274,20 +274,20 @@ namespace DravoTec.WinForms
 
 		void IFrameAmbient.UpdateMargin(RepaintFlags flags) { Repaint(flags | RepaintFlags.Layout); }
 
-		internal void SetRepaintFlags(RepaintFlags flags) { sn.m_pendingUpdates |= flags; }
+		internal void SetRepaintFlags(RepaintFlags flags) { scaleInfo.m_pendingUpdates |= flags; }
 		internal void UpdateLayout(RepaintFlags flags) { Repaint(flags); }
 
 		/// <summary>Applies the pending updates before a paint.</summary>
 		internal void ApplyPendingUpdates(IGraphicsEx gx, bool recalc)
 		{
-			sn.m_pendingUpdates = RepaintFlags.None;
+			scaleInfo.m_pendingUpdates = RepaintFlags.None;
 		}
 
 		/// <summary>Lays out the chart in a rectangle (printing when print is set).</summary>
 		internal void UpdateScaleInfo(IGraphicsEx gx, bool print, ref Rectangle rect)
 		{
-			sn.m_rcControl = new RECT(rect.Left, rect.Top, rect.Right, rect.Bottom);
-			sn.m_rcChart = sn.m_rcControl;
+			scaleInfo.m_rcControl = new RECT(rect.Left, rect.Top, rect.Right, rect.Bottom);
+			scaleInfo.m_rcChart = scaleInfo.m_rcControl;
 		}
 
 		/// <summary>Releases the chart's tools (legend, bars, highlight) on reset or dispose.</summary>
@@ -305,7 +305,7 @@ namespace DravoTec.WinForms
 		public void Refresh(RepaintFlags flags) { Repaint(flags); Refresh(); }
 
 		/// <summary>Sets the chart styles that the extra style flags carry.</summary>
-		internal void SetExtraStyles(ChartStyles styles) { extraStyles = styles; sn.m_chartStyleMask = styles; }
+		internal void SetExtraStyles(ChartStyles styles) { extraStyles = styles; scaleInfo.m_chartStyleMask = styles; }
 
 		internal bool HasExtraStyle(ChartStyles style) { return (extraStyles & style) != 0; }
 
@@ -365,8 +365,8 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Whether the user may make a change.</summary>
-		internal bool IsChangeAllowed(AllowChanges change) { return sn.IsChangeAllowed(change); }
-		internal bool AllowAny(AllowChanges change) { return sn.IsChangeAllowed(change); }
+		internal bool IsChangeAllowed(AllowChanges change) { return scaleInfo.IsChangeAllowed(change); }
+		internal bool AllowAny(AllowChanges change) { return scaleInfo.IsChangeAllowed(change); }
 
 		#endregion
 

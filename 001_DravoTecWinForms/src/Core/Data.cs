@@ -315,11 +315,11 @@ namespace DravoTec.WinForms.Internal
 	/// <summary>A read-only column of a data provider, with the type the provider found for it.</summary>
 	public class TypedDescriptor : PropertyDescriptor
 	{
-		internal readonly Type ed;
+		internal readonly Type propertyType;
 
-		public TypedDescriptor(string name, Type type) : base(name, null) { ed = type; }
+		public TypedDescriptor(string name, Type type) : base(name, null) { propertyType = type; }
 
-		public override Type PropertyType { get { return ed; } }
+		public override Type PropertyType { get { return propertyType; } }
 		public override Type ComponentType { get { return typeof(object); } }
 		public override bool IsReadOnly { get { return true; } }
 		public override bool CanResetValue(object component) { return false; }

@@ -1400,7 +1400,7 @@ namespace DravoTec.WinForms.Internal
 		public int m_maxXPix;
 		public int m_nThisCluster;
 		public int GetReqSeries(int iSeries) { return default(int); }
-		public bool yz;
+		public bool m_uniformSpacing;
 		public double m_dXValue;
 		public Bitmap m_bitmapDetect;
 		public GraphicsEx m_gxUtil;

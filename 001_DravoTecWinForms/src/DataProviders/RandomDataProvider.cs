@@ -147,7 +147,7 @@ namespace DravoTec.WinForms.DataProviders
                 this.index = index;
                 this.lastValue = double.NaN;
                 this.random = new Random(index);
-                this.typeCode = Type.GetTypeCode(this.ed);
+                this.typeCode = Type.GetTypeCode(this.propertyType);
             }
             public override object GetValue(object component)
             {

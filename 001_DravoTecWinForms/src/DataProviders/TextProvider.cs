@@ -368,7 +368,7 @@ namespace DravoTec.WinForms.DataProviders {
                 if (p.Length == 0)
                     return null;
                 try {
-                    TypeCode r = System.Type.GetTypeCode(this.ed);
+                    TypeCode r = System.Type.GetTypeCode(this.propertyType);
                     switch (r) {
                         case TypeCode.Double:
                             q = double.Parse(p, textProvider.culture);

@@ -10,7 +10,7 @@ namespace DravoTec.WinForms.Internal
 	/// </summary>
 	public class DrawItemCmdEventArgs : EventArgs
 	{
-		private Graphics g;
+		private Graphics graphics;
 		private int index;
 		private Rectangle bounds;
 		private DrawItemCmdState state;
@@ -20,7 +20,7 @@ namespace DravoTec.WinForms.Internal
 		public DrawItemCmdEventArgs(Graphics g, Font font, Rectangle r, int nIndex, DrawItemCmdState nState,
 			int nSubIndex, int nParam)
 		{
-			this.g = g;
+			this.graphics = g;
 			this.index = nIndex;
 			this.bounds = r;
 			this.state = nState;
@@ -32,7 +32,7 @@ namespace DravoTec.WinForms.Internal
 		{
 			get
 			{
-				return g;
+				return graphics;
 			}
 		}
 		public int Index

@@ -9,7 +9,7 @@ namespace DravoTec.WinForms.Internal
 	/// </summary>
 	public sealed class MeasureItemCmdEventArgs : EventArgs
 	{
-		private Graphics g;
+		private Graphics graphics;
 		private int			index;
 		private int			itemWidth;
 		private int			itemHeight;
@@ -18,7 +18,7 @@ namespace DravoTec.WinForms.Internal
 
 		public MeasureItemCmdEventArgs(Graphics g, Font font, int nIndex, int nSubIndex)
 		{
-			this.g = g;
+			this.graphics = g;
 			this.index = nIndex;
 			this.fontValue = font;
 			this.subIndex = nSubIndex;
@@ -27,7 +27,7 @@ namespace DravoTec.WinForms.Internal
 		{
 			get
 			{
-				return g;
+				return graphics;
 			}
 		}
 		public int Index

@@ -1419,7 +1419,7 @@ namespace DravoTec.WinForms.Internal
 		public Rectangle m_rcChart;
 		public bool IsHighlightEnabled() { return default(bool); }
 		public Color MonochromeColor(Color colorText, HighlightState hls) { return default(Color); }
-		public static void a(GraphicsEx gx, int p1, int p2, int p3, MarkerShape p4, SolidBrush brush, Pen pen, Pen pen2, bool p8, object p9, object p10, Color colPoint) { }
+		public static void DrawMarker(GraphicsEx gx, int p1, int p2, int p3, MarkerShape p4, SolidBrush brush, Pen pen, Pen pen2, bool p8, object p9, object p10, Color colPoint) { }
 	}
 
 	[Flags]

@@ -587,7 +587,7 @@ namespace DravoTec.WinForms.Internal.UI
             Pen _pen = GetLinePen(1, DashStyle.Solid);
 			e.Graphics.SmoothingMode = SmoothingMode.AntiAlias;
             var _gx = new GraphicsEx(e.Graphics);
-            MarkHitDetector.a(_gx, e.Bounds.X + e.Bounds.Width / 2, e.Bounds.Y + e.Bounds.Height / 2,
+            MarkHitDetector.DrawMarker(_gx, e.Bounds.X + e.Bounds.Width / 2, e.Bounds.Y + e.Bounds.Height / 2,
                 e.Bounds.Height / 2 - 2, (MarkerShape)e.Index, _brush, _pen, _pen, false, null, null, m_colPoint);
 			_pen.Dispose();
 			_brush.Dispose();

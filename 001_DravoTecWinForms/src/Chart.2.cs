@@ -82,9 +82,9 @@ namespace DravoTec.WinForms {
 
             // axes
             if ((changes & (AttributeChanges.b | AttributeChanges.c)) != 0) {
-                // Titles, texts and axes all go through this.e(true) and skip nothing, so every
+                // Titles, texts and axes all go through this.GetAxes(true) and skip nothing, so every
                 // axis it returns is reset, including those not yet laid out.
-                Axis[] axes = this.e(true);
+                Axis[] axes = this.GetAxes(true);
                 for (int i = 0; i < axes.Length; ++i) {
                     Axis axis = axes[i];
                     if ((changes & AttributeChanges.b) != 0)
@@ -108,7 +108,7 @@ namespace DravoTec.WinForms {
                 if (seriesAttributes != null)
                     seriesAttributes.ClearText();
 
-                Axis[] axes = this.e(true);
+                Axis[] axes = this.GetAxes(true);
                 for (int i = 0; i < axes.Length; ++i) {
                     axes[i].t();
                 }
@@ -125,7 +125,7 @@ namespace DravoTec.WinForms {
                 if (personalizeAttributes != null && disposing)
                     personalizeAttributes.Dispose();
                 highlightState = null;
-                this.a(disposing);
+                this.ReleaseTools(disposing);
             }
 
             // background and border
@@ -133,11 +133,11 @@ namespace DravoTec.WinForms {
                 // When disposing, the adornments are released and set to null. Otherwise the
                 // defaults are put back, border first and then background.
                 if (disposing) {
-                    ChartUtil.a((object)Background);
+                    ChartUtil.SafeDispose((object)Background);
                     Background = null;
-                    ChartUtil.a((object)Border);
+                    ChartUtil.SafeDispose((object)Border);
                     Border = null;
-                    ChartUtil.a((object)adornment);
+                    ChartUtil.SafeDispose((object)adornment);
                     adornment = null;
                 } else {
                     SetDefaultBorder();
@@ -154,7 +154,7 @@ namespace DravoTec.WinForms {
                 // The commands are recreated only when the chart is not disposing. The toolbars
                 // are then handed the new commands so they do not keep the disposed ones.
                 if (!disposing) {
-                    this.b(false, false, false);
+                    this.CreateCommands(false, false, false);
                     if (mainToolBar != null)
                         ((DravoTec.WinForms.Internal.IToolBar)mainToolBar).Commands = commands;
                     if (altToolBar != null)
@@ -172,7 +172,7 @@ namespace DravoTec.WinForms {
                     extensions.CopyTo(list, 0);
 
                     // remove all extensions without calling the Dispose method
-                    extensions.a(false);
+                    extensions.RemoveAll(false);
 
                     for (int i = 0; i < list.Length; ++i) {
                         IDisposable disposable = list[i] as IDisposable;
@@ -182,7 +182,7 @@ namespace DravoTec.WinForms {
                 } else {
                     // When the chart is not disposing, the collection handles removal itself, with
                     // true passed instead of false.
-                    extensions.a(true);
+                    extensions.RemoveAll(true);
                 }
                 extensions = null;
             }
@@ -190,7 +190,7 @@ namespace DravoTec.WinForms {
             // data source settings
             if ((changes & AttributeChanges.q) != 0) {
                 if (disposing)
-                    ChartUtil.a((object)dataSourceSettings);
+                    ChartUtil.SafeDispose((object)dataSourceSettings);
                 dataSourceSettings = null;
             }
 
@@ -216,24 +216,24 @@ namespace DravoTec.WinForms {
 
             // On a horizontal chart the pixel axes swap roles, so x and y are exchanged for both
             // corners before they are ordered.
-            if (sn.m_bHorizontal) {
-                ChartUtil.a(ref x, ref y);
-                ChartUtil.a(ref x1, ref y1);
+            if (scaleInfo.m_bHorizontal) {
+                ChartUtil.Swap(ref x, ref y);
+                ChartUtil.Swap(ref x1, ref y1);
             }
 
             // The corners are put in order so each axis gets min below max. A vertical chart wants
             // x ascending, and a horizontal one reverses the comparison. For example, vertical
             // x=300 and x1=100 become x=100 and x1=300.
-            if (sn.m_bHorizontal ? x < x1 : x > x1)
-                ChartUtil.a(ref x, ref x1);
-            if (sn.m_bHorizontal ? y < y1 : y > y1)
-                ChartUtil.a(ref y, ref y1);
+            if (scaleInfo.m_bHorizontal ? x < x1 : x > x1)
+                ChartUtil.Swap(ref x, ref x1);
+            if (scaleInfo.m_bHorizontal ? y < y1 : y > y1)
+                ChartUtil.Swap(ref y, ref y1);
 
             // The zoom of every axis happens inside a single BeginUpdate/EndUpdate pair.
             // OnUserZoom is raised only after the update has ended.
             BeginUpdate();
 
-            Axis[] axes = this.e(true);
+            Axis[] axes = this.GetAxes(true);
             for (int i = 0; i < axes.Length; ++i) {
                 Axis axis = axes[i];
                 if (axis == null)
@@ -251,7 +251,7 @@ namespace DravoTec.WinForms {
                     // When the x axis shows point indexes rather than x data or dates, the range
                     // is narrowed to the whole indexes it covers. For example, 2.3 to 7.8 becomes
                     // 3 to 7.
-                    if (!sn.m_bUseXData && !axis.LabelsFormat.IsDateTime) {
+                    if (!scaleInfo.m_bUseXData && !axis.LabelsFormat.IsDateTime) {
                         min = GeometryMath.CeilingTolerant(min);
                         max = GeometryMath.FloorTolerant(max);
                     }
@@ -292,7 +292,7 @@ namespace DravoTec.WinForms {
             if (adornment != null) {
                 adornment.Host = this;
             }
-            this.d(BackgroundRepaintFlags);
+            this.Repaint(BackgroundRepaintFlags);
         }
 
         internal void SetBorderAdornment(DravoTec.WinForms.Internal.IAdornment adornment) {
@@ -300,7 +300,7 @@ namespace DravoTec.WinForms {
             if (adornment != null) {
                 adornment.Host = this;
             }
-            this.f();
+            this.Repaint(DravoTec.WinForms.Internal.RepaintFlags.Layout);
         }
 
         void SetDefaultBackground() {
@@ -329,7 +329,7 @@ namespace DravoTec.WinForms {
 
             // The flags are merged into the pending set. Nothing already pending is ever cleared
             // here.
-            sn.m_pendingUpdates |= flags;
+            scaleInfo.m_pendingUpdates |= flags;
         }
 
         /// <summary>Fills the shared list of sub-palette names once.</summary>
@@ -382,8 +382,8 @@ namespace DravoTec.WinForms {
             set {
                 // Turning antialiasing off keeps text smoothing unless the NoTextSmoothing style
                 // is set.
-                smoothFlags = value ? FullSmoothing : (this.b(ChartStyles.NoTextSmoothing) ? NoSmoothing : TextSmoothing);
-                this.d(AntialiasingRepaintFlags);
+                smoothFlags = value ? FullSmoothing : (this.HasExtraStyle(ChartStyles.NoTextSmoothing) ? NoSmoothing : TextSmoothing);
+                this.Repaint(AntialiasingRepaintFlags);
             }
         }
 
@@ -418,17 +418,17 @@ namespace DravoTec.WinForms {
                     var galleryType = value as DravoTec.WinForms.Internal.IGalleryType;
                     if (galleryType != null) {
                         int index = 0;
-                        int gallery = Extensions.d(galleryType);
+                        int gallery = Extensions.GetBuiltInGallery(galleryType);
                         // A value of 0 means the gallery type is not a built-in one, so it is
                         // registered through the extensions and its index is recorded.
                         if (gallery == 0)
-                            gallery = extensions.a(galleryType, out index);
+                            gallery = extensions.AddGalleryType(galleryType, out index);
                         // warn of the change
                         globalAttributes.WarnOfGalleryChange = false;
                         globalAttributes.ActivateGallery((Gallery)gallery, index, galleryType, value as DravoTec.WinForms.Internal.IGalleryTypeEx, false);
                         globalAttributes.WarnOfGalleryChange = true;
-                        this.a(GalleryPendingFlags);
-                        this.d(GalleryRepaintFlags);
+                        this.SetRepaintFlags(GalleryPendingFlags);
+                        this.Repaint(GalleryRepaintFlags);
                         if (IsDesignMode) {
                             RandomData.Update();
                         }
@@ -448,14 +448,14 @@ namespace DravoTec.WinForms {
             set {
                 DravoTec.WinForms.Internal.RepaintFlags er = ExtraStyleRepaintFlags;
                 ChartStyles mq = extraStyles;
-                this.a(value);
-                // Only a change in the structure or scaling style bits triggers this.e(). Any
+                this.SetExtraStyles(value);
+                // Only a change in the structure or scaling style bits triggers a full repaint. Any
                 // other style bit just repaints.
                 if ((extraStyles & StructureStyle) != (mq & StructureStyle) || (extraStyles & ScalingStyle) != (mq & ScalingStyle)) {
-                    this.e();
+                    this.Repaint(DravoTec.WinForms.Internal.RepaintFlags.Everything);
                 }
                 if (er != 0) {
-                    this.d(er);
+                    this.Repaint(er);
                 }
             }
         }

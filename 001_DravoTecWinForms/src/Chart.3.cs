@@ -172,7 +172,7 @@ namespace DravoTec.WinForms
         #region IAmbientDisplay interface implementation
         void IAmbientDisplay.ShowContextMenu(Point location, IUIObject uiObject, bool flag)
         {
-            this.chartHost.a(location, uiObject, flag);
+            this.chartHost.ShowContextMenu(location, uiObject, flag);
         }
         #endregion
 
@@ -186,7 +186,7 @@ namespace DravoTec.WinForms
         #region IDataAmbient interface implementation
         void IDataAmbient.InvalidatePoint(int point, GalleryProp galleryProp, bool layout, bool repaint, int series)
         {
-            this.chartHost.a(point, galleryProp, layout, repaint, series);
+            this.chartHost.InvalidatePoint(point, galleryProp, layout, repaint, series);
             if (ChartCommands.IsBarVisible(this.dataGrid))
             {
                 this.dataGrid.Repaint();
@@ -195,7 +195,7 @@ namespace DravoTec.WinForms
 
         void IDataAmbient.ScrollPlotArea(int amount, bool horizontal, bool relative)
         {
-            this.chartHost.a(amount, horizontal, relative);
+            this.chartHost.ScrollPlotArea(amount, horizontal, relative);
         }
 
         PropertyDescriptorCollection IDataAmbient.CurrentDataSourceColumns
@@ -211,7 +211,7 @@ namespace DravoTec.WinForms
                     return null;
                 }
 
-                dataprovider = this.DataSourceSettings.b();
+                dataprovider = this.DataSourceSettings.GetDataProvider();
 
                 if (dataprovider == null)
                 {
@@ -240,15 +240,15 @@ namespace DravoTec.WinForms
             // recalculates as well when asked to.
             if (!layout)
             {
-                this.d(RepaintFlags.LocationX | RepaintFlags.Repaint | RepaintFlags.ContainerHook);
+                this.Repaint(RepaintFlags.LocationX | RepaintFlags.Repaint | RepaintFlags.ContainerHook);
                 return;
             }
-            this.d(recalc ? (RepaintFlags.Recalc | RepaintFlags.Bubble) : RepaintFlags.Bubble);
+            this.Repaint(recalc ? (RepaintFlags.Recalc | RepaintFlags.Bubble) : RepaintFlags.Bubble);
         }
 
         void IAdornmentHost.RecalcLayout(bool recalc)
         {
-            this.d(recalc ? (RepaintFlags.Recalc | RepaintFlags.Bubble) : RepaintFlags.Bubble);
+            this.Repaint(recalc ? (RepaintFlags.Recalc | RepaintFlags.Bubble) : RepaintFlags.Bubble);
         }        
         #endregion
 
@@ -277,7 +277,7 @@ namespace DravoTec.WinForms
             {
                 chartHost.Invalidate(rect);
             }
-            sn.m_pendingUpdates |= RepaintFlags.ContainerHook;
+            scaleInfo.m_pendingUpdates |= RepaintFlags.ContainerHook;
         }
 
         object IContainerX.Window
@@ -297,18 +297,18 @@ namespace DravoTec.WinForms
             {
                 case LayoutClientState.Layout:
                     this.chartHost.SetBounds(args.m_rect.X, args.m_rect.Y, args.m_rect.Width, args.m_rect.Height);
-                    this.d(RepaintFlags.Repaint | RepaintFlags.Layout);
+                    this.Repaint(RepaintFlags.Repaint | RepaintFlags.Layout);
                     return;
                 case LayoutClientState.PreLayout:
-                    this.d(RepaintFlags.Everything);
+                    this.Repaint(RepaintFlags.Everything);
                     return;
                 case LayoutClientState.PreLayoutPaint:
-                    this.d(RepaintFlags.Layout);
+                    this.Repaint(RepaintFlags.Layout);
                     // The print flag tells the layout pass that the target is a printer.
-                    this.a(args.m_gx, ((args.m_flags & LayoutFlag.Print) != 0), ref args.m_rect);
+                    this.UpdateScaleInfo(args.m_gx, ((args.m_flags & LayoutFlag.Print) != 0), ref args.m_rect);
                     return;
                 case LayoutClientState.LayoutPaint:
-                    this.d(RepaintFlags.Layout);
+                    this.Repaint(RepaintFlags.Layout);
                     return;
             }
         }
@@ -316,27 +316,27 @@ namespace DravoTec.WinForms
 
         #region IMouseEventSink Members
 
-        void IMouseEventSink.a(HitTestEventArgs e)
+        void IMouseEventSink.MouseDown(HitTestEventArgs e)
         {
             OnMouseDown(e);
         }
 
-        void IMouseEventSink.b(HitTestEventArgs e)
+        void IMouseEventSink.MouseUp(HitTestEventArgs e)
         {
             OnMouseUp(e);
         }
 
-        void IMouseEventSink.c(HitTestEventArgs e)
+        void IMouseEventSink.MouseMove(HitTestEventArgs e)
         {
             OnMouseMove(e);
         }
 
-        void IMouseEventSink.d(HitTestEventArgs e)
+        void IMouseEventSink.MouseClick(HitTestEventArgs e)
         {
             OnMouseClick(e);
         }
 
-        void IMouseEventSink.e(HitTestEventArgs e)
+        void IMouseEventSink.MouseDoubleClick(HitTestEventArgs e)
         {
             OnMouseDoubleClick(e);
         }
@@ -365,14 +365,14 @@ namespace DravoTec.WinForms
         {
             // A keyboard extension that reports handling of the focus change stops the base event
             // from being raised.
-            if (extensions != null && extensions.a(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.SetFocus, new object[] { true }))
+            if (extensions != null && extensions.InvokeMethod(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.SetFocus, new object[] { true }))
                 return;
             base.OnGotFocus(e);
         }
 
         protected override void OnLostFocus(System.EventArgs e)
         {
-            if (extensions != null && extensions.a(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.SetFocus, new object[] { false }))
+            if (extensions != null && extensions.InvokeMethod(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.SetFocus, new object[] { false }))
                 return;
             base.OnLostFocus(e);
         }
@@ -387,7 +387,7 @@ namespace DravoTec.WinForms
             base.OnMouseWheel(e);
             // In a vertical chart, wheeling up (positive delta) lowers the X scroll position. In a
             // horizontal chart, where the axes are swapped, it raises it.
-            if (!this.sn.m_bHorizontal)
+            if (!this.scaleInfo.m_bHorizontal)
             {
                 this.AxisX.ScrollPosition -= e.Delta / wheelDelta;
             }
@@ -405,7 +405,7 @@ namespace DravoTec.WinForms
 
             // An extension that consumes the key blocks the base KeyDown event, the highlight
             // handling and the scrolling.
-            if (extensions != null && extensions.a(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.KeyDown, new object[] { e }))
+            if (extensions != null && extensions.InvokeMethod(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.KeyDown, new object[] { e }))
                 return;
 
             base.OnKeyDown(e);
@@ -433,10 +433,10 @@ namespace DravoTec.WinForms
                 case Keys.PageDown:
                     // A page is the number of marks shown divided by the axis step. For example,
                     // 20 marks at step 2 gives 10 positions. The cast truncates toward zero.
-                    scrollStep = (int)(this.sn.m_nNumMark / this.AxisX.CurrentStep);
+                    scrollStep = (int)(this.scaleInfo.m_nNumMark / this.AxisX.CurrentStep);
                     break;
                 case Keys.PageUp:
-                    scrollStep = -(int)(this.sn.m_nNumMark / this.AxisX.CurrentStep);
+                    scrollStep = -(int)(this.scaleInfo.m_nNumMark / this.AxisX.CurrentStep);
                     break;
                 case Keys.Home:
                     scrollStep = -this.AxisX.ScrollPosition;
@@ -456,9 +456,9 @@ namespace DravoTec.WinForms
             }
             // In a horizontal chart the steps are exchanged, so that arrow keys follow the
             // on-screen direction of each axis.
-            if (this.sn.m_bHorizontal)
+            if (this.scaleInfo.m_bHorizontal)
             {
-                DravoTec.WinForms.ChartUtil.a(ref scrollStep, ref lScroll);
+                DravoTec.WinForms.ChartUtil.Swap(ref scrollStep, ref lScroll);
             }
             if (scrollStep != 0)
             {
@@ -474,7 +474,7 @@ namespace DravoTec.WinForms
 
         protected override void OnKeyUp(KeyEventArgs e)
         {
-            if (extensions != null && extensions.a(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.KeyUp, new object[] { e }))
+            if (extensions != null && extensions.InvokeMethod(ExtensionTarget.Keyboard, DravoTec.WinForms.Internal.IKeyboardXMethod.KeyUp, new object[] { e }))
                 return;
             base.OnKeyUp(e);
 
@@ -502,7 +502,7 @@ namespace DravoTec.WinForms
             // update is queued after that.
             this.frame.HasSize = true;
             base.OnResize(e);
-            this.d(RepaintFlags.Bubble);
+            this.Repaint(RepaintFlags.Bubble);
         }
 
         protected override void OnPaint(PaintEventArgs e)
@@ -521,9 +521,9 @@ namespace DravoTec.WinForms
 
             // Pending bubble updates are applied before the frame paints. Recalculation happens
             // only when Recalc and Bubble are both pending.
-            if ((this.sn.m_pendingUpdates & RepaintFlags.Bubble) != 0)
+            if ((this.scaleInfo.m_pendingUpdates & RepaintFlags.Bubble) != 0)
             {
-                this.a(gx, (this.sn.m_pendingUpdates & (RepaintFlags.Recalc | RepaintFlags.Bubble)) == (RepaintFlags.Recalc | RepaintFlags.Bubble));
+                this.ApplyPendingUpdates(gx, (this.scaleInfo.m_pendingUpdates & (RepaintFlags.Recalc | RepaintFlags.Bubble)) == (RepaintFlags.Recalc | RepaintFlags.Bubble));
             }
 
             frame.Paint(gx, ref rect, PaintBar.Frame | PaintBar.Client);
@@ -629,7 +629,31 @@ namespace DravoTec.WinForms
         /// <param name="stream"></param>
         public void Export(FileFormat format, Stream stream)
         {
-            this.a(format, stream);
+            switch (format)
+            {
+                case FileFormat.Text:
+                    this.ExportText(stream, new UTF8Encoding(false));
+                    break;
+                case FileFormat.Bitmap:
+                    using (Bitmap bmp = this.RenderBitmap(null))
+                        bmp.Save(stream, ImageFormat.Png);
+                    break;
+                case FileFormat.Metafile:
+                    // Where there is no metafile encoder (Mono), the picture is written as PNG, as GDI+ does.
+                    using (Bitmap bmp = this.RenderBitmap(null))
+                        bmp.Save(stream, Array.Exists(ImageCodecInfo.GetImageEncoders(), c => c.FormatID == ImageFormat.Emf.Guid) ? ImageFormat.Emf : ImageFormat.Png);
+                    break;
+                case FileFormat.Xml:
+                    {
+                        XmlPersistWriter writer = new XmlPersistWriter(stream, System.Globalization.CultureInfo.InvariantCulture, PersFlags.Serialize);
+                        writer.Start(this, "CHARTFX", PersFlags.Serialize);
+                        ((IPersistable)this).Serialize(true, writer);
+                        writer.Dispose();
+                        break;
+                    }
+                default:
+                    throw new InvalidEnumArgumentException("format", (int)format, typeof(FileFormat));
+            }
         }
 
         public void Export(FileFormat format)
@@ -640,7 +664,7 @@ namespace DravoTec.WinForms
                     MemoryStream stream = new MemoryStream();
                     // The text is written as little-endian UTF-16 with no byte order mark, which
                     // matches Encoding.Unicode on the decode below.
-                    this.a(stream, new UnicodeEncoding(false, false));
+                    this.ExportText(stream, new UnicodeEncoding(false, false));
                     // GetBuffer returns the whole backing array, which can be longer than the
                     // written length, so the text may end in trailing zero characters. The encoder
                     // writes no byte order mark, so no marker character starts the text.
@@ -652,11 +676,11 @@ namespace DravoTec.WinForms
                     stream.Close();
                     break;
                 case FileFormat.Metafile:
-                    Metafile metaFile = this.b(null);
-                    ChartUtil.a(this, 14, metaFile.GetHenhmetafile());
+                    Metafile metaFile = this.RenderMetafile(null);
+                    ChartUtil.CopyMetafileToClipboard(this, 14, metaFile.GetHenhmetafile());
                     break;
                 case FileFormat.Bitmap:
-                    Bitmap bitmap = this.d(null);
+                    Bitmap bitmap = this.RenderBitmap(null);
                     // The data object is handed over before the bitmap is disposed, with copy set
                     // to true so that the clipboard keeps the image after exit.
                     Clipboard.SetDataObject(new DataObject(DataFormats.Bitmap, bitmap), true);

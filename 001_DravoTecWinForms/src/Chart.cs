@@ -40,7 +40,7 @@ namespace DravoTec.WinForms
 			// Negative row or col (no specific series or point) is treated as 0 for lookups; %S
 			// and %N still print the raw values.
 			IData data = chartData; int j = Math.Max(row,0); int ii = Math.Max(col,0);
-			SeriesAttributes sa = this.e(j);
+			SeriesAttributes sa = this.GetSeriesAttributes(j);
 			Axis axisX = sa.AxisX, axisY = sa.AxisY;
 			ValueFormat formatX = axisX.q(), formatY = axisY.q();
 			Gallery gallery = sa.Gallery;
@@ -143,7 +143,7 @@ namespace DravoTec.WinForms
 								valuesAt = j;
 								// With MultiFlag.Gallery, the group instead starts at the first
 								// series in the unbroken run of series sharing this gallery.
-								while(valuesAt > 0 && this.e(valuesAt - 1).Gallery == gallery)
+								while(valuesAt > 0 && this.GetSeriesAttributes(valuesAt - 1).Gallery == gallery)
 									valuesAt--;
 							}
 						}
@@ -171,7 +171,7 @@ namespace DravoTec.WinForms
 							if(pLegendText == null || pLegendText.Length == 0)
 								skipSeparators = true;
 							else
-								sb.Append(ChartUtil.a(ci, pLegendText, flag));
+								sb.Append(ChartUtil.FormatLegendText(ci, pLegendText, flag));
 							break;
 
 						// POINT LEGEND
@@ -191,7 +191,7 @@ namespace DravoTec.WinForms
 							if(pLegendText == null || pLegendText.Length == 0)
 								skipSeparators = true;
 							else
-								sb.Append(ChartUtil.a(ci, pLegendText, flag));
+								sb.Append(ChartUtil.FormatLegendText(ci, pLegendText, flag));
 							break;
 
 						case 'k':
@@ -202,7 +202,7 @@ namespace DravoTec.WinForms
 								if(pLegendText == null || pLegendText.Length == 0)
 									skipSeparators = true;
 								else
-									sb.Append(ChartUtil.a(ci, pLegendText, flag));
+									sb.Append(ChartUtil.FormatLegendText(ci, pLegendText, flag));
 							}
 							// %k advances its own counter whether or not Y legends exist.
 							yLegendAt++;
@@ -246,7 +246,7 @@ namespace DravoTec.WinForms
 						case 't':
 							// Totals are fetched lazily on first use and cached for the rest of
 							// the mask; Chart.Hidden marks "not yet fetched".
-							if(DataValues.b(totalSeries))
+							if(DataValues.IsNull(totalSeries))
 								totalSeries = data.GetSeriesTotal(j, out totalSeriesX, out totalSeriesY);
 							if(pp == 't')
 								sb.Append(formatY.FormatNumber(totalSeries));
@@ -268,7 +268,7 @@ namespace DravoTec.WinForms
 						// POINT TOTAL
 						case 'P':
 						case 'T':
-							if(DataValues.b(totalPoint))
+							if(DataValues.IsNull(totalPoint))
 								totalPoint = data.GetPointTotal(ii, out totalPointX, out totalPointY);
 							if(pp == 'T')
 								sb.Append(formatY.FormatNumber(totalPoint));
@@ -299,12 +299,12 @@ namespace DravoTec.WinForms
 							// attributes stored at series -1 for that column.
 							if(pointAttributes != null)
 							{
-								PointAttributes point = pointAttributes.a(j, ii);
+								PointAttributes point = pointAttributes.GetOrCreate(j, ii);
 								if(point != null)
 									colText = point.Text;
 								if(colText == null)
 								{
-									point = pointAttributes.a(-1, ii);
+									point = pointAttributes.GetOrCreate(-1, ii);
 									if(point != null)
 										colText = point.Text;
 								}
@@ -356,7 +356,7 @@ namespace DravoTec.WinForms
 
 		internal static string GetResourceString(string name)
 		{
-			ResourceManager resourceManager = a("CfxStrings", (Type)null);
+			ResourceManager resourceManager = CreateResourceManager("CfxStrings", (Type)null);
 			ResourceSet resourceSet = resourceManager.GetResourceSet(Thread.CurrentThread.CurrentUICulture,true,true);
 			string rets  = resourceSet.GetString(name);
 			resourceSet.Close();
@@ -381,7 +381,7 @@ namespace DravoTec.WinForms
 			}
 			// The resource set is loaded on first lookup.
 			if(resourceSet == null)
-				this.a4();
+				this.LoadStringTable();
 			return resourceSet.GetString(name);
 		}
 	#endregion Props

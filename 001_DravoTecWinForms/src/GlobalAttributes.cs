@@ -98,8 +98,8 @@ namespace DravoTec.WinForms
                 ((IDisposable)m_attrsTemp).Dispose();
             }
 
-            ChartUtil.a(ref m_attrs.pointLabels.font, false);
-            ChartUtil.a(ref m_attrs.markerFont, true);
+            ChartUtil.DisposeFont(ref m_attrs.pointLabels.font, false);
+            ChartUtil.DisposeFont(ref m_attrs.markerFont, true);
             // Dropping the array releases the cached gallery engines.
             m_arrayGallery = null;
         }
@@ -142,9 +142,9 @@ namespace DravoTec.WinForms
                     // The named path edits a copy of the flags. The copy is written back once,
                     // after both elements have been read or written.
                     flags = (uint)m_attrs.flags;
-                    flags = ChartUtil.a(persister, "Horizontal", flags,
+                    flags = ChartUtil.UpdateStyleAttribute(persister, "Horizontal", flags,
                         (uint)AttributesFlags.Horizontal, false, true);
-                    flags = ChartUtil.a(persister, "MultipleColors", flags,
+                    flags = ChartUtil.UpdateStyleAttribute(persister, "MultipleColors", flags,
                        (uint)AttributesFlags.EachBar, false, true);
 
                     if (persister.OpenElement("Border"))
@@ -157,11 +157,11 @@ namespace DravoTec.WinForms
                             "Effect", m_attrs.borderEffect, BorderEffect.Dark);
                         // Visible defaults to true here, unlike the other flags, which default to
                         // false.
-                        flags = ChartUtil.a(persister, "Visible", flags,
+                        flags = ChartUtil.UpdateStyleAttribute(persister, "Visible", flags,
                             (uint)AttributesFlags.Visible, true, false);
-                        flags = ChartUtil.a(persister, "UseForLines", flags,
+                        flags = ChartUtil.UpdateStyleAttribute(persister, "UseForLines", flags,
                             (uint)AttributesFlags.DrawLines, false, true);
-                        flags = ChartUtil.a(persister, "BetweenSegments", flags,
+                        flags = ChartUtil.UpdateStyleAttribute(persister, "BetweenSegments", flags,
                             (uint)AttributesFlags.DrawBetweenSegments, false, true);
                         persister.CloseElement();
                     }
@@ -204,7 +204,7 @@ namespace DravoTec.WinForms
                 m_attrs.markerShape = (MarkerShape)persister.Serialize("MarkerShape", m_attrs.markerShape, MarkerShape.Marble);
                 m_attrs.barShape = (BarShape)persister.Serialize("BarShape", m_attrs.barShape, BarShape.Rectangle);
                 persister.Serialize("Picture", ref m_attrs.image);
-                m_attrs.link = Link.a(persister, m_attrs.link);
+                m_attrs.link = Link.Deserialize(persister, m_attrs.link);
                 m_attrs.stacked = (Stacked)persister.Serialize("Stacked", m_attrs.stacked, Stacked.No);
                 persister.Serialize("MarkerStep", ref m_attrs.markerStep, (short)1);
 
@@ -279,7 +279,7 @@ namespace DravoTec.WinForms
             {
                 // With fallback set, the value is resolved through the base lookup for global
                 // scope. Without it, only the value stored here is returned.
-                return base.a(attributeCode, -1, -1, this);
+                return base.GetAttribute(attributeCode, -1, -1, this);
             }
             return m_attrs.GetAttribute(attributeCode);
         }
@@ -309,7 +309,7 @@ namespace DravoTec.WinForms
                     string sMsg = string.Format(Ambient.Culture, Ambient.GetStringFromTable("ChangeGlobalProp"), attributeCode);
                     string sTitle = Ambient.GetStringFromTable("Warning");
                     if (MessageBox.Show(sMsg, sTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question,
-                        MessageBoxDefaultButton.Button1, m_chart.aj()) != DialogResult.Yes)
+                        MessageBoxDefaultButton.Button1, m_chart.GetMessageBoxOptions()) != DialogResult.Yes)
                     {
                         return false;
                     }
@@ -338,7 +338,7 @@ namespace DravoTec.WinForms
             {
                 GalleryTypeEx.Activate(galleryIndex, false, -1, m_chart);
             }
-            a(gallery, galleryIndex, galleryType, galleryTypeEx);
+            SetGallery(gallery, galleryIndex, galleryType, galleryTypeEx);
             // This copies the resolved gallery state into m_attrs so that reads through
             // GetAttribute see the active gallery.
             SetActiveGallery();
@@ -367,7 +367,7 @@ namespace DravoTec.WinForms
 
             if (activate)
             {
-                a(gallery, (int)gallery, galleryType, galleryType as IGalleryTypeEx);
+                SetGallery(gallery, (int)gallery, galleryType, galleryType as IGalleryTypeEx);
                 SetActiveGallery();
             }
         }
@@ -484,7 +484,7 @@ namespace DravoTec.WinForms
             // index.
             if ((int)gallery > 20)
             {
-                newGalleryType = m_chart.Extensions.a((int)gallery, out galleryIndex);
+                newGalleryType = m_chart.Extensions.GetGalleryType((int)gallery, out galleryIndex);
             }
             else
             {
@@ -577,7 +577,7 @@ namespace DravoTec.WinForms
                 // This walks back from the chosen series to the first series of its old
                 // multi-series group. It stops after oldNumSeries - 1 steps, at series 0, or at
                 // the first series whose gallery differs.
-                while ((i < oldNumSeries) && (i <= series) && (m_chart.e(series - i).Gallery == oldGallery))
+                while ((i < oldNumSeries) && (i <= series) && (m_chart.GetSeriesAttributes(series - i).Gallery == oldGallery))
                 {
                     firstSeries--;
                     i++;
@@ -604,7 +604,7 @@ namespace DravoTec.WinForms
                     int checkSeries = firstSeries;
                     for (i = 0; i < numSeries; i++)
                     {
-                        if (m_chart.e(checkSeries).Gallery != oldGallery)
+                        if (m_chart.GetSeriesAttributes(checkSeries).Gallery != oldGallery)
                         {
                             // One series in the range uses another gallery, so the group cannot
                             // grow.
@@ -617,7 +617,7 @@ namespace DravoTec.WinForms
                 int currentSeries = firstSeries;
                 for (i = 0; i < numSeries; i++)
                 {
-                    m_chart.e(currentSeries).a(gallery, galleryIndex, newGalleryType, newGalleryTypeEx);
+                    m_chart.GetSeriesAttributes(currentSeries).SetGallery(gallery, galleryIndex, newGalleryType, newGalleryTypeEx);
                     currentSeries++;
                 }
 
@@ -625,14 +625,14 @@ namespace DravoTec.WinForms
                 for (; i < oldNumSeries; i++)
                 {
                     // Series left over from the old group go back to lines, using gallery index 1.
-                    m_chart.e(currentSeries).a(Gallery.Lines, 1, null, null);
+                    m_chart.GetSeriesAttributes(currentSeries).SetGallery(Gallery.Lines, 1, null, null);
                     currentSeries++;
                 }
             }
             else if (series != -1)
             {
                 // A single-series change touches only the requesting series.
-                attrs.a(gallery, galleryIndex, newGalleryType, newGalleryTypeEx);
+                attrs.SetGallery(gallery, galleryIndex, newGalleryType, newGalleryTypeEx);
             }
 
             // A group change that moves away from an XY global gallery while X values exist
@@ -774,7 +774,7 @@ namespace DravoTec.WinForms
                 {
                     m_attrs.SetFlag(AttributesFlags.Horizontal, value);
                     Ambient.ScaleInfo.m_bHorizontal = ComputeHorizontal();
-                    base.a(RepaintFlags.ClearAreaX | RepaintFlags.ClearAreaY | RepaintFlags.ClearGrids | RepaintFlags.ClearAreas |
+                    base.NotifyChanged(RepaintFlags.ClearAreaX | RepaintFlags.ClearAreaY | RepaintFlags.ClearGrids | RepaintFlags.ClearAreas |
                         RepaintFlags.UpdateChart | RepaintFlags.Everything | RepaintFlags.BkInformation | RepaintFlags.RedrawControls |
                         RepaintFlags.DisplayMode | RepaintFlags.UpdateGallery | RepaintFlags.UpdateSeries);
                 }
@@ -800,7 +800,7 @@ namespace DravoTec.WinForms
                 if (m_attrs.stacked != value)
                 {
                     SetAttribute(AttributeCode.Stacked, value);
-                    base.a(RepaintFlags.Everything | RepaintFlags.UpdateScaleY);
+                    base.NotifyChanged(RepaintFlags.Everything | RepaintFlags.UpdateScaleY);
                 }
             }
         }
@@ -858,7 +858,7 @@ namespace DravoTec.WinForms
                 // repaints.
                 m_attrs.SetFlag(AttributesFlags.EachBar, value);
                 Ambient.ReloadLegendBox();
-                base.a(RepaintFlags.UpdateChart | RepaintFlags.Everything | RepaintFlags.UpdateColors |
+                base.NotifyChanged(RepaintFlags.UpdateChart | RepaintFlags.Everything | RepaintFlags.UpdateColors |
                     RepaintFlags.UpdateLegend | RepaintFlags.UpdateScaleX);
             }
         }

@@ -127,7 +127,7 @@ namespace DravoTec.WinForms
 		void Changed()
 		{
 			if (suspended == 0 && chart != null)
-				chart.d(RepaintFlags.Data | RepaintFlags.Invalidate);
+				chart.Repaint(RepaintFlags.Data | RepaintFlags.Invalidate);
 		}
 
 		public void SuspendUpdate() { suspended++; }
@@ -139,9 +139,6 @@ namespace DravoTec.WinForms
 		}
 
 		public static bool IsNull(double value) { return value == Chart.Hidden; }
-
-		/// <summary>True for the hidden marker (used for "not computed yet").</summary>
-		internal static bool b(double value) { return value == Chart.Hidden; }
 
 		/// <summary>A value that can be drawn: hidden points count as zero.</summary>
 		internal static double ToValidValue(double value) { return IsNull(value) ? 0 : value; }
@@ -318,11 +315,11 @@ namespace DravoTec.WinForms.Internal
 	/// <summary>A read-only column of a data provider, with the type the provider found for it.</summary>
 	public class TypedDescriptor : PropertyDescriptor
 	{
-		internal readonly Type ed;
+		internal readonly Type propertyType;
 
-		public TypedDescriptor(string name, Type type) : base(name, null) { ed = type; }
+		public TypedDescriptor(string name, Type type) : base(name, null) { propertyType = type; }
 
-		public override Type PropertyType { get { return ed; } }
+		public override Type PropertyType { get { return propertyType; } }
 		public override Type ComponentType { get { return typeof(object); } }
 		public override bool IsReadOnly { get { return true; } }
 		public override bool CanResetValue(object component) { return false; }
@@ -362,12 +359,12 @@ namespace DravoTec.WinForms.Internal
 		}
 
 		/// <summary>The provider for the current data source.</summary>
-		internal IDataProvider b() { return DetectDataProvider(dataSource, chart); }
+		internal IDataProvider GetDataProvider() { return DetectDataProvider(dataSource, chart); }
 
 		public void Apply(object source)
 		{
 			dataSource = source;
-			IDataProvider provider = b();
+			IDataProvider provider = GetDataProvider();
 			if (provider != null)
 				Read(provider);
 		}

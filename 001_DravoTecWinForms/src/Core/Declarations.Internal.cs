@@ -371,14 +371,7 @@ namespace DravoTec.WinForms.Internal
 
 	internal class ControlFactory
 	{
-		public static Label j(object r, string p1) { return default(Label); }
-		public static CheckBox f(object r, string p1) { return default(CheckBox); }
-		internal static CommandDropDown a(object r, string p1, CommandCollection commands, int p3, object p4) { return default(CommandDropDown); }
-		public static NumericUpDown b(object r, string p1) { return default(NumericUpDown); }
-		public static ComboBox jf(object r, string p1) { return default(ComboBox); }
-		internal static CommandComboBox a(object r, string p1, CommandCollection commands, int p3, int p4, int p5) { return default(CommandComboBox); }
-		public static RadioButton e(object r, string p1) { return default(RadioButton); }
-		public static GroupBox a(object r, string p1, Control[] p2) { return default(GroupBox); }
+		public static ComboBox CreateComboBox(object rtTable, string p1) { return default(ComboBox); }
 		public static CommandComboBox CreateCommandCombo(object rtTable, string p1, CommandCollection commands, int p3, int p4, int p5) { return default(CommandComboBox); }
 		public static Label CreateLabel(object rtTable, string p1) { return default(Label); }
 		public static CheckBox CreateCheckBox(object rtTable, string p1) { return default(CheckBox); }
@@ -1070,11 +1063,11 @@ namespace DravoTec.WinForms.Internal
 
 	public interface IMouseEventSink
 	{
-		void a(HitTestEventArgs e);
-		void b(HitTestEventArgs e);
-		void c(HitTestEventArgs e);
-		void d(HitTestEventArgs e);
-		void e(HitTestEventArgs e);
+		void MouseDown(HitTestEventArgs e);
+		void MouseUp(HitTestEventArgs e);
+		void MouseMove(HitTestEventArgs e);
+		void MouseClick(HitTestEventArgs e);
+		void MouseDoubleClick(HitTestEventArgs e);
 	}
 
 	public interface IPaintDCHost
@@ -1401,7 +1394,7 @@ namespace DravoTec.WinForms.Internal
 		public int m_maxXPix;
 		public int m_nThisCluster;
 		public int GetReqSeries(int iSeries) { return default(int); }
-		public bool yz;
+		public bool m_uniformSpacing;
 		public double m_dXValue;
 		public Bitmap m_bitmapDetect;
 		public GraphicsEx m_gxUtil;
@@ -1420,7 +1413,7 @@ namespace DravoTec.WinForms.Internal
 		public Rectangle m_rcChart;
 		public bool IsHighlightEnabled() { return default(bool); }
 		public Color MonochromeColor(Color colorText, HighlightState hls) { return default(Color); }
-		public static void a(GraphicsEx gx, int p1, int p2, int p3, MarkerShape p4, SolidBrush brush, Pen pen, Pen pen2, bool p8, object p9, object p10, Color colPoint) { }
+		public static void DrawMarker(GraphicsEx gx, int p1, int p2, int p3, MarkerShape p4, SolidBrush brush, Pen pen, Pen pen2, bool p8, object p9, object p10, Color colPoint) { }
 	}
 
 	[Flags]
@@ -1474,8 +1467,8 @@ namespace DravoTec.WinForms.Internal
 
 	public class PointLabelOrganizer
 	{
-		public void c() { }
-		public void e() { }
+		public void Suspend() { }
+		public void Resume() { }
 	}
 
 
@@ -1870,7 +1863,7 @@ namespace DravoTec.WinForms.Internal
 
 	public class DateParser
 	{
-		public static bool a(string token, string dateFormat, CultureInfo culture, out DateTime date) { date = default(DateTime); return default(bool); }
+		public static bool TryParse(string token, string dateFormat, CultureInfo culture, out DateTime date) { date = default(DateTime); return default(bool); }
 	}
 
 

@@ -348,7 +348,7 @@ namespace DravoTec.WinForms.DataProviders {
             if (token == null) {
                 return typeof(string);
             }
-            if (DateParser.a(token, dateFormat, culture, out date)) {
+            if (DateParser.TryParse(token, dateFormat, culture, out date)) {
                 return typeof(System.DateTime);
             }
             return typeof(string);
@@ -368,7 +368,7 @@ namespace DravoTec.WinForms.DataProviders {
                 if (p.Length == 0)
                     return null;
                 try {
-                    TypeCode r = System.Type.GetTypeCode(this.ed);
+                    TypeCode r = System.Type.GetTypeCode(this.propertyType);
                     switch (r) {
                         case TypeCode.Double:
                             q = double.Parse(p, textProvider.culture);

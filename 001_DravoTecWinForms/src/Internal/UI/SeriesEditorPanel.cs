@@ -88,9 +88,9 @@ namespace DravoTec.WinForms.Internal.UI
             PointHitElement _item = data as PointHitElement;
             if (_item != null)
             {
-                // When bl() is true, the chart's own series object is edited; otherwise a new
+                // When IsDesignMode is true, the chart's own series object is edited; otherwise a new
                 // SeriesAttributes for that index is used.
-                m_s = m_ch.bl() ? m_ch.Series[_item.SeriesIndex()] : new SeriesAttributes(m_ch, _item.SeriesIndex());
+                m_s = m_ch.IsDesignMode ? m_ch.Series[_item.SeriesIndex()] : new SeriesAttributes(m_ch, _item.SeriesIndex());
                 m_idx = _item.SeriesIndex();
             }
             else
@@ -154,54 +154,54 @@ namespace DravoTec.WinForms.Internal.UI
             ResourceLookup _r = new ResourceLookup(m_sys, typeof(SeriesEditorPanel));
 			CommandCollection	commands = m_ch.Commands;
 
-            lbBorderColor = ControlFactory.j(_r, "lbBorderColor");
-            checkUseBorderForLines = ControlFactory.f(_r, "checkUseBorderForLines");
-            lbFillColor = ControlFactory.j(_r, "lbFillColor");
-            cbFillColor = ControlFactory.a(_r, "cbFillColor", commands, 19, m_s.Color.ToArgb());
-            checkPointLabels = ControlFactory.f(_r, "checkPointLabels");
-			udMarkerSize = ControlFactory.b(_r, "udMarkerSize");
-			lbMarkerSize = ControlFactory.j(_r, "lbMarkerSize");
-            cbMarkerShape = ControlFactory.jf(_r, "cbMarkerShape");
-            lbMarkerShape = ControlFactory.j(_r, "lbMarkerShape");
-            lbGallery = ControlFactory.j(_r, "lbGallery");
-            cbGallery = ControlFactory.a(_r, "cbGallery", commands, 27, 41, -1);
-            cbBorderStyle = ControlFactory.jf(_r, "cbBorderStyle");
-            cbBorderColor = ControlFactory.a(_r, "cbBorderColor", commands, 19, m_s.Border.Color.ToArgb());
-            lbBorderWeight = ControlFactory.j(_r, "lbBorderWeight");
-            lbBorderStyle = ControlFactory.j(_r, "lbBorderStyle");
-            cbBorderWeight = ControlFactory.jf(_r, "cbBorderWeight");
-            lbSeries = ControlFactory.j(_r, "lbSeries");
-            lbBorderEffect = ControlFactory.j(_r, "lbBorderEffect");
-            cbBorderEffect = ControlFactory.jf(_r, "cbBorderEffect");
-            lbScheme = ControlFactory.j(_r, "lbScheme");
-            cbScheme = ControlFactory.a(_r, "cbScheme", commands, -1, 68, -1);
-            lbPattern = ControlFactory.j(_r, "lbPattern");
-            cbPattern = ControlFactory.jf(_r, "cbPattern");
-            lbAlternateColor = ControlFactory.j(_r, "lbAlternateColor");
-            cbAlternateColor = ControlFactory.a(_r, "cbAlternateColor", commands, 19, m_s.AlternateColor.ToArgb());
-            checkBorder = ControlFactory.f(_r, "checkBorder");
-            lbGapWidth = ControlFactory.j(_r, "lbGapWidth");
-            udGapWidth = ControlFactory.b(_r, "udGapWidth");
-            radioSquare = ControlFactory.e(_r, "radioSquare");
-            radioCylinder = ControlFactory.e(_r, "radioCylinder");
-            radioCone = ControlFactory.e(_r, "radioCone");
+            lbBorderColor = ControlFactory.CreateLabel(_r, "lbBorderColor");
+            checkUseBorderForLines = ControlFactory.CreateCheckBox(_r, "checkUseBorderForLines");
+            lbFillColor = ControlFactory.CreateLabel(_r, "lbFillColor");
+            cbFillColor = ControlFactory.CreateColorPicker(_r, "cbFillColor", commands, 19, m_s.Color.ToArgb());
+            checkPointLabels = ControlFactory.CreateCheckBox(_r, "checkPointLabels");
+			udMarkerSize = ControlFactory.CreateNumericUpDown(_r, "udMarkerSize");
+			lbMarkerSize = ControlFactory.CreateLabel(_r, "lbMarkerSize");
+            cbMarkerShape = ControlFactory.CreateComboBox(_r, "cbMarkerShape");
+            lbMarkerShape = ControlFactory.CreateLabel(_r, "lbMarkerShape");
+            lbGallery = ControlFactory.CreateLabel(_r, "lbGallery");
+            cbGallery = ControlFactory.CreateCommandCombo(_r, "cbGallery", commands, 27, 41, -1);
+            cbBorderStyle = ControlFactory.CreateComboBox(_r, "cbBorderStyle");
+            cbBorderColor = ControlFactory.CreateColorPicker(_r, "cbBorderColor", commands, 19, m_s.Border.Color.ToArgb());
+            lbBorderWeight = ControlFactory.CreateLabel(_r, "lbBorderWeight");
+            lbBorderStyle = ControlFactory.CreateLabel(_r, "lbBorderStyle");
+            cbBorderWeight = ControlFactory.CreateComboBox(_r, "cbBorderWeight");
+            lbSeries = ControlFactory.CreateLabel(_r, "lbSeries");
+            lbBorderEffect = ControlFactory.CreateLabel(_r, "lbBorderEffect");
+            cbBorderEffect = ControlFactory.CreateComboBox(_r, "cbBorderEffect");
+            lbScheme = ControlFactory.CreateLabel(_r, "lbScheme");
+            cbScheme = ControlFactory.CreateCommandCombo(_r, "cbScheme", commands, -1, 68, -1);
+            lbPattern = ControlFactory.CreateLabel(_r, "lbPattern");
+            cbPattern = ControlFactory.CreateComboBox(_r, "cbPattern");
+            lbAlternateColor = ControlFactory.CreateLabel(_r, "lbAlternateColor");
+            cbAlternateColor = ControlFactory.CreateColorPicker(_r, "cbAlternateColor", commands, 19, m_s.AlternateColor.ToArgb());
+            checkBorder = ControlFactory.CreateCheckBox(_r, "checkBorder");
+            lbGapWidth = ControlFactory.CreateLabel(_r, "lbGapWidth");
+            udGapWidth = ControlFactory.CreateNumericUpDown(_r, "udGapWidth");
+            radioSquare = ControlFactory.CreateRadioButton(_r, "radioSquare");
+            radioCylinder = ControlFactory.CreateRadioButton(_r, "radioCylinder");
+            radioCone = ControlFactory.CreateRadioButton(_r, "radioCone");
 
             udMarkerSize.Minimum = 1;
 			udGapWidth.Increment = 10;
-            groupFill = ControlFactory.a(_r, "groupFill", new System.Windows.Forms.Control[] { lbFillColor, cbFillColor, lbScheme, cbScheme, lbPattern, cbPattern, lbAlternateColor, cbAlternateColor });
-            groupMarker = ControlFactory.a(_r, "groupMarker", new System.Windows.Forms.Control[] { udMarkerSize, lbMarkerSize, cbMarkerShape, lbMarkerShape, checkUseBorderForLines });
-            groupBar = ControlFactory.a(_r, "groupBar", new System.Windows.Forms.Control[] { lbGapWidth, udGapWidth, radioSquare, radioCylinder, radioCone });
-            groupAppearence = ControlFactory.a(_r, "groupBorder", new System.Windows.Forms.Control[] { cbBorderStyle, cbBorderColor, lbBorderWeight, lbBorderStyle, lbBorderColor, cbBorderWeight, lbBorderEffect, cbBorderEffect, checkBorder });
+            groupFill = ControlFactory.CreateGroupBox(_r, "groupFill", new System.Windows.Forms.Control[] { lbFillColor, cbFillColor, lbScheme, cbScheme, lbPattern, cbPattern, lbAlternateColor, cbAlternateColor });
+            groupMarker = ControlFactory.CreateGroupBox(_r, "groupMarker", new System.Windows.Forms.Control[] { udMarkerSize, lbMarkerSize, cbMarkerShape, lbMarkerShape, checkUseBorderForLines });
+            groupBar = ControlFactory.CreateGroupBox(_r, "groupBar", new System.Windows.Forms.Control[] { lbGapWidth, udGapWidth, radioSquare, radioCylinder, radioCone });
+            groupAppearence = ControlFactory.CreateGroupBox(_r, "groupBorder", new System.Windows.Forms.Control[] { cbBorderStyle, cbBorderColor, lbBorderWeight, lbBorderStyle, lbBorderColor, cbBorderWeight, lbBorderEffect, cbBorderEffect, checkBorder });
 
 
-            ChartUtil.a(cbMarkerShape, typeof(DravoTec.WinForms.MarkerShape));
-			ChartUtil.a(cbPattern, typeof(System.Drawing.Drawing2D.HatchStyle));
-			ChartUtil.a(cbBorderStyle, typeof(System.Drawing.Drawing2D.DashStyle));
+            cbMarkerShape.SetList(typeof(DravoTec.WinForms.MarkerShape));
+			cbPattern.SetList(typeof(System.Drawing.Drawing2D.HatchStyle));
+			cbBorderStyle.SetList(typeof(System.Drawing.Drawing2D.DashStyle));
 			// The last DashStyle value, Custom, is removed so that only predefined dash patterns
 			// can be chosen. This keeps each item's index equal to its DashStyle value.
 			cbBorderStyle.Items.RemoveAt(cbBorderStyle.Items.Count - 1);
-			ChartUtil.a(cbBorderWeight, 1, 5);
-			ChartUtil.a(cbBorderEffect, typeof(DravoTec.WinForms.BorderEffect));
+			cbBorderWeight.SetList(1, 5);
+			cbBorderEffect.SetList(typeof(DravoTec.WinForms.BorderEffect));
 
 			cbMarkerShape.DrawMode		= DrawMode.OwnerDrawFixed;
 			cbPattern.DrawMode			= DrawMode.OwnerDrawFixed;
@@ -260,7 +260,7 @@ namespace DravoTec.WinForms.Internal.UI
 
             // A gallery change goes through the chart, with -1 applying it to all series.
             if (self.Gallery != enPoint)
-                m_ch.a(m_idx, (int) enPoint);
+                m_ch.SetSeriesGallery(m_idx, (int) enPoint);
 
             // Fill colors are written only for a single series. RefreshFillControls keeps those
             // pickers disabled when all series are edited.
@@ -328,7 +328,7 @@ namespace DravoTec.WinForms.Internal.UI
             if (m_idx != -1)
                 FindCommon(self);
 
-            m_ch.d(ApplyRepaintFlags);
+            m_ch.Repaint(ApplyRepaintFlags);
 		}
 
         /// <summary>
@@ -438,7 +438,7 @@ namespace DravoTec.WinForms.Internal.UI
 
             // Whether the gallery can be changed depends on the chart allowing it, with separate
             // flags for all series and for one series.
-            cbGallery.Enabled = m_ch.a(m_idx == -1 ? AllSeriesGalleryChange : SeriesGalleryChange);
+            cbGallery.Enabled = m_ch.IsChangeAllowed(m_idx == -1 ? AllSeriesGalleryChange : SeriesGalleryChange);
 
             RefreshControls();
             RefreshFillControls();
@@ -458,11 +458,11 @@ namespace DravoTec.WinForms.Internal.UI
                 // Built-in galleries numbered up to 20 come from AllSeries; higher numbers are
                 // resolved through the chart extensions, which also return the type number to
                 // query.
-                m_ch.AllSeries.a(enPoint, out _igt, out _igte);
+                m_ch.AllSeries.ResolveGalleryType(enPoint, out _igt, out _igte);
                 _wnp = (int) enPoint;
             }
             else
-                _igt = m_ch.Extensions.a((int) enPoint, out _wnp);
+                _igt = m_ch.Extensions.GetGalleryType((int) enPoint, out _wnp);
 
             m_gp = _igt.GetProperties(_wnp);
 		}
@@ -538,7 +538,7 @@ namespace DravoTec.WinForms.Internal.UI
             if (m_borderEffect == BorderEffect.None)
                 _col = m_colBorder;
             else
-                _col = ChartUtil.a(m_borderEffect, _col);
+                _col = ChartUtil.GetBorderEffectColor(m_borderEffect, _col);
 
             Pen pen = new Pen(_col, width)
             {
@@ -587,7 +587,7 @@ namespace DravoTec.WinForms.Internal.UI
             Pen _pen = GetLinePen(1, DashStyle.Solid);
 			e.Graphics.SmoothingMode = SmoothingMode.AntiAlias;
             var _gx = new GraphicsEx(e.Graphics);
-            MarkHitDetector.a(_gx, e.Bounds.X + e.Bounds.Width / 2, e.Bounds.Y + e.Bounds.Height / 2,
+            MarkHitDetector.DrawMarker(_gx, e.Bounds.X + e.Bounds.Width / 2, e.Bounds.Y + e.Bounds.Height / 2,
                 e.Bounds.Height / 2 - 2, (MarkerShape)e.Index, _brush, _pen, _pen, false, null, null, m_colPoint);
 			_pen.Dispose();
 			_brush.Dispose();

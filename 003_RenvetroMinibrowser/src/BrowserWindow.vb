@@ -84,6 +84,7 @@ Public Class Browser
                 End If
                 ' This blocks until the user closes the window.
                 wnd.ShowDialog(parentWnd)
+                wnd.Dispose()
         End Select
     End Sub
 

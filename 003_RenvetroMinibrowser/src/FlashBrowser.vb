@@ -45,6 +45,7 @@ Public Class FlashBrowser
         End If
         ' This blocks until the window closes.
         wnd.ShowDialog(parentWnd)
+        wnd.Dispose()
     End Sub
 
 End Class

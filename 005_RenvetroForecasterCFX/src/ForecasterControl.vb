@@ -22,7 +22,9 @@ Partial Public Class ForecasterControl
             Return _columns
         End Get
         Set(ByVal value As ForecasterColumnCollection)
+            If _columns IsNot Nothing Then RemoveHandler _columns.UpdateChart, AddressOf NotifyUpdateChart
             _columns = value
+            If _columns IsNot Nothing Then AddHandler _columns.UpdateChart, AddressOf NotifyUpdateChart
         End Set
 
     End Property
@@ -292,6 +294,7 @@ Partial Public Class ForecasterControl
             TotalText.Text = GetTotal()
 
         Catch ex As Exception
+            UpdateChart()
         End Try
     End Sub
 
@@ -352,11 +355,12 @@ Partial Public Class ForecasterControl
                 Dim nfi = CultureInfo.CurrentCulture.NumberFormat
                 'CurrencyDecimalSeparator CurrencyGroupSeparator
                 If nfi.CurrencyGroupSeparator <> "," Then
-                    _localizedNumberFormat = _localizedNumberFormat.Replace(nfi.CurrencyGroupSeparator, ",")
+                    _localizedNumberFormat = _localizedNumberFormat.Replace(nfi.CurrencyGroupSeparator, ChrW(0))
                 End If
                 If nfi.CurrencyDecimalSeparator <> "." Then
                     _localizedNumberFormat = _localizedNumberFormat.Replace(nfi.CurrencyDecimalSeparator, ".")
                 End If
+                _localizedNumberFormat = _localizedNumberFormat.Replace(ChrW(0), ",")
                 nfi = Nothing
             End If
 
@@ -453,7 +457,7 @@ Partial Public Class ForecasterControl
                     UpdateChart()
                 End If
             Case "Point"
-                SelectedRow = e.Series
+                If UseMultipleRows Then SelectedRow = e.Series
         End Select
     End Sub
 

@@ -116,13 +116,22 @@ Public Class PrettyBox
 
         ' Each band fades horizontally from its colour to white. Both are filled before the
         ' border, so the stroke sits on top.
-        e.Graphics.FillPath(New LinearGradientBrush(TopRect, TopColor, Color.White, Drawing2D.LinearGradientMode.Horizontal), topPath)
+        Using topBrush As New LinearGradientBrush(TopRect, TopColor, Color.White, Drawing2D.LinearGradientMode.Horizontal)
+            e.Graphics.FillPath(topBrush, topPath)
+        End Using
 
-        e.Graphics.FillPath(New LinearGradientBrush(BottomRect, BottomColor, Color.White, Drawing2D.LinearGradientMode.Horizontal), bottomPath)
+        Using bottomBrush As New LinearGradientBrush(BottomRect, BottomColor, Color.White, Drawing2D.LinearGradientMode.Horizontal)
+            e.Graphics.FillPath(bottomBrush, bottomPath)
+        End Using
+        topPath.Dispose()
+        bottomPath.Dispose()
 
 
         'draw the border
-        e.Graphics.DrawPath(New Pen(BorderColor, BorderSize), Path)
+        Using borderPen As New Pen(BorderColor, BorderSize)
+            e.Graphics.DrawPath(borderPen, Path)
+        End Using
+        Path.Dispose()
 
     End Sub
 

@@ -39,7 +39,10 @@ Public Class ProgressiveDisclosureButton
         Dim Border As RectangleF = New RectangleF(XOffset + 1, YOffset + 1, diameter - 2, diameter - 2)
         Dim CircleBrush As New LinearGradientBrush(Border, FillColor1, FillColor2, LinearGradientMode.Vertical)
         e.Graphics.FillEllipse(CircleBrush, Border)
-        e.Graphics.DrawEllipse(New Pen(Bordercolor), Border)
+        Using BorderPen As New Pen(Bordercolor)
+            e.Graphics.DrawEllipse(BorderPen, Border)
+        End Using
+        CircleBrush.Dispose()
 
         'Draw arrow
         Dim Left As Double = XOffset + CSng(diameter / 4)
@@ -58,7 +61,8 @@ Public Class ProgressiveDisclosureButton
         Dim ArrowPen As New Pen(Color.Black, diameter / 10)
         ' The arrow is two segments from one end up or down to the tip at the horizontal centre
         ' and out to the other end.
-        e.Graphics.DrawLines(ArrowPen, {New PointF(Left, Right), New PointF(XOffset + diameter / 2, Middle), New PointF(diameter - Left, Right)})
+        e.Graphics.DrawLines(ArrowPen, {New PointF(Left, Right), New PointF(XOffset + diameter / 2, Middle), New PointF(2 * XOffset + diameter - Left, Right)})
+        ArrowPen.Dispose()
     End Sub
 
     Private Sub Me_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Click

@@ -15,6 +15,7 @@ Public Class RoundedRectangle
         End Get
         Set(ByVal value As Integer)
             _radius = value
+            ResetPaths()
             Invalidate()
         End Set
     End Property
@@ -24,6 +25,7 @@ Public Class RoundedRectangle
         End Get
         Set(ByVal value As Boolean)
             _shadow = value
+            ResetPaths()
             Invalidate()
         End Set
     End Property
@@ -33,6 +35,7 @@ Public Class RoundedRectangle
         End Get
         Set(ByVal value As Integer)
             _shadowSize = value
+            ResetPaths()
             Invalidate()
         End Set
     End Property
@@ -42,6 +45,7 @@ Public Class RoundedRectangle
         End Get
         Set(ByVal value As ContentAlignment)
             _shadowPosition = value
+            ResetPaths()
             Invalidate()
         End Set
     End Property
@@ -60,6 +64,7 @@ Public Class RoundedRectangle
         End Get
         Set(ByVal value As Integer)
             _borderSize = value
+            ResetPaths()
             Invalidate()
         End Set
     End Property
@@ -148,7 +153,7 @@ Public Class RoundedRectangle
     End Sub
 
     ''' <summary>
-    ''' Paths are built on first paint and reused until the client size changes.
+    ''' Paths are built on first paint and reused until the client size or the box geometry changes.
     ''' </summary>
     Private ShadowPath As Drawing2D.GraphicsPath
     Private MainPath As Drawing2D.GraphicsPath
@@ -232,27 +237,38 @@ Public Class RoundedRectangle
     End Function
 
     Private Sub ShowShadow(ByVal Graphics As System.Drawing.Graphics, ByVal Path As System.Drawing.Drawing2D.GraphicsPath)
-        Dim shadowGradient As New Drawing2D.PathGradientBrush(Path)
-        shadowGradient.WrapMode = Drawing2D.WrapMode.Clamp
+        Using shadowGradient As New Drawing2D.PathGradientBrush(Path)
+            shadowGradient.WrapMode = Drawing2D.WrapMode.Clamp
 
-        Dim colorBlend As New Drawing2D.ColorBlend(3)
-        colorBlend.Colors = New Color() {Color.Transparent, Color.FromArgb(180, Color.DimGray), Color.FromArgb(180, Color.DimGray)}
-        ' Position 0 is the path outline and 1 its centre, so the shadow fades from transparent at
-        ' the edge to solid grey 10% inward.
-        colorBlend.Positions = New Single() {0.0F, 0.1F, 1.0F}
-        shadowGradient.InterpolationColors = colorBlend
+            Dim colorBlend As New Drawing2D.ColorBlend(3)
+            colorBlend.Colors = New Color() {Color.Transparent, Color.FromArgb(180, Color.DimGray), Color.FromArgb(180, Color.DimGray)}
+            ' Position 0 is the path outline and 1 its centre, so the shadow fades from transparent at
+            ' the edge to solid grey 10% inward.
+            colorBlend.Positions = New Single() {0.0F, 0.1F, 1.0F}
+            shadowGradient.InterpolationColors = colorBlend
 
-        GraphicsExtender.FillRoundRectangle(Graphics, shadowGradient, Path)
+            GraphicsExtender.FillRoundRectangle(Graphics, shadowGradient, Path)
+        End Using
     End Sub
 
     Private Sub ShowBox(ByVal Graphics As System.Drawing.Graphics, ByVal Path As System.Drawing.Drawing2D.GraphicsPath)
-        GraphicsExtender.FillRoundRectangle(Graphics, New SolidBrush(FillColor), Path)
+        Using fillBrush As New SolidBrush(FillColor)
+            GraphicsExtender.FillRoundRectangle(Graphics, fillBrush, Path)
+        End Using
         If Border Then
-            GraphicsExtender.DrawRoundRectangle(Graphics, New Pen(BorderColor, CSng(BorderSize)), Path)
+            Using borderPen As New Pen(BorderColor, CSng(BorderSize))
+                GraphicsExtender.DrawRoundRectangle(Graphics, borderPen, Path)
+            End Using
         End If
     End Sub
 
     Private Sub RoundedRectangle_ClientSizeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.ClientSizeChanged
+        ResetPaths()
+    End Sub
+
+    Private Sub ResetPaths()
+        If ShadowPath IsNot Nothing Then ShadowPath.Dispose()
+        If MainPath IsNot Nothing Then MainPath.Dispose()
         ShadowPath = Nothing
         MainPath = Nothing
     End Sub

@@ -100,7 +100,7 @@ Public Class SimpleStacker : Inherits Windows.Forms.UserControl
                 ' The spacer follows its child's visibility, so a hidden child leaves no gap.
                 Spacer.Visible = e.Control.Visible
                 AddHandler e.Control.VisibleChanged, AddressOf Control_VisibleChanged
-                RefreshAutoSizeControls()
+                RefreshAutoScrollHeight()
             End If
         End With
     End Sub
@@ -108,10 +108,12 @@ Public Class SimpleStacker : Inherits Windows.Forms.UserControl
     'Remove a control from the groupbox
     Private Sub Stacker_ControlRemoved(ByVal sender As System.Object, _
                                        ByVal e As System.Windows.Forms.ControlEventArgs) Handles Me.ControlRemoved
+        RemoveHandler e.Control.SizeChanged, AddressOf Control_SizeChanged
         If SpacingList.ContainsKey(e.Control) Then
             ' Removing the spacer raises ControlRemoved for it, but it is not a key, so nothing
             ' more happens.
             Me.Controls.Remove(SpacingList.Item(e.Control))
+            SpacingList.Item(e.Control).Dispose()
             RemoveHandler e.Control.VisibleChanged, AddressOf Control_VisibleChanged
             SpacingList.Remove(e.Control)
         End If

@@ -48,7 +48,7 @@ Partial Public Class ChartEditorController
             _chartItem = TryCast(value, Data.Fenbetix.ChartItem)
             DisplayChartView(_chartItem)
             ' Loading an item is not a user edit, so the view starts out clean.
-            EditorView.IsDirty = False
+            If EditorView IsNot Nothing Then EditorView.IsDirty = False
         End Set
     End Property
 
@@ -102,7 +102,7 @@ Partial Public Class ChartEditorController
                 'Clean-up previous spreadsheet model
                 Item = Nothing 'To avoid eventual events triggering with previous spreadsheetModel
                 _displayChart?.Clear()
-                If _spreadsheetModel IsNot Nothing Then
+                If _spreadsheetModel IsNot Nothing AndAlso _spreadsheetModel IsNot value Then
                     ' The replaced model is disposed by this setter.
                     _spreadsheetModel.Dispose()
                     _spreadsheetModel = Nothing
@@ -110,12 +110,15 @@ Partial Public Class ChartEditorController
 
                 'Set new spreadsheet model
                 _spreadsheetModel = value
+                _chartDefinitions = Nothing
                 ' Each handler is removed before it is added, so each event keeps exactly one
                 ' subscription.
-                RemoveHandler _spreadsheetModel.Refresh, AddressOf NotifySpreadsheetModelRefresh
-                AddHandler _spreadsheetModel.Refresh, AddressOf NotifySpreadsheetModelRefresh
-                RemoveHandler _spreadsheetModel.CurrentWorkbook.SettingUpdate, AddressOf NotifySettingUpdate
-                AddHandler _spreadsheetModel.CurrentWorkbook.SettingUpdate, AddressOf NotifySettingUpdate
+                If _spreadsheetModel IsNot Nothing Then
+                    RemoveHandler _spreadsheetModel.Refresh, AddressOf NotifySpreadsheetModelRefresh
+                    AddHandler _spreadsheetModel.Refresh, AddressOf NotifySpreadsheetModelRefresh
+                    RemoveHandler _spreadsheetModel.CurrentWorkbook.SettingUpdate, AddressOf NotifySettingUpdate
+                    AddHandler _spreadsheetModel.CurrentWorkbook.SettingUpdate, AddressOf NotifySettingUpdate
+                End If
 
                 ' The definitions are rebuilt from the new model before the view receives it.
                 InitializeNewChartDefinitions() 'This will update the SpreadsheetModel by SpreadsheetModel storage
@@ -188,7 +191,7 @@ Partial Public Class ChartEditorController
                 ' Remove-then-add keeps one "chartOptions" command, bound to the current content
                 ' model and its ChartSettings group.
                 If propertiesCommand.InternalCommands.Contains("chartOptions") Then propertiesCommand.InternalCommands.Remove("chartOptions")
-                propertiesCommand.InternalCommands.Add(New Renvetro.Data.Fenbetix.Windows.Forms.ChartOptionsCommand("chartOptions", Me.ContentModel, value.Data.SettingGroups("ChartSettings")))
+                If value IsNot Nothing AndAlso value.Data.SettingGroups.Contains("ChartSettings") Then propertiesCommand.InternalCommands.Add(New Renvetro.Data.Fenbetix.Windows.Forms.ChartOptionsCommand("chartOptions", Me.ContentModel, value.Data.SettingGroups("ChartSettings")))
             End If
         End Set
     End Property
@@ -316,6 +319,8 @@ Partial Public Class ChartEditorController
         If Not Me.disposedValue Then
             If EditorView IsNot Nothing Then RemoveHandler EditorView.SelectionChange, AddressOf NotifySelectionChange
             If SpreadsheetModel IsNot Nothing AndAlso SpreadsheetModel.CurrentWorkbook IsNot Nothing Then RemoveHandler SpreadsheetModel.CurrentWorkbook.SettingUpdate, AddressOf NotifySettingUpdate
+            If SpreadsheetModel IsNot Nothing Then RemoveHandler SpreadsheetModel.Refresh, AddressOf NotifySpreadsheetModelRefresh
+            MyBase.Dispose(disposing)
         End If
         disposedValue = True
     End Sub
@@ -325,7 +330,7 @@ Partial Public Class ChartEditorController
         ' so that saving does not trigger a redraw. Any other property redraws the chart.
         Select Case e.PropertyName
             Case "UseCustomFormat"
-                _displayChart.CustomToolbarIsVisible = True
+                _displayChart.CustomToolbarIsVisible = _chartItem.UseCustomFormat
             Case "CustomFormat"
                 _displayChart.CustomToolbarIsVisible = False
             Case "LastSavedID"

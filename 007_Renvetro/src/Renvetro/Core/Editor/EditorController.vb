@@ -91,7 +91,7 @@ Namespace Renvetro.Core.Editor
                     DirectCast(_dataItem, Renvetro.Fact.IFact).AddHandlerForRefresh()
                 End If
 
-                If TypeOf _editorView Is Renvetro.Editor.ViewPlaceHolder Then
+                If TypeOf _editorView Is Renvetro.Editor.ViewPlaceHolder AndAlso Not _dataItem Is Nothing Then
                     CType(_editorView, Renvetro.Editor.ViewPlaceHolder).Display(Me.Item.Serialize)
                 End If
 
@@ -101,15 +101,20 @@ Namespace Renvetro.Core.Editor
                     End If
                 End If
 
-                ' Any failure in this block is ignored. An item that is not a PlanItem, or a
-                ' missing command, leaves the notes and properties commands without the new item.
+                ' An item that is not a PlanItem clears the item of the notes and properties
+                ' commands. A missing command is skipped.
                 Try
 
-                    Dim notes As NotesCommand = DirectCast(Me.Commands.Item("notes"), NotesCommand)
-                    notes.Item = DirectCast(Value, Renvetro.Data.PlanItem)
+                    Dim plan As Renvetro.Data.PlanItem = TryCast(Value, Renvetro.Data.PlanItem)
+                    If Me.Commands.Contains("notes") Then
+                        Dim notes As NotesCommand = TryCast(Me.Commands.Item("notes"), NotesCommand)
+                        If Not notes Is Nothing Then notes.Item = plan
+                    End If
 
-                    Dim properties As PropertiesCommand = DirectCast(Me.Commands.Item("properties"), PropertiesCommand)
-                    properties.Item = DirectCast(Value, Renvetro.Data.PlanItem)
+                    If Me.Commands.Contains("properties") Then
+                        Dim properties As PropertiesCommand = TryCast(Me.Commands.Item("properties"), PropertiesCommand)
+                        If Not properties Is Nothing Then properties.Item = plan
+                    End If
                 Catch ex As Exception
 
                 End Try
@@ -121,7 +126,7 @@ Namespace Renvetro.Core.Editor
         ''' call, even when there was nothing to save.
         ''' </summary>
         Public Overridable Sub Save() Implements IEditorController.Save
-            If Not _dataItem Is Nothing Then
+            If Not _dataItem Is Nothing AndAlso Not EditorView Is Nothing Then
                 If EditorView.IsDirty Then
                     If TypeOf _dataItem Is PlanItem Then
                         With DirectCast(_dataItem, PlanItem)
@@ -140,7 +145,7 @@ Namespace Renvetro.Core.Editor
                 End If
 
             End If
-            EditorView.IsDirty = False
+            If Not EditorView Is Nothing Then EditorView.IsDirty = False
         End Sub
         Public Overridable Property EditorView() As Renvetro.Editor.IEditorView Implements IEditorController.EditorView
             Get
@@ -151,6 +156,7 @@ Namespace Renvetro.Core.Editor
             Set(ByVal Value As Renvetro.Editor.IEditorView)
                 If Not _editorView Is Nothing Then
                     RemoveHandler _editorView.NotifySave, AddressOf Me.NotifySave
+                    RemoveHandler _editorView.NotifyRefresh, AddressOf Me.NotifyRefresh
                 End If
 
                 _editorView = Value
@@ -267,8 +273,8 @@ Namespace Renvetro.Core.Editor
 
                 If Not _commands Is Nothing Then
                     If _commands.Contains("properties") Then
-                        Dim properties As New PropertiesCommand("properties")
-                        properties.InternalCommands.Clear()
+                        Dim properties As PropertiesCommand = TryCast(_commands.Item("properties"), PropertiesCommand)
+                        If Not properties Is Nothing Then properties.InternalCommands.Clear()
                     End If
                 End If
             End Set
@@ -318,7 +324,33 @@ Namespace Renvetro.Core.Editor
         ' IDisposable
         Protected Overridable Sub Dispose(ByVal disposing As Boolean)
             If Not Me.disposedValue Then
-
+                If disposing Then
+                    If Not _dataItem Is Nothing Then
+                        DirectCast(_dataItem, Renvetro.Fact.IFact).RemoveHandlerForRefresh()
+                    End If
+                    If Not _editorView Is Nothing Then
+                        RemoveHandler _editorView.NotifySave, AddressOf Me.NotifySave
+                        RemoveHandler _editorView.NotifyRefresh, AddressOf Me.NotifyRefresh
+                    End If
+                    If Not _commands Is Nothing Then
+                        For Each command As Renvetro.Views.ICommand In _commands
+                            If TypeOf command Is CommandVisitorBase Then
+                                Dim visitor As CommandVisitorBase = DirectCast(command, CommandVisitorBase)
+                                RemoveHandler visitor.VisitorNavigate, AddressOf NotifyVisitorNavigate
+                                RemoveHandler visitor.GetStartNode, AddressOf NotifyGetStartNode
+                                RemoveHandler visitor.ProgressChanged, AddressOf NotifyProgressChanged
+                            End If
+                            If TypeOf command Is NotesCommand Then
+                                RemoveHandler DirectCast(command, NotesCommand).Save, AddressOf NotifySave
+                            End If
+                            If TypeOf command Is PropertiesCommand Then
+                                RemoveHandler DirectCast(command, PropertiesCommand).Save, AddressOf NotifySave
+                            End If
+                        Next
+                    End If
+                    _contentModel = Nothing
+                    _editorView = Nothing
+                End If
             End If
             Me.disposedValue = True
         End Sub

@@ -23,9 +23,11 @@ Public Class SectionEditorController
         End Get
 
         Set(ByVal value As Data.IDataItem)
-            ' The base item is set first, then passed on to the section editor.
+            ' The base item is set first, then passed on to the section editor when the view is one.
             MyBase.Item = value
-            Me.SectionEditor.Item = value
+            If TypeOf Me.EditorView Is Renvetro.Data.Sections.Windows.Forms.SectionEditor Then
+                Me.SectionEditor.Item = value
+            End If
         End Set
     End Property
 

@@ -47,6 +47,9 @@ Partial Public Class TableEditorController
         End Get
 
         Set(ByVal value As IEditorView)
+            If Not MyBase.EditorView Is Nothing Then
+                RemoveHandler MyBase.EditorView.SelectionChange, AddressOf NotifySelectionChange
+            End If
             MyBase.EditorView = value
 
             ' The handler is removed first so that assigning the view again does not subscribe
@@ -80,7 +83,7 @@ Partial Public Class TableEditorController
         End Get
         Set(ByVal value As TableDataManager)
             ' The previous manager is disposed before the new one is stored.
-            If Not _tableDataManager Is Nothing Then
+            If Not _tableDataManager Is Nothing AndAlso Not _tableDataManager Is value Then
                 _tableDataManager.Dispose()
                 _tableDataManager = Nothing
             End If
@@ -154,8 +157,7 @@ Partial Public Class TableEditorController
             ' DisplayTableView returns without doing anything when the item is Nothing.
             DisplayTableView(Me._tableItem)
 
-            ' An exception anywhere in this block is swallowed. Any command after the failing one
-            ' keeps the settings of the previous table.
+            ' An exception anywhere in this block is passed on to the caller.
             Try
                 If Me.Commands.Contains("properties") Then
                     Dim propertiesCommand As PropertiesCommand = CType(Me.Commands("properties"), PropertiesCommand)
@@ -281,7 +283,7 @@ Partial Public Class TableEditorController
                 End If
 
             Catch ex As Exception
-
+                Throw
             End Try
 
 
@@ -330,8 +332,9 @@ Partial Public Class TableEditorController
             _displayTable.Display(tableDef)
 
         Catch ex As Exception
-            ' Any failure, including one raised by Display, surfaces only as this message.
-            Throw New Exception("TableDefinition not defined for table " & key)
+            ' Any failure, including one raised by Display, surfaces as this message with the
+            ' original as the inner exception.
+            Throw New Exception("TableDefinition not defined for table " & key, ex)
         End Try
 
 
@@ -361,12 +364,11 @@ Partial Public Class TableEditorController
         Set(ByVal value As ISpreadsheetModel)
             Try
                 ' Pending changes are saved against the old model before it is disposed. If this
-                ' throws, for instance when there is no view yet, the Catch below skips the rest
-                ' of the switch.
+                ' throws, the Catch below skips the rest of the switch.
                 Me.Save()  'im not sure if i want to save on the switching of a SpreadsheetModel
                 'its null when called the first time
                 Me.TableSettingsWrapper = Nothing
-                If Not Me._spreadsheetModel Is Nothing Then
+                If Not Me._spreadsheetModel Is Nothing AndAlso Not Me._spreadsheetModel Is value Then
 
                     CType(Me._spreadsheetModel, IDisposable).Dispose()
                     Me._spreadsheetModel = Nothing
@@ -410,8 +412,10 @@ Partial Public Class TableEditorController
             Me.TableDataManager.WorkbookSaveTableData(Me.TableDataManager.TableDefinitions)
 
         End If
-        ' EditorView must be set, or this throws after the data has already been saved.
-        Me.EditorView.IsDirty = False
+        ' The view flag is cleared only when a view exists.
+        If Not Me.EditorView Is Nothing Then
+            Me.EditorView.IsDirty = False
+        End If
     End Sub
 
     Private Sub SaveCurrentTableItem()
@@ -643,7 +647,9 @@ Partial Public Class TableEditorController
 
                 RemoveHandler Me.TableDataManager.SpreadsheetModel.CurrentWorkbook.SettingUpdate, AddressOf NotifySettingUpdate
             End If
+            If Not Me._spreadsheetModel Is Nothing Then RemoveHandler Me._spreadsheetModel.Refresh, AddressOf Me.NotifyRefresh
 
+            MyBase.Dispose(disposing)
         End If
         Me.disposedValue = True
     End Sub
@@ -679,10 +685,15 @@ Partial Public Class TableEditorController
                         End If
                     Case "clearprintarea"
                         If Not Me._tableItem Is Nothing Then
-                            ' Clearing persists Nothing. The show and set commands keep their
-                            ' previous PrintArea until the item is selected again.
+                            ' Clearing persists Nothing and clears the show and set commands.
                             Me._tableItem.PrintArea = Nothing
                             Me._tableItem.Save()
+                            If Me.Commands.Contains("showPrintArea") Then
+                                CType(Me.Commands("showPrintArea"), Renvetro.Tables.Windows.Forms.PrintAreaCommand).PrintArea = Nothing
+                            End If
+                            If Me.Commands.Contains("setPrintArea") Then
+                                CType(Me.Commands("setPrintArea"), Renvetro.Tables.Windows.Forms.PrintAreaCommand).PrintArea = Nothing
+                            End If
                         End If
                 End Select
 
@@ -690,7 +701,7 @@ Partial Public Class TableEditorController
                 MyBase.NotifyPropertyChanged(sender, e)
             End If
         Catch
-
+            Throw
         End Try
     End Sub
 

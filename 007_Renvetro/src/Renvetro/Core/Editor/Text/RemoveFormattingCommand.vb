@@ -75,9 +75,9 @@ Public Class RemoveFormattingCommand
                                 With .style
                                     Select Case _instruction
                                         Case "RemoveFontFormatting"
-                                            .removeAttribute("font-size", 1)
-                                            .removeAttribute("font-family", 1)
-                                            .removeAttribute("font-style", 1)
+                                            .removeAttribute("fontSize", 1)
+                                            .removeAttribute("fontFamily", 1)
+                                            .removeAttribute("fontStyle", 1)
                                         Case "RemoveParagraphFormatting"
                                             .textAlign = ""
                                             .lineHeight = ""
@@ -134,11 +134,11 @@ Public Class RemoveFormattingCommand
             Select Case strChar
                 Case "<"
 
-                    If Mid$(html, intCounter, 5) = "<FONT" Then
+                    If UCase$(Mid$(html, intCounter, 5)) = "<FONT" AndAlso InStr(intCounter + 2, html, ">") > 0 Then
                         'Jump to the end of this tag
                         intTagIndex = InStr(intCounter + 2, html, ">")
                         intCounter = intTagIndex + 1
-                    ElseIf Mid$(html, intCounter, 6) = "</FONT" Then
+                    ElseIf UCase$(Mid$(html, intCounter, 6)) = "</FONT" AndAlso InStr(intCounter + 2, html, ">") > 0 Then
                         intTagIndex = InStr(intCounter + 2, html, ">")
                         intCounter = intTagIndex + 1
                     Else

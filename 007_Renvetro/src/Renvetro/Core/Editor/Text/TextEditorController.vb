@@ -297,6 +297,7 @@ Public Class TextEditorController
             End If
         End If
         Me.disposedValue = True
+        MyBase.Dispose(disposing)
     End Sub
 
 

@@ -65,6 +65,7 @@ Public Class Reporter
         Next
         ReportsWindow.ListView1.EndUpdate()
         ReportsWindow.ShowDialog(Parent)
+        ReportsWindow.Dispose()
         ' Dropped after the modal dialog closes, so each call builds a fresh window and its
         ' handlers no longer fire.
         ReportsWindow = Nothing

@@ -87,7 +87,7 @@ Public Class FactCollection
 
     Public Overloads Property Item(ByVal index As Integer) As Renvetro.Fact.IFact Implements IFactCollection.Item
         Get
-            Return Me(index)
+            Return MyBase.Item(index)
         End Get
         Set(ByVal value As Renvetro.Fact.IFact)
         End Set
@@ -312,6 +312,9 @@ Public Class FactGroupCollection
             ' built like any other.
             If factGroupsUnion Is FactGroupsUnion.ALLGROUPS AndAlso Not _cacheUnionAllGroups Is Nothing Then
                 Return _cacheUnionAllGroups
+            End If
+            If Not factGroupsUnion Is FactGroupsUnion.ALLGROUPS Then
+                Return New UnionFactCollections(factGroupsUnion, Me)
             End If
             _cacheUnionAllGroups = New UnionFactCollections(factGroupsUnion, Me)
             Return _cacheUnionAllGroups

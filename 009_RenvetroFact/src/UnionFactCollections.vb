@@ -18,15 +18,23 @@ Public Class UnionFactCollections
         Else
 
             ' A listed group that is not in the collection makes Item throw. The exception is
-            ' swallowed, which leaves that slot and every later one Nothing.
+            ' swallowed and that group is skipped, so the array holds only the groups found.
             Try
                 Dim index = 0
                 ReDim _factGroups(factGroupsUnion.FactGroups.Length - 1)
 
                 For Each group As FactGroupEnum In factGroupsUnion.FactGroups
-                    _factGroups(index) = factGroupCollection.Item(group)
-                    index += 1
+                    Try
+                        Dim found As IFactCollection = factGroupCollection.Item(group)
+                        If Not found Is Nothing Then
+                            _factGroups(index) = found
+                            index += 1
+                        End If
+                    Catch
+
+                    End Try
                 Next
+                ReDim Preserve _factGroups(index - 1)
             Catch
 
             End Try
@@ -240,7 +248,11 @@ Public Class UnionFactCollections
         Public Sub Reset() Implements System.Collections.IEnumerator.Reset
             ''reloads the item enumerator by the first group
             cursor = 0
-            ' Starts at the first group, so the array must hold at least one group.
+            ' Starts at the first group. With no groups there is nothing to enumerate.
+            If _dataGroups.Length = 0 Then
+                DataItemCollectionEnumerator = Nothing
+                Return
+            End If
             DataItemCollectionEnumerator = _dataGroups(cursor).GetEnumerator
             DataItemCollectionEnumerator.Reset()
         End Sub

@@ -10,6 +10,7 @@ Public Class ServiceFactory
   Private _Typename As String
   Public Type As System.Type
   Public Singleton As Boolean = True
+  Private _Instance As Object
 
   Public Sub New()
   End Sub
@@ -35,6 +36,7 @@ Public Class ServiceFactory
       _Typename = Value
       ' Clearing the cached Type makes the next lookup resolve the new name.
       Type = Nothing
+      _Instance = Nothing
     End Set
   End Property
 
@@ -42,8 +44,12 @@ Public Class ServiceFactory
     ' Singleton resolves the type once and caches it; GetType throws if the name cannot be
     ' resolved. The Key is ignored.
     If Type Is Nothing AndAlso Singleton Then Type = System.Type.GetType(_Typename, True)
-    ' Returns the Type, not an instance, so ServiceLocator stops unwrapping here.
-    If Not Type Is Nothing Then Return Type Else Return System.Type.GetType(_Typename, True)
+    ' Singleton creates one instance and reuses it; otherwise each call creates a new instance.
+    If Not Singleton Then
+      If Not Type Is Nothing Then Return System.Activator.CreateInstance(Type) Else Return System.Activator.CreateInstance(System.Type.GetType(_Typename, True))
+    End If
+    If _Instance Is Nothing Then _Instance = System.Activator.CreateInstance(Type)
+    Return _Instance
   End Function
 
 End Class

@@ -104,6 +104,7 @@ Public Class PublishDocumentVisitorFactory
   ''' style is added.
   ''' </summary>
   Private Sub ApplyTopicStyles(ByVal doc As PublishDocument)
+    If TopicSettingsWrapper Is Nothing Then Exit Sub
     Dim styles As StyleCollection = TopicSettingsWrapper.DocumentStyles
 
     For Each s As StyleItem In styles

@@ -102,7 +102,7 @@ Public Class PublishChartNodeFactory
       If chartDef Is Nothing Then Return Nothing
       Dim node As PublishChartNode = CreateChartNode(item, chartDef, _
         Replace(chartDef.TitleOriginal, "#title#", CType(item, ITitle).Title))
-      node.Is2ndYear = True
+      node.Is2ndYear = (alternateViewID = "2ndYear")
       Return node
     Catch
       Return Nothing

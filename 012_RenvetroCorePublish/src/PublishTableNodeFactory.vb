@@ -199,7 +199,7 @@ Public Class PublishTableNodeFactory
       If td IsNot Nothing Then
         'newly instantiated node
         pn = New PublishTableNode(CType(item, ISimpleFact).ID, td.Title, item.GetType.Name)
-        pn.Is2ndYear = True
+        pn.Is2ndYear = (alternateViewID = "2ndYear")
 
         Me.DisplayTable.Display(td)
         pn.Text = Me.PublishTable.Create()

@@ -17,7 +17,7 @@ Public Class BuildingDocumentDialog
     End Sub
 
     ''' <summary>
-    ''' Runs only when UseProgressBar is set. A percentage outside the bar's 0 to 100 range makes
+    ''' Runs only when UseProgressBar is set. A percentage above 100 is shown as 100; a negative one makes
     ''' the Value assignment throw; the error is swallowed and the bar keeps its last value.
     ''' </summary>
     Public Sub NotifyProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
@@ -26,7 +26,7 @@ Public Class BuildingDocumentDialog
                 If e.UserState IsNot Nothing Then
                     Me.ProgressBar1.Text = e.UserState.ToString
                 End If
-                Me.ProgressBar1.Value = e.ProgressPercentage
+                Me.ProgressBar1.Value = Math.Min(e.ProgressPercentage, 100)
                 If e.ProgressPercentage >= 100 Then
                     Me.ProgressBar1.Value = 100
                     Me.ProgressBar1.Text = ""

@@ -194,6 +194,12 @@ Public Class PublishDocumentVisitor : Implements IPublishVisitor
                             ' the node is built.
                             dataItem.Title = node.Title
                             publishNode = factory.CreatePublishNode(dataItem)
+                            If TypeOf publishNode Is PublishSectionNode AndAlso Not Document.Title Is Nothing AndAlso Document.Title <> "" Then
+                                Dim sectionPublishNode As PublishSectionNode = CType(publishNode, PublishSectionNode)
+                                sectionPublishNode.DocumentTitle = Document.Title
+                                sectionPublishNode.Head.Header.TextCenter = _
+                                    Replace(sectionPublishNode.Head.Header.TextCenter, "My Plan Title", Document.Title)
+                            End If
                             publishNode.RefItem = node
                             CType(parentPublishNode, IPublishNodeChildren).Nodes.Add(publishNode)
 

@@ -22,6 +22,19 @@ Imports Renvetro.Data.Styles
         MyBase.RemoveItem(index)
     End Sub
 
+    Protected Overrides Sub SetItem(ByVal index As Integer, ByVal item As PublishNode)
+        RemoveHandler Me(index).GetStyle, AddressOf NotifyGetStyle
+        MyBase.SetItem(index, item)
+        AddHandler item.GetStyle, AddressOf NotifyGetStyle
+    End Sub
+
+    Protected Overrides Sub ClearItems()
+        For Each node As PublishNode In Me
+            RemoveHandler node.GetStyle, AddressOf NotifyGetStyle
+        Next
+        MyBase.ClearItems()
+    End Sub
+
     Public Sub Deserialize(ByVal serializedData As String)
         Dim serialiser As New XMLSerializerHelper(Of PublishNodeCollection)(Me)
         serialiser.Deserialize(serializedData)

@@ -128,18 +128,22 @@ Public Class DownloadWindow
         Dim doneTime As DateTime
 
         Dim PrimeResultDateTime As TimeSpan = DateTime.Now.Subtract(DownloadStartTime)
-        doneTime =
-            DownloadStartTime.AddMilliseconds(
-                e.TotalBytesToReceive * PrimeResultDateTime.TotalMilliseconds / e.BytesReceived)
+        If e.BytesReceived > 0 AndAlso e.TotalBytesToReceive > 0 Then
+            doneTime =
+                DownloadStartTime.AddMilliseconds(
+                    e.TotalBytesToReceive * PrimeResultDateTime.TotalMilliseconds / e.BytesReceived)
 
-        Dim SizeUnit As Long = GetSizeUnit(e.TotalBytesToReceive)
+            Dim SizeUnit As Long = GetSizeUnit(e.TotalBytesToReceive)
 
-        LabelTime.Text = GetTimeToDisplay(doneTime.Subtract(DateTime.Now)) & " (" & GetSize(e.BytesReceived, SizeUnit) &
-                         " of " & GetSize(e.TotalBytesToReceive, SizeUnit) & " copied)"
+            LabelTime.Text = GetTimeToDisplay(doneTime.Subtract(DateTime.Now)) & " (" & GetSize(e.BytesReceived, SizeUnit) &
+                             " of " & GetSize(e.TotalBytesToReceive, SizeUnit) & " copied)"
+        End If
 
-        Dim rate As Double = e.BytesReceived / PrimeResultDateTime.TotalSeconds
+        If PrimeResultDateTime.TotalSeconds > 0 Then
+            Dim rate As Double = e.BytesReceived / PrimeResultDateTime.TotalSeconds
 
-        LabelRate.Text = GetSize(Convert.ToInt64(rate)) & "/Sec"
+            LabelRate.Text = GetSize(Convert.ToInt64(rate)) & "/Sec"
+        End If
     End Sub
 
     Private Function GetSizeUnit(ByVal Bytes As Long) As Long

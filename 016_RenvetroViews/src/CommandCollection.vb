@@ -28,6 +28,23 @@ Public Class CommandCollection
     MyBase.RemoveItem(index)
   End Sub
 
+  Protected Overrides Sub ClearItems()
+    ' Detach from every command before the list is emptied.
+    For Each command As ICommand In Me.Items
+      RemoveHandler command.AfterExecute, AddressOf NotifyAfterExecute
+    Next
+    MyBase.ClearItems()
+  End Sub
+
+  Protected Overrides Sub SetItem(ByVal index As Integer, ByVal item As ICommand)
+    Dim oldItem As ICommand = Me.Items(index)
+    ' The base replace runs first, so a duplicate ID throws before any handler is changed.
+    MyBase.SetItem(index, item)
+    RemoveHandler oldItem.AfterExecute, AddressOf NotifyAfterExecute
+    RemoveHandler item.AfterExecute, AddressOf NotifyAfterExecute
+    AddHandler item.AfterExecute, AddressOf NotifyAfterExecute
+  End Sub
+
   Protected Overrides Function GetKeyForItem(ByVal item As ICommand) As String
     Return item.ID
   End Function

@@ -13,7 +13,9 @@ Public Class AcrobatHelper
 
         If AcrobatWarning Then
             'Check for reader in the registry 
-            If My.Computer.Registry.ClassesRoot.OpenSubKey("MIME\Database\Content Type\application/pdf", False) Is Nothing Then
+            Dim key As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("MIME\Database\Content Type\application/pdf", False)
+            If key IsNot Nothing Then key.Close()
+            If key Is Nothing Then
                 msg = New SuperMessageBox
                 msg.Description = _Message
                 msg.Text = "Adobe Reader Required"
@@ -25,15 +27,19 @@ Public Class AcrobatHelper
                 End If
                 ' Cancel returns False, so the PDF is not opened; OK continues even without a
                 ' reader.
-                If msg.ShowDialog(p) = DialogResult.OK Then
-                    If msg.DontShowAgain Then
-                        ' Clearing the caller's flag makes later calls skip the registry check and
-                        ' return True.
-                        AcrobatWarning = False
+                Try
+                    If msg.ShowDialog(p) = DialogResult.OK Then
+                        If msg.DontShowAgain Then
+                            ' Clearing the caller's flag makes later calls skip the registry check and
+                            ' return True.
+                            AcrobatWarning = False
+                        End If
+                    Else
+                        Return False
                     End If
-                Else
-                    Return False
-                End If
+                Finally
+                    msg.Dispose()
+                End Try
             End If
         End If
 

@@ -91,27 +91,37 @@ Public Class Application
             If DocumentContext.CurrentDocument IsNot Nothing Then
                 Dim filename As String = Path.Combine(BackupPath, GetDefaultFilename)
                 RemoveHandler DocumentContext.AfterSave, AddressOf DocumentContext_AfterSave
-                If DocumentContext.SaveTo(filename) Then
-                    ' OpenFile and OpenProcessId mark a backup as belonging to a running
-                    ' session. They are cleared in DocumentContext_OnClose. If they are still
-                    ' set at the next start and that process is gone, Startup offers
-                    ' auto-recovery.
-                    My.Settings.OpenFile = filename
-                    My.Settings.OpenProcessId = Process.GetCurrentProcess.Id
-                    My.Settings.Save()
+                Try
+                    If DocumentContext.SaveTo(filename) Then
+                        ' OpenFile and OpenProcessId mark a backup as belonging to a running
+                        ' session. They are cleared in DocumentContext_OnClose. If they are still
+                        ' set at the next start and that process is gone, Startup offers
+                        ' auto-recovery.
+                        My.Settings.OpenFile = filename
+                        My.Settings.OpenProcessId = Process.GetCurrentProcess.Id
+                        My.Settings.Save()
 
-                    ' show the user if necessary
-                    If Not silent Then
-                        MessageBox.Show("Your file has been successfully backed up.", _
-                                        "Backup", _
-                                        MessageBoxButtons.OK, _
-                                        MessageBoxIcon.Information)
+                        ' show the user if necessary
+                        If Not silent Then
+                            MessageBox.Show("Your file has been successfully backed up.", _
+                                            "Backup", _
+                                            MessageBoxButtons.OK, _
+                                            MessageBoxIcon.Information)
+                        End If
                     End If
-                End If
-                ' Re-attaching restores the single subscription made by the Handles clause.
-                AddHandler DocumentContext.AfterSave, AddressOf DocumentContext_AfterSave
+                Finally
+                    ' Re-attaching restores the single subscription made by the Handles clause.
+                    AddHandler DocumentContext.AfterSave, AddressOf DocumentContext_AfterSave
+                End Try
             End If
         Catch ex As Exception
+            ' An automatic (silent) backup that fails does not interrupt the user.
+            If Not silent Then
+                MessageBox.Show("Your file could not be backed up." & vbNewLine & ex.Message,
+                                "Backup",
+                                MessageBoxButtons.OK,
+                                MessageBoxIcon.Exclamation)
+            End If
         Finally
             InBackup = False
         End Try
@@ -298,6 +308,9 @@ Public Class Application
     End Function
 
     Public Sub Startup(Optional ByVal Filename As String = Nothing, Optional CreateFrom As Boolean = False)
+        ' A corrupt configuration stopped the constructor before CdiHelper was created; the
+        ' user was asked to restart.
+        If CdiHelper Is Nothing Then Exit Sub
         ' False means either an update download was accepted (the application should exit so
         ' it can install) or the first-run dialog was cancelled.
         If Not AskDefaultSettings() Then
@@ -549,9 +562,9 @@ Public Class Application
 
         Dim Count As Integer = 0
         For Each Item As Template In UserTemplates
-            ' This comparison is case-sensitive, unlike the one in DeleteAllTemplates. A "Yes"
-            ' can therefore remove templates that differ in case and were not counted.
-            If Item.Name = Template.Name Then
+            ' This comparison ignores case, like the one in DeleteAllTemplates, so every
+            ' template a "Yes" removes is counted.
+            If String.Compare(Item.Name, Template.Name, True) = 0 Then
                 Count += 1
             End If
         Next
@@ -615,7 +628,13 @@ Public Class Application
         Dim Document As Document.IDocument = DocumentContext.GetDocumentPointer(String.Empty)
         Try
             Document.Open(e.Filename, False)
-            e.Template = ImportDocAsTemplate(Document)
+            Try
+                e.Template = ImportDocAsTemplate(Document)
+            Finally
+                ' Closed only once opened: a document that failed to open has no workbook to
+                ' close, and Close would throw.
+                Document.Close()
+            End Try
         Catch ex As DocumentOpeningError
             MessageBox.Show("The file you are trying to import is not a valid template or was not made to work with this version of the software.",
                             "Import Template", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

@@ -33,9 +33,9 @@ Public Class PriorityCommandDecorator
     End Sub
 
     Public Sub Execute(ByVal args As Object) Implements Views.ICommand.Execute
-        If Command1.Enabled Then
+        If Command1.Enabled(args) Then
             Command1.Execute(args)
-        ElseIf Command2.Enabled Then
+        ElseIf Command2.Enabled(args) Then
             Command2.Execute(args)
         End If
     End Sub

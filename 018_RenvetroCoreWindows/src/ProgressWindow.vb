@@ -13,15 +13,15 @@ Public Class ProgressWindow
     ''' the timer will be stopped.</param>
     ''' <remarks></remarks>
     Public Sub StartTimer(ByVal Interval As Integer, Optional ByVal MaxValue As Integer = 100)
-        ' MaxValue must not exceed ProgressBar.Maximum, which is the default 100 here; a tick past
-        ' Maximum would throw.
+        ' MaxValue must not exceed ProgressBar.Maximum, which is the default 100 here; the bar
+        ' stops at Maximum, so a higher MaxValue would never be reached.
         StopTimerAtValue = MaxValue
         Timer.Interval = Interval
         Timer.Start()
     End Sub
 
     Private Sub Timer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer.Tick
-        ProgressBar.Value += 1
+        If ProgressBar.Value < ProgressBar.Maximum Then ProgressBar.Value += 1
         ProgressBar.Refresh()
         ' The check uses >= so the timer still stops if the bar already started at or past
         ' MaxValue.

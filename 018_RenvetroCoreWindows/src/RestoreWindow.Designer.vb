@@ -76,7 +76,7 @@ Partial Class RestoreWindow
         'ButtonRestore
         '
         Me.ButtonRestore.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonRestore.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.ButtonRestore.DialogResult = System.Windows.Forms.DialogResult.None
         Me.ButtonRestore.Location = New System.Drawing.Point(278, 30)
         Me.ButtonRestore.Name = "ButtonRestore"
         Me.ButtonRestore.Size = New System.Drawing.Size(75, 23)

@@ -36,11 +36,13 @@ Public Class SaveViewCommandDecorator
         ' If Save throws, the command does not run.
         SaveCurrentView()
         Command.Execute()
+        RaiseEvent AfterExecute(Me)
     End Sub
 
     Public Sub Execute(ByVal args As Object) Implements Views.ICommand.Execute
         SaveCurrentView()
         Command.Execute(args)
+        RaiseEvent AfterExecute(Me)
     End Sub
 
     Public Property ID() As String Implements Views.ICommand.ID

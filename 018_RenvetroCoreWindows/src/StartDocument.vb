@@ -119,8 +119,9 @@ Public Class StartDocument
             Dim Link As New TemplateLink(Template)
             ToolTip.SetToolTip(Link, Template.Description)
             ' Each link gets its own 16x16 image taken from the form's icon.
-            Dim Icon As New Icon(Me.Icon, 16, 16)
-            Link.Image = Icon.ToBitmap
+            Using Icon As New Icon(Me.Icon, 16, 16)
+                Link.Image = Icon.ToBitmap
+            End Using
             Link.Width = PanelTemplates.Width
             AddHandler Link.LinkClicked, AddressOf OnNewTemplate
             PanelTemplates.Controls.Add(Link)

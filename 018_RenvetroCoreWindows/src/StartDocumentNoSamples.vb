@@ -126,8 +126,9 @@ Public Class StartDocumentNoSamples
             Dim l As New TemplateLink(Template)
             ToolTip.SetToolTip(l, Template.Description)
             ' Every template shows the form's own icon at 16x16, not a per-template image.
-            Dim ico As New Drawing.Icon(Icon, 16, 16)
-            l.Image = ico.ToBitmap()
+            Using ico As New Drawing.Icon(Icon, 16, 16)
+                l.Image = ico.ToBitmap()
+            End Using
             l.Width = PanelTemplates.Width
             AddHandler l.LinkClicked, AddressOf Me.OnNewTemplate
             PanelTemplates.Controls.Add(l)

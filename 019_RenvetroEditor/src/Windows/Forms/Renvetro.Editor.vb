@@ -77,13 +77,18 @@ End Namespace 'Renvetro.Editor.Windows.Forms
 Namespace Windows.Forms
 Public Class BindableComboBox : Inherits ComboBox
     Private currentItem As Object
+    Private boundList As System.ComponentModel.IBindingList
     ''' <summary>
     ''' Each new IBindingList source gets its own ListChanged handler.
     ''' </summary>
     Protected Overrides Sub OnDataSourceChanged(ByVal e As System.EventArgs)
         MyBase.OnDataSourceChanged(e)
-        If TypeOf Me.DataSource Is System.ComponentModel.IBindingList Then
-            AddHandler CType(Me.DataSource, System.ComponentModel.IBindingList).ListChanged, AddressOf NotifyListChanged
+        If Not boundList Is Nothing Then
+            RemoveHandler boundList.ListChanged, AddressOf NotifyListChanged
+        End If
+        boundList = TryCast(Me.DataSource, System.ComponentModel.IBindingList)
+        If Not boundList Is Nothing Then
+            AddHandler boundList.ListChanged, AddressOf NotifyListChanged
         End If
     End Sub
     Protected Overrides Sub OnSelectedIndexChanged(ByVal e As System.EventArgs)
@@ -113,15 +118,16 @@ Public Class ImageHelper
     ''' </summary>
     Public Shared Function ConvertBitmap(ByVal fileName As String, ByVal format As System.Drawing.Imaging.ImageFormat) As Boolean
         Try
-            Dim myBitmap As New Bitmap(fileName)
-            Dim myFormat As ImageFormat = format
-            Dim filePath As String
-            filePath = System.IO.Path.GetDirectoryName(fileName)
-            ' GetDirectoryName returns Nothing for a root path, so an empty string is used
-            ' instead.
-            filePath = System.IO.Path.Combine(If(filePath, ""), System.IO.Path.GetFileNameWithoutExtension(fileName))
-            filePath = filePath & "." & format.ToString
-            myBitmap.Save(filePath, myFormat)
+            Using myBitmap As New Bitmap(fileName)
+                Dim myFormat As ImageFormat = format
+                Dim filePath As String
+                filePath = System.IO.Path.GetDirectoryName(fileName)
+                ' GetDirectoryName returns Nothing for a root path, so an empty string is used
+                ' instead.
+                filePath = System.IO.Path.Combine(If(filePath, ""), System.IO.Path.GetFileNameWithoutExtension(fileName))
+                filePath = filePath & "." & format.ToString
+                myBitmap.Save(filePath, myFormat)
+            End Using
             Return True
         Catch
             Return False
@@ -135,14 +141,15 @@ Public Class ImageHelper
     Public Shared Function ConvertBitmap(ByVal bmpInputStream As IO.Stream, ByVal format As System.Drawing.Imaging.ImageFormat) As IO.Stream
         Dim ms As IO.Stream = New IO.MemoryStream()
         Try
-            Dim myBitmap As New Bitmap(bmpInputStream)
-            Select Case format.ToString.ToLower
-                ' GDI+ has no encoder for metafiles, so these formats are written as BMP.
-                Case "wmf", "emf"
-                    myBitmap.Save(ms, ImageFormat.Bmp)
-                Case Else
-                    myBitmap.Save(ms, format)
-            End Select
+            Using myBitmap As New Bitmap(bmpInputStream)
+                Select Case format.ToString.ToLower
+                    ' GDI+ has no encoder for metafiles, so these formats are written as BMP.
+                    Case "wmf", "emf"
+                        myBitmap.Save(ms, ImageFormat.Bmp)
+                    Case Else
+                        myBitmap.Save(ms, format)
+                End Select
+            End Using
         Catch
         End Try
         Return ms
@@ -165,5 +172,6 @@ Public Class ImageHelper
         Next
         wr.Flush()
         fs.Close()
+        Return True
     End Function
 End Class

@@ -55,7 +55,7 @@ Public Class TreeChartImageFactory
                 Paint(graphics, True)
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -120,7 +120,7 @@ Public Class TreeChartImageFactory
                         Return False
                     End If
                 Catch ex As Exception
-
+                    Throw
                 End Try
             Next
         End If
@@ -282,6 +282,7 @@ Public Class TreeChartImageFactory
     ''' chosen, and the orientation decides which pass assigns positions.
     ''' </summary>
     Private Sub PrepassRoutines(ByVal graphics As Graphics, ByVal nodes As TreeChartNodeCollection, Optional ByVal VerticalOrientation As Boolean = False)
+        _nodeLevels.Clear()
         GenerateNodeLevelInfoSub(graphics, 0, nodes)
         CalculateTreeChartWidths(VerticalOrientation)
         If Me._triggerVerticalOrientation Then
@@ -419,7 +420,7 @@ Public Class TreeChartImageFactory
             With nli
                 ' if larger width is found, use this as the new overall width for all treechart plates
                 If .TotalWidth + (2 * Me._shadowOffset) > Me._treeChartWidth Then
-                    Me._treeChartWidth = .TotalWidth + (Me._shadowOffset)
+                    Me._treeChartWidth = .TotalWidth + (2 * Me._shadowOffset)
                 End If
             End With
         Next

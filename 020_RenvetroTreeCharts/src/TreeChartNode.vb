@@ -180,7 +180,7 @@ End Property
 
     Public Sub RemoveAllChildren() Implements ISetRelation(Of TreeChartNode).RemoveAllChildren
         Try
-            ParentNode.Nodes.Clear()
+            Nodes.Clear()
         Catch ex As Exception
 
         End Try
@@ -188,7 +188,7 @@ End Property
     End Sub
     Public Sub RemoveChild(ByVal childID As String, ByVal childGroupID As String) Implements ISetRelation(Of TreeChartNode).RemoveChild
         Try
-            Dim child As TreeChartNode = ParentNode.Nodes.Item(childID)
+            Dim child As TreeChartNode = Nodes.Item(childID)
 
             If child Is Nothing Then
 
@@ -203,7 +203,7 @@ End Property
 
     Public Sub RemoveChild(ByVal child As TreeChartNode) Implements ISetRelation(Of TreeChartNode).RemoveChild
         Try
-            ParentNode.Nodes.Remove(child)
+            Nodes.Remove(child)
         Catch ex As Exception
 
         End Try

@@ -68,8 +68,9 @@ Public Class ChartDefinitions
         Dim fieldValue As FieldInfo
         Dim propertyValue As PropertyInfo
         Dim tThisObject As Type = Me.GetType
-        ' A new instance is read from the stream and its public field and property values are
-        ' copied onto this one. Values that are Nothing leave the current values in place.
+        ' A new instance is read from the stream and its public field and writable property values
+        ' are copied onto this one, and its items replace the items of this one. Values that are
+        ' Nothing leave the current values in place.
         Dim thatObject As Object = x.Deserialize(stream)
 
         For Each fieldValue In tThisObject.GetFields
@@ -81,11 +82,17 @@ Public Class ChartDefinitions
 
 
         For Each propertyValue In tThisObject.GetProperties
+            If Not propertyValue.CanWrite OrElse propertyValue.GetIndexParameters.Length > 0 Then Continue For
             tempValue = propertyValue.GetValue(thatObject, Nothing)
             If Not tempValue Is Nothing Then
                 propertyValue.SetValue(Me, tempValue, Nothing)
             End If
         Next propertyValue
+
+        Me.Clear()
+        For Each itemValue As ChartDefinition In CType(thatObject, ChartDefinitions)
+            Me.Add(itemValue)
+        Next itemValue
 
 
     End Sub

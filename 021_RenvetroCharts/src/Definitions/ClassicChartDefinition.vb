@@ -346,7 +346,7 @@ Namespace Definitions
 
 				FormatXML &= "<dimensions>" & SerializeChartDimensionsValue(chartDefinition.Dimensions) & "</dimensions>"
 				FormatXML &= "<style>" & SerializeChartUseStackingValue(chartDefinition.UseStacking) & "</style>"
-				FormatXML &= "<yformat>" & chartDefinition.YFormat & "</yformat>"
+				FormatXML &= "<yformat>" & System.Security.SecurityElement.Escape(chartDefinition.YFormat) & "</yformat>"
 				FormatXML &= "<typerows>" & ChartDefinition.BooleanToString(chartDefinition.UseDataSeriesInRow) & "</typerows>"
 				FormatXML &= "</chartformat>"
 

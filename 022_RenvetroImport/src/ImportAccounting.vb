@@ -502,10 +502,10 @@ Public Class ImportAccounting
             Public Overrides Sub DrawControls()
                 MyBase.DrawControls()
                 Me.AddToStack(New Label With {.Text = "Select the type of accounting data to import."}, DockStyle.Top)
-                ' Both options start checked, whether or not the expense box is placed on the
-                ' page.
+                ' Sales starts checked, and expenses start checked only when the expense box is
+                ' placed on the page.
                 SalesForecast.Checked = True
-                ExpenseForecast.Checked = True
+                ExpenseForecast.Checked = AllowExpense
                 If NonProfit Then
                     SalesForecast.Text = "Funding and Cost of Funding for the Actual Funding Forecast table"
                     ExpenseForecast.Text = "Expenses for the Actual Surplus and Deficit table"

@@ -54,6 +54,11 @@ Public Class Importer
                 End If
             Next
 
+            If [Option] Is Nothing Then
+                WizardWindow = Nothing
+                Return Nothing
+            End If
+
             WizardWindow.ShowWizard(Wiz, Parent)
 
             ' Read only after ShowWizard returns, once the steps have run.

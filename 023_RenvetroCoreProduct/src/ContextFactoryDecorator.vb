@@ -53,6 +53,7 @@ End If
 	Else
 		ParamObject = anObject
                 End If
+                aReader.Close()
                 Reader.Read()
                 Return ParamObject
             End If

@@ -30,9 +30,10 @@ Partial Public Class Product
 		End If
 
 		Try
-			Dim Reader As System.Xml.XmlReader = Resources.GetResourceXml(Resource, Path)
-			' This returns the text content of the element that was found.
-			Return Reader.ReadElementString
+			Using Reader As System.Xml.XmlReader = Resources.GetResourceXml(Resource, Path)
+				' This returns the text content of the element that was found.
+				Return Reader.ReadElementString
+			End Using
 		Catch ex As Renvetro.Resources.ResourceNotFoundException
 			' A missing resource is reported with the full ContextId.
 			Throw New ViewNotFoundException(ContextId, ex)

@@ -66,7 +66,9 @@ Partial Public Class Product
 	Public ReadOnly Property Icon() As System.Drawing.Icon Implements IProduct.Icon
 		Get
 			' Each read builds a new Icon from icon.ico. The caller owns it.
-			Return New System.Drawing.Icon(Resources.GetStream("icon.ico"))
+			Using IconStream As System.IO.Stream = Resources.GetStream("icon.ico")
+				Return New System.Drawing.Icon(IconStream)
+			End Using
 		End Get
 	End Property
 

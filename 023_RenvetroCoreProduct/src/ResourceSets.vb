@@ -61,13 +61,14 @@ Public Class ResourceSets
             End If
 
             If Resource.Exists("Services.xml") Then
-                Dim reader = System.Xml.XmlReader.Create(Resource.GetStream("Services.xml"))
-                'Loading Services.xml
-                Dim r As IServiceLocator = Factory.GetObject(reader)
+                Using stream = Resource.GetStream("Services.xml"), reader = System.Xml.XmlReader.Create(stream)
+                    'Loading Services.xml
+                    Dim r As IServiceLocator = Factory.GetObject(reader)
 
-                ' Inserted just before the last entry; for an assembly store that entry is its
-                ' TypeLocator, so Services.xml services sit ahead of it.
-                LocaleServiceLocator.Insert(LocaleServiceLocator.Count - 1, r)
+                    ' Inserted just before the last entry; for an assembly store that entry is its
+                    ' TypeLocator, so Services.xml services sit ahead of it.
+                    LocaleServiceLocator.Insert(LocaleServiceLocator.Count - 1, r)
+                End Using
             End If
         Next
 

@@ -18,8 +18,9 @@ Public Class FeatureReference
 	Public Sub Go(Document As Document.IDocument, ByVal Parent As Object) Implements Feature.IFeature.Go
 		' The feature is built only on the first Go, or again after it shuts down, because
 		' Shutdown clears it.
-		If Feature Is Nothing Then Feature = ResourceFactory.GetObject(Of Feature.IFeature)(New Xml.XmlNodeReader(Xml), Nothing)
-		If TypeOf Feature Is Views.INavigator Then
+		Dim IsNew As Boolean = Feature Is Nothing
+		If IsNew Then Feature = ResourceFactory.GetObject(Of Feature.IFeature)(New Xml.XmlNodeReader(Xml), Nothing)
+		If IsNew AndAlso TypeOf Feature Is Views.INavigator Then
 			' Attaches this object's current Navigate subscribers to the inner feature.
 			AddHandler CType(Feature, Views.INavigator).Navigate, NavigateEvent
 		End If

@@ -17,7 +17,7 @@ Public Class Helper
 
     ''' <summary>
     ''' Builds every renderer whatever the outline holds, then returns the visited document as XML.
-    ''' Second-year detail needs both Premier and AnnualDetail true. Unlike
+    ''' Second-year detail needs AnnualDetail true and Premier true or absent. Unlike
     ''' GetPublishDocumentVisitor, no watermark is set here.
     ''' </summary>
     Public Shared Function GetPublishXml(ByVal Document As IPlanDocument, Optional ByVal SelectedOutline As IOutlineNodeCollection = Nothing) As XmlDocument
@@ -41,7 +41,7 @@ Public Class Helper
         Dim PublishDocumentVisitor As New PublishDocumentVisitor()
 
         With PublishDocumentVisitor
-            .Allow2ndYear = (Document.ContentModel.Data.SettingGroups.Item("PlanSettings").Item("Premier").Value AndAlso Document.ContentModel.Data.SettingGroups.Item("PlanSettings").Item("AnnualDetail").Value)
+            .Allow2ndYear = ((Document.ContentModel.Data.SettingGroups.Item("PlanSettings").Item("Premier") Is Nothing OrElse Document.ContentModel.Data.SettingGroups.Item("PlanSettings").Item("Premier").Value) AndAlso Document.ContentModel.Data.SettingGroups.Item("PlanSettings").Item("AnnualDetail").Value)
             .Document.Title = Document.ContentModel.Data.SettingGroups.Item("PlanSettings").Item("Title").Value
 
             Dim TopicSettingsWrapper As New TopicSettingsWrapper(Document.ContentModel.Data.SettingGroups.Item("TopicSettings"))

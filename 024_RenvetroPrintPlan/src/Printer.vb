@@ -51,7 +51,7 @@ Public Class Printer
 
             Dim Visitor = Helper.GetPublishDocumentVisitor(Document, Outline)
 
-            Dim PrintSelectedItemsDialog As New Renvetro.Core.Publish.Windows.Forms.PrintSelectedItemsDialog()
+            Using PrintSelectedItemsDialog As New Renvetro.Core.Publish.Windows.Forms.PrintSelectedItemsDialog()
 
             PrintSelectedItemsDialog.Init(Document.DataItemInfo.DataTypes, Document.ContentModel, Outline, Visitor)
 
@@ -63,6 +63,7 @@ Public Class Printer
             End If
 
             PrintSelectedItemsDialog.ShowDialog(ParentWindow)
+            End Using
         Else
 
             ' Without selection the whole given outline goes straight to the print provider with

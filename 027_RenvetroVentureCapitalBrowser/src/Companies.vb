@@ -51,6 +51,9 @@ Public Class Companies
     Public Sub WriteXml(ByVal writer As System.Xml.XmlWriter) Implements System.Xml.Serialization.IXmlSerializable.WriteXml
         Dim serializer As XmlSerializer = New XmlSerializer(GetType(Company))
 
+        writer.WriteAttributeString("Currency", Me.Currency)
+        writer.WriteAttributeString("AllowState", If(Me.AllowState, "1", "0"))
+
         For Each company As Company In Me
             serializer.Serialize(writer, company)
         Next

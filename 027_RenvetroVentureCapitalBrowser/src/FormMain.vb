@@ -56,6 +56,7 @@ Public Class FormMain
       ComboBoxLocation.Items.Add(Location)
     Next
     ComboBoxLocation.Sorted = True
+    ComboBoxLocation.Sorted = False
     ComboBoxLocation.Items.Insert(0, "- All -")
 
     ' Load stages
@@ -64,6 +65,7 @@ Public Class FormMain
       ComboBoxFundingStage.Items.Add(Stage)
     Next
     ComboBoxFundingStage.Sorted = True
+    ComboBoxFundingStage.Sorted = False
     ComboBoxFundingStage.Items.Insert(0, "- All -")
 
     ' Load business industry
@@ -72,6 +74,7 @@ Public Class FormMain
       ComboBoxBusinessIndustry.Items.Add(Industry)
     Next
     ComboBoxBusinessIndustry.Sorted = True
+    ComboBoxBusinessIndustry.Sorted = False
     ComboBoxBusinessIndustry.Items.Insert(0, "- All -")
 
     ' Load company list
@@ -311,6 +314,7 @@ Public Class FormMain
         String.Format("{0:0,0}", Company.mininvestment) + " to " + _
         Currency + String.Format("{0:0,0}", Company.maxinvestment)
       IndustryGroupBox.Visible = True
+      DisposeChildren(IndustryPanel)
       IndustryPanel.Controls.Clear()
       For Each Industry As Industry In Company.industry
         Dim BusinessType As New Label
@@ -323,6 +327,7 @@ Public Class FormMain
       Next
 
       StagesGroupBox.Visible = True
+      DisposeChildren(StagesPanel)
       StagesPanel.Controls.Clear()
       For Each Stage As String In Company.stage
         Dim StageLabel As New Label
@@ -335,6 +340,7 @@ Public Class FormMain
       Next
 
       LocationsGroupBox.Visible = True
+      DisposeChildren(LocationsPanel)
       LocationsPanel.Controls.Clear()
       For Each Location As String In Company.location
         Dim LocationLabel As New Label
@@ -348,6 +354,12 @@ Public Class FormMain
 
     End If
 
+  End Sub
+
+  Private Sub DisposeChildren(Panel As Control)
+    For i As Integer = Panel.Controls.Count - 1 To 0 Step -1
+      Panel.Controls(i).Dispose()
+    Next
   End Sub
 
   Private Sub LinkEmail_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkEmail.LinkClicked

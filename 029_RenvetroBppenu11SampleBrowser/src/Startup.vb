@@ -66,8 +66,11 @@ Module Startup
 
         ' The resource name must start with the assembly name, e.g.
         ' "Renvetro.Bppenu11.Edition.Academic.DefaultSamples.xml".
-        Dim xmlReader As Xml.XmlReader = Xml.XmlReader.Create(assembly.GetManifestResourceStream(assemblyName + ".DefaultSamples.xml"))
-        fSampleBrowser.DefaultSamples = DirectCast(serializer.Deserialize(xmlReader), SampleModel.Samples)
+        Using resourceStream As System.IO.Stream = assembly.GetManifestResourceStream(assemblyName + ".DefaultSamples.xml")
+            Using xmlReader As Xml.XmlReader = Xml.XmlReader.Create(resourceStream)
+                fSampleBrowser.DefaultSamples = DirectCast(serializer.Deserialize(xmlReader), SampleModel.Samples)
+            End Using
+        End Using
         fSampleBrowser.ViewFormatExtension = "pdf"
         fSampleBrowser.OpenFormatExtensions = New String() {"bpdx", "bpd"}
 

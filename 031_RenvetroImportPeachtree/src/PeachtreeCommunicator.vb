@@ -71,21 +71,24 @@ Public Class PeachtreeCommunicator
                 End Try
             End If
             If App.CompanyIsOpen Then
-                InventoryDescriptions = getInventoryDescriptions()
+                Try
+                    InventoryDescriptions = getInventoryDescriptions()
 
-                If SalesForecast Then
-                    LoadSalesandCogs()
-                End If
+                    If SalesForecast Then
+                        LoadSalesandCogs()
+                    End If
 
-                If ExpenseForecast Then
-                    LoadExpense()
-                End If
+                    If ExpenseForecast Then
+                        LoadExpense()
+                    End If
 
-                ' Closes the company only if this method opened it, so a company the user already
-                ' had open stays open. All exported figures are already in Model by this point.
-                If bOpenCompany Then
-                    App.CloseCompany()
-                End If
+                Finally
+                    ' Closes the company only if this method opened it, so a company the user already
+                    ' had open stays open. All exported figures are already in Model by this point.
+                    If bOpenCompany Then
+                        App.CloseCompany()
+                    End If
+                End Try
 
                 Dim salesRange, cogsRange, expenseRange As Renvetro.Tables.RangeItem
                 salesRange = ModelCreateRangeItem(DataType.Sales)
@@ -142,6 +145,7 @@ Public Class PeachtreeCommunicator
         ' Load the results
         xmlDoc = New XmlDocument
         Call xmlDoc.Load(tmpFileName)
+        System.IO.File.Delete(tmpFileName)
 
         reader = xmlDoc.GetElementsByTagName("PAW_Item")
 
@@ -217,6 +221,7 @@ Public Class PeachtreeCommunicator
         ' Load the results
         transxml = New XmlDocument
         Call transxml.Load(tmpFileName3)
+        System.IO.File.Delete(tmpFileName3)
 
 
         'Handel Expense Data First
@@ -245,6 +250,7 @@ Public Class PeachtreeCommunicator
         tmpxmlDoc2 = New XmlDocument
 
         Call tmpxmlDoc2.Load(tmpFileName2)
+        System.IO.File.Delete(tmpFileName2)
 
         'First lets get our expense accountID's
         For Each d In tmpxmlDoc2.SelectNodes("/PAW_Accounts/PAW_Account[Acct_Type_Description/text()='Expenses']")
@@ -310,6 +316,7 @@ Public Class PeachtreeCommunicator
         ' Load the results
         xmlDoc = New XmlDocument
         Call xmlDoc.Load(tmpFileName)
+        System.IO.File.Delete(tmpFileName)
 
         reader = xmlDoc.GetElementsByTagName("PAW_Invoice")
 

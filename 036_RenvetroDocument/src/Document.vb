@@ -168,6 +168,7 @@ Public Class DocumentContext
 
   Public Function OpenDocument(ByVal Filename As String, ByVal Context As Object) As Boolean
     If OpenDocumentFrom(Filename, Context) Then
+      UnlockFile()
       _Filename = String.Empty
       ' The path is adopted only if the file can be written and locked. Otherwise the document
       ' stays open with no path, and Save throws until SaveAs is used.
@@ -239,6 +240,9 @@ Public Class DocumentContext
     Catch ex As IOException
       LockStream = Nothing
       Return False
+    Catch ex As UnauthorizedAccessException
+      LockStream = Nothing
+      Return False
     End Try
   End Function
 
@@ -285,6 +289,9 @@ Public Class DocumentContext
 
       Return True
     Finally
+      If LockStream Is Nothing Then
+        LockFile(_Filename)
+      End If
       RaiseEvent AfterSave(Me, System.EventArgs.Empty)
     End Try
   End Function
@@ -295,6 +302,11 @@ Public Class DocumentContext
     _Filename = Filename
     If Not Save() Then
       _Filename = oldFilename
+      If String.IsNullOrEmpty(oldFilename) Then
+        UnlockFile()
+      Else
+        LockFile(oldFilename)
+      End If
       Return False
     Else
       RaiseEvent FilenameChanged(Me, System.EventArgs.Empty)

@@ -320,7 +320,7 @@ Public Class DocumentObserver
                 ' Every failure inside, including a failed save, surfaces as this exception, which
                 ' carries the group ID and Count.
                 Throw New ApplicationException( _
-                    "DataGroup '" & DataItemCollection.ID & "' cannot enumerate. Count = " & DataItemCollection.Count)
+                    "DataGroup '" & DataItemCollection.ID & "' cannot enumerate. Count = " & DataItemCollection.Count, ex)
             End Try
         Next
     End Sub

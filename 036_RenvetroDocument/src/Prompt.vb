@@ -33,7 +33,7 @@
             End With
         Else
             ' Events other than loads show the message right away instead of deferring it.
-            MessageBox.Show(Me.Title, Me.Text)
+            MessageBox.Show(Me.Text, Me.Title)
         End If
     End Sub
 

@@ -17,8 +17,8 @@ Public Class RemoveUnmapped
             groupId = group.ID
             For Each fact As Renvetro.Data.IDataItem In group
                 factId = fact.ID
-                If Me.ContentModel.Data.DataGroups(groupId) Is Nothing OrElse Me.ContentModel.Data.DataGroups(groupId)(factId) Is Nothing Then
-                    If TypeOf Me.ContentModel.Data.DataGroups(groupId)(factId) Is Renvetro.Data.PlanItem AndAlso CType(Me.ContentModel.Data.DataGroups(groupId)(factId), Renvetro.Data.PlanItem).IsUserAdded = True Then
+                If Not Me.ContentModel.Data.DataGroups.Contains(groupId) OrElse Me.ContentModel.Data.DataGroups(groupId)(factId) Is Nothing Then
+                    If TypeOf fact Is Renvetro.Data.PlanItem AndAlso CType(fact, Renvetro.Data.PlanItem).IsUserAdded = True Then
                     Else
                         unmapped.Add(fact)
                     End If

@@ -11,7 +11,7 @@ Public Class UpdateQualification
         For Each group As Renvetro.Data.IDataItemCollection In DocumentInfo.Document.ContentModel.Data.DataGroups
             ' Every item must be a DataItemQualify, or the loop cast throws.
             For Each item As Renvetro.Data.DataItemQualify In group
-                If Me.ContentModel.Data.DataGroups(group.ID).Contains(item.ID) Then
+                If Me.ContentModel.Data.DataGroups.Contains(group.ID) AndAlso Me.ContentModel.Data.DataGroups(group.ID).Contains(item.ID) Then
                     Dim q As Renvetro.Data.DataItemQualify = Me.ContentModel.Data.DataGroups.Item(group.ID)(item.ID)
                     item.IsReady = q.IsReady
                     item.Qualifiers = q.Qualifiers
@@ -23,8 +23,9 @@ Public Class UpdateQualification
 
         For Each Group As Renvetro.Data.ISettingItemCollection In DocumentInfo.Document.ContentModel.Data.SettingGroups
             For Each Item As Renvetro.Data.SettingItem In Group
-                ' Only qualifying settings take qualifiers; other settings are skipped.
-                If TypeOf Item Is Renvetro.Data.SettingItemQualify Then
+                ' Only qualifying settings take qualifiers; other settings, and settings of a group
+                ' the reference lacks, are skipped.
+                If TypeOf Item Is Renvetro.Data.SettingItemQualify AndAlso Me.ContentModel.Data.SettingGroups.Contains(Group.ID) Then
                     Dim g As Renvetro.Data.ISettingItemCollection = Me.ContentModel.Data.SettingGroups.Item(Group.ID)
                     ' Settings missing from the reference group keep their current qualifiers.
                     If g.Contains(Item.ID) Then

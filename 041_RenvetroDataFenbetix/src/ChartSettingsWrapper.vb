@@ -163,7 +163,7 @@ Public Class ChartSettingsWrapper
         End Get
         Set(ByVal value As Renvetro.Data.Styles.StyleFont)
             Me._xLabelsFont = value
-            Me.OnPropertyChanged("XLabels")
+            Me.OnPropertyChanged("XLabelsFont")
         End Set
     End Property
     Public Property YLabelsFont() As Renvetro.Data.Styles.StyleFont
@@ -175,7 +175,7 @@ Public Class ChartSettingsWrapper
         End Get
         Set(ByVal value As Renvetro.Data.Styles.StyleFont)
             Me._yLabelsFont = value
-            Me.OnPropertyChanged("YLabels")
+            Me.OnPropertyChanged("YLabelsFont")
         End Set
     End Property
     Public Property ChartColors() As OptionsChartColorSets

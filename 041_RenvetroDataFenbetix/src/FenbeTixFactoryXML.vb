@@ -181,10 +181,11 @@ Public Class FenbeTixFactoryXML
             _fenbeTixModel.Data.SettingGroups.Item("TaskSettings").UseFactChangedEvent = True
             AddHandler _fenbeTixModel.Data.SettingGroups.Item("TaskSettings").FactChanged, AddressOf .NotifyFactChanged
 
-            ' PlanInfo gets fact events turned on, but unlike the three groups above no
-            ' NotifyFactChanged handler is attached here.
+            ' PlanInfo gets fact events turned on and a NotifyFactChanged handler, like the three
+            ' groups above.
             .FactGroups.Add(_fenbeTixModel.Data.SettingGroups.Item("PlanInfo"))
             _fenbeTixModel.Data.SettingGroups.Item("PlanInfo").UseFactChangedEvent = True
+            AddHandler _fenbeTixModel.Data.SettingGroups.Item("PlanInfo").FactChanged, AddressOf .NotifyFactChanged
 
             ' Every data group loaded so far also becomes a fact group.
             For Each factCollection As IDataItemCollection In _fenbeTixModel.Data.DataGroups

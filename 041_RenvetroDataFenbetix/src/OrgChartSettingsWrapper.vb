@@ -56,6 +56,7 @@ Public Class OrgChartSettingsWrapper
             End With
 
         Catch
+            Throw
         Finally
             Me._ignoreFactChanged = False
         End Try

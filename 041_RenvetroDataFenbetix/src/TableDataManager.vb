@@ -431,6 +431,7 @@ Partial Public Class TableDataManager
       Me._subscribedSettings.Dispose()
       Me._subscribedSettings = Nothing
     End If
+    Me._dbRangesAndSettingsIntersections = Nothing
 
     Dim setting As SettingItem
     For Each setting In settings
@@ -509,6 +510,7 @@ Partial Public Class TableDataManager
       If Me._inNotifyFactChanged Then
         Exit Sub
       End If
+      Me._inNotifyFactChanged = True
 
       If TypeOf e.Item Is TableItem Then
 
@@ -527,7 +529,18 @@ Partial Public Class TableDataManager
         Me.WorkbookLoadSetting(DirectCast(e.Item, SettingItem))
         Me.raiseSettingUpdateEvent = True
 
+        Dim dirtyIDs As New List(Of String)
+        If Me._tableDefinitions IsNot Nothing Then
+          For Each tableDef As TableDefinition In Me._tableDefinitions
+            If tableDef.IsDirty Then dirtyIDs.Add(tableDef.ID)
+          Next
+        End If
         Me.InitializeNewTableDefinitions()
+        If Me._tableDefinitions IsNot Nothing AndAlso dirtyIDs.Count > 0 Then
+          For Each tableDef As TableDefinition In Me._tableDefinitions
+            If dirtyIDs.Contains(tableDef.ID) Then tableDef.IsDirty = True
+          Next
+        End If
 
         Dim setting As SettingItem = DirectCast(e.Item, SettingItem)
         Me.SpreadsheetModel.CurrentWorkbook.OnSettingUpdate(Me, New FactChangedEventArgs(setting, Nothing, FactChangedAction.DataLoaded))
@@ -557,6 +570,9 @@ Partial Public Class TableDataManager
             ' this instance.
             RemoveHandler .FactChanged, AddressOf Me.NotifyFactChanged
           End With
+        End If
+        If Me._tableDefinitions IsNot Nothing Then
+          Me._tableDefinitions.Dispose()
         End If
         Me._tableDefinitions = Nothing
 

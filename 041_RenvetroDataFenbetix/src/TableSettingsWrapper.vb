@@ -323,6 +323,7 @@ Public Class TableSettingsWrapper
             End With
 
         Catch
+            Throw
         Finally
             ' Runs even after a failure, so later FactChanged events reload values again.
             _ignoreFactChanged = False

@@ -163,6 +163,7 @@ Public Class TopicSettingsWrapper
             _documentStylesSetting.Save()
 
         Catch
+            Throw
         Finally
             _ignoreFactChanged = False
         End Try

@@ -84,7 +84,7 @@ Namespace VB6
 
     Public Overrides Function CompareTo(ByVal obj As Object) As Integer
         ' Orphans sort first, siblings sort by Order, a parent comes before its own child, and
-        ' numeric IDs come before others. Any pair not settled by these rules returns -1.
+        ' numeric IDs come before others. Any pair not settled by these rules is ordered by parent ID.
         If obj Is Nothing Then
             Return 1
         End If
@@ -128,7 +128,7 @@ Namespace VB6
             Return 1
         End If
 
-        Return -1
+        Return String.Compare(VirtualParentID, otherObject.VirtualParentID, StringComparison.Ordinal)
     End Function
 
     ''' <summary>

@@ -49,12 +49,12 @@ Public Class ParentChildItemCollectionXML
     End Property
 
     ''' <summary>
-    ''' The result of MyBase.Remove is not passed on, so the function returns the default False.
+    ''' The result of MyBase.Remove is passed on to the caller.
     ''' </summary>
     Public Overloads Function Remove(ByVal key As String) As Boolean Implements IParentChildItemCollection.Remove
         ' The new VB6 version will take a Core8ID in the form "group.id"
         ' Derived classes of DataItemKeyedCollection should parse this ID
-        MyBase.Remove(key)
+        Return MyBase.Remove(key)
     End Function
 
     Public Overloads Sub Save(ByRef item As ParentChildItem) Implements IParentChildItemCollection.Save

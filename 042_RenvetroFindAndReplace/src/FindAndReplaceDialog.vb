@@ -48,7 +48,7 @@ Public Class FindAndReplaceDialog
             Me.uxFind.Text = value
             ' Assigning Text raises TextChanged first, so the Replace state set here is the one
             ' that remains.
-            If value IsNot Nothing AndAlso value <> "" Then
+            If value IsNot Nothing AndAlso value <> "" AndAlso Me.Command.WebBrowser IsNot Nothing Then
                 Me.Button1.Enabled = True
             Else
                 Me.Button1.Enabled = False

@@ -42,7 +42,9 @@ Public Class FindAndReplaceCommand
 
             Catch : End Try
 
-            Me.Dialog.ShowDialog()
+            Dim shown As Object = Me.Dialog
+            shown.ShowDialog()
+            shown.Dispose()
         Else
             MyBase.Execute()
         End If

@@ -54,7 +54,9 @@ Public Class FindCommand
             End Try
 
 
-            Me.Dialog.ShowDialog()
+            Dim shown As Object = Me.Dialog
+            shown.ShowDialog()
+            shown.Dispose()
 
             Me.Finished = True
         Else
@@ -149,6 +151,7 @@ Public Class FindCommand
                 Case -1
                     If Me.UseReplaceAll Then
                         rgCurrentSelection.text = Me.ReplacementText
+                        moved = rgCurrentSelection.move("word", 1)
                         findcount = True
                     Else
                         rgCurrentSelection.select()
@@ -265,6 +268,8 @@ Public Class FindCommand
             End If
         End If
 
+        ' Under replace-all the result stays False even after a replacement, so ProcessNode lets
+        ' the walk go on to the next item.
     End Function
 
 
@@ -294,7 +299,8 @@ Public Class FindCommand
 
     Public Overrides Sub [Clear]()
         MyBase.[Clear]()
-        ' Dropping the dialog makes the next Execute open a fresh one.
+        ' Dropping the dialog makes the next Execute open a fresh one. Execute disposes the
+        ' dialog once it has closed.
         Me.Dialog = Nothing
         _originalNode = Nothing
         _currentNode = Nothing

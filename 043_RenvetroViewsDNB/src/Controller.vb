@@ -73,13 +73,13 @@ Public Class Controller
                 Else
                     AlternateViews = _CurrentView.AlternateViews
                 End If
-                If Value IsNot Nothing Then
-                    ' Detached during the programmatic selection so it does not come back as a
-                    ' user pick and display the view again.
-                    RemoveHandler Navigator.SelectedTabChanged, AddressOf Navigator_SelectedTabChanged
-                    Navigator.SelectTab(Value.ID)
-                    AddHandler Navigator.SelectedTabChanged, AddressOf Navigator_SelectedTabChanged
-                End If
+            End If
+            If Value IsNot Nothing Then
+                ' Detached during the programmatic selection so it does not come back as a
+                ' user pick and display the view again.
+                RemoveHandler Navigator.SelectedTabChanged, AddressOf Navigator_SelectedTabChanged
+                Navigator.SelectTab(Value.ID)
+                AddHandler Navigator.SelectedTabChanged, AddressOf Navigator_SelectedTabChanged
             End If
         End Set
     End Property

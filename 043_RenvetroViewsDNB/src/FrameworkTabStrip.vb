@@ -45,6 +45,7 @@ Public Class FrameworkTabStrip
     End Sub
 
     Private Sub Me_SelectedTabChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SelectedIndexChanged
+        If MyBase.SelectedTab Is Nothing Then Return
         RaiseEvent SelectedTabChanged(Me, New TabChangedEventArgs(MyBase.SelectedTab.Name))
     End Sub
 

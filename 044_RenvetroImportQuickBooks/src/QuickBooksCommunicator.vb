@@ -259,7 +259,7 @@ Public Class QuickBooksCommunicator
     End Function
 
     ''' <summary>
-    ''' Keeps only digits, '.' and the culture's decimal separator; text with no digits makes CDbl
+    ''' Keeps only digits, '-', '.' and the culture's decimal separator; text with no digits makes CDbl
     ''' throw.
     ''' </summary>
     Private Function GetDouble(ByVal Text As String) As Double
@@ -268,7 +268,7 @@ Public Class QuickBooksCommunicator
         Dim l As String = ""
 
         For Each X As Char In Text.ToCharArray
-            If (X >= "0" And X <= "9") Or X = "." Or X = DecSep Then
+            If (X >= "0" And X <= "9") Or X = "-" Or X = "." Or X = DecSep Then
                 l = l & X
             End If
         Next

@@ -471,8 +471,8 @@ End Class
     End Sub
 
     Public Sub New(ByVal PlanItem As PlanItem, ByVal ExpertModel As ExpertModel)
-        ' ExpertModel is set first because the PlanItem setter reads
-        ' _ExpertModel.ActionServicehandler before its null check.
+        ' ExpertModel is set first so the PlanItem setter can read
+        ' _ExpertModel.ActionServicehandler.
         Me.ExpertModel = ExpertModel
         Me.PlanItem = PlanItem
     End Sub
@@ -484,6 +484,9 @@ End Class
         End Get
         Set(ByVal value As ExpertModel)
             _ExpertModel = value
+            If _PlanItem IsNot Nothing AndAlso _ExpertModel IsNot Nothing Then
+                FactIDs = _PlanItem.IsReady.GetFactIDs(_ExpertModel.ActionServicehandler)
+            End If
             If FactIDs IsNot Nothing Then
                 InitFactHandlers()
             End If
@@ -523,8 +526,8 @@ End Class
         End Get
         Set(ByVal value As PlanItem)
             _PlanItem = value
-            FactIDs = value.IsReady.GetFactIDs(_ExpertModel.ActionServicehandler)
             If _ExpertModel IsNot Nothing Then
+                FactIDs = value.IsReady.GetFactIDs(_ExpertModel.ActionServicehandler)
                 InitFactHandlers()
             End If
         End Set

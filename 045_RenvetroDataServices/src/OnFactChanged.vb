@@ -28,7 +28,7 @@ Public Class OnFactChanged
         If e.PropertyName = "Value" Then
             ' With no Value set, the action runs on every change; otherwise only when the fact's
             ' new value equals Value.
-            If Value Is Nothing OrElse Me.Fact.Value.Equals(Value) Then
+            If Value Is Nothing OrElse Object.Equals(Me.Fact.Value, Value) Then
                 Me.Action.HandleEvent(sender, EventArgs.Empty)
             End If
         End If

@@ -17,6 +17,9 @@ Public Class Qualified
             Return _ExpertModel
         End Get
         Set(ByVal value As ExpertModel)
+            If Not _FactIds Is Nothing AndAlso Not _ExpertModel Is Nothing Then
+                RemoveFactHandlers()
+            End If
             _ExpertModel = value
             If Not _FactIds Is Nothing Then
                 InitFactHandlers()
@@ -24,6 +27,13 @@ Public Class Qualified
 
         End Set
     End Property
+    Private Sub RemoveFactHandlers()
+        Dim fc As IFactCollection
+        For Each kp As KeyValuePair(Of String, ParseLongID) In _FactIds
+            fc = _ExpertModel.FactGroups.Item(kp.Value.GroupID)
+            RemoveHandler fc.FactChanged, AddressOf FactChanged
+        Next
+    End Sub
     ''' <summary>
     ''' Subscribes once per fact group, because FactChanged is raised per group collection and a
     ''' second subscription would run each evaluation twice.

@@ -17,7 +17,7 @@ Public Class ReplaceText
                 If f IsNot Nothing Then
                     ' The first source that knows the ID wins, and every occurrence of that
                     ' placeholder is replaced.
-                    fullText = fullText.Replace("#" & VariableID & "#", f.Value.ToString)
+                    fullText = fullText.Replace("#" & VariableID & "#", Convert.ToString(f.Value))
                     Exit For
                 End If
             Next

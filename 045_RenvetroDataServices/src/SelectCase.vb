@@ -148,6 +148,8 @@ Public Class SelectCase
         ElseIf Not Value1.GetType Is Value2.GetType Then
             Try
                 Value2 = Convert.ChangeType(Value2, Value1.GetType)
+            Catch ex As FormatException
+                Return False
             Catch ex As InvalidCastException
                 Try
                     Value1 = Convert.ChangeType(Value1, Value2.GetType)

@@ -39,9 +39,15 @@ Public Class SelectFile
             Throw New Wizard.ValidateException
         End If
 
-        Dim dirname As String = Path.GetDirectoryName(Me.SelectedFile)
+        Dim dirname As String
+        Try
+            dirname = Path.GetDirectoryName(Me.SelectedFile)
+        Catch ex As ArgumentException
+            MessageBox.Show("The path you entered contains an invalid character. Please choose a different location.", Title)
+            Throw New Wizard.ValidateException
+        End Try
         For Each ch As Char In Path.GetInvalidPathChars
-            If dirname.Contains(ch) Then
+            If dirname IsNot Nothing AndAlso dirname.Contains(ch) Then
                 MessageBox.Show("The path you entered contains an invalid character. Please choose a different location.", Title)
                 Throw New Wizard.ValidateException
             End If

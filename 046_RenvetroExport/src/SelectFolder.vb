@@ -57,7 +57,8 @@ Public Class SelectFolder
             If MessageBox.Show("Directory does not exist. Create?", Me.Title, MessageBoxButtons.OKCancel) = Windows.Forms.DialogResult.OK Then
                 Try
                     My.Computer.FileSystem.CreateDirectory(SelectedFolder)
-                Catch
+                Catch ex As Exception
+                    MessageBox.Show("The directory could not be created. " & ex.Message, Me.Title)
                     Throw New ValidateException
                 End Try
             Else

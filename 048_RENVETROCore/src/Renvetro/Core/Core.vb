@@ -67,7 +67,7 @@ Namespace Renvetro.Core
             Dim Key As String
             Dim Item As String
 
-            For Each Key In Me.Keys
+            For Each Key In Keys
                 For Each Item In Me(Key)
                     Items.Add(Item)
                 Next

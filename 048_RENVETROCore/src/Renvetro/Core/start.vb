@@ -87,6 +87,10 @@ Namespace Renvetro.Core
 
             'Start reading from within groups
             MoveToElement(Reader)
+            If Reader.IsEmptyElement Then
+                Reader.Read()           'Empty GroupsList has no content or end tag
+                Return GroupList
+            End If
             Reader.ReadStartElement()   'Move into GroupsList
 
             While MoveToElement(Reader)

@@ -82,6 +82,7 @@ Public Class CdiHelper
                         End Try
                     End Using
                 Catch Ex As IOException
+                Catch Ex As IsolatedStorageException
                 End Try
 
             Next

@@ -44,7 +44,9 @@ Public Class SampleBrowser
         ' Detach once the modal loop ends, so the closed window no longer refers to this object.
         RemoveHandler SB.Import, AddressOf SampleBrowserWindow_Import
         RemoveHandler SB.Open, AddressOf SampleBrowserWindow_Open
-        Return SB.Action
+        Dim Result As Renvetro.Core.SampleBrowser.SampleBrowserAction = SB.Action
+        SB.Dispose()
+        Return Result
     End Function
 
     Public ViewFormatExtension As String = "pdf"

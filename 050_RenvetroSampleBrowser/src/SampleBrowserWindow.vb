@@ -72,7 +72,11 @@ Public Class SampleBrowserWindow
         Set(ByVal Value As String)
             ' Comma-separated list, for example "a,b" becomes two ids; an empty string becomes one
             ' empty id.
-            SamplesView.EditionIds = Value.Split(","c)
+            If Value Is Nothing Then
+                SamplesView.EditionIds = New String() {}
+            Else
+                SamplesView.EditionIds = Value.Split(","c)
+            End If
         End Set
     End Property
     Public Property ProductCode() As String

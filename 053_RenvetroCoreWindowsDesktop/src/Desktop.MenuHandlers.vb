@@ -265,9 +265,8 @@ Partial Public Class Desktop
 	End Sub
 
 	Private Sub FileToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs) Handles FileToolStripMenuItem.DropDownOpening
-		' Pop empties this stack, so a fresh copy is fetched here and again in each Mru click
-		' handler. Slot i shows the i-th popped entry, which is index i of Stack.ToArray,
-		' because ToArray returns items in pop order.
+		' GetStack returns a fresh copy, here and again in each Mru click handler. Slot i shows
+		' index i of Stack.ToArray, which returns items in pop order, newest first.
 		Dim st As Stack(Of String) = UserSettings.Mru.GetStack(DocumentContext.Filename)
 
 		For i As Integer = 0 To 3
@@ -299,7 +298,7 @@ Partial Public Class Desktop
 				item.Visible = True
 				' The "&" makes the slot number the access key, as in "&1 Plan.doc". Only the
 				' file name is shown; the click handlers still open by the full stored path.
-				item.Text = "&" + (i + 1).ToString() + " " + My.Computer.FileSystem.GetName(st.Pop())
+				item.Text = "&" + (i + 1).ToString() + " " + My.Computer.FileSystem.GetName(st.ToArray()(i))
 			End If
 		Next
 
@@ -335,7 +334,7 @@ Partial Public Class Desktop
 	Private Sub PrintToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrintToolStripMenuItem.DropDownOpening
 		' The item is shown only when the best outline has a selection. Its text is that
 		' item's title, and the separator follows its visibility.
-		PrintCurrentItemToolStripMenuItem.Enabled = GetBestOutline().Commands.Item(CommandId_PrintPreview).Enabled()
+		PrintCurrentItemToolStripMenuItem.Enabled = GetBestOutline().Commands.Item(CommandId_Print).Enabled()
 		PrintCurrentItemToolStripMenuItem.Text = GetBestOutline().GetCurrentItemTitle()
 		PrintCurrentItemToolStripMenuItem.Visible = GetBestOutline().IsItemSelected()
 		PrintToolStripSeparator.Visible = PrintCurrentItemToolStripMenuItem.Visible
@@ -514,7 +513,7 @@ Partial Public Class Desktop
 	Private Sub Outline_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SplitContainer2.VisibleChanged
 		OutlineToolStripButton.Checked = Not SplitContainer2.Panel2Collapsed
 		OutlineToolStripMenuItem.Checked = Not SplitContainer2.Panel2Collapsed
-		If Not SplitContainer1.Panel1Collapsed Then
+		If Not SplitContainer2.Panel2Collapsed Then
 			FullScreen = False
 		End If
 	End Sub

@@ -289,7 +289,7 @@ Partial Class Desktop
 		'
 		Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.NewToolStripMenuItem, Me.OpenToolStripMenuItem, Me.SamplesToolStripMenuItem, Me.ImportToolStripMenuItem, Me.ExportToolStripMenuItem, Me.ToolStripSeparator4, Me.HomeToolStripMenuItem, Me.IntroToolStripMenuItem, Me.ToolStripSeparator8, Me.SaveToolStripMenuItem, Me.SaveAsToolStripMenuItem, Me.SaveAsTemplateToolStripMenuItem, Me.SendToToolStripMenuItem, Me.ToolStripSeparator6, Me.BackupToolStripMenuItem, Me.RestoreToolStripMenuItem, Me.ToolStripSeparator7, Me.PrintToolStripMenuItem, Me.PrintPreviewToolStripMenuItem, Me.ReportsToolStripMenuItem, Me.ToolStripSeparator5, Me.Mru1ToolStripMenuItem, Me.Mru2ToolStripMenuItem, Me.Mru3ToolStripMenuItem, Me.Mru4ToolStripMenuItem, Me.MruToolStripSeparator, Me.ExitToolStripMenuItem})
 		Me.FileToolStripMenuItem.Name = "FileToolStripMenuItem"
-		Me.FileToolStripMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.S), System.Windows.Forms.Keys)
+		Me.FileToolStripMenuItem.ShortcutKeys = System.Windows.Forms.Keys.None
 		Me.FileToolStripMenuItem.Size = New System.Drawing.Size(37, 20)
 		Me.FileToolStripMenuItem.Text = "&File"
 		'

@@ -18,8 +18,12 @@ Partial Public Class Home
         Set(value As List(Of HelpResources))
             Me._helpResourceGroups = value
             Me.HelpResourcesPanel.SuspendLayout()
+            For k As Integer = Me.HelpResourcesPanel.Controls.Count - 1 To 0 Step -1
+                If TypeOf Me.HelpResourcesPanel.Controls(k).Tag Is HelpResources Then Me.HelpResourcesPanel.Controls(k).Dispose()
+            Next
             For Each helpGroup In Me.HelpResourceGroups
                 Dim flow As New FlowLayoutPanel
+                flow.Tag = helpGroup
                 flow.FlowDirection = FlowDirection.TopDown
                 flow.WrapContents = False
                 Dim label As New Label
@@ -78,6 +82,11 @@ Partial Public Class Home
         Set(value As InfoEntries)
             Me._InfoEntries = value
             Me.InfoContainer.SuspendLayout()
+            For Each infoPanel As Control In New Control() {Me.InfoContainer.Panel1, Me.InfoContainer.Panel2}
+                For k As Integer = infoPanel.Controls.Count - 1 To 0 Step -1
+                    If TypeOf infoPanel.Controls(k) Is InfoEntry Then infoPanel.Controls(k).Dispose()
+                Next
+            Next
             Dim i As Integer = 0
             For Each entryitem In Me._InfoEntries
                 Dim entry As New InfoEntry(entryitem)

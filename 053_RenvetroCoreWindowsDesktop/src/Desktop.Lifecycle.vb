@@ -588,6 +588,9 @@ Partial Public Class Desktop
         If TypeOf sender Is Renvetro.Views.INavigator Then
             RemoveHandler CType(sender, INavigator).Navigate, AddressOf Me.OnNavigate
         End If
+        If TypeOf sender Is Renvetro.Core.Feature.IFeature Then
+            RemoveHandler CType(sender, Renvetro.Core.Feature.IFeature).Shutdown, AddressOf Me.ShutdownFeature
+        End If
     End Sub
 #End Region
 

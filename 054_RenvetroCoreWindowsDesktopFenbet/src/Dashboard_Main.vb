@@ -18,9 +18,9 @@ Public Class Dashboard_Main
 
     Public Sub Init(ByVal Document As Renvetro.Document.IDocument) Implements IDashboardComponent.Init
 
-        ShowChart(Document, Chart1Id, Chart3)
-        ShowChart(Document, Chart2Id, Chart1)
-        ShowChart(Document, Chart3Id, Chart2)
+        ShowChart(Document, Chart1Id, Chart1)
+        ShowChart(Document, Chart2Id, Chart2)
+        ShowChart(Document, Chart3Id, Chart3)
 
     End Sub
 

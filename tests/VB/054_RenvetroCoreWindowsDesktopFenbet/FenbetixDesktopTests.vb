@@ -137,7 +137,7 @@ Public Class FenbetixDesktopTests
     End Function
 
     ' The dashboard, run as its feature, shows its main page with each chart drawn from the
-    ' plan's workbook under the plan's chart definition, in the panel the page gives that chart.
+    ' plan's workbook under the plan's chart definition, in the panel of its number.
     <Fact>
     Public Sub DashboardShowsItsMainChartsFromThePlansWorkbook()
         Dim plan As Renvetro.Document.Fenbetix.PackagedPlanDocument = PlanWithCharts()
@@ -149,10 +149,10 @@ Public Class FenbetixDesktopTests
         Dim window As Form = Application.OpenForms.OfType(Of DashboardWindow).Single()
         Try
             Assert.Equal("Overview", Named(Of Control)(window, "LabelTitle").Text)
-            Dim first As Renvetro.Charts.CFX.Windows.Forms.ChartEditor = Named(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)(main, "Chart3")
+            Dim first As Renvetro.Charts.CFX.Windows.Forms.ChartEditor = Named(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)(main, "Chart1")
             Assert.Equal("Sales by Month", first.Title)
             Assert.Equal("Widgets", first.RangeDataSource.Rows(1).Cells(0).Value)
-            Assert.Equal("Costs by Month", Named(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)(main, "Chart1").Title)
+            Assert.Equal("Costs by Month", Named(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)(main, "Chart2").Title)
         Finally
             window.Close()
         End Try

@@ -34,7 +34,7 @@ Public Class FenbetixProgramTests
                        Dim Window = StartupTests.OpenForm(Of DashboardWindow)()
                        If Window Is Nothing Then Return False
                        Title = Window.Controls.Find("LabelTitle", True)(0).Text
-                       Chart = CType(Window.Controls.Find("Chart3", True)(0), Renvetro.Charts.CFX.Windows.Forms.ChartEditor).Title
+                       Chart = Window.Controls.Find("Chart1", True).OfType(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)().First().Title
                        Window.Close()
                        Return True
                    End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
@@ -56,7 +56,7 @@ Public Class FenbetixProgramTests
                        For Each Time As Integer In {1, 2, 3}
                            MenuItem("Dashboard...").PerformClick()
                            Dim Window = StartupTests.OpenForm(Of DashboardWindow)()
-                           Charts.Add(CType(Window.Controls.Find("Chart3", True)(0), Renvetro.Charts.CFX.Windows.Forms.ChartEditor).Title)
+                           Charts.Add(Window.Controls.Find("Chart1", True).OfType(Of Renvetro.Charts.CFX.Windows.Forms.ChartEditor)().First().Title)
                            Window.Close()
                        Next
                        Return True

@@ -30,7 +30,7 @@ Public Class BlobItem
         ' i is the index just after the last dot, or 0 when there is no dot. For example,
         ' "a.b.jpg" gives "jpg", and "readme" leaves Extension unchanged.
         Dim i As Integer = filename.LastIndexOfAny(".") + 1
-        If i > 0 Then
+        If i > 0 AndAlso i > filename.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1 Then
             Extension = filename.Substring(i)
         End If
     End Sub
@@ -101,8 +101,8 @@ Public Class BlobItem
     End Sub
     '$$ Load file
     Public Sub LoadFile(ByVal fileName As String)
-        ' Any failure is swallowed. _data and Extension then keep their previous values, and
-        ' the caller is not told.
+        ' Any failure is passed on to the caller. _data and Extension then keep their previous
+        ' values.
         Try
             ' Only names starting with "http:\\" are downloaded, with backslashes turned into
             ' slashes for the URL. Everything else is read from disk.
@@ -116,6 +116,7 @@ Public Class BlobItem
             'Set Extension
             SetExtensionHelper(fileName)
         Catch
+            Throw
         End Try
     End Sub
 End Class
@@ -133,15 +134,15 @@ Public Class BlobItemCollection
     '$ Example: Pictures.WriteFiles(My.Computer.FileSystem.SpecialDirectories.Temp) writes all files to SysTemp
     Public Function WriteFiles(ByVal writeFilesDirectory As String) As Dictionary(Of String, String)
         Dim retval As New Dictionary(Of String, String)
-        ' One Try covers the whole loop, so the first failure stops all further writes. The
-        ' returned map of ID to path then holds only the items written before that failure.
-        Try
-            For Each item As BlobItem In Me
+        ' Each item has its own Try, so a failure leaves only that item out of the map and
+        ' the remaining files are still written.
+        For Each item As BlobItem In Me
+            Try
                 item.WriteFile(writeFilesDirectory + "\" + item.GetFileName)
                 retval.Add(item.ID, writeFilesDirectory + "\" + item.GetFileName)
-            Next
-        Catch
-        End Try
+            Catch
+            End Try
+        Next
         Return retval
     End Function
     '$$ Writes all files to the WriteFilesDirectory [default: SysTemp]
@@ -186,10 +187,12 @@ Public Class BlobItemCollection
             Dim ms As New System.IO.MemoryStream
             'Write to new stream to avoid strange pixels problem
             bi.WriteToStream(ms)
+            ms.Position = 0
             ' The Bitmap reads from ms, and ms is not disposed here.
             Dim b As New System.Drawing.Bitmap(ms)
             Dim ms2 As System.IO.Stream = New System.IO.MemoryStream
             b.Save(ms2, System.Drawing.Imaging.ImageFormat.Png)
+            b.Dispose()
             ' The PNG blob gets a new ID. The original bitmap blob is never added, so its ID
             ' is discarded.
             Dim bi2 As New BlobItem(ms2)

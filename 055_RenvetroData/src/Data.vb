@@ -79,7 +79,7 @@ Public Class Data
         If Not _contentModel Is Nothing AndAlso _contentModel.Documents.Count > 0 Then prod = _contentModel.Documents(0).Product()
 
         If prod <> "" Then
-            sw.Write(" Product=""" & prod & """")
+            sw.Write(" Product=""" & System.Security.SecurityElement.Escape(prod) & """")
         End If
         sw.Write(">")
         ' Flushes so the opening tag reaches the stream before the group serializers write to

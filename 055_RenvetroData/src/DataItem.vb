@@ -211,14 +211,35 @@ Public MustInherit Class DataItem
 
     Public Overridable Sub CancelEdit() Implements IEditableFact.CancelEdit
         If _editing Then
-            ' This rolls back through Deserialize, so members that serialize as Nothing keep their
-            ' edited values.
+            ' This rolls back through Deserialize; members that were Nothing in the snapshot are
+            ' then set back to Nothing.
             Deserialize(_originalData)
+            RestoreNothingMembers(_originalData)
             _editing = False
             _originalData = Nothing
             Dim e As New UpdateDataItemEventArgs(Me, UpdateDataItemAction.CancelEdit)
             OnUpdateDataItem(Me, e)
         End If
+    End Sub
+
+    Private Sub RestoreNothingMembers(ByVal serializedData As String)
+        Dim serializer As New XmlSerializer(Me.GetType)
+        Dim o As Object
+        Using reader As New StringReader(serializedData)
+            o = serializer.Deserialize(reader)
+        End Using
+        For Each q As System.Reflection.FieldInfo In Me.GetType.GetFields
+            If Not q.IsLiteral AndAlso Not q.IsDefined(GetType(XmlIgnoreAttribute), True) AndAlso q.GetValue(o) Is Nothing Then
+                q.SetValue(Me, Nothing)
+            End If
+        Next
+        For Each p As System.Reflection.PropertyInfo In Me.GetType.GetProperties
+            If p.CanRead AndAlso p.CanWrite AndAlso p.GetIndexParameters.Length = 0 AndAlso Not p.IsDefined(GetType(XmlIgnoreAttribute), True) Then
+                If p.GetValue(o, Nothing) Is Nothing Then
+                    p.SetValue(Me, Nothing, Nothing)
+                End If
+            End If
+        Next
     End Sub
 
     Public Sub EndEdit() Implements IEditableFact.EndEdit

@@ -52,6 +52,9 @@ Public Class DocumentCollection
 
             doc.Close()
 
+            RemoveHandler doc.DocumentEvent, AddressOf Me.NotifyDocumentEvent
+            RemoveHandler doc.DocumentCancelEvent, AddressOf Me.NotifyDocumentCancelEvent
+
         Next
 
         MyBase.ClearItems()
@@ -73,6 +76,12 @@ Public Class DocumentCollection
 
         MyBase.Add(item)
 
+    End Sub
+
+    Protected Overrides Sub RemoveItem(index As Integer)
+        RemoveHandler Me(index).DocumentEvent, AddressOf Me.NotifyDocumentEvent
+        RemoveHandler Me(index).DocumentCancelEvent, AddressOf Me.NotifyDocumentCancelEvent
+        MyBase.RemoveItem(index)
     End Sub
 
     ''' <summary>

@@ -68,7 +68,9 @@ Public Class FilterOutlineNodes
             Return _outlineNodes
         End Get
         Set(ByVal Value As OutlineNodeCollection(Of OutlineNode))
+            If _outlineNodes IsNot Nothing Then RemoveHandler _outlineNodes.PropertyChanged, AddressOf Me.NotifyPropertyChanged
             _outlineNodes = Value
+            If _outlineNodes IsNot Nothing Then AddHandler _outlineNodes.PropertyChanged, AddressOf Me.NotifyPropertyChanged
         End Set
 
     End Property

@@ -133,8 +133,7 @@ Public MustInherit Class NameValueItem
                     _valueTypeVB6 = "System.Single"
                 Case "8"
                     _valueTypeVB6 = "System.String"
-                Case 12
-                Case 500
+                Case "12", "500"
                     _valueTypeVB6 = "System.Xml.XmlElement"
             End Select
 

@@ -20,7 +20,7 @@ Public Class ObjectSerializer
 
     ''' <summary>
     ''' Nothing leaves both the value and the type name unset. Booleans are lower-cased and dates
-    ''' use the sortable "s" form. Double and Single use en-US formatting, so 1.5 is written as
+    ''' use the sortable "s" form. Double, Single and Decimal use en-US formatting, so 1.5 is written as
     ''' "1.5" and never as "1,5" under a comma locale.
     ''' </summary>
     Public Sub New(ByVal value As Object)
@@ -36,7 +36,7 @@ Public Class ObjectSerializer
             ElseIf TypeOf (value) Is DateTime Then
                 _value = CType(value, DateTime).ToString("s")
                 Exit Sub
-            ElseIf TypeOf (value) Is Double Or TypeOf (value) Is Single Then
+            ElseIf TypeOf (value) Is Double Or TypeOf (value) Is Single Or TypeOf (value) Is Decimal Then
                 _value = CStr(Convert.ToString(value, New CultureInfo("en-us")))
                 Exit Sub
             ElseIf TypeOf (value) Is Styles.StyleFont Then

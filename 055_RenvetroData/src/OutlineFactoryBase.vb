@@ -268,6 +268,9 @@ Partial Public MustInherit Class OutlineFactoryBase(Of T As IOutlineNode)
                 Try
                     ' Exceptions from removing handlers are swallowed, so Dispose never throws
                     ' from here.
+                    If Not Me._dataItemCollection Is Nothing AndAlso Not Me._outlineNodes Is Nothing Then
+                        RemoveHandler _dataItemCollection.FactChanged, AddressOf Me._outlineNodes.NotifyFactChanged
+                    End If
                     Call RemoveItemChangedHandlers(Me.OutlineNodes)
                     Call RemoveRelationNodeHandlers(Me.RelationNodes, Me.OutlineNodes, True)
                 Catch ex As Exception

@@ -131,6 +131,7 @@ Partial Public Class OutlineNode
         End Get
     End Property
 
+    <XmlIgnore()> _
     Public Overridable Property DataItemType As System.Type Implements IOutlineNode.DataItemType
         Set(value As System.Type)
             _dataItemType = value
@@ -224,7 +225,7 @@ Partial Public Class OutlineNode
 
             ' Without a handler the qualifiers are not evaluated and IsQualified keeps its
             ' last value.
-            If ActionServiceHandler IsNot Nothing Then
+            If ActionServiceHandler IsNot Nothing AndAlso Qualifiers IsNot Nothing Then
                 Dim qualified As Boolean = Me.Qualifiers.Evaluate(Me.ActionServiceHandler)
                 If Me.IsQualified <> qualified Then
                     Me.IsQualified = qualified
@@ -270,6 +271,7 @@ Partial Public Class OutlineNode
         End Get
     End Property
 
+    <XmlIgnore()> _
     Public Property ActionServiceHandler As Expert.ActionServiceHandler
         Set(value As Expert.ActionServiceHandler)
             _actionServiceHandler = value
@@ -313,6 +315,7 @@ Partial Public Class OutlineNode
     Public Sub RemoveHandlerForRefresh() Implements Renvetro.Fact.IFact.RemoveHandlerForRefresh
     End Sub
 
+    <XmlIgnore()> _
     Public Property Value As Object Implements Renvetro.Fact.ISimpleFact.Value
         Set(value As Object)
             'The value is just the outline node
@@ -334,6 +337,7 @@ Partial Public Class OutlineNode
         End Get
     End Property
 
+    <XmlIgnore()> _
     Public Property Parent As IOutlineNode Implements IOutlineNode.Parent
         Set(value As IOutlineNode)
             _parent = value
@@ -355,16 +359,17 @@ Partial Public Class OutlineNode
     Public Sub CheckAll() Implements IOutlineNode.CheckAll
         Me.Checked = True
         ' Reading Nodes creates an empty collection on leaf nodes as a side effect.
-        If Me.Nodes IsNot Nothing Then Me.Nodes.CheckAll()
+        If CType(Me, IOutlineNode).Nodes IsNot Nothing Then CType(Me, IOutlineNode).Nodes.CheckAll()
     End Sub
 
     Public Sub UnCheckAll() Implements IOutlineNode.UnCheckAll
         Me.Checked = False
-        If Me.Nodes IsNot Nothing Then Me.Nodes.UnCheckAll()
+        If CType(Me, IOutlineNode).Nodes IsNot Nothing Then CType(Me, IOutlineNode).Nodes.UnCheckAll()
     End Sub
 
     Private _rootOutline As IOutlineNodeCollection = Nothing
 
+    <XmlIgnore()> _
     Public Property RootOutline As IOutlineNodeCollection Implements IOutlineNode.RootOutline
         Set(value As IOutlineNodeCollection)
             ' Only a node with no parent stores a root. Set Parent before RootOutline, because

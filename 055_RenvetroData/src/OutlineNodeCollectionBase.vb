@@ -928,7 +928,7 @@ Imports Renvetro.Fact
 
                     currNode = newOutline.Item(pos)
 
-                    If currNode.DataItemType.Name = "SectionItem" AndAlso _
+                    If currNode.DataItemType IsNot Nothing AndAlso currNode.DataItemType.Name = "SectionItem" AndAlso _
                        (currNode.Nodes Is Nothing OrElse currNode.Nodes.Count = 0) Then
 
                         newOutline.Remove(currNode)
@@ -1087,7 +1087,7 @@ Imports Renvetro.Fact
                         End If
 
                         ' Topic ?
-                        If currNode.DataItemType.Name = "TopicItem" Then
+                        If currNode.DataItemType IsNot Nothing AndAlso currNode.DataItemType.Name = "TopicItem" Then
 
                             currIndent = currIndent + 1
 
@@ -1139,10 +1139,20 @@ Imports Renvetro.Fact
 
                     If skipNode = True Then
 
-                        writeOutlineNumber = startNode Is Nothing
+                        If Not nodeFound Then
+
+                            If currNode Is startNode Then
+
+                                nodeFound = True
+
+                            End If
+
+                        End If
+
+                        writeOutlineNumber = nodeFound
 
                         ' Hide outline numbers for section?
-                        If Not currNode.Parent Is Nothing AndAlso currNode.Parent.DataItemType.Name = "SectionItem" Then
+                        If Not currNode.Parent Is Nothing AndAlso currNode.Parent.DataItemType IsNot Nothing AndAlso currNode.Parent.DataItemType.Name = "SectionItem" Then
 
                             currSectionItem = CType(currNode.Parent.GetDataItem, Renvetro.Data.Sections.SectionItem)
 
@@ -1161,11 +1171,11 @@ Imports Renvetro.Fact
                         End If
 
                         ' Set title
-                        If writeOutlineNumber = True AndAlso currNode.DataItemType.Name = "TopicItem" Then
+                        If (writeOutlineNumber = True OrElse Not nodeFound) AndAlso currNode.DataItemType IsNot Nothing AndAlso currNode.DataItemType.Name = "TopicItem" Then
 
                             ' In this branch the counter only advances for topics that
-                            ' actually get a number. Hidden topics in a section do not use up
-                            ' a position.
+                            ' actually get a number or come before the start node. Hidden
+                            ' topics in a section after the start node do not use up a position.
                             currIndent = currIndent + 1
 
                             ' Set visible outline number unless a start node is provided and we haven't found this node yet
@@ -1217,11 +1227,11 @@ Imports Renvetro.Fact
                 ' A section item with visible numbering has its children numbered from scratch
                 ' as "1.0", "2.0" and so on, independent of the enclosing numbers. Any other
                 ' node is only searched further down.
-                If childNode.DataItemType.Name = "SectionItem" Then
+                If childNode.DataItemType IsNot Nothing AndAlso childNode.DataItemType.Name = "SectionItem" Then
 
                     currSectionItem = CType(childNode.GetDataItem, Renvetro.Data.Sections.SectionItem)
 
-                    If currSectionItem.Numbering.Visible Then
+                    If currSectionItem.Numbering IsNot Nothing AndAlso currSectionItem.Numbering.Visible Then
 
                         childNode.Nodes.ApplyOutlineNumbers("")
 
@@ -1291,7 +1301,7 @@ Imports Renvetro.Fact
 
             ' The title is reset for every node, including section items. Children of section
             ' items are not visited, so they keep any number prefix in their titles.
-            If Not currNode.Nodes Is Nothing AndAlso currNode.Nodes.Count > 0 AndAlso currNode.DataItemType.Name <> "SectionItem" Then
+            If Not currNode.Nodes Is Nothing AndAlso currNode.Nodes.Count > 0 AndAlso (currNode.DataItemType Is Nothing OrElse currNode.DataItemType.Name <> "SectionItem") Then
 
                 currNode.Nodes.RemoveOutlineNumbers()
 

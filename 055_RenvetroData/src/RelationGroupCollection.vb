@@ -119,12 +119,14 @@ Public Class RelationGroupCollection
             If Me.Contains(relationNodes.ID) Then
                 'merge into an exsisting relationnodecollection
                 Dim existingRelationNodes As RelationNodeCollection = CType(Me.Item(relationNodes.ID), RelationNodeCollection)
-                existingRelationNodes.RemoveAll()
+                If Not existingRelationNodes Is relationNodes Then
+                    existingRelationNodes.RemoveAll()
 
-                Dim relationNode As RelationNode
-                For Each relationNode In relationNodes
-                    existingRelationNodes.Add(relationNode)
-                Next relationNode
+                    Dim relationNode As RelationNode
+                    For Each relationNode In relationNodes
+                        existingRelationNodes.Add(relationNode)
+                    Next relationNode
+                End If
 
             Else
                 Me.Add(relationNodes.CreateClonedRelationNodeCollection())

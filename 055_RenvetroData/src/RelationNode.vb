@@ -311,7 +311,7 @@ Public Class RelationNode
         End If
         If Not reader.IsEmptyElement Then
             reader.Read()
-            While reader.Name = "RelationNode"
+            While reader.NodeType = XmlNodeType.Element AndAlso reader.Name = "RelationNode"
                 Dim XmlSerializer As New XmlSerializer(GetType(RelationNode))
                 Dim Relation As RelationNode = CType(XmlSerializer.Deserialize(reader), RelationNode)
                 _nodes.Add(Relation)

@@ -81,6 +81,7 @@ Public Class RelationNodeCollection
             End If
             _internalCollection.Add(item)
         Catch
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -425,15 +426,18 @@ Public Class RelationNodeCollection
         sw.Close()
     End Sub
     ''' <summary>
-    ''' Reads a whole new collection, then takes over its ID and node list; current children are
-    ''' replaced, not merged.
+    ''' Reads a whole new collection, then takes over its ID and nodes, each added through Add;
+    ''' current children are replaced, not merged.
     ''' </summary>
     Public Sub Deserialize(ByVal stream As System.IO.Stream) Implements IRelationNodeCollection.Deserialize
         Dim x As New XmlSerializer(Me.GetType)
         Dim t As Type = Me.GetType
         Dim relationNodes As RelationNodeCollection = x.Deserialize(stream)
         Me.ID = relationNodes.ID
-        _internalCollection = relationNodes._internalCollection
+        _internalCollection = New Collection(Of RelationNode)
+        For Each n As RelationNode In relationNodes._internalCollection
+            Add(n)
+        Next
     End Sub
 
 
@@ -507,13 +511,14 @@ Public Class RelationNodeCollection
 #Region "ISaveRelationNodes"
     ''' <summary>
     ''' All matches are collected before any is removed, so the tree is not changed while
-    ''' SelectNodes walks it.
+    ''' it is walked.
     ''' </summary>
     Private Sub RemoveAll(ByVal key As String, ByVal groupId As String) Implements IRelationNodeCollection.RemoveAll
 
         Dim relations As Collection(Of RelationNode) = Nothing
 
-        relations = SelectNodes(key)
+        relations = New Collection(Of RelationNode)
+        CollectNodes(key, groupId, Me, relations)
 
         For Each r As RelationNode In relations
             If r.GroupID = groupId Then
@@ -521,6 +526,15 @@ Public Class RelationNodeCollection
             End If
         Next
 
+    End Sub
+
+    Private Sub CollectNodes(ByVal key As String, ByVal groupId As String, ByVal nodes As IRelationNodeCollection, ByVal found As Collection(Of RelationNode))
+        For Each n As RelationNode In nodes
+            If n.ID = key And n.GroupID = groupId Then
+                found.Add(n)
+            End If
+            CollectNodes(key, groupId, n.Nodes, found)
+        Next
     End Sub
 
     Sub Save() Implements IRelationNodeCollection.Save

@@ -142,7 +142,7 @@ Public Class RuleItem
     ''' over.
     ''' </summary>
     Public Function Clone() As Object Implements Renvetro.Data.IDataItem.Clone
-        Dim o As DataItem = Activator.CreateInstance(Me.GetType)
+        Dim o As RuleItem = CType(Activator.CreateInstance(Me.GetType), RuleItem)
         o.Deserialize(Me.Serialize)
         Return o
     End Function

@@ -43,12 +43,13 @@ Public Class ItemNumbering : Inherits DataItem
     End Sub
 
     ''' <summary>
-    ''' This constructor does not call New(), so ApplyToTypes stays Nothing until it is set.
+    ''' This constructor does not call New(), so it creates ApplyToTypes itself.
     ''' </summary>
     Public Sub New(ByVal visible As Boolean, ByVal restartNumbering As Boolean, ByVal style As NumberingStyle)
         Me.Visible = visible
         Me.Restart = restartNumbering
         Me.Style = style
+        Me.ApplyToTypes = New TypeNameCollection
     End Sub
 
 

@@ -94,7 +94,7 @@ Public Class Margins : Inherits DataItem
     End Property
 
     ''' <summary>
-    ''' Unlike the four margins, this setter raises no PropertyChanged, so PageSetup does not pass
+    ''' Like the four margins, this setter raises PropertyChanged, so PageSetup passes
     ''' on changes to it.
     ''' </summary>
     <System.Xml.Serialization.XmlElement("ContentIndent")> _
@@ -104,6 +104,7 @@ Public Class Margins : Inherits DataItem
         End Get
         Set(ByVal Value As Single)
             Me._contentIndent = Value
+            OnPropertyChanged("ContentIndent")
         End Set
     End Property
 

@@ -117,19 +117,20 @@ Namespace Styles
             'проверяем наличие шрифта Arial Narrow
             'обычно Arial Narrow используется в стандартных таблицах MS Word
             'но не все установки OS содержат этот шрифт
+            Dim tf As Font = Nothing
             If tableFont.Name = "Arial Narrow" Then
                 ' The installed families are scanned on every call, and the first exact name match
                 ' ends the search.
                 Dim ex As Boolean = False
                 Dim fonts As New System.Drawing.Text.InstalledFontCollection
                 Dim f As FontFamily
-                Dim tf As Font
                 For Each f In fonts.Families
                     If f.Name = "Arial Narrow" Then
                         ex = True
                         Exit For
                     End If
                 Next
+                fonts.Dispose()
                 ' The Arial substitute keeps the size and the bold and italic flags only.
                 ' Underline and strikeout are not carried over.
                 If Not ex Then
@@ -172,6 +173,7 @@ Namespace Styles
                     ' Case Else ignores tableFont, so the default style is always Arial 8.
                     t = CreateDefaultTableStyle()
             End Select
+            If tf IsNot Nothing Then tf.Dispose()
 
             ' Normal and Simple1 leave Styles unset. This line gives callers a non-null sub-style
             ' collection for every theme.

@@ -161,7 +161,7 @@ Namespace Styles
             If Me.Bold Then
                 css &= " bold"
             End If
-            css &= " " & Me.Size & "pt"
+            css &= " " & If(Me.Size, String.Empty).Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".") & "pt"
             css &= " """ & Me.Name & """, serif"
             Return css
         End Function

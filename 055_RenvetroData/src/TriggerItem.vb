@@ -176,8 +176,8 @@ Public Class TriggerItem : Inherits Renvetro.Expert.Trigger : Implements IDataIt
     ''' of the runtime type. Activator needs a public parameterless constructor on that type.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim di As DataItem
-        di = DirectCast(Activator.CreateInstance(Me.GetType), DataItem)
+        Dim di As IDataItem
+        di = DirectCast(Activator.CreateInstance(Me.GetType), IDataItem)
         di.Deserialize(Me.Serialize)
         Return di
     End Function

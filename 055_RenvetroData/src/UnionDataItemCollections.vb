@@ -122,11 +122,11 @@ Partial Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
 
                 Dim aDataItem As IDataItem
 
-                If (precCount + dic.Count) >= index Then
+                If (precCount + dic.Count) > index Then
                     If precCount = 0 Then
                         aDataItem = dic(index)
                     Else
-                        aDataItem = dic(index - precCount - 1)
+                        aDataItem = dic(index - precCount)
                     End If
 
                     If aDataItem Is Nothing = False Then
@@ -287,8 +287,8 @@ Partial Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
         Public Sub New(dataGroups() As T)
             MyBase.New()
             _dataGroups = dataGroups
-            ' Reset reads slot 0, so at least one group is needed. An empty array makes
-            ' construction throw.
+            ' Reset reads slot 0 when there is one. An empty array yields an empty
+            ' sequence.
             Me.Reset()
         End Sub
 
@@ -331,8 +331,12 @@ Partial Public Class UnionDataItemCollections(Of T As {IDataItemCollection})
 
         Public Sub Reset() Implements IEnumerator.Reset
             cursor = 0
-            DataItemCollectionEnumerator = _dataGroups(cursor).GetEnumerator()
-            DataItemCollectionEnumerator.Reset()
+            If _dataGroups.Length > 0 Then
+                DataItemCollectionEnumerator = _dataGroups(cursor).GetEnumerator()
+                DataItemCollectionEnumerator.Reset()
+            Else
+                DataItemCollectionEnumerator = Nothing
+            End If
         End Sub
 
 

@@ -76,14 +76,15 @@ Public Class XMLSerializerHelper(Of T)
         xmlDocument.XmlResolver = Nothing
         xmlDocument.Load(fileName)
 
-        ' The loaded document is turned back into text and parsed again by the serializer.
-        Deserialize(xmlDocument.OuterXml)
+        ' The loaded document is read by the serializer directly through a node reader.
+        Deserialize(New System.Xml.XmlNodeReader(xmlDocument))
 
     End Sub
 
     ''' <summary>
     ''' With no target yet, the deserialized instance becomes the target. Otherwise each public
-    ''' field and property of T is copied onto the existing target unless its value is Nothing.
+    ''' field and readable, writable, non-indexed property of T is copied onto the existing
+    ''' target unless its value is Nothing.
     ''' Reference members that came back empty keep their current values, while value-type
     ''' members always overwrite.
     ''' </summary>
@@ -108,6 +109,7 @@ Public Class XMLSerializerHelper(Of T)
             Next
 
             For Each propertyInfo In objectType.GetProperties()
+                If Not propertyInfo.CanRead OrElse Not propertyInfo.CanWrite OrElse propertyInfo.GetIndexParameters().Length > 0 Then Continue For
                 value = propertyInfo.GetValue(tempObject, Nothing)
 
                 If value IsNot Nothing Then

@@ -15,12 +15,15 @@ Public Class ChartItemProperties
             If _item IsNot Nothing AndAlso PlanItemProperties1.Item IsNot Nothing AndAlso _item.Title <> PlanItemProperties1.Item.Title Then
                 _item.Title = PlanItemProperties1.Item.Title
             End If
+            ' The selected colour set is likewise copied onto the real item only here.
+            If _item IsNot Nothing AndAlso uxChartColors.SelectedValue IsNot Nothing Then
+                _item.ChartColorSet = CType(uxChartColors.SelectedValue, ChartItem.ChartColorSets)
+            End If
             Return _item
         End Get
         Set(ByVal value As ChartItem)
-            ' _item stays Nothing while the combo box is rebound, so the SelectedIndexChanged
-            ' events raised by DataSource and SelectedValue do not write a colour set into the
-            ' item.
+            ' Rebinding the combo box raises SelectedIndexChanged, which leaves the item alone:
+            ' the colour set reaches the item only through the Item getter.
             _item = Nothing
             If value IsNot Nothing Then
                 PlanItemProperties1.Item = value.Clone
@@ -36,9 +39,6 @@ Public Class ChartItemProperties
     Public InternalCommands As Renvetro.Views.CommandCollection
 
     Private Sub uxChartColors_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles uxChartColors.SelectedIndexChanged
-        If Item IsNot Nothing Then
-            Item.ChartColorSet = CType(uxChartColors.SelectedValue, ChartItem.ChartColorSets)
-        End If
         ' Chart options are available only while the first colour set is selected.
         uxChartOptions.Enabled = uxChartColors.SelectedIndex = 0
     End Sub

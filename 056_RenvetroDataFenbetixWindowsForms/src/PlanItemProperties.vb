@@ -21,10 +21,10 @@ Public Class PlanItemProperties
             End If
             If _item IsNot Nothing Then
                 ' Year 1 is the default DateTime value, taken to mean the item was never modified.
+                uxLastModified.DataBindings.Clear()
                 If _item.LastModifiedDateTime.Year = 1 Then
                     uxLastModified.Text = "n/a"
                 Else
-                    uxLastModified.DataBindings.Clear()
                     uxLastModified.DataBindings.Add(New System.Windows.Forms.Binding("Text", _item, "LastModifiedDateTime"))
                 End If
             End If

@@ -469,15 +469,20 @@ Public Class HeadersFootersControl
         Dim Start As Integer, Finish As Integer
 
         If e.KeyValue = 46 Then 'Delete key
+            Dim OrigStart As Integer = txtCurrBox.SelectionStart
             ' If the caret is right before "[", it steps into the field so InsideField finds it.
             ' Delete then removes the whole field instead of one character.
             If Mid(txtCurrBox.Text, txtCurrBox.SelectionStart + 1, 1) = "[" Then
                 txtCurrBox.SelectionStart = txtCurrBox.SelectionStart + 1
+            ElseIf OrigStart <> 0 AndAlso Mid(txtCurrBox.Text, OrigStart, 1) = "]" Then
+                Exit Sub
             End If
 
             If InsideField(Start, Finish, txtCurrBox) Then
                 TakeOut(Start, Finish)
                 e.Handled = True
+            Else
+                txtCurrBox.SelectionStart = OrigStart
             End If
         End If
 
@@ -488,7 +493,7 @@ Public Class HeadersFootersControl
         Dim Start As Integer, Finish As Integer
 
         If InsideField(Start, Finish, txtCurrBox) Then
-            If e.KeyChar = Chr(8) Then ' This is the Backspace key
+            If e.KeyChar = Chr(8) AndAlso txtCurrBox.SelectionStart <> 0 Then ' This is the Backspace key
                 TakeOut(Start, Finish) ' Then take it out of the field
                 e.Handled = True
                 Exit Sub

@@ -71,7 +71,7 @@ Public Class MarginsControl
             e.Value = Format(e.Value, "0.00")
         End If
     End Sub
-    Private Sub NumericKeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles uxMarginTop.KeyPress, uxMarginBottom.KeyPress, uxMarginLeft.KeyPress, uxMarginRight.KeyPress
+    Private Sub NumericKeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles uxMarginTop.KeyPress, uxMarginBottom.KeyPress, uxMarginLeft.KeyPress, uxMarginRight.KeyPress, uxContentIndent.KeyPress
         Dim t As TextBox = DirectCast(sender, TextBox)
         ' With the whole text selected, a typed point replaces it, so an existing point must not
         ' block it.

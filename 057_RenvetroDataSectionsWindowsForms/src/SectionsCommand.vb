@@ -101,6 +101,7 @@ Public Class SectionsCommand
             If context IsNot Nothing Then sectionDialogView.Context = context
             ' Execute returns only after the dialog closes.
             sectionDialogView.ShowDialog()
+            sectionDialogView.Dispose()
 
         End If
 

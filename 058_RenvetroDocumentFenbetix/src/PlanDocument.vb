@@ -189,6 +189,10 @@ Public Class PlanDocument
     ''' </summary>
     Protected Sub PostInitDocument(ByVal SpreadsheetDocument As Data.IDocument)
         If Not SpreadsheetDocument Is Nothing Then
+            If Not _SpreadsheetModel Is Nothing Then
+                _SpreadsheetModel.Dispose()
+            End If
+
             _SpreadsheetModel = New SpreadsheetModel(SpreadsheetDocument)
 
             FenbeTixModel.Data.SettingGroups.Item("PlanInfo").Add("WorkbookVersion", _SpreadsheetModel.CurrentWorkbook.GetRangeItem("release", False).Value)
@@ -322,14 +326,14 @@ Public Class PlanDocument
         ' Runs before either file is written.
         TableDataManager.WorkbookSaveTableDataOptimized()
 
-        Dim dataStream As New IO.FileStream(Filename, IO.FileMode.Create, IO.FileAccess.Write)
-        DataDocument.Save(dataStream)
-        dataStream.Close()
+        Using dataStream As New IO.FileStream(Filename, IO.FileMode.Create, IO.FileAccess.Write)
+            DataDocument.Save(dataStream)
+        End Using
 
         ' The workbook is written beside the data file under the same base name.
-        Dim spreadsheetStream As New IO.FileStream(GetSpreadsheetFilename(Filename, SpreadsheetExtension), IO.FileMode.Create, IO.FileAccess.Write)
-        SpreadsheetDocument.Save(spreadsheetStream)
-        spreadsheetStream.Close()
+        Using spreadsheetStream As New IO.FileStream(GetSpreadsheetFilename(Filename, SpreadsheetExtension), IO.FileMode.Create, IO.FileAccess.Write)
+            SpreadsheetDocument.Save(spreadsheetStream)
+        End Using
     End Sub
 
     Public ReadOnly Property SpreadsheetModel() As Tables.ISpreadsheetModel Implements IPlanDocument.SpreadsheetModel

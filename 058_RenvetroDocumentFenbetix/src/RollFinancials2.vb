@@ -71,6 +71,8 @@ Public Class RollFinancials2
         ' so they stay changed even if an action throws. Each Run adds one more to
         ' StartingYear. Actions run in list order and share RangesToSave and ResetCellList, so
         ' their order matters.
+        RangesToSave.Clear()
+        ResetCellList.Clear()
         For Each Action In Me
             Action.Run(Me)
         Next

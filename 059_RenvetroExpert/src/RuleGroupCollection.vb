@@ -61,12 +61,12 @@ Public Class RuleGroupCollection
             ' Only ALLGROUPS is served from the cache, and it is compared by reference. Another
             ' union object whose ID is "ALLGROUPS" builds a new view.
             If ruleGroupsUnion Is RuleGroupsUnion.ALLGROUPS Then
-                If _cacheUnionAllGroups IsNot Nothing Then
-                    Return _cacheUnionAllGroups
+                If _cacheUnionAllGroups Is Nothing Then
+                    _cacheUnionAllGroups = New UnionRuleCollections(ruleGroupsUnion, Me)
                 End If
+                Return _cacheUnionAllGroups
             End If
-            _cacheUnionAllGroups = New UnionRuleCollections(ruleGroupsUnion, Me)
-            Return _cacheUnionAllGroups
+            Return New UnionRuleCollections(ruleGroupsUnion, Me)
         End Get
     End Property
 

@@ -142,8 +142,11 @@ Public MustInherit Class ConditionActionTree
     Public Sub ProcessChildren(ByVal actionServiceHandler As ActionServiceHandler)
         For Each childAction As Action In Actions
             AddHandler childAction.CallService, actionServiceHandler
-            childAction.Go()
-            RemoveHandler childAction.CallService, actionServiceHandler
+            Try
+                childAction.Go()
+            Finally
+                RemoveHandler childAction.CallService, actionServiceHandler
+            End Try
         Next
     End Sub
 

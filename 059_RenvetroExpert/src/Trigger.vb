@@ -157,8 +157,11 @@ Public Class Trigger
         Dim childAction As Action
         For Each childAction In Actions
             AddHandler childAction.CallService, actionServiceHandler
-            childAction.Go()
-            RemoveHandler childAction.CallService, actionServiceHandler
+            Try
+                childAction.Go()
+            Finally
+                RemoveHandler childAction.CallService, actionServiceHandler
+            End Try
         Next
     End Sub
 End Class

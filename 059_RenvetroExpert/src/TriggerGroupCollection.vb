@@ -56,9 +56,10 @@ Public Class TriggerGroupCollection
                 If _cacheUnionAllGroups IsNot Nothing Then
                     Return _cacheUnionAllGroups
                 End If
+                _cacheUnionAllGroups = New UnionTriggerCollections(triggerGroupsUnion, Me)
+                Return _cacheUnionAllGroups
             End If
-            _cacheUnionAllGroups = New UnionTriggerCollections(triggerGroupsUnion, Me)
-            Return _cacheUnionAllGroups
+            Return New UnionTriggerCollections(triggerGroupsUnion, Me)
         End Get
     End Property
 

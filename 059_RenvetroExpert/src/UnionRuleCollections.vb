@@ -9,6 +9,7 @@ Public Class UnionRuleCollections
     Private _useItemChangedEvent As Boolean = False
 
     Public Sub New(ByVal RuleGroupsUnion As RuleGroupsUnion, ByVal RuleGroupCollection As RuleGroupCollection)
+        _RuleGroupsUnion = RuleGroupsUnion
         If RuleGroupsUnion Is RuleGroupsUnion.ALLGROUPS Then
             InitAllGroups(RuleGroupCollection)
         Else
@@ -24,6 +25,7 @@ Public Class UnionRuleCollections
                     index += 1
                 Next
             Catch
+                Throw
             End Try
         End If
 
@@ -47,8 +49,8 @@ Public Class UnionRuleCollections
             Dim start As Integer = 0
             Dim group As IRuleCollection
             For Each group In _RuleGroups
-                If start + group.Count >= index Then
-                    Dim FactFact As IRule = group(index - start - 1)
+                If start + group.Count > index Then
+                    Dim FactFact As IRule = group(index - start)
                     If FactFact IsNot Nothing Then Return FactFact
                     Return Nothing
                 End If

@@ -31,6 +31,7 @@ Public Class UnionTriggerCollections
                     i += 1
                 Next
             Catch
+                Throw
             End Try
         End If
     End Sub
@@ -64,8 +65,8 @@ Public Class UnionTriggerCollections
             Dim offset As Integer = 0
             Dim tc As ITriggerCollection
             For Each tc In _triggerGroups
-                If offset + tc.Count >= index Then
-                    Dim itm As ITrigger = tc(index - offset - 1)
+                If offset + tc.Count > index Then
+                    Dim itm As ITrigger = tc(index - offset)
                     If itm IsNot Nothing Then
                         Return itm
                     Else

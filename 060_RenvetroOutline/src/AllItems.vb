@@ -43,9 +43,14 @@ Partial Public Class AllItems
     ''' </summary>
     Public Sub Init(ByVal RelationNodes As IRelationNodeCollection)
         OutlineToolStripComboBox.Items.Clear()
+        Dim OldViews(Panel1.Controls.Count - 1) As Control
+        Panel1.Controls.CopyTo(OldViews, 0)
         ' Clearing also removes Everything, so it is added back first and stays at index 0 in both
         ' lists.
         Panel1.Controls.Clear()
+        For Each C As Control In OldViews
+            If C IsNot Everything Then C.Dispose()
+        Next
         Everything.RelationNodes = RelationNodes
         Everything.Text = "All Items"
         Panel1.Controls.Add(Everything)

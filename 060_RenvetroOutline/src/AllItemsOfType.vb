@@ -88,6 +88,8 @@ Public Class AllItemsOfType
 #End Region
 
     Private Sub AllItemsOfType_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
-        Cleanup()
+        If Not TreeNodeFactory Is Nothing Then
+            Cleanup()
+        End If
     End Sub
 End Class

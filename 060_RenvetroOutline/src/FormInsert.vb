@@ -75,7 +75,7 @@ Public Class FormInsert
 			If Not value Then
 				If (Not CanSelectExisting) Then
 					ButtonOk.Enabled = False
-					RadioButtonExisting.Checked = False
+					RadioButtonNew.Checked = False
 				Else
 					ButtonOk.Enabled = True
 					RadioButtonExisting.Checked = True

@@ -117,6 +117,11 @@ Partial Public Class RenderPublishSectionNode
 				leftCellWidth = 0.49 * totalSectionWidth
 				centerCellWidth = 0.02 * totalSectionWidth
 				rightCellWidth = 0.49 * totalSectionWidth
+			Else
+				' Otherwise the three cells share the width equally.
+				leftCellWidth = totalSectionWidth / 3
+				centerCellWidth = totalSectionWidth / 3
+				rightCellWidth = totalSectionWidth / 3
 			End If
 		End If
 
@@ -147,12 +152,12 @@ Partial Public Class RenderPublishSectionNode
 			.InsertCell()
 			.CellFormat.Width = width
 			If Not (textPart Is Nothing) Then
-				.Write(textPart)
 				.Font.Name = font.Name
 				.Font.Size = font.SizeInPoints
 				.Font.Bold = font.Bold
 				.Font.Italic = font.Italic
 				.CurrentParagraph.ParagraphFormat.Alignment = align
+				.Write(textPart)
 			End If
 		End With
 	End Sub

@@ -35,7 +35,7 @@ Public Class RenderPublishTOCSectionNode
 
 			End If
 
-			.InsertTableOfContents("\o ""1-9"" \h \z \u}")
+			.InsertTableOfContents("\o ""1-9"" \h \z \u")
 
 		End With
 
@@ -54,7 +54,23 @@ Public Class RenderPublishTOCSectionNode
 			'just swallow it
 		End Try
 
-		Return Not ws Is Nothing
+		Dim created As Boolean = Not ws Is Nothing
+
+		If created Then
+			Try
+				ws.GetType().InvokeMember("Quit", System.Reflection.BindingFlags.InvokeMethod, Nothing, ws, Nothing)
+			Catch ex As Exception
+				'just swallow it
+			End Try
+			Try
+				System.Runtime.InteropServices.Marshal.ReleaseComObject(ws)
+			Catch ex As Exception
+				'just swallow it
+			End Try
+			ws = Nothing
+		End If
+
+		Return created
 
 	End Function
 End Class

@@ -150,7 +150,8 @@ Public Class RenderTableFactory
             Dim tblWidth = _documentBuilder.PageSetup.PageWidth -
                            _documentBuilder.PageSetup.LeftMargin -
                            _documentBuilder.PageSetup.RightMargin -
-                           _documentBuilder.CurrentParagraph.ParagraphFormat.LeftIndent
+                           _documentBuilder.CurrentParagraph.ParagraphFormat.LeftIndent -
+                           asposeTable.Rows(0).RowFormat.LeftIndent
 
             If tblWidth > 0 Then
                 'Get the width distribution based on styling
@@ -169,7 +170,9 @@ Public Class RenderTableFactory
                         For col = 0 To colsCount - 1
                             ' A fraction times the usable width, e.g. 0.1 of 468 gives 46.8
                             ' points.
-                            aspRow.Cells(col).CellFormat.Width = colWidthList(col) * tblWidth
+                            If col < aspRow.Cells.Count Then
+                                aspRow.Cells(col).CellFormat.Width = colWidthList(col) * tblWidth
+                            End If
                         Next
                     Next
                 End If
@@ -242,8 +245,9 @@ Public Class RenderTableFactory
             ApplyTableStyle(table, aStyleItem)
         Else
             ' Fallback when the section defines no "Table" style.
-            Dim useFont As New System.Drawing.Font("Arial", 8)
-            ApplyTableFont(table, useFont)
+            Using useFont As New System.Drawing.Font("Arial", 8)
+                ApplyTableFont(table, useFont)
+            End Using
         End If
 
     End Sub

@@ -20,6 +20,7 @@ Public Class C1PreviewProvider
             Dim dlg As New C1PreviewDialog
             dlg.C1PrintDocument = Me
             dlg.ShowDialog()
+            dlg.Dispose()
         End If
     End Sub
 

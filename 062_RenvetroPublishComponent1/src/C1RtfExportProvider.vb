@@ -20,16 +20,19 @@ Public Class C1RtfExportProvider
         dlg.Text = "Generating RTF document"
         dlg.Show()
         AddHandler ProgressChanged, AddressOf dlg.NotifyProgressChanged
-        ' Lets the dialog paint before the export blocks this thread.
-        Application.DoEvents()
+        Try
+            ' Lets the dialog paint before the export blocks this thread.
+            Application.DoEvents()
 
-        exp = New Export.RtfExporter
-        exp.ShowOptions = False
-        exp.Document = Me
-        exp.Export(fileName)
-        RemoveHandler ProgressChanged, AddressOf dlg.NotifyProgressChanged
-        dlg.Close()
-        exp = Nothing
+            exp = New Export.RtfExporter
+            exp.ShowOptions = False
+            exp.Document = Me
+            exp.Export(fileName)
+        Finally
+            RemoveHandler ProgressChanged, AddressOf dlg.NotifyProgressChanged
+            dlg.Close()
+            exp = Nothing
+        End Try
     End Sub
 
     Private Sub exp_LongOperation(ByVal sender As Object, ByVal e As C1.C1Preview.LongOperationEventArgs) Handles exp.LongOperation

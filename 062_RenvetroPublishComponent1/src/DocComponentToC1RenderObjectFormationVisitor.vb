@@ -298,9 +298,10 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
             ItemText.Content.Add(bullet)
         End If
 
-        ' Val reads only the leading number of the root area's left padding in text form and drops
-        ' the unit; 0.1 is then added. If that text were "2mm", the result would be 2.1.
-        table.Style.Padding.Left = Val(CType(_col(_parent), C1.C1Preview.RenderObject).Style.Padding.Left) + 0.1
+        ' The root area's left padding keeps its unit; 0.1 is then added. If that padding were 2mm,
+        ' the result would be 2.1mm.
+        Dim rootPadLeft As C1.C1Preview.Unit = CType(_col(_parent), C1.C1Preview.RenderObject).Style.Padding.Left
+        table.Style.Padding.Left = New C1.C1Preview.Unit(rootPadLeft.Value + 0.1, rootPadLeft.Units)
         table.Style.Padding.Right = New C1.C1Preview.Unit(10, C1.C1Preview.UnitTypeEnum.Pixel)
 
         ' Column 0 carries the number or bullet. Column 1 carries blankRender, which becomes the
@@ -559,6 +560,7 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
         ' the last matching blob is used. The bytes are decoded with the JPEG format argument.
         For Each image As Data.BlobItem In _imageCollection
             If image.ID.ToLower = imageTreeTag.LongID.ToLower Then
+                If Not img Is Nothing Then img.Dispose()
                 img = TSD.Converter.DocImageConverter.ConvertByteArrayToImage(image.Data, Drawing.Imaging.ImageFormat.Jpeg)
             End If
         Next
@@ -570,12 +572,22 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
             If imageTreeTag.Style.HorizontalAlign.Value = Web.UI.WebControls.HorizontalAlign.NotSet Then
                 If imageTreeTag.Style.Width.HasBeenSet And Not imageTreeTag.Style.Height.HasBeenSet Then
                     ' A missing dimension keeps the aspect ratio. A 400x300 image with width 200
-                    ' gets height 300*200/400 = 150px. The number used is the width's own value,
-                    ' whatever unit it is in.
-                    imageTreeTag.Style.Height.Value = New TSD.Entity.DocStyleEntity.DocUnit((img.Height * imageTreeTag.Style.Width.Value.Value / img.Width) & "px")
+                    ' gets height 300*200/400 = 150px. The width is first converted to pixels; a
+                    ' percentage width keeps the source pixel size.
+                    Dim knownWidth As Double = img.Width
+                    If imageTreeTag.Style.Width.Value.Type <> Web.UI.WebControls.UnitType.Percentage Then
+                        imageTreeTag.Style.Width.Value.ConvertTo(TSD.Converter.SizeConverter.ConversionType.Pixel)
+                        knownWidth = imageTreeTag.Style.Width.Value.Value
+                    End If
+                    imageTreeTag.Style.Height.Value = New TSD.Entity.DocStyleEntity.DocUnit((img.Height * knownWidth / img.Width) & "px")
                 End If
                 If Not imageTreeTag.Style.Width.HasBeenSet And imageTreeTag.Style.Height.HasBeenSet Then
-                    imageTreeTag.Style.Width.Value = New TSD.Entity.DocStyleEntity.DocUnit((img.Width * imageTreeTag.Style.Height.Value.Value / img.Height) & "px")
+                    Dim knownHeight As Double = img.Height
+                    If imageTreeTag.Style.Height.Value.Type <> Web.UI.WebControls.UnitType.Percentage Then
+                        imageTreeTag.Style.Height.Value.ConvertTo(TSD.Converter.SizeConverter.ConversionType.Pixel)
+                        knownHeight = imageTreeTag.Style.Height.Value.Value
+                    End If
+                    imageTreeTag.Style.Width.Value = New TSD.Entity.DocStyleEntity.DocUnit((img.Width * knownHeight / img.Height) & "px")
                 End If
 
                 'A horizontal alignment should not break two words, therefore add an ID to a current render paragragraph
@@ -592,7 +604,9 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
                     temp.Children.Add(render)
                 End If
                 MapComponentStyleToRenderObject(imageTreeTag.Style, render)
-                img = ResizePhyiscalImage(img, imageTreeTag.Style.Width.Value, imageTreeTag.Style.Height.Value)
+                Dim resizedImg As Drawing.Image = ResizePhyiscalImage(img, imageTreeTag.Style.Width.Value, imageTreeTag.Style.Height.Value)
+                If Not resizedImg Is img Then img.Dispose()
+                img = resizedImg
                 Dim parImage As New C1.C1Preview.ParagraphImage(img, New StyleConverter(imageTreeTag.Style).C1Style)
                 CType(render, C1.C1Preview.RenderParagraph).Content.Add(parImage)
             Else

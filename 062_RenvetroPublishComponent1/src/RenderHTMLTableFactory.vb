@@ -59,13 +59,8 @@ Public Class RenderHTMLTableFactory
             fixedSerializedHTMLTable &= serializedTable
         End If
         Dim m As New HTMLTableModel
+        ' Reading the XML undoes the cell encoding, so each cell's Text holds its original markup.
         m.Deserialize(fixedSerializedHTMLTable)
-        ' Undo the cell encoding so each cell's Text holds its original markup.
-        For Each row As HTMLRow In m.Rows
-            For Each cell As HTMLCell In row.Cells
-                cell.Text = DecodeTD(cell.Text)
-            Next
-        Next
         Return m
     End Function
     ''' <summary>
@@ -103,6 +98,7 @@ Public Class RenderHTMLTableFactory
                     End If
                     If serializedTable.Substring(i, 1) = ">" Then
                         isMissingQuote = False
+                        isTag = False
                     End If
                 Case Else
                     val &= serializedTable.Substring(i, 1)
@@ -111,8 +107,8 @@ Public Class RenderHTMLTableFactory
         Return val
     End Function
     ''' <summary>
-    ''' Text between the first "&gt;" and "&lt;/TD&gt;" has &lt; and &gt; turned into &amp;lt; and
-    ''' &amp;gt;. For example, &lt;TD&gt;&lt;P&gt;|&lt;/P&gt;&lt;/TD&gt; becomes
+    ''' Text between the first "&gt;" and "&lt;/TD&gt;" has &amp;, &lt; and &gt; turned into
+    ''' &amp;amp;, &amp;lt; and &amp;gt;. For example, &lt;TD&gt;&lt;P&gt;|&lt;/P&gt;&lt;/TD&gt; becomes
     ''' &lt;TD&gt;&amp;lt;P&amp;gt;|&amp;lt;/P&amp;gt;&lt;/TD&gt;.
     ''' </summary>
     Private Function EncodeTD(ByVal tdString As String) As String
@@ -128,20 +124,13 @@ Public Class RenderHTMLTableFactory
         Dim i As Integer = tdString.IndexOf(">")
         Dim j As Integer = tdString.IndexOf("</TD>", StringComparison.OrdinalIgnoreCase)
         cellText = tdString.Substring(i + 1, j - (i + 1))
+        cellText = Replace(cellText, "&", "&amp;")
         cellText = Replace(cellText, "<", "&lt;")
         cellText = Replace(cellText, ">", "&gt;")
         Dim cell As String = tdString.Substring(0, i + 1) & _
                              cellText & _
                              tdString.Substring(j)
         Return cell
-    End Function
-    Private Function DecodeTD(ByVal tdString As String) As String
-        If tdString Is Nothing Then
-            Return Nothing
-        End If
-        tdString = Replace(tdString, "&gt;", ">")
-        tdString = Replace(tdString, "&lt;", "<")
-        Return tdString
     End Function
     Public Function Convert() As C1.C1Preview.RenderTable
         Dim i As Integer

@@ -47,6 +47,7 @@ Public MustInherit Class RenderPublishImageNode
                 bImage = New Bitmap(streamMS)
                 newmsStream = New MemoryStream()
                 bImage.Save(newmsStream, Imaging.ImageFormat.Png)
+                bImage.Dispose()
                 newmsStream.Position = 0
                 streamMS = newmsStream
             End If

@@ -42,6 +42,7 @@ Public Class RenderPublishOrgChartNode : Inherits RenderPublishImageNode
                     Dim bmp As New Bitmap(stream)
                     Dim stream2 As Stream = New MemoryStream()
                     bmp.Save(stream2, ImageFormat.Bmp)
+                    bmp.Dispose()
                     ' Rewind the re-encoded copy as well, since Image.FromStream reads from the
                     ' current position.
                     stream2.Position = 0

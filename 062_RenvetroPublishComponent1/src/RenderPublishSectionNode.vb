@@ -68,7 +68,9 @@ Public Class RenderPublishSectionNode : Inherits Renvetro.Publish.Component1.Ren
                 ' gives the top-edge border line and the 0.25 inch padding somewhere to sit.
                 pl.PageHeader = New RenderText(" ")
                 'Need to put borders on the header if page size has the line top
-                If publishSectionNode.Head.PageSetup.Borders.EdgeTop.LineStyle <> LineStyle.None Then pl.PageHeader.Style.Borders.Bottom = LineDef.Default
+                If Not (publishSectionNode.Head.PageSetup.Borders Is Nothing) Then
+                    If publishSectionNode.Head.PageSetup.Borders.EdgeTop.LineStyle <> LineStyle.None Then pl.PageHeader.Style.Borders.Bottom = LineDef.Default
+                End If
                 pl.PageHeader.Style.Padding.Bottom = New Unit(0.25, UnitTypeEnum.Inch)
 
             Case HeaderFooterItem.UseHeaderFooterEnum.UseDefault, HeaderFooterItem.UseHeaderFooterEnum.UseCustom

@@ -150,11 +150,11 @@ Public Class RenderPublishTextNode : Inherits RenderPublishNode
     Private Shared Function GetTitleStyle(ByVal node As Renvetro.Publish.PublishNode) As String
 
         ' Examples: "3.0" gives Headings, "3.2" gives SubHeadings, and a missing or empty outline
-        ' number gives Headings. A non-Nothing RefItem must implement IOutlineNode, or the
-        ' assignment fails.
+        ' number gives Headings. A RefItem that does not implement IOutlineNode also
+        ' gives Headings.
         Dim strReturn As String = "Headings"
-        If Not (node.RefItem Is Nothing) Then
-            Dim onResults As Renvetro.Data.IOutlineNode = node.RefItem
+        If Not (node.RefItem Is Nothing) AndAlso TypeOf (node.RefItem) Is Renvetro.Data.IOutlineNode Then
+            Dim onResults As Renvetro.Data.IOutlineNode = CType(node.RefItem, Renvetro.Data.IOutlineNode)
             If onResults.OutlineNumber IsNot Nothing AndAlso onResults.OutlineNumber <> "" Then
                 If Not Right(onResults.OutlineNumber, 2) = ".0" Then strReturn = "SubHeadings"
             End If

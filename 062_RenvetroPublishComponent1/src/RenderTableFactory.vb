@@ -86,16 +86,14 @@ Public Class RenderTableFactory
         End If
 
         Dim tableStyle As StyleItem = Nothing
-        ' The node's StyleID is looked up only when the section defines a "Table" style. Otherwise
+        ' The node's StyleID is looked up first, then the section's "Table" style. If neither exists,
         ' tableStyle stays Nothing and the Arial 8 default applies.
-        If Me.PublishSectionNode.Head.Styles.Contains("Table") Then
-            If Not String.IsNullOrEmpty(Me.PublishTableNode.StyleID) _
-            AndAlso Me.PublishSectionNode.Head.Styles.Contains(Me.PublishTableNode.StyleID) Then
-                tableStyle = Me.PublishSectionNode.Head.Styles(Me.PublishTableNode.StyleID)
-            End If
-            If tableStyle Is Nothing AndAlso Me.PublishSectionNode.Head.Styles.Contains("Table") Then
-                tableStyle = Me.PublishSectionNode.Head.Styles("Table")
-            End If
+        If Not String.IsNullOrEmpty(Me.PublishTableNode.StyleID) _
+        AndAlso Me.PublishSectionNode.Head.Styles.Contains(Me.PublishTableNode.StyleID) Then
+            tableStyle = Me.PublishSectionNode.Head.Styles(Me.PublishTableNode.StyleID)
+        End If
+        If tableStyle Is Nothing AndAlso Me.PublishSectionNode.Head.Styles.Contains("Table") Then
+            tableStyle = Me.PublishSectionNode.Head.Styles("Table")
         End If
 
         ApplyStyleFormatting(ret, tableStyle, widthPercentage)
@@ -104,7 +102,7 @@ Public Class RenderTableFactory
         If ret.Cols.Count > 1 Then
             ' This runs after styling. A row counts as single-column when every cell after the
             ' first is blank or holds no RenderText. With 4 columns, the first cell is given
-            ' SpanCols 3.
+            ' SpanCols 4.
             For j = 0 To ret.Rows.Count - 1
                 Dim expandedColumn = True
                 For i = 1 To ret.Cols.Count - 1
@@ -117,7 +115,7 @@ Public Class RenderTableFactory
                     End If
                 Next
                 If expandedColumn Then
-                    ret.Cells(j, 0).SpanCols = ret.Cols.Count - 1
+                    ret.Cells(j, 0).SpanCols = ret.Cols.Count
                 End If
             Next
         End If
@@ -200,9 +198,8 @@ Public Class RenderTableFactory
 
         lastCol = renderTable.Cols.Count - 1
         lastRow = renderTable.Rows.Count - 1
-        ' A one-row table returns here, skipping row classes, alignment and column widths. An
-        ' empty table gets -1, and the loops below do nothing.
-        If lastRow = 0 Then
+        ' An empty table gets -1 and returns here.
+        If lastRow < 0 Then
             Return
         End If
         ' Row class styles apply only when there is no TREven or TROdd style.
@@ -223,8 +220,8 @@ Public Class RenderTableFactory
         'Set the cell alignment and widths 
         For i = 0 To lastRow
             For j = 0 To lastCol
-                ' Every HTML row must have at least as many cells as the table has columns.
-                If HTMLTable.Rows(i).Cells(j).Style IsNot Nothing Then
+                ' Cells missing from a shorter HTML row are skipped.
+                If j < HTMLTable.Rows(i).Cells.Count AndAlso HTMLTable.Rows(i).Cells(j).Style IsNot Nothing Then
                     Dim rawStyle = HTMLTable.Rows(i).Cells(j).Style
                     Dim ras As New Renvetro.Tables.HTML.HTMLInlineStyleParser(rawStyle)
                     If ras.Alignment Is AlignmentEnumClass.MiddleLeft Then

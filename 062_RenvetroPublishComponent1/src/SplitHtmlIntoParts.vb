@@ -53,9 +53,12 @@ Public Class SplitHtmlIntoParts
                         Dim indexOfTableTag As Integer
                         indexOfTableTag = partAsStr.IndexOf("<TABLE", StringComparison.OrdinalIgnoreCase)
                         Dim indexOfCloseTableTag As Object
-                        ' The table ends at the first "</TABLE>" after its opening tag. If none is
-                        ' found the index is -1 and the Substring below throws.
-                        indexOfCloseTableTag = partAsStr.IndexOf("</TABLE>", indexOfTableTag, StringComparison.OrdinalIgnoreCase)
+                        ' The table ends at the "</TABLE>" matching its opening tag. If none is
+                        ' found the rest of the part is kept as text.
+                        indexOfCloseTableTag = FindCloseTableTag(partAsStr, indexOfTableTag)
+                        If CInt(indexOfCloseTableTag) = -1 Then
+                            Exit Do
+                        End If
 
                         remainingString = partAsStr.Substring(0, indexOfTableTag)
                         ' Text before each table is added even when it is empty. Only the trailing
@@ -80,6 +83,24 @@ Public Class SplitHtmlIntoParts
         End Try
         Return ret
 
+    End Function
+
+    Private Shared Function FindCloseTableTag(ByVal html As String, ByVal openIndex As Integer) As Integer
+        Dim depth As Integer = 0
+        Dim pos As Integer = openIndex
+        Do
+            Dim nextOpen = html.IndexOf("<TABLE", pos, StringComparison.OrdinalIgnoreCase)
+            Dim nextClose = html.IndexOf("</TABLE>", pos, StringComparison.OrdinalIgnoreCase)
+            If nextClose = -1 Then Return -1
+            If nextOpen <> -1 AndAlso nextOpen < nextClose Then
+                depth += 1
+                pos = nextOpen + 6
+            Else
+                depth -= 1
+                If depth = 0 Then Return nextClose
+                pos = nextClose + 8
+            End If
+        Loop
     End Function
 
     ''' <summary>
@@ -112,7 +133,7 @@ Public Class SplitHtmlIntoParts
             ' Because part1 is already in ret, only the shortened part3 affects the output. A
             ' closing BLOCKQUOTE among those tags centres the image.
             Dim hackString = TweakStringParts(part1, part3)
-            If rtn IsNot Nothing AndAlso hackString.IndexOf("<BLOCKQUOTE", StringComparison.OrdinalIgnoreCase) > -1 Then
+            If rtn IsNot Nothing AndAlso hackString.IndexOf("</BLOCKQUOTE", StringComparison.OrdinalIgnoreCase) > -1 Then
                 rtn.Alignment = C1.C1Preview.AlignHorzEnum.Center
             End If
             Dim part3Objects As Collection(Of Object) = GetParts(part3, embeddedImages)
@@ -122,7 +143,8 @@ Public Class SplitHtmlIntoParts
                 Next
             End If
         Catch ex As Exception
-            ' On failure the whole input is appended as text, after any pieces already added.
+            ' On failure the whole input is returned as text, in place of any pieces already added.
+            ret.Clear()
             If htmlString IsNot Nothing Then
                 ret.Add(htmlString)
             End If
@@ -160,7 +182,7 @@ Public Class SplitHtmlIntoParts
     Private Shared Function GetOrphanedCloseTags(ByVal htmlString As String, Optional ByVal startPos As Integer = 0) As String
         Dim ret As String = ""
         If startPos < htmlString.Length - 1 AndAlso htmlString.Substring(startPos, 2) = "</" Then
-            For i = startPos + 2 To Len(htmlString)
+            For i = startPos + 2 To Len(htmlString) - 1
                 If htmlString.Substring(i, 1) = ">" Then
                     ret = htmlString.Substring(startPos, i - startPos + 1)
                     ret += GetOrphanedCloseTags(htmlString, i + 1)

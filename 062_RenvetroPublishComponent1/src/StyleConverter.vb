@@ -93,11 +93,13 @@ Public Class StyleConverter
             ' The Font constructor throws when the family lacks a style, so each Try probes
             ' one style. isValid records whether a regular face exists.
             commonFont = New Font(_C1style.FontName, 1, FontStyle.Regular)
+            commonFont.Dispose()
             isValid = True
         Catch ex As Exception
         End Try
         Try
             commonFont = New Font(_C1style.FontName, 1, FontStyle.Bold)
+            commonFont.Dispose()
             isFoundBold = True
 
             ' The doc flag is copied only when the font supports bold. Otherwise the C1 flag
@@ -107,18 +109,21 @@ Public Class StyleConverter
         End Try
         Try
             commonFont = New Font(_C1style.FontName, 1, FontStyle.Italic)
+            commonFont.Dispose()
             isFoundItalic = True
             _C1style.FontItalic = _docStyle.FontItalic.Value
         Catch ex As Exception
         End Try
         Try
             commonFont = New Font(_C1style.FontName, 1, FontStyle.Underline)
+            commonFont.Dispose()
             isFoundUnderLine = True
             _C1style.FontUnderline = _docStyle.FontUnderLine.Value
         Catch ex As Exception
         End Try
         Try
             commonFont = New Font(_C1style.FontName, 1, FontStyle.Strikeout)
+            commonFont.Dispose()
             isFoundStrikeOut = True
             _C1style.FontStrikeout = _docStyle.FontStrikeOut.Value
         Catch ex As Exception

@@ -301,9 +301,14 @@ Public Class RegistrationForm
 
         Dim Australia As New Dictionary(Of String, String)
 
-        Australia.Add("AA", "AA")
-        Australia.Add("AE", "AE")
-        Australia.Add("AP", "AP")
+        Australia.Add("ACT", "ACT - Australian Capital Territory")
+        Australia.Add("NSW", "NSW - New South Wales")
+        Australia.Add("NT", "NT - Northern Territory")
+        Australia.Add("QLD", "QLD - Queensland")
+        Australia.Add("SA", "SA - South Australia")
+        Australia.Add("TAS", "TAS - Tasmania")
+        Australia.Add("VIC", "VIC - Victoria")
+        Australia.Add("WA", "WA - Western Australia")
 
         Return Australia
 

@@ -13,6 +13,10 @@ Public Class ResourceStore_Assembly
     ''' Maps each urn to its temp file, so repeated GetUrl calls reuse one file.
     ''' </summary>
     Private ExternalizedResources As New Dictionary(Of String, String)
+    ''' <summary>
+    ''' The temp files whose names reserve those stems; they are deleted on Dispose too.
+    ''' </summary>
+    Private ReservedFiles As New List(Of String)
     Private disposedValue As Boolean = False        ' To detect redundant calls
 
     Public Sub New(ByVal Source As System.Reflection.Assembly)
@@ -22,7 +26,7 @@ Public Class ResourceStore_Assembly
     Public Function Exists(ByVal Urn As String) As Boolean Implements IResourceStore.Exists
         ' Any exception counts as absent, not only a missing resource.
         Try
-            GetStream(Urn)
+            GetStream(Urn).Close()
             Return True
         Catch ex As Exception
             Return False
@@ -56,9 +60,11 @@ Public Class ResourceStore_Assembly
     Private Function SaveResourceToFile(ByVal Id As String) As String
         If ExternalizedResources.ContainsKey(Id) Then Return ExternalizedResources(Id)
         Dim path As String = My.Computer.FileSystem.GetTempFileName
+        Dim tempFile As String = path
         ' Builds the name from a temp file's stem plus the urn's extension. For example,
         ' "Img.Logo.png" gives a name like "tmpA1.png", so the file keeps its type.
-        path = IO.Path.Combine(IO.Path.GetDirectoryName(path), IO.Path.GetFileNameWithoutExtension(My.Computer.FileSystem.GetTempFileName()) & IO.Path.GetExtension(Id))
+        path = IO.Path.Combine(IO.Path.GetDirectoryName(path), IO.Path.GetFileNameWithoutExtension(path) & IO.Path.GetExtension(Id))
+        If Not String.Equals(path, tempFile, StringComparison.OrdinalIgnoreCase) Then ReservedFiles.Add(tempFile)
         ' ReadWriteStream closes both streams, so the file is complete before its path is
         ' cached.
         ReadWriteStream(GetStream(Id), New FileStream(path, FileMode.Create))
@@ -88,6 +94,9 @@ Public Class ResourceStore_Assembly
         If Not Me.disposedValue Then
             For Each resource In ExternalizedResources.Values
                 My.Computer.FileSystem.DeleteFile(resource)
+            Next
+            For Each reserved In ReservedFiles
+                My.Computer.FileSystem.DeleteFile(reserved)
             Next
         End If
         Me.disposedValue = True

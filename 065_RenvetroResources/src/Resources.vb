@@ -28,13 +28,17 @@ Public Class Resources
                 End Try
             Next
         Next
+        If ReturnException Is Nothing Then ReturnException = New ResourceUrnNotFoundException(Urn)
         Throw ReturnException
     End Function
 
     Private Shared Function GetResourceReader(ByVal Stream As Stream, Optional ByVal Path As String = Nothing) As XmlReader
         ' Without a path, the reader starts before the root node.
-        If Path Is Nothing Then Return XmlReader.Create(Stream)
-        Dim Doc As New XPathDocument(Stream)
+        If Path Is Nothing Then Return XmlReader.Create(Stream, New XmlReaderSettings With {.CloseInput = True})
+        Dim Doc As XPathDocument
+        Using Stream
+            Doc = New XPathDocument(Stream)
+        End Using
         Dim Resources As XPathNodeIterator = Doc.CreateNavigator().Select(Path)
         ' Only the first matching node is used.
         If Resources.MoveNext = True Then

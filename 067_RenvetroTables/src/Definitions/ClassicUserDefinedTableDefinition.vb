@@ -182,7 +182,7 @@ Namespace Definitions
                 ' A known ID reuses its existing row.
                 If userDefinedTableDefs.Contains(Me.ID) Then
                     tableDefinition = userDefinedTableDefs.Item(Me.ID)
-                    tableDefIndex = userDefinedTableDefs.IndexOf(tableDefinition)
+                    tableDefIndex = CInt(tableDefinition.RowIndex)
                 Else
                     ' A new ID rewrites the info range from the definitions that loaded, then
                     ' appends this one. Rows that failed to load are not written back.
@@ -252,6 +252,7 @@ Namespace Definitions
                         If tableDefinition.Title <> newSheetName Then
                             workbook.Worksheets.RenameWorkSheet(newSheetName, tableDefinition.Title)
                         End If
+                        Me.Title = newSheetName
                     End If
                 Else
                     ' A new definition takes the unique sheet name as its title before the sheet
@@ -277,13 +278,13 @@ Namespace Definitions
         End Sub
 
         ''' <summary>
-        ''' The position in the loaded collection is used as the sheet row. This matches only while
-        ''' every info row loads.
+        ''' The stored RowIndex is used as the sheet row, so rows that failed to load are still
+        ''' counted.
         ''' </summary>
         Public Overrides Sub RemoveTableDefinition(workbook As IWorkbook)
             Dim tableDefs As TableDefinitions = GetTableDefinitions(workbook)
             If tableDefs.Contains(Me.ID) Then
-                Dim index As Integer = tableDefs.IndexOf(tableDefs.Item(Me.ID))
+                Dim index As Integer = CInt(DirectCast(tableDefs.Item(Me.ID), ClassicUserDefinedTableDefinition).RowIndex)
                 Dim userDefinedInfoRangeItem As RangeItem = workbook.GetRangeItem("userdefinedinfo", False)
                 userDefinedInfoRangeItem.Rows.RemoveAt(index)
                 userDefinedInfoRangeItem.Save()

@@ -123,8 +123,8 @@ Namespace Definitions
         End Sub
 
         Public Function Serialize() As String
-            Return ("<FormulaResetItem TargetRange=" & Chr(34) & TargetRange & Chr(34) & _
-                   " FormulaResetRange=" & Chr(34) & FormulaResetRange & Chr(34) & "/>")
+            Return ("<FormulaResetItem TargetRange=" & Chr(34) & System.Security.SecurityElement.Escape(TargetRange) & Chr(34) & _
+                   " FormulaResetRange=" & Chr(34) & System.Security.SecurityElement.Escape(FormulaResetRange) & Chr(34) & "/>")
         End Function
     End Class
 #End Region

@@ -50,7 +50,7 @@ Namespace Definitions
                         rtn += Convert.ToInt32(sChar) - 64
                     Case Is > 0
                         'Case where string length is two or greater, multiplication required.
-                        rtn += 26 * ((i * Convert.ToInt32(sChar)) - 64)
+                        rtn += CInt(Math.Pow(26, i)) * (Convert.ToInt32(sChar) - 64)
 
                 End Select
 

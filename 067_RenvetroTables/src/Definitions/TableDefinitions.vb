@@ -100,8 +100,9 @@ Public Class TableDefinitions
 
     End Function
     ''' <summary>
-    ''' Deserializes into a new instance, then copies each non-Nothing public field and property
-    ''' onto this instance. Nothing values leave the current values in place.
+    ''' Deserializes into a new instance, then copies each non-Nothing public field and writable,
+    ''' non-indexed property onto this instance. Nothing values leave the current values in place.
+    ''' The read definitions are then added, each replacing one with the same ID.
     ''' </summary>
     Public Overridable Sub Deserialize(ByVal stream As Stream)
         Dim me_data As Object
@@ -122,10 +123,18 @@ Public Class TableDefinitions
 
         Dim prop As Reflection.PropertyInfo
         For Each prop In t.GetProperties
+            If Not prop.CanRead OrElse Not prop.CanWrite OrElse prop.GetIndexParameters.Length > 0 Then Continue For
             data = prop.GetValue(me_data, Nothing)
             If Not data Is Nothing Then
                 prop.SetValue(Me, data, Nothing)
             End If
+        Next
+
+        For Each td As TableDefinition In CType(me_data, TableDefinitions)
+            If Me.Contains(td.ID) Then
+                Me.Remove(td.ID)
+            End If
+            Me.Add(td)
         Next
     End Sub
 

@@ -211,7 +211,7 @@ Public Class RangeItem
 			Dim vNum As Double
 			' A Boolean, or a value that parses as a Double, replaces the block with a single 1x1
 			' cell.
-			If TypeOf value Is Boolean Or Double.TryParse(value, vNum) Then
+			If TypeOf value Is Boolean OrElse (Not TypeOf value Is RangeItem AndAlso Double.TryParse(value, vNum)) Then
 				Rows = New RowCollection
 				Rows.AddNew()
 				Rows(0).Cells.AddNew()
@@ -256,7 +256,7 @@ Public Class RangeItem
 				Dim s As New XmlSerializer(GetType(RangeItem))
 				Dim stream As Stream = New System.IO.MemoryStream(System.Text.Encoding.Default.GetBytes(serializedData))
 
-				Dim data2 As RowCollection = CType(s.Deserialize(stream), RowCollection)
+				Dim data2 As RowCollection = CType(s.Deserialize(stream), RangeItem).Rows
 				Rows = data2
 				Return True
 			Catch ex As Exception
@@ -467,7 +467,14 @@ Public Class RangeItem
 			For j As Integer = 0 To cellCount - 1 - firstCell
 				mergeRow.Cells(j).Formula = Nothing '  make sure this cell has no formula
 				If action = TableRangeMergeAction.Add Then
-					mergeRow.Cells(j).Value = sourceRow.Cells(j + firstCell).Value
+					Dim targetNum As Double
+					Dim sourceNum As Double
+					' The label cell (source cell 0) is copied, never summed.
+					If j + firstCell > 0 AndAlso Double.TryParse(Convert.ToString(mergeRow.Cells(j).Value), targetNum) AndAlso Double.TryParse(Convert.ToString(sourceRow.Cells(j + firstCell).Value), sourceNum) Then
+						mergeRow.Cells(j).Value = targetNum + sourceNum
+					Else
+						mergeRow.Cells(j).Value = sourceRow.Cells(j + firstCell).Value
+					End If
 				Else
 					mergeRow.Cells(j).Value = sourceRow.Cells(j + firstCell).Value
 				End If
@@ -565,9 +572,9 @@ Public Class RangeItem
 								Case "2"
 									.Value = total / 3
 									If .NumberFormat IsNot Nothing Then
-										.FormattedText = total.ToString(.NumberFormat.Text)
+										.FormattedText = (total / 3).ToString(.NumberFormat.Text)
 									Else
-										.FormattedText = CStr(total)
+										.FormattedText = CStr(total / 3)
 									End If
 									.Formula = Nothing
 								Case "3"
@@ -601,11 +608,9 @@ Public Class RangeItem
 			synchronize = Columns.SynchronizeColumnsAndRowCells
 		End If
 
-		For i As Integer = endColumn To startColumn + 1 Step -1
-			If Columns IsNot Nothing Then
-				Columns.InsertAfter(endColumn)
-			End If
-		Next
+		If Columns IsNot Nothing Then
+			Columns.InsertAfter(endColumn)
+		End If
 
 		For Each thisRow As Row In Rows
 

@@ -15,9 +15,9 @@ Public Class RangeItemTests
         Return range
     End Function
 
-    ' Rows are merged in by their label (a new label becomes a new last row), a total column is
-    ' summed after the months, and the block is written and read back with its numbers kept as
-    ' numbers.
+    ' Rows are merged in by their label (a new label becomes a new last row, a matching row gets
+    ' the numbers added to its own), a total column is summed after the months, and the block is
+    ' written and read back with its numbers kept as numbers.
     <Fact>
     Public Sub MergedSummedAndSerializedBlockKeepsItsValues()
         Dim expenses As RangeItem = NewRange("db_expenses", _
@@ -35,7 +35,7 @@ Public Class RangeItemTests
 
         Assert.Equal(3, copy.Rows.Count)
         Assert.Equal(New Object() {"Rent", 10.0, 20.0, 30.0, 60.0}, (From c As Cell In copy.Rows(0).Cells Select c.Value).ToArray())
-        Assert.Equal(New Object() {"Wages", 5.0, 6.0, 7.0, 18.0}, (From c As Cell In copy.Rows(1).Cells Select c.Value).ToArray())
+        Assert.Equal(New Object() {"Wages", 6.0, 8.0, 10.0, 24.0}, (From c As Cell In copy.Rows(1).Cells Select c.Value).ToArray())
         Assert.Equal(New Object() {"Phone", 4.0, 4.0, 4.0, 12.0}, (From c As Cell In copy.Rows(2).Cells Select c.Value).ToArray())
         Assert.Equal("db_expenses", copy.ID)
     End Sub

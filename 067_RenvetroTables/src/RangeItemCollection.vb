@@ -76,6 +76,7 @@ Public Class RangeItemCollection
             MyBase.Add(item)
         End If
 
+        RemoveHandler item.UpdateDataItem, Me.UpdateRangeItemHandler
         AddHandler item.UpdateDataItem, Me.UpdateRangeItemHandler
 
         Return item
@@ -198,12 +199,15 @@ Public Class RangeItemCollection
     End Function
 
     ''' <summary>
-    ''' Upserts by ID. The replace path writes through SetItem and bypasses the shadowed Add, so
-    ''' only new IDs have the update handler attached here.
+    ''' Upserts by ID. The replace path writes through SetItem and attaches the update handler
+    ''' itself, as the shadowed Add does for new IDs.
     ''' </summary>
     Public Sub Save(ByVal fact As IFact) Implements IFactCollection.Save
         If Contains(fact.ID) Then
-            MyBase.SetItem(GetIndexFromKey(fact.ID), CType(fact, RangeItem))
+            Dim rngItm As RangeItem = CType(fact, RangeItem)
+            RemoveHandler rngItm.UpdateDataItem, Me.UpdateRangeItemHandler
+            AddHandler rngItm.UpdateDataItem, Me.UpdateRangeItemHandler
+            MyBase.SetItem(GetIndexFromKey(fact.ID), rngItm)
         Else
             Add(CType(fact, RangeItem))
         End If

@@ -126,13 +126,14 @@ Public Class ToolStripFactory
 
 
         'Populate with fonts
-        Dim fonts As New System.Drawing.Text.InstalledFontCollection
-        ' The list is a snapshot of the fonts installed when this runs; a font installed later
-        ' appears only in a combo built afterwards.
-        Dim family As FontFamily
-        For Each family In fonts.Families
-            comboBoxItem.Items.Add(family.Name)
-        Next
+        Using fonts As New System.Drawing.Text.InstalledFontCollection
+            ' The list is a snapshot of the fonts installed when this runs; a font installed later
+            ' appears only in a combo built afterwards.
+            Dim family As FontFamily
+            For Each family In fonts.Families
+                comboBoxItem.Items.Add(family.Name)
+            Next
+        End Using
 
         Return comboBoxItem
 

@@ -144,11 +144,14 @@ Public Class ApplyCurrencyFormatCommand
         ' [Red] is masked while symbols are replaced, so a symbol made of those letters cannot
         ' alter the colour tag. Matching is case-insensitive.
         sFormat = Replace(sFormat, "[Red]", "[***]", , , CompareMethod.Text)
+        ' The "$" that opens a bracketed locale tag is masked the same way, so the tag stays intact.
+        sFormat = Replace(sFormat, "[$", "[" & Chr(1))
         sFormat = Replace(sFormat, currencySymbolPrevious, quote & Me.CurrencySymbol & quote)
         'In case  not already done.... dolar
         If InStr(1, Me.CurrencySymbol, "$") = 0 Then
             sFormat = Replace(sFormat, "$", quote & Me.CurrencySymbol & quote)
         End If
+        sFormat = Replace(sFormat, "[" & Chr(1), "[$")
         sFormat = Replace(sFormat, "[***]", "[Red]", , , CompareMethod.Text)
 
         Return sFormat

@@ -182,4 +182,17 @@ Public Class EditorControllerTests
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' Remove Font Formatting on a topic drops its font tags in any letter case, and a topic
+    ' that ends in a cut-off font tag is still done.
+    <Fact>
+    Public Sub RemoveFontFormattingDropsFontTagsOfAnyCase()
+        Dim Command As New Renvetro.Core.Editor.Text.RemoveFormattingCommand("removeFormatting")
+        Dim Topic As New Renvetro.Data.Fenbetix.TextItem With {.Text = "<p>Our <font size=""4"">bakery</font> sells bread.</p>"}
+        Command.Execute(New Object() {Topic, "RemoveFontFormatting"})
+        Assert.Equal("<p>Our bakery sells bread.</p>", Topic.Text)
+
+        Topic.Text = "<p>Our bakery sells bread.</p><FONT"
+        Assert.True(Threading.Tasks.Task.Run(Sub() Command.Execute(New Object() {Topic, "RemoveFontFormatting"})).Wait(10000))
+    End Sub
+
 End Class

@@ -17,4 +17,11 @@ Public Class PublishTableViewTests
         Assert.Contains(">$112,000<", Table.Text)
     End Sub
 
+    ' A plan without topic settings still gets a document visitor.
+    <Fact>
+    Public Sub VisitorIsCreatedForAPlanWithoutTopicSettings()
+        Dim Factory As New Renvetro.Core.Publish.PublishDocumentVisitorFactory(Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, New Renvetro.Data.Fenbetix.FenbeTixModel)
+        Assert.NotNull(Factory.CreatePublishDocumentVisitor())
+    End Sub
+
 End Class

@@ -70,4 +70,21 @@ Public Class TreeChartTests
         End Using
     End Sub
 
+    ' A node's own children are removed from it; its siblings stay with the parent.
+    <Fact>
+    Public Sub RemovingChildrenTakesOnlyTheNodesOwnChildren()
+        Dim model As New TreeChartModel
+        Dim ceo = Node("CEO", ""), sales = Node("Sales", ""), ops = Node("Ops", ""), web = Node("Web", "")
+        model.Nodes.Add(ceo)
+        ceo.AppendChild(sales, False)
+        ceo.AppendChild(Node("Finance", ""), False)
+        sales.AppendChild(ops, False)
+        sales.AppendChild(web, False)
+
+        sales.RemoveChild(ops)
+        Assert.Equal("CEO(Sales(Web),Finance)", Shape(model.Nodes))
+        sales.RemoveAllChildren()
+        Assert.Equal("CEO(Sales,Finance)", Shape(model.Nodes))
+    End Sub
+
 End Class

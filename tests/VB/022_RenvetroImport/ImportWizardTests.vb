@@ -194,4 +194,25 @@ Public Class ImportWizardTests
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 
+    ' An accounting import that records what it is asked to bring in.
+    Private Class RecordingImport
+        Inherits ImportAccounting
+        Public Expenses As Boolean?
+        Public Overrides Sub ImportActual(ByRef ImportSuccess As Boolean, ByVal StartDate As DateTime, ByVal SalesForecast As Boolean, ByVal ExpenseForecast As Boolean)
+            Expenses = ExpenseForecast
+            ImportSuccess = True
+        End Sub
+    End Class
+
+    ' Where the plan allows no expense import, the "Actual" wizard offers sales only and
+    ' imports no expenses.
+    <Fact>
+    Public Sub ActualsImportBringsNoExpensesWhereNoneAreAllowed()
+        Dim [option] As New RecordingImport With {.Actuals = True, .AllowExpense = False, .AccountingApp = "Books", .StartingMonth = 1, .StartingYear = 2024}
+
+        Assert.Equal("", QuickBooksImportTests.RunWizard([option], "Actuals", 0))
+
+        Assert.Equal(False, [option].Expenses)
+    End Sub
+
 End Class

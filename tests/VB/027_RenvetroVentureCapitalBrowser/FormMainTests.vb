@@ -74,4 +74,17 @@ Public Class FormMainTests
         IO.File.Delete(File)
     End Sub
 
+    ' A saved funders database reads back with its currency and without the State column.
+    <Fact>
+    Public Sub SavedDatabaseKeepsItsCurrencyAndStateSetting()
+        Dim Saved As New Companies With {.Currency = "£", .AllowState = False}
+        Dim Written As New StringWriter
+        Dim Serializer As New System.Xml.Serialization.XmlSerializer(GetType(Companies))
+        Serializer.Serialize(Written, Saved)
+
+        Dim Read As Companies = Companies.Load(System.Xml.XmlReader.Create(New StringReader(Written.ToString())))
+        Assert.Equal("£", Read.Currency)
+        Assert.False(Read.AllowState)
+    End Sub
+
 End Class

@@ -220,4 +220,34 @@ Public Class DocumentContextTests
         Assert.True(context.Save())
         Assert.Equal("Detailed", File.ReadAllText(target))
     End Sub
+
+    ' A topic of the plan.
+    <System.Xml.Serialization.XmlRoot("TopicItem")> Public Class TopicItem
+        Inherits Renvetro.Data.PlanItem
+    End Class
+
+    ' Bringing a plan to a new layout drops the items the layout lacks, but keeps the ones the
+    ' user added.
+    <Fact>
+    Public Sub RemoveUnmappedKeepsUserAddedItems()
+        Dim xml As New System.Xml.XmlDocument
+        xml.LoadXml("<FenbeTix><DataGroups><Topics ID=""Topics"">" & _
+            "<TopicItem ID=""Old""><Title>Old</Title></TopicItem><TopicItem ID=""Mine""><Title>Mine</Title><IsUserAdded>true</IsUserAdded></TopicItem>" & _
+            "</Topics></DataGroups><Relationships ID=""Detailed""><RelationNode ID=""Topics/Old""/><RelationNode ID=""Topics/Mine""/></Relationships></FenbeTix>")
+        Dim plan As New TestPlan With {.ContentModel = New TestModel}
+        plan.ContentModel.Data.DataGroups.Add(New Renvetro.Data.DataFactoryXML().GetDataItemCollection("Topics", "TopicItem", GetType(TopicItem), _
+            CType(xml.SelectSingleNode("//Topics"), System.Xml.XmlElement)))
+        Dim relations As New Renvetro.Data.RelationNodeCollection
+        relations.Deserialize(CType(xml.SelectSingleNode("//Relationships"), System.Xml.XmlElement))
+        plan.ContentModel.Data.RelationshipGroups.Add(relations)
+        ' The new layout has the Topics group, without these topics.
+        Dim layout As New TestModel
+        layout.Data.DataGroups.Add(New Renvetro.Data.DataFactoryXML().GetDataItemCollection("Topics", "TopicItem", GetType(TopicItem), _
+            xml.CreateElement("Topics")))
+
+        Call New RemoveUnmapped With {.ContentModel = layout}.Run(New DocumentEventArgs(plan))
+
+        Assert.False(plan.ContentModel.Data.DataGroups("Topics").Contains("Old"))
+        Assert.True(plan.ContentModel.Data.DataGroups("Topics").Contains("Mine"))
+    End Sub
 End Class

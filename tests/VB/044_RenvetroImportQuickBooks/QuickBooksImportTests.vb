@@ -118,6 +118,19 @@ Public Class QuickBooksImportTests
         Assert.Equal(True, accounting.Value)
     End Sub
 
+    ' A month whose figure is negative, as a month of refunds, comes into the plan negative.
+    <Fact>
+    Public Sub ANegativeMonthComesInNegative()
+        Environment.SetEnvironmentVariable("QUICKBOOKS_COMPANY_FILE", Company(
+            "<Account name=""Product Sales"" type=""Income""/><Account name=""Product Costs"" type=""CostOfGoodsSold""/><Account name=""Rent"" type=""Expense""/>" &
+            "<Transaction account=""Product Sales"" date=""2024-01-15"" amount=""1200.00""/><Transaction account=""Product Sales"" date=""2024-02-10"" amount=""-150.00""/>"))
+        Dim model As SpreadsheetModel = PlanWorkbook("Product Sales", "Product Costs", "Rent")
+
+        Assert.Equal("", RunWizard(NewOption(model, New Renvetro.Data.SettingItem("Accounting", False)), "Actuals", 0))
+
+        Assert.Equal("Product Sales|1200|-150|0", Months(model, "db_sales_actual", 3))
+    End Sub
+
     ' On the seed plan, an account that matches no row label gets a new row with its
     ' figures in the monthly table and its Actual twin: the named ranges grow.
     <Fact>

@@ -120,4 +120,14 @@ Public Class DataServicesTests
         Assert.Equal(True, both.Value)
     End Sub
 
+    ' A case whose value the fact's type cannot take is no match, and the next case is tried.
+    <Fact>
+    Public Sub SelectCaseSkipsACaseOfAnotherType()
+        Dim quarter As New Renvetro.Data.Services.SelectCase
+        quarter.Fact = GetSetting(CreateModel(), "Month")
+        quarter.Add(New Renvetro.Data.Services.SelectCase.Case With {.Value = "March", .Result = "Named"})
+        quarter.Add(New Renvetro.Data.Services.SelectCase.Case With {.Value = "3", .Result = "Q1"})
+        Assert.Equal("Q1", quarter.Value)
+    End Sub
+
 End Class

@@ -55,4 +55,13 @@ Public Class RenvetroCoreTests
         Assert.Empty(Loaded("EMPTY"))
     End Sub
 
+    <Fact>
+    Public Sub SuperGroupsLoadStepsOverAnEmptyList()
+        Dim Xml As String = "<Root><Sets/><Sets><Set Key='Main'><Group Key='A'><Item>a.xml</Item></Group></Set></Sets></Root>"
+        Dim Reader As System.Xml.XmlReader = System.Xml.XmlReader.Create(New StringReader(Xml))
+        Reader.ReadStartElement("Root")
+        Assert.Empty(SuperGroups.Load(Reader))
+        Assert.Equal(New String() {"a.xml"}, SuperGroups.Load(Reader)("main")("a").ToArray())
+    End Sub
+
 End Class

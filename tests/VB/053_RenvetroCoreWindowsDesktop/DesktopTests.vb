@@ -64,4 +64,24 @@ Public Class DesktopTests
         Assert.True(Desktop.IsDisposed)
     End Sub
 
+    ' The File menu lists each recent plan but the open one, newest first, in its numbered slots.
+    <Fact>
+    Public Sub FileMenuListsEveryRecentPlan()
+        Dim Product As New Product(Product.GetResourceGroups(Assembly.Load("Renvetro")))
+        Product.SerialNumber = New Renvetro.Editions.SerialHelper(Function(Code) False, "Renvetro")
+        Dim App As New Renvetro.Core.Windows.Application(Product)
+        Using Desktop As New Desktop(App)
+            Desktop.DocumentContext = CType(GetType(Renvetro.Core.Windows.Application).GetField("_DocumentContext", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(App), Renvetro.Document.DocumentContext)
+            Desktop.UserSettings = New UserSettings
+            Desktop.UserSettings.Mru.Clear()
+            For Each Name As String In {"a", "b", "c"}
+                Desktop.UserSettings.Mru.AddItem("/plans/" & Name & ".bpdx")
+            Next
+            Dim File As ToolStripMenuItem = CType(CType(Desktop.Controls.Find("MenuStrip", True)(0), MenuStrip).Items("FileToolStripMenuItem"), ToolStripMenuItem)
+            File.ShowDropDown()
+            File.HideDropDown()
+            Assert.Equal({"&1 c.bpdx", "&2 b.bpdx", "&3 a.bpdx"}, File.DropDownItems.OfType(Of ToolStripMenuItem).Where(Function(i) i.Name.StartsWith("Mru") AndAlso i.Available).Select(Function(i) i.Text).ToArray())
+        End Using
+    End Sub
+
 End Class

@@ -1,3 +1,4 @@
+Imports System.Linq
 Imports System.IO
 Imports System.Xml
 Imports Renvetro.Data
@@ -83,6 +84,49 @@ Public Class PlanDataTests
         written.LoadXml(model.Data.Serialize())
         Assert.Equal(1, written.SelectNodes("/FenbeTix/DataGroups/Sections/SectionItem[Title='Executive Summary']").Count)
         Assert.Equal("Sections/Intro", written.SelectSingleNode("/FenbeTix/RelationshipGroups/Relationships/RelationNode/RelationNode/@ID").Value)
+    End Sub
+
+    ' A relation node written with a full end tag, as an editor may save it, is read with
+    ' all its siblings.
+    <Fact>
+    Public Sub RelationNodesWithFullEndTagsAreAllRead()
+        Dim relations As New RelationNodeCollection
+        relations.Deserialize("<Relationships ID=""Main""><RelationNode ID=""Sections/A""></RelationNode>" & _
+            "<RelationNode ID=""Sections/B""><RelationNode ID=""Sections/B1""/></RelationNode><RelationNode ID=""Sections/C""/></Relationships>")
+        Assert.Equal(3, relations.Count)
+        Assert.Equal("Sections/C", relations.Item(2).LongID)
+        Assert.Equal(1, relations.Item(1).Nodes.Count)
+    End Sub
+
+    ' Items of a union of groups are found by their position across the groups.
+    <Fact>
+    Public Sub UnionOfGroupsGivesItemsByPosition()
+        Dim model As New TestModel
+        Dim factory As New DataFactoryXML
+        For Each g In {"Sections|A|B", "TOCSections|C|D"}
+            Dim parts() As String = g.Split("|"c)
+            Dim xml As New XmlDocument
+            xml.LoadXml("<" & parts(0) & "><SectionItem ID=""" & parts(1) & """/><SectionItem ID=""" & parts(2) & """/></" & parts(0) & ">")
+            model.Data.DataGroups.Add(factory.GetDataItemCollection(parts(0), "SectionItem", GetType(SectionItem), xml.DocumentElement))
+        Next
+        Dim union As IDataItemCollection = model.Data.DataGroups(New DataGroupsUnion( _
+            New DataGroupEnum() {New DataGroupEnum("Sections"), New DataGroupEnum("TOCSections")}, "U", "Union"))
+        Assert.Equal("B", union(1).ID)
+        Assert.Equal("C", union(2).ID)
+        Assert.Equal("D", union(3).ID)
+        Assert.Empty(New TestModel().Data.DataGroups(DataGroupsUnion.ALLGROUPS).Cast(Of Object)())
+    End Sub
+
+    ' A decimal value is written so that it reads back under a comma culture.
+    <Fact>
+    Public Sub DecimalValueReadsBackUnderACommaCulture()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal(1.5D, New ObjectSerializer(1.5D).GetValueAsObject())
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
 End Class

@@ -129,4 +129,22 @@ Public Class PlanDataTests
         End Try
     End Sub
 
+    Private Class TopicItem
+    End Class
+
+    ' When numbering starts at a top-level topic, it and the topics after it are numbered and
+    ' earlier topics keep their titles.
+    <Fact>
+    Public Sub TopLevelTopicsFromTheStartNodeOnAreNumbered()
+        Dim nodes As New OutlineNodeCollection(Of OutlineNode)
+        For Each t In {"A", "B", "C"}
+            Dim node As New OutlineNode
+            node.ID = t : node.Title = t : node.CleanTitle = t
+            node.DataItemType = GetType(TopicItem)
+            nodes.Add(node)
+        Next
+        nodes.ApplyOutlineNumbers(nodes(1))
+        Assert.Equal({"A", "2.0 B", "3.0 C"}, nodes.Cast(Of OutlineNode)().Select(Function(n) n.Title).ToArray())
+    End Sub
+
 End Class

@@ -43,6 +43,18 @@ Public Class PropertiesCommandTests
     End Sub
 
     <Fact>
+    Public Sub ChartDialogColourSetIsKeptOnCancel()
+        Dim item As New ChartItem With {.Title = "Sales by Year", .ChartColorSet = ChartItem.ChartColorSets.DefaultColors}
+        Dim command As New PropertiesCommand("properties") With {.Item = item}
+
+        Answering(Of ChartItemPropertiesDialog)(Sub(dialog)
+                                                    CType(dialog.Controls.Find("uxChartColors", True)(0), ComboBox).SelectedValue = ChartItem.ChartColorSets.Sky
+                                                    CType(dialog.Controls.Find("Cancel_Button", True)(0), Button).PerformClick()
+                                                End Sub, AddressOf command.Execute)
+        Assert.Equal(ChartItem.ChartColorSets.DefaultColors, item.ChartColorSet)
+    End Sub
+
+    <Fact>
     Public Sub ChartOptionsOpenOnTheAskedPageAndSaveIntoTheSettingsGroup()
         Dim settings As New SettingItemCollection(Of SettingItem)
         Dim command As New ChartOptionsCommand("chartOptions", Nothing, settings)

@@ -99,6 +99,15 @@ Public Class ExpertModelTests
         Assert.True(conditions.Evaluate(model.ActionServiceHandler))
     End Sub
 
+    <Fact>
+    Public Sub AllGroupsCountFromZeroAcrossTheGroups()
+        Dim model As ExpertModel = CreateModel()
+        Dim triggers As ITriggerCollection = model.TriggerGroups(TriggerGroupsUnion.ALLGROUPS)
+        Assert.Equal("Start", triggers(0).ID)
+        Assert.Equal("SetCurrency", triggers(1).ID)
+        Assert.Equal("Big", model.RuleGroups(RuleGroupsUnion.ALLGROUPS)(0).ID)
+    End Sub
+
 End Class
 
 Friend Class TestFact

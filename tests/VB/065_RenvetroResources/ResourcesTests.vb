@@ -19,4 +19,10 @@ Public Class ResourcesTests
         Assert.Equal("Missing.xml", missing.Urn)
     End Sub
 
+    <Fact>
+    Public Sub UrnIsNotFoundWithoutStores()
+        Dim missing = Assert.Throws(Of ResourceUrnNotFoundException)(Function() New Resources.Resources().GetResourceXml("Missing.xml"))
+        Assert.Equal("Missing.xml", missing.Urn)
+    End Sub
+
 End Class

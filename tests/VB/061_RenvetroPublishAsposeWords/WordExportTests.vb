@@ -68,4 +68,17 @@ Public Class WordExportTests
         File.Delete(Docx)
     End Sub
 
+    ' The table of contents field in the .docx carries Word's switches as written, with no stray
+    ' character after them.
+    <Fact>
+    Public Sub TableOfContentsFieldCodeIsWellFormed()
+        Dim Docx As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".docx")
+        Call New Renvetro.Core.Publish.PublishProviderFactory().CreateWordDocXExportProvider().Go(New Object() {Renvetro.PrintPlan.Helper.GetPublishDocument(NewPlan(), Nothing), Docx})
+        Using Word = WordprocessingDocument.Open(Docx, False)
+            Dim Code = Word.MainDocumentPart.Document.Body.Descendants(Of DocumentFormat.OpenXml.Wordprocessing.FieldCode).Single(Function(f) f.Text.Contains("TOC"))
+            Assert.Equal("TOC \o ""1-9"" \h \z \u", Code.Text.Trim())
+        End Using
+        File.Delete(Docx)
+    End Sub
+
 End Class

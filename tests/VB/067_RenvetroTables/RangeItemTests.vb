@@ -64,4 +64,24 @@ Public Class RangeItemTests
         Assert.Equal("100%", published.Width)
     End Sub
 
+    ' A block given whole to another block's Value, or as its serialized text, replaces that
+    ' block's rows with its own.
+    <Fact>
+    Public Sub BlockGivenAsValueReplacesTheRows()
+        Dim sales As RangeItem = NewRange("db_sales", New Object() {"Units", 10.0}, New Object() {"Price", 2.0})
+        Dim copy As New RangeItem("copy")
+        copy.Value = sales
+        Assert.Equal(2, copy.Rows.Count)
+        Dim text As New RangeItem("text")
+        text.Value = sales.Value
+        Assert.Equal(New Object() {"Price", 2.0}, (From c As Cell In text.Rows(1).Cells Select c.Value).ToArray())
+    End Sub
+
+    ' Column letters count in base 26, so the column after ZZ (701) is AAA (702).
+    <Fact>
+    Public Sub ThreeLetterColumnIsNumberedAfterZZ()
+        Assert.Equal(701, Renvetro.Tables.Definitions.TableDefinition.WorkbookColumnToNumber("ZZ"))
+        Assert.Equal(702, Renvetro.Tables.Definitions.TableDefinition.WorkbookColumnToNumber("AAA"))
+    End Sub
+
 End Class

@@ -15,9 +15,9 @@ Public Class RangeItemTests
         Return range
     End Function
 
-    ' Rows are merged in by their label (a new label becomes a new last row), a total column is
-    ' summed after the months, and the block is written and read back with its numbers kept as
-    ' numbers.
+    ' Rows are merged in by their label (a new label becomes a new last row, a matching row gets
+    ' the numbers added to its own), a total column is summed after the months, and the block is
+    ' written and read back with its numbers kept as numbers.
     <Fact>
     Public Sub MergedSummedAndSerializedBlockKeepsItsValues()
         Dim expenses As RangeItem = NewRange("db_expenses", _
@@ -35,7 +35,7 @@ Public Class RangeItemTests
 
         Assert.Equal(3, copy.Rows.Count)
         Assert.Equal(New Object() {"Rent", 10.0, 20.0, 30.0, 60.0}, (From c As Cell In copy.Rows(0).Cells Select c.Value).ToArray())
-        Assert.Equal(New Object() {"Wages", 5.0, 6.0, 7.0, 18.0}, (From c As Cell In copy.Rows(1).Cells Select c.Value).ToArray())
+        Assert.Equal(New Object() {"Wages", 6.0, 8.0, 10.0, 24.0}, (From c As Cell In copy.Rows(1).Cells Select c.Value).ToArray())
         Assert.Equal(New Object() {"Phone", 4.0, 4.0, 4.0, 12.0}, (From c As Cell In copy.Rows(2).Cells Select c.Value).ToArray())
         Assert.Equal("db_expenses", copy.ID)
     End Sub
@@ -62,6 +62,26 @@ Public Class RangeItemTests
         Assert.Same(Renvetro.Data.Styles.AlignmentEnumClass.MiddleRight, number.Alignment)
         Assert.Equal(75.0, label.GetWidthValue())
         Assert.Equal("100%", published.Width)
+    End Sub
+
+    ' A block given whole to another block's Value, or as its serialized text, replaces that
+    ' block's rows with its own.
+    <Fact>
+    Public Sub BlockGivenAsValueReplacesTheRows()
+        Dim sales As RangeItem = NewRange("db_sales", New Object() {"Units", 10.0}, New Object() {"Price", 2.0})
+        Dim copy As New RangeItem("copy")
+        copy.Value = sales
+        Assert.Equal(2, copy.Rows.Count)
+        Dim text As New RangeItem("text")
+        text.Value = sales.Value
+        Assert.Equal(New Object() {"Price", 2.0}, (From c As Cell In text.Rows(1).Cells Select c.Value).ToArray())
+    End Sub
+
+    ' Column letters count in base 26, so the column after ZZ (701) is AAA (702).
+    <Fact>
+    Public Sub ThreeLetterColumnIsNumberedAfterZZ()
+        Assert.Equal(701, Renvetro.Tables.Definitions.TableDefinition.WorkbookColumnToNumber("ZZ"))
+        Assert.Equal(702, Renvetro.Tables.Definitions.TableDefinition.WorkbookColumnToNumber("AAA"))
     End Sub
 
 End Class

@@ -102,6 +102,7 @@ Public Class ClearbackgroundColorsCommand
                 Next
             Next
         Catch
+            Throw
         Finally
             InternalWorkbook.WorkbookSet.ReleaseLock()
         End Try

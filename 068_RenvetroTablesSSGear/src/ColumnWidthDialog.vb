@@ -28,7 +28,9 @@ Public Class ColumnWidthDialog
         Me.DialogResult = DialogResult.OK
         ' OK applies the typed width before closing.
         Me.Apply_Button_Click(sender, e)
-        Me.Close()
+        If Me.DialogResult = DialogResult.OK Then
+            Me.Close()
+        End If
     End Sub
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
@@ -44,7 +46,9 @@ Public Class ColumnWidthDialog
             ' Val reads the leading number, so "12.5" gives 12.5 and an empty box gives 0. The
             ' width applies to every column the range spans.
             Range.EntireColumn.ColumnWidth = Val(Me.TextBox1.Text)
-        Catch
+        Catch ex As Exception
+            Me.DialogResult = DialogResult.None
+            MessageBox.Show(ex.Message)
         Finally
             Range.WorkbookSet.ReleaseLock()
         End Try

@@ -67,8 +67,7 @@ Public Class PublishTable
 
     Else
 
-      ' Any exception below is swallowed, leaving _displayRangeItem with whatever it held at that
-      ' point.
+      ' Any exception below clears _displayRangeItem and is passed on to the caller.
       Try
         'initialize the object properties
         InitializeProperties()
@@ -246,7 +245,8 @@ Public Class PublishTable
         End If
 
       Catch ex As Exception
-
+        _displayRangeItem = Nothing
+        Throw
       End Try
 
     End If
@@ -265,8 +265,8 @@ Public Class PublishTable
 
 
         Dim columnIndex As Int32 = 0
-        ' columnIndex is the position in rangeitem.Columns and serves as the column offset into
-        ' the range named by rangeitem.ID.
+        ' columnIndex is the position in rangeitem.Columns; SelectedColumns maps it to the sheet
+        ' column, which is turned into an offset into the range named by rangeitem.ID.
         For Each col As Column In rangeitem.Columns
           If (col.IsHidden) Then
             ' The range is fetched once, and only if some column is hidden.
@@ -274,7 +274,7 @@ Public Class PublishTable
               irange = CType(_spreadsheetModel.CurrentWorkbook, Workbook).GetRange(rangeitem.ID)
             End If
 
-            With irange.Cells(0, columnIndex).EntireColumn
+            With irange.Cells(0, SelectedColumns(columnIndex) - irange.Column).EntireColumn
               Dim isHidden As Boolean = .Hidden
               .Hidden = False
               col.Width = .Width
@@ -352,12 +352,11 @@ Public Class PublishTable
 
       pageRange = GetNamedRange(namedRange)
 
-      ' The first resolved range seeds the box; after that an unknown name returns Nothing and the
-      ' offset reads below throw.
+      ' The first resolved range seeds the box; names that do not resolve are skipped.
       If (pageInfo Is Nothing) Then
         pageInfo = pageRange
         queuedRanges.Add(pageRange)
-      Else
+      ElseIf pageRange IsNot Nothing Then
         queuedRanges.Add(pageRange)
         ' Offsets are relative to pageInfo; negative ones grow it up or left, and the end values
         ' are last-row and last-column offsets. Example: pageInfo rows 10 to 19, next range rows 5

@@ -99,7 +99,7 @@ Public Class DeleteRowsHelper
       End If
 
     Catch ex As Exception
-
+      Throw
     Finally
 
       If Not (TargetRange Is Nothing) Then
@@ -178,6 +178,7 @@ Public Class DeleteRowsHelper
       range.WorkbookSet.GetLock()
       range.Delete(DeleteShiftDirection.Up)
     Catch ex As Exception
+      Throw
 
     Finally
       range.WorkbookSet.ReleaseLock()

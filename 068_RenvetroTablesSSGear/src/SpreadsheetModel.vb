@@ -61,12 +61,13 @@ Public Class SpreadsheetModel
     Public Sub OpenWorkbook(ByVal id As String, ByVal fileName As String) Implements ISpreadsheetModel.OpenWorkbook
         Try
 
-            ' Any exception from opening or adding the workbook is swallowed here, so the
-            ' caller gets no error.
-            _workbooks.Add(New Workbook(fileName, Me.WorkbookSet))
+            ' Opening the file in the workbook set adds it to Workbooks, which wraps the set and
+            ' does not support Add. Any exception from opening is passed on, so the caller learns
+            ' that the workbook was not added.
+            Me.WorkbookSet.Workbooks.Open(fileName)
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -90,7 +91,9 @@ Public Class SpreadsheetModel
             ' ProgressChanged and PropertyChanged handlers to the new workbook. Events from
             ' the previous workbook are no longer forwarded.
             _currentWorkbook = value
-            _xlsDocument.Document = CType(value, Object)
+            If _xlsDocument IsNot Nothing Then
+                _xlsDocument.Document = CType(value, Object)
+            End If
         End Set
     End Property
 

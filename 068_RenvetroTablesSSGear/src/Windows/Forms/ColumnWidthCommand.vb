@@ -30,9 +30,10 @@ Public Class ColumnWidthCommand
     ''' The dialog is modal. A width applied with Apply stays even if the user then cancels.
     ''' </summary>
     Public Sub Execute() Implements ICommand.Execute
-        Dim dialog As New ColumnWidthDialog
-        dialog.Range = _workbookView.RangeSelection
-        dialog.ShowDialog()
+        Using dialog As New ColumnWidthDialog
+            dialog.Range = _workbookView.RangeSelection
+            dialog.ShowDialog()
+        End Using
     End Sub
 
     ''' <summary>

@@ -60,9 +60,10 @@ Namespace Windows.Forms
         ''' </summary>
         Public Overrides Sub Execute()
             If Enabled() Then
+                Dim ProtectContentsCurrentState As Boolean? = Nothing
                 Try
                     _workbookView.GetLock()
-                    Dim ProtectContentsCurrentState As Boolean = _workbookView.ActiveWorksheet.ProtectContents
+                    ProtectContentsCurrentState = _workbookView.ActiveWorksheet.ProtectContents
                     _workbookView.ActiveWorksheet.ProtectContents = False
                     Dim command As SpreadsheetGear.Windows.Forms.Command = CreateSpreadsheetGearCommand()
                     Dim rowsdeleted As Integer
@@ -92,10 +93,10 @@ Namespace Windows.Forms
 
                         End Select
                     End If
-                    _workbookView.ActiveWorksheet.ProtectContents = ProtectContentsCurrentState
                 Catch ex As Exception
 
                 Finally
+                    If ProtectContentsCurrentState.HasValue Then _workbookView.ActiveWorksheet.ProtectContents = ProtectContentsCurrentState.Value
                     _workbookView.ReleaseLock()
                 End Try
             End If
@@ -220,8 +221,8 @@ Namespace Windows.Forms
         ''' <summary>
         ''' Shared variant that works on a table given by its range item. Unlike the instance path,
         ''' it does not adjust the display reference. tableDefinition must be a
-        ''' ClassicTableDefinition; any other type fails at the cast, the empty Catch absorbs it,
-        ''' and nothing is deleted.
+        ''' ClassicTableDefinition; any other type fails at the cast, and the exception is passed
+        ''' on to the caller.
         ''' </summary>
         Public Overloads Shared Sub DeleteRows(ByVal rangeItem As Renvetro.Tables.RangeItem, ByVal numberRowsToDelete As Integer, ByVal tableDefinition As Renvetro.Tables.Definitions.TableDefinition, ByVal workbook As Workbook)
             Dim rng As SpreadsheetGear.IRange = workbook.GetRange(rangeItem.ID)
@@ -230,9 +231,12 @@ Namespace Windows.Forms
                 wb.WorkbookSet.GetLock()
                 Dim valuesToDelete As New Collection(Of String)
                 rng = rng.EntireRow
-                ' This reads the duplicate-insert cell even when DuplicateInsertCol is 0, so
-                ' column 0 of the first row is used as the name.
-                Dim duplicateInsertRangeName As String = rng.Cells(0, CType(tableDefinition, Renvetro.Tables.Definitions.ClassicTableDefinition).DuplicateInsertCol).Text
+                ' A DuplicateInsertCol of 0 means there are no linked rows, so the name lookup is
+                ' skipped.
+                Dim duplicateInsertRangeName As String = Nothing
+                If CType(tableDefinition, Renvetro.Tables.Definitions.ClassicTableDefinition).DuplicateInsertCol <> 0 Then
+                    duplicateInsertRangeName = rng.Cells(0, CType(tableDefinition, Renvetro.Tables.Definitions.ClassicTableDefinition).DuplicateInsertCol).Text
+                End If
                 If duplicateInsertRangeName IsNot Nothing Then
                     Dim nameGet As SpreadsheetGear.IName
                     nameGet = wb.Names(duplicateInsertRangeName)
@@ -256,6 +260,7 @@ Namespace Windows.Forms
                     helper.Execute()
                 End If
             Catch
+                Throw
             Finally
                 wb.WorkbookSet.ReleaseLock()
             End Try
@@ -303,6 +308,7 @@ Namespace Windows.Forms
                     helper.Execute()
                 End If
             Catch
+                Throw
             Finally
                 wb.WorkbookSet.ReleaseLock()
             End Try

@@ -61,8 +61,7 @@ Namespace Windows.Forms
             DisplayRange = Nothing
 
             ' The result is the bounding box of all named ranges, so cells lying between separate
-            ' ranges fall inside it. Names before the first one that resolves are skipped, but
-            ' every later name must exist, because a Nothing range throws on .Row. An empty
+            ' ranges fall inside it. Names that do not resolve are skipped. An empty
             ' collection leaves DisplayRange Nothing and GetAddress throws.
             For Each rangeName In rangeNames
                 namedRange = GetNamedRange(rangeName)
@@ -71,6 +70,7 @@ Namespace Windows.Forms
                     namedRanges.Add(namedRange)
                     Continue For
                 Else
+                    If namedRange Is Nothing Then Continue For
                     namedRanges.Add(namedRange)
                     leftExtension = 0
                     rightExtension = 0
@@ -386,7 +386,7 @@ Namespace Windows.Forms
 
                     Dim rangeName As String
                     Dim range As SpreadsheetGear.IRange
-                    For Each rangeName In value
+                    For Each rangeName In If(value, New Collection(Of String))
                         range = Nothing
                         range = GetNamedRange(rangeName)
                         If range IsNot Nothing Then
@@ -425,7 +425,7 @@ Namespace Windows.Forms
                     'set the default to the value in the array of range names to true
                     Dim rangeName As String
                     Dim range As SpreadsheetGear.IRange
-                    For Each rangeName In value
+                    For Each rangeName In If(value, New Collection(Of String))
                         range = Nothing
                         range = GetNamedRange(rangeName)
                         If range IsNot Nothing Then
@@ -519,7 +519,12 @@ Namespace Windows.Forms
                         ' Create the worksheet if it doesn't exist
                         Dim sheet As SpreadsheetGear.IWorksheet
                         sheet = _workbook.Worksheets.Add()
-                        sheet.Name = _displayWorksheet
+                        Try
+                            sheet.Name = _displayWorksheet
+                        Catch
+                            sheet.Delete()
+                            Throw
+                        End Try
                         sheet = Nothing
                     End If
                     ' A:IV spans columns 1 to 256 (I = 9, V = 22, 9 × 26 + 22 = 256). The single
@@ -536,7 +541,7 @@ Namespace Windows.Forms
         Private Function WorkbookContainsWorksheet(ByVal workbook As SpreadsheetGear.IWorkbook, ByVal worksheetName As String) As Boolean
             Try
                 For Each xlWorksheet As SpreadsheetGear.ISheet In workbook.Worksheets
-                    If xlWorksheet.Name = worksheetName Then
+                    If String.Equals(xlWorksheet.Name, worksheetName, StringComparison.OrdinalIgnoreCase) Then
                         Return True
                     End If
                 Next
@@ -585,6 +590,7 @@ Namespace Windows.Forms
                     namedRanges.Add(namedRange)
                     Continue For
                 Else
+                    If namedRange Is Nothing Then Continue For
                     namedRanges.Add(namedRange)
                     Dim leftExtension As Long = 0
                     Dim rightExtension As Long = 0
@@ -674,9 +680,12 @@ Namespace Windows.Forms
                             _workbookView.RangeSelection = sheetRange.Cells(rowOffset, colOffset)
                         End If
                     Catch
+                        returnValue = False
                     Finally
                         _workbookView.ReleaseLock()
                     End Try
+                Else
+                    returnValue = False
                 End If
             Catch
             End Try

@@ -45,6 +45,7 @@ Public Class FillCommand
 
     Public Sub Execute() Implements ICommand.Execute
         Dim bProtectContents As Boolean
+        Dim bProtectionLifted As Boolean = False
         Dim rngSelection As IRange
 
 
@@ -67,6 +68,7 @@ Public Class FillCommand
             ' The sheet's protection is lifted so Copy can write, and the saved value is put back
             ' after the copy.
             _workbookView.ActiveWorksheet.ProtectContents = False
+            bProtectionLifted = True
 
             Select Case _workbookViewCommandId
 
@@ -76,22 +78,28 @@ Public Class FillCommand
                     rngSelection = _workbookView.RangeSelection
                     ' Example: a 4-row by 3-column selection copies row 0 (1x3) into rows 1 to 3
                     ' (3x3). Pasting formulas lets relative references shift by row.
-                    rngFillFrom = rngSelection.Cells(0, 0, 0, rngSelection.ColumnCount - 1)
-                    rngFillTo = rngSelection.Cells(1, 0, rngSelection.RowCount - 1, rngSelection.ColumnCount - 1)
-                    rngFillFrom.Copy(rngFillTo, PasteType.Formulas, PasteOperation.None, False, False)
+                    If rngSelection.RowCount > 1 Then
+                        rngFillFrom = rngSelection.Cells(0, 0, 0, rngSelection.ColumnCount - 1)
+                        rngFillTo = rngSelection.Cells(1, 0, rngSelection.RowCount - 1, rngSelection.ColumnCount - 1)
+                        rngFillFrom.Copy(rngFillTo, PasteType.Formulas, PasteOperation.None, False, False)
+                    End If
                 Case "fillRight"
                     rngSelection = _workbookView.RangeSelection
                     ' Same as fillDown turned sideways: column 0 is copied into columns 1 to the
                     ' last.
-                    rngFillFrom = rngSelection.Cells(0, 0, rngSelection.RowCount - 1, 0)
-                    rngFillTo = rngSelection.Cells(0, 1, rngSelection.RowCount - 1, rngSelection.ColumnCount - 1)
-                    rngFillFrom.Copy(rngFillTo, PasteType.Formulas, PasteOperation.None, False, False)
+                    If rngSelection.ColumnCount > 1 Then
+                        rngFillFrom = rngSelection.Cells(0, 0, rngSelection.RowCount - 1, 0)
+                        rngFillTo = rngSelection.Cells(0, 1, rngSelection.RowCount - 1, rngSelection.ColumnCount - 1)
+                        rngFillFrom.Copy(rngFillTo, PasteType.Formulas, PasteOperation.None, False, False)
+                    End If
 
             End Select
 
-            _workbookView.ActiveWorksheet.ProtectContents = bProtectContents
         Catch
         Finally
+            If bProtectionLifted Then
+                _workbookView.ActiveWorksheet.ProtectContents = bProtectContents
+            End If
             _workbookView.ReleaseLock()
         End Try
     End Sub

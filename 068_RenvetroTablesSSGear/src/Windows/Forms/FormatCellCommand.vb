@@ -32,7 +32,7 @@ Public Class FormatCellCommand
 
     Public Sub Execute() Implements ICommand.Execute
         Dim bProtectContents As Boolean
-        Dim dlgFormatCell As RangeExplorer
+        Dim dlgFormatCell As RangeExplorer = Nothing
 
 
         Try
@@ -66,6 +66,9 @@ Public Class FormatCellCommand
             _workbookView.ActiveWorksheet.ProtectContents = bProtectContents
         Catch
         Finally
+            If dlgFormatCell IsNot Nothing Then
+                dlgFormatCell.Dispose()
+            End If
             _workbookView.ReleaseLock()
         End Try
     End Sub

@@ -153,7 +153,7 @@ Public Class FormulaResetCommand
         Dim r As SSG.IRange = _workbookView.RangeSelection
         Dim enabled As Boolean
         ' One Try covers the whole loop, so an exception from any item stops the remaining items
-        ' without a message. The lock is still released.
+        ' and the error is shown to the user. The lock is still released.
         Try
             _workbookView.GetLock()
 
@@ -303,7 +303,7 @@ Public Class FormulaResetCommand
             Next
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, _promptTitle)
         Finally
             _workbookView.ReleaseLock()
         End Try

@@ -29,47 +29,48 @@ Public Class GoToCommand
     Public Overloads Overrides Sub Execute()
         ' Cleared first so listeners see Nothing unless a name is confirmed below.
         NamedRange = Nothing
-        Dim dlg As New GoToDialog
-        NamedRanges = GetGotoRanges()
+        Using dlg As New GoToDialog
+            NamedRanges = GetGotoRanges()
 
-        ' Raised after NamedRanges is filled and before the dialog opens.
-        OnGoToCommandEvent(Me, New GoToCommandEventArgs(GoToCommandEventArgs.GoToAction.FilterNamedRanges, Me))
+            ' Raised after NamedRanges is filled and before the dialog opens.
+            OnGoToCommandEvent(Me, New GoToCommandEventArgs(GoToCommandEventArgs.GoToAction.FilterNamedRanges, Me))
 
-        'no named ranges in workbook... 
-        If NamedRanges Is Nothing Then
-            MsgBox("The workbook is missing the 'public_names' range.  The Goto command is cancelled.")
-            Exit Sub
-        End If
+            'no named ranges in workbook... 
+            If NamedRanges Is Nothing Then
+                MsgBox("The workbook is missing the 'public_names' range.  The Goto command is cancelled.")
+                Exit Sub
+            End If
 
-        dlg.NamedRanges = NamedRanges
+            dlg.NamedRanges = NamedRanges
 
-        If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If dlg.GoToReference Is Nothing = False Then
-                Dim name As SSG.IName = Nothing
+            If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If dlg.GoToReference Is Nothing = False Then
+                    Dim name As SSG.IName = Nothing
 
-                Try
-                    _workbookView.GetLock()
-                    ' Lookup failures are swallowed. name stays Nothing and the "does not exist"
-                    ' message is shown.
-                    name = _workbookView.ActiveWorkbook.Names(dlg.GoToReference)
+                    Try
+                        _workbookView.GetLock()
+                        ' Lookup failures are swallowed. name stays Nothing and the "does not exist"
+                        ' message is shown.
+                        name = _workbookView.ActiveWorkbook.Names(dlg.GoToReference)
 
-                Catch ex As Exception
+                    Catch ex As Exception
 
-                Finally
-                    ' The lock covers only the lookup and is released before any message or event.
-                    _workbookView.ReleaseLock()
-                End Try
+                    Finally
+                        ' The lock covers only the lookup and is released before any message or event.
+                        _workbookView.ReleaseLock()
+                    End Try
 
-                If name Is Nothing = False Then
-                    ' Set before the completed event so handlers can read the chosen name.
-                    NamedRange = dlg.GoToReference
-                    'Fire a goto command here ...
-                    OnGoToCommandEvent(Me, New GoToCommandEventArgs(GoToCommandEventArgs.GoToAction.NavigateToNamedRange, Me))
-                Else
-                    MsgBox("The named range '" & dlg.GoToReference & "' does not exist.", MsgBoxStyle.OkOnly, "Goto Error")
+                    If name Is Nothing = False Then
+                        ' Set before the completed event so handlers can read the chosen name.
+                        NamedRange = dlg.GoToReference
+                        'Fire a goto command here ...
+                        OnGoToCommandEvent(Me, New GoToCommandEventArgs(GoToCommandEventArgs.GoToAction.NavigateToNamedRange, Me))
+                    Else
+                        MsgBox("The named range '" & dlg.GoToReference & "' does not exist.", MsgBoxStyle.OkOnly, "Goto Error")
+                    End If
                 End If
             End If
-        End If
+        End Using
     End Sub
 
 #Region " GetGotoRanges "
@@ -88,9 +89,8 @@ Public Class GoToCommand
                 For i = 1 To vtable.Rows.Count - 1
                     key = vtable.Rows(i).Cells(0).Text
 
-                    ' Add throws on a duplicate name. The Catch then drops that row and every row
-                    ' after it, keeping the earlier ones.
-                    NamedRanges.Add(key, key)
+                    ' A duplicate name is skipped so the rows after it are still read.
+                    If Not NamedRanges.ContainsKey(key) Then NamedRanges.Add(key, key)
                 Next
             End If
 

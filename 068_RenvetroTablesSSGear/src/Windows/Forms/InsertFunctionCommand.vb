@@ -28,28 +28,29 @@ Namespace Windows.Forms
 
       Public Overrides Sub Execute()
          If Enabled() Then
-            Dim insertFunctionDialog As New InsertFunctionDialog
-            insertFunctionDialog.FunctionNames = FunctionNames
-            If insertFunctionDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-               Dim functionName As String
-               Try
-                  _workbookView.GetLock()
-                  ' Only the top-left cell of the selection is cleared, even when several cells
-                  ' are selected.
-                  Dim range As IRange = _workbookView.RangeSelection.Cells(0, 0)
-                  range.ClearContents()
-               Catch
-               Finally
-                  _workbookView.ReleaseLock()
-               End Try
-               functionName = insertFunctionDialog.FunctionName
-               If functionName IsNot Nothing Then
-                  ' The text goes in as simulated keystrokes after the lock is released. SendKeys
-                  ' treats characters such as +, ^, %, ~ and parentheses specially, so names
-                  ' containing them are not typed literally.
-                  SendKeys.Send("=" & insertFunctionDialog.FunctionName)
+            Using insertFunctionDialog As New InsertFunctionDialog
+               insertFunctionDialog.FunctionNames = FunctionNames
+               If insertFunctionDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                  Dim functionName As String
+                  Try
+                     _workbookView.GetLock()
+                     ' Only the top-left cell of the selection is cleared, even when several cells
+                     ' are selected.
+                     Dim range As IRange = _workbookView.RangeSelection.Cells(0, 0)
+                     range.ClearContents()
+                  Catch
+                  Finally
+                     _workbookView.ReleaseLock()
+                  End Try
+                  functionName = insertFunctionDialog.FunctionName
+                  If functionName IsNot Nothing Then
+                     ' The text goes in as simulated keystrokes after the lock is released. SendKeys
+                     ' treats characters such as +, ^, %, ~ and parentheses specially, so names
+                     ' containing them are not typed literally.
+                     SendKeys.Send("=" & insertFunctionDialog.FunctionName)
+                  End If
                End If
-            End If
+            End Using
          End If
       End Sub
 

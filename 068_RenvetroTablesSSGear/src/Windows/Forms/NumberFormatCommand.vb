@@ -33,7 +33,10 @@ Namespace Windows.Forms
 
             ' Applies to every cell in the range at once.
             _range.NumberFormat = _newNumberFormat
+            Return True
          Catch ex As Exception
+            MessageBox.Show(ex.Message, DisplayText, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
          End Try
       End Function
 

@@ -73,6 +73,7 @@ Namespace Windows.Forms
                   _workbookView.ReleaseLock()
                End Try
             End If
+            dialog.Dispose()
          End If
       End Sub
 

@@ -436,7 +436,9 @@ Public Class TableEditor
             If TypeOf item Is ToolStripMenuItem Then
                 With CType(item, ToolStripMenuItem)
                     For Each subItem In .DropDownItems
-                        subItem.Enabled = Commands(subItem.Tag.ToString).Enabled
+                        If Not subItem.Tag Is Nothing AndAlso Commands.Contains(subItem.Tag) Then
+                            subItem.Enabled = Commands(subItem.Tag.ToString).Enabled
+                        End If
                     Next
                 End With
             End If

@@ -95,6 +95,7 @@ Namespace Windows.Forms
 							End If
 					End Select
 				Catch ex As Exception
+					Throw
 				Finally
 					_workbookView.ReleaseLock()
 				End Try

@@ -104,9 +104,8 @@ Public Class WorkbookCollection
 
         Private ReadOnly Property IEnumerator_Current() As Object Implements System.Collections.IEnumerator.Current
             Get
-                ' The non-generic Current returns the SpreadsheetGear workbook itself, not a
-                ' Workbook wrapper.
-                Return _internalWorkbooks(cursor)
+                ' The non-generic Current returns the same Workbook wrapper as the generic Current.
+                Return Current
             End Get
         End Property
 

@@ -26,12 +26,16 @@ Public Class WorksheetCollection
         Try
             _internalWorkbook.WorkbookSet.GetLock()
             Dim tempWorksheet = Me.InternalWorkbook.Worksheets.Add()
-            ' The sheet already exists here; if setting the name throws, it keeps the name it was
-            ' created with.
-            tempWorksheet.Name = sheetName
+            ' The sheet already exists here; if setting the name throws, it is deleted again.
+            Try
+                tempWorksheet.Name = sheetName
+            Catch
+                tempWorksheet.Delete()
+                Throw
+            End Try
             ' New sheets start fully unlocked, which is what ApplyDataEntryCellFormatCommand
             ' treats as data-entry cells.
-            tempWorksheet.UsedRange.Locked = False
+            tempWorksheet.Cells.Locked = False
 
         Catch exc As Exception
 

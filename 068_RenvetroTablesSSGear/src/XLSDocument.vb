@@ -56,6 +56,7 @@ Public Class XLSDocument
     Public Overridable Sub Open(ByVal fileName As String) Implements IDocument.Open
         Try
             _workbook = WorkbookSet.Workbooks.Open(fileName)
+            _workbook2 = Nothing
         Catch ex As Exception
             Throw ex
         End Try
@@ -63,6 +64,7 @@ Public Class XLSDocument
 
     Public Overridable Sub Open(ByVal st As Stream) Implements IDocument.Open
         _workbook = WorkbookSet.Workbooks.OpenFromStream(st)
+        _workbook2 = Nothing
     End Sub
 
     Public Sub Close() Implements IDocument.Close
@@ -77,6 +79,7 @@ Public Class XLSDocument
         ' After closing, CultureName returns Nothing, and Open must be called before saving or
         ' reading FileName.
         _workbook = Nothing
+        _workbook2 = Nothing
         WorkbookSet = Nothing
         OnDocumentEvent(Me, New DocumentEventArgs(DocumentAction.DocumentClosed, Me))
 
@@ -136,6 +139,7 @@ Public Class XLSDocument
                 _workbook.FullName = Value
                 _workbook.Save()
             Catch
+                Throw
             Finally
                 _workbookSet.ReleaseLock()
             End Try
@@ -170,6 +174,7 @@ Public Class XLSDocument
                 ' from.
                 _workbook.SaveAs(_workbook.FullName, FileFormat.Excel8)
             Catch
+                Throw
             Finally
                 _workbookSet.ReleaseLock()
             End Try
@@ -188,6 +193,7 @@ Public Class XLSDocument
             _workbookSet.GetLock()
             _workbook.SaveAs(fileName, FileFormat.Excel8)
         Catch ex As Exception
+            Throw
         Finally
             _workbookSet.ReleaseLock()
         End Try
@@ -205,6 +211,7 @@ Public Class XLSDocument
             _workbook.WorkbookSet.GetLock()
             _workbook.SaveToStream(outStream, FileFormat.Excel8)
         Catch
+            Throw
         Finally
             _workbook.WorkbookSet.ReleaseLock()
         End Try
@@ -289,6 +296,7 @@ Public Class XLSDocument
     ''' leaves the host with no DocumentNeedsReCalc event.
     ''' </summary>
     Private Sub ReopenWorkbookWithNewCulture(ByVal newCultureName As String)
+        Dim oldWorkbookSet As SpreadsheetGear.IWorkbookSet = WorkbookSet
         Try
             Dim st As New MemoryStream
             ' This goes through Save, so the save cancel event and DocumentSaved are raised for
@@ -308,6 +316,9 @@ Public Class XLSDocument
                 RaiseEvent DocumentEvent(Me, New DocumentEventArgs(DocumentAction.DocumentNeedsReCalc, Me))
             End If
         Catch ex As Exception
+            If _workbook IsNot Nothing AndAlso _workbook.WorkbookSet IsNot WorkbookSet Then
+                WorkbookSet = oldWorkbookSet
+            End If
         End Try
     End Sub
 End Class

@@ -10,8 +10,8 @@ Public MustInherit Class CommandFactory
 
     Public Function CreateDefaultCollection() As CommandCollection Implements ICommandFactory.CreateDefaultCollection
         Dim commands As New CommandCollection
-        ' The first exception ends the loading silently. The caller then gets only the
-        ' commands added before it, with no error.
+        ' The first exception ends the loading and is passed on to the caller, so no
+        ' partial collection is returned.
         Try
             ' These ids are the same strings the toolstrips pass, such as "copy" and
             ' "fontSize". "rawHTMLEditor", "properties" and "notes" are not created here.
@@ -66,7 +66,7 @@ Public MustInherit Class CommandFactory
             commands.Add(CreateCommand("insertSymbol"))
 
         Catch ex As Exception
-
+            Throw
         End Try
         Return commands
     End Function

@@ -143,8 +143,8 @@ Public Class ParagraphFormat
         Else
             If LineSpacing <> ParaLineSpacing.SingleSpacing Then
                 ' Line height needs a margin segment ahead of it because Deserialize reads it
-                ' only after the first semicolon; this margin carries 0pt after-spacing.
-                Retval = Retval & " style=" & Chr(34) & "MARGIN: 0in 0in 0pt"
+                ' only after the first semicolon; this margin carries the after-spacing.
+                Retval = Retval & " style=" & Chr(34) & "MARGIN: 0in 0in " & SpacingAfter & "pt"
             End If
         End If
         Select Case LineSpacing

@@ -29,7 +29,7 @@ Public Class ParagraphTag
                 ' Alignment
                 Node = .SelectSingleNode("./alignment")
                 If Not Node Is Nothing Then
-                    Select Case LCase(Node.Value)
+                    Select Case LCase(Node.InnerText)
                         Case "justifyright"
                             Align = ParagraphFormat.ParaAlignment.Right
                         Case "justifycenter"
@@ -44,7 +44,7 @@ Public Class ParagraphTag
                 If Not Node Is Nothing Then
                     Dim vArr, vArr2
 
-                    vArr = Split(Node.Value, ";")
+                    vArr = Split(Node.InnerText, ";")
                     vArr2 = Split(Trim(vArr(0)), " ")
                     ' Matches "margin" with or without a colon. Tokens 1 and 3 must exist and
                     ' be numeric once a lowercase "pt" is removed, or the index or CInt
@@ -98,7 +98,7 @@ Public Class ParagraphTag
                     ' Keeps a margin segment ahead of "; LINE-HEIGHT", in the same order
                     ' ParagraphFormat writes.
                     If LineSpacing <> ParagraphFormat.ParaLineSpacing.SingleSpacing Then
-                        Retval = Retval & " style=" & Chr(34) & "MARGIN: 0in 0in 0pt"
+                        Retval = Retval & " style=" & Chr(34) & "MARGIN: 0in 0in " & SpacingAfter & "pt"
                     End If
                 End If
                 Select Case LineSpacing

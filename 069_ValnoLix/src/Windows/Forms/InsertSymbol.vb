@@ -43,7 +43,15 @@ Public Class InsertSymbol
     End Sub
 
     Private Sub writeSymbols(ByVal fontName As String)
+        Dim oldControls(Panel0.Controls.Count - 1) As Control
+        Panel0.Controls.CopyTo(oldControls, 0)
         Panel0.Controls.Clear()
+        For Each oldControl As Control In oldControls
+            oldControl.Dispose()
+        Next
+        curSymbolBox = Nothing
+        If smallFont IsNot Nothing Then smallFont.Dispose()
+        If bigFont IsNot Nothing Then bigFont.Dispose()
         smallFont = New Font(fontName, 10)
         bigFont = New Font(fontName, 20)
         Dim topCounter As Integer
@@ -70,9 +78,9 @@ Public Class InsertSymbol
             newSymbol.Text = symbol
             AddHandler newSymbol.Click, AddressOf SelectEvent
             AddHandler newSymbol.DoubleClick, AddressOf Selected
-            ' With Panel0 562 wide, labels sit at 0, 20, ... 560, so there are 29 per row and the
-            ' last one reaches past the edge.
-            If leftCounter + newSymbol.Width > Panel0.Width Then
+            ' With Panel0 562 wide, labels sit at 0, 20, ... 540, so there are 28 per row and
+            ' none reaches past the edge.
+            If leftCounter + 2 * newSymbol.Width > Panel0.Width Then
                 topCounter += newSymbol.Height
                 leftCounter = 0
             Else
@@ -155,13 +163,16 @@ Public Class InsertSymbol
     Public Function GetSymbolHTML() As String
         ' Returns Nothing when no symbol has been clicked.
         If curSymbolBox IsNot Nothing Then
-            Return "<FONT face=" & curSymbolBox.Font.Name & ">" & curSymbolBox.Text & "</FONT>"
+            Return "<FONT face=""" & HtmlEscape(curSymbolBox.Font.Name) & """>" & HtmlEscape(curSymbolBox.Text) & "</FONT>"
         Else
             Return Nothing
         End If
 
     End Function
 
+    Private Function HtmlEscape(ByVal text As String) As String
+        Return text.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;")
+    End Function
 
 End Class
 End Namespace

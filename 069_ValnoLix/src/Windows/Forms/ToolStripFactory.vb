@@ -197,12 +197,13 @@ Namespace Windows.Forms
 
             ' Lists the font families installed when this runs. Fonts installed later appear only
             ' in a newly built combo.
-            Dim installedFonts As InstalledFontCollection = New InstalledFontCollection()
+            Using installedFonts As InstalledFontCollection = New InstalledFontCollection()
 
-            Dim fontFamily As FontFamily
-            For Each fontFamily In installedFonts.Families
-                fontNamesCombo.Items.Add(fontFamily.Name)
-            Next
+                Dim fontFamily As FontFamily
+                For Each fontFamily In installedFonts.Families
+                    fontNamesCombo.Items.Add(fontFamily.Name)
+                Next
+            End Using
 
             Return fontNamesCombo
         End Function

@@ -30,11 +30,12 @@ Public Class WebBrowserPasteSpecialCommand
     Public Overridable Sub Execute() _
                                             Implements Views.ICommand.Execute
 
-        Dim dialog = New PasteSpecialDialog
-        dialog.UseWordCaption = UseWordCaption
-        If dialog.ShowDialog = DialogResult.OK Then
-            Execute(dialog.PasteSpecialType)
-        End If
+        Using dialog = New PasteSpecialDialog
+            dialog.UseWordCaption = UseWordCaption
+            If dialog.ShowDialog = DialogResult.OK Then
+                Execute(dialog.PasteSpecialType)
+            End If
+        End Using
     End Sub
 
     Public Overridable Sub Execute(ByVal args As Object) _

@@ -39,9 +39,9 @@ Public Class WebBrowserTableDialog
                         Me.uxAlignment.Text = "Default"
                 End Select
 
-                Me.uxBorderSize.Value = .border.ToString
-                Me.uxCellPadding.Value = .cellPadding.ToString
-                Me.uxCellSpacing.Value = .cellSpacing.ToString
+                If .border.ToString <> "" Then Me.uxBorderSize.Value = .border.ToString
+                If .cellPadding.ToString <> "" Then Me.uxCellPadding.Value = .cellPadding.ToString
+                If .cellSpacing.ToString <> "" Then Me.uxCellSpacing.Value = .cellSpacing.ToString
 
                 ' Units are set before the width so the units change handler can raise Maximum to
                 ' 1000 before a pixel width above 100 is assigned. For example, "50%" gives
@@ -49,9 +49,9 @@ Public Class WebBrowserTableDialog
                 If InStr(.width.ToString, "%") Then
                     Me.uxWidthUnits.Text = "Percent"
                     Me.uxWidth.Value = Replace(.width.ToString, "%", "")
-                Else
+                ElseIf .width.ToString <> "" Then
                     Me.uxWidthUnits.Text = "Pixels"
-                    Me.uxWidth.Value = .width.ToString
+                    Me.uxWidth.Value = Math.Min(CDec(.width.ToString), Me.uxWidth.Maximum)
                 End If
             End With
         End If

@@ -27,6 +27,7 @@ Public Class WebBrowserZoomCommand
 
     Private Sub ApplyZoomValue()
         Dim doc As System.Windows.Forms.HtmlDocument = WebBrowser.Document
+        If doc Is Nothing Then Return
         Dim doc2 As mshtml.IHTMLDocument2 = CType(WebBrowser.Document.DomDocument, mshtml.IHTMLDocument2)
 
         Dim body As mshtml.HTMLBody = CType(doc2.body, mshtml.HTMLBody)

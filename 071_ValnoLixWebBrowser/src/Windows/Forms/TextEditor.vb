@@ -196,17 +196,20 @@ Namespace Windows.Forms
                 Dim doc As mshtml.HTMLDocument = WebBrowser1.ActiveXInstance.Document
                 ' Design mode makes the loaded document editable in place.
                 doc.designMode = "on"
-                ' The event sink is connected only once, on the first completed document. cookie
-                ' keeps the Advise token, and -1 means not connected.
+                ' The event sink is connected to each completed document, after leaving the
+                ' previous one. cookie keeps the Advise token, and -1 means not connected.
+                UnadviseDocumentEvents()
                 If _ieHTMLDocumentEvents Is Nothing Then
-                    Dim cpc As System.Runtime.InteropServices.ComTypes.IConnectionPointContainer = doc
-                    Dim eventGuid As Guid = GetType(mshtml.HTMLDocumentEvents2).GUID
-                    Dim cp As System.Runtime.InteropServices.ComTypes.IConnectionPoint = Nothing
-                    cpc.FindConnectionPoint(eventGuid, cp)
-
                     _ieHTMLDocumentEvents = New IEHTMLDocumentEvents()
-                    cp.Advise(_ieHTMLDocumentEvents, cookie)
                 End If
+                Dim cpc As System.Runtime.InteropServices.ComTypes.IConnectionPointContainer = doc
+                Dim eventGuid As Guid = GetType(mshtml.HTMLDocumentEvents2).GUID
+                Dim cp As System.Runtime.InteropServices.ComTypes.IConnectionPoint = Nothing
+                cpc.FindConnectionPoint(eventGuid, cp)
+                cp.Advise(_ieHTMLDocumentEvents, cookie)
+                icp = cp
+                ' The body style is applied to the newly loaded document.
+                RefreshBodyStyle(Me.BodyStyle)
                 ' Raised on every completed load, not only the first.
                 RaiseEvent AfterEditorInitialized(Me)
             Catch ex As Exception
@@ -214,6 +217,21 @@ Namespace Windows.Forms
                 MsgBox(ex.ToString)
             End Try
 
+        End Sub
+
+        Private Sub UnadviseDocumentEvents()
+            If (Not icp Is Nothing) AndAlso cookie <> -1 Then
+                Try
+                    icp.Unadvise(cookie)
+                Catch
+                End Try
+            End If
+            cookie = -1
+            icp = Nothing
+        End Sub
+
+        Private Sub TextEditor_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+            UnadviseDocumentEvents()
         End Sub
 
         Public Property DocumentText() As String Implements IHTMLEditor.DocumentText
@@ -467,12 +485,14 @@ Namespace Windows.Forms
 
                         End If
                     End If
-                    ' Every drop-down sub-item needs a Tag naming a known command. Otherwise the
-                    ' loop stops there and the remaining items keep their old state.
+                    ' Drop-down sub-items without a Tag naming a known command, such as
+                    ' separators, are left as they are.
                     If TypeOf (item) Is ToolStripMenuItem Then
                         With CType(item, ToolStripMenuItem)
                             For Each i As ToolStripItem In .DropDownItems
-                                i.Enabled = Commands(i.Tag.ToString).Enabled
+                                If (Not i.Tag Is Nothing) AndAlso Commands.Contains(CStr(i.Tag)) Then
+                                    i.Enabled = Commands(i.Tag.ToString).Enabled
+                                End If
                             Next
                         End With
 

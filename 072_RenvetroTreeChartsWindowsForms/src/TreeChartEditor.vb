@@ -35,12 +35,12 @@ Public Partial Class TreeChartEditor
                     End If
                 Next command
             End If
-            ' Any exception here, such as a Nothing model, is swallowed, so the previous selection
-            ' is kept.
+            ' Any exception here, such as a Nothing model, clears the selection so the previous
+            ' selection is not kept.
             Try
                 SelectedItem = _model.Nodes(0)
             Catch ex As Exception
-
+                SelectedItem = Nothing
             End Try
             ' Only this control's own flag is reset; Model.IsDirty and TextEditor.IsDirty keep
             ' their values.

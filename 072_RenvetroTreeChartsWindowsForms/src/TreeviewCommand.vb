@@ -105,6 +105,8 @@ Public Class TreeviewCommand
     End Sub
 
     Private Sub Insert()
+        ' With entries but no selection there is no place for a new one, so nothing is asked.
+        If _model.Nodes.Count > 0 AndAlso _treeview.TreeView1.SelectedNode Is Nothing Then Exit Sub
         Dim ins As New Global.Renvetro.TreeCharts.Windows.Forms.InsertName
         Select Case ins.ShowDialog
             Case System.Windows.Forms.DialogResult.Cancel
@@ -133,7 +135,8 @@ Public Class TreeviewCommand
     End Sub
 
     Private Sub Rename()
-        ' A tree node must be selected. No null check is made before the lookup.
+        ' A tree node must be selected. Without a selection nothing is done.
+        If _treeview.TreeView1.SelectedNode Is Nothing Then Exit Sub
         Dim node As TreeChartNode = _model.Nodes.SelectSingleNode(_treeview.TreeView1.SelectedNode.Tag)
         Dim ins As New Global.Renvetro.TreeCharts.Windows.Forms.Rename
         ins.TextBox1.Text = node.Title

@@ -26,14 +26,14 @@ Public Class TreeviewFactory
         Dim n As String
         Dim tn As TreeNode
         For Each t As TreeChartNode In treeChartNodes
-            If Not t.Subtitle Is Nothing AndAlso t.Subtitle = "" Then
+            If Not t.Subtitle Is Nothing AndAlso t.Subtitle <> "" Then
                 n = t.Title + "/" + t.Subtitle
             Else
                 n = t.Title
             End If
             ' The chart node ID serves as both the TreeNode key and its Tag. WrappedTreeview finds
             ' nodes by that key and maps Tag back to the model.
-            tn = treeNodes.Add(t.ID, t.Title)
+            tn = treeNodes.Add(t.ID, n)
             tn.Tag = t.ID
             CreateNodeCollectionSub(t.Nodes, tn.Nodes)
             ' Every node is expanded, so a rebuilt tree always shows fully open.

@@ -38,6 +38,7 @@ Namespace Constant
             End Select
 
             graphic.Save()
+            graphic.Dispose()
             Return listImage
         End Function
 

@@ -98,7 +98,7 @@ Namespace Constant
         ''' Accepts named colors, rgb() with three numeric parts, or # followed by letters or
         ''' digits.
         ''' </summary>
-        Public Shared CSSHTMLColor As String = "^aqua|^black|^blue|^fuchsia|^gray|^green|^lime|^maroon|^navy|^olive|^orange|^purple|^red|^silver|^teal|^white|^yellow|^rgb\([\d\.]+[^,]*,[\d\.]+[^,]*,[\d\.]+[^,]*\)$|^\#[0-9a-zA-z]+$"
+        Public Shared CSSHTMLColor As String = "^aqua|^black|^blue|^fuchsia|^gray|^green|^lime|^maroon|^navy|^olive|^orange|^purple|^red|^silver|^teal|^white|^yellow|^rgb\([\d\.]+[^,]*,[\d\.]+[^,]*,[\d\.]+[^,]*\)$|^\#[0-9a-zA-Z]+$"
 
         Public Shared CSSHTMLAlignment As String = "^left|^right|^center|^justify"
 

@@ -56,7 +56,7 @@ Namespace Converter
                 ' NotSet leaves pixel_size at -1, which later produces "0px".
                 Case ConversionType.NotSet
                 Case ConversionType.Percentage
-                    pixel_size = size / conversion(1)
+                    pixel_size = (size / 100) / conversion(1)
                 Case ConversionType.Pixel
                     pixel_size = size
                 Case ConversionType.Point
@@ -82,7 +82,7 @@ Namespace Converter
                     End Select
                 Case ConversionType.NotSet
                 Case ConversionType.Percentage
-                    converted_size = pixel_size * conversion(1)
+                    converted_size = pixel_size * conversion(1) * 100
                 Case ConversionType.Pixel
                     converted_size = pixel_size
                 Case ConversionType.Point

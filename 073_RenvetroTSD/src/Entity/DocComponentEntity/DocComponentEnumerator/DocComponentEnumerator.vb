@@ -33,7 +33,7 @@ Public MustInherit Class DocComponentEnumerator
     ''' whole tree. For example, R(A(C),B) started at A yields C, then B, then False.
     ''' </summary>
     Public Overridable Function MoveNext() As Boolean Implements System.Collections.IEnumerator.MoveNext
-        If _currentDocComponent.Children.Count > 0 Then
+        If _currentDocComponent IsNot Nothing AndAlso _currentDocComponent.Children.Count > 0 Then
             _currentDocComponent = _currentDocComponent.Children(0)
             Return True
         End If

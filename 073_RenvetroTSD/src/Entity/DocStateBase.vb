@@ -46,6 +46,7 @@ Public MustInherit Class DocStateBase
                     ' public constructor taking one String.
                     Dim args As Object() = New Object() {stateMatchRegEx.Groups(1).ToString}
                     TransitionState = Activator.CreateInstance(match.IDocumentType, args)
+                    Exit For
                 End If
             Next
         Else

@@ -90,7 +90,7 @@ Public Class UnOrderedListDocTreeTag
             'If the node type is unordered type then loop up the chain until a non-unordered type is found
             'If a non-unordered type is found, then take the last unordered types list type and return the next list type
             Dim tmpNode As Entity.DocComponentEntity.DocComponent = Parent
-            While TypeOf (tmpNode) Is ListDocTreeTag = False And tmpNode.Parent IsNot Nothing
+            While (TypeOf (tmpNode) Is ListDocTreeTag = False OrElse TypeOf (tmpNode) Is ItemListDocTreeTag) And tmpNode.Parent IsNot Nothing
                 tmpNode = tmpNode.Parent
             End While
             If TypeOf (tmpNode) Is ListDocTreeTag AndAlso TypeOf (tmpNode) Is UnOrderedListDocTreeTag Then

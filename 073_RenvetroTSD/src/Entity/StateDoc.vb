@@ -21,6 +21,7 @@ Public Class StateDoc
         If _corpus.Length > 0 Then
             ' The handler is attached only here, so progress is forwarded only once Process runs
             ' on non-empty text.
+            RemoveHandler _DocStateInterpreter.ProgressNotification, AddressOf ProgressHandler
             AddHandler _DocStateInterpreter.ProgressNotification, AddressOf ProgressHandler
             _DocStateInterpreter.Interpret()
         End If

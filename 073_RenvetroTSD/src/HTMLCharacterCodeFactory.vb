@@ -5,7 +5,7 @@ Imports Renvetro.TSD.Interfaces
 Public Class HTMLCharacterCodeFactory
 
     ''' <summary>
-    ''' Shared by all instances. The index is the character code and each entry is a lowercased
+    ''' Shared by all instances. The index is the character code and each entry is a
     ''' named entity, or empty where the code has no name.
     ''' </summary>
     Public Shared _CodeLookup As New List(Of String)
@@ -129,14 +129,6 @@ Public Class HTMLCharacterCodeFactory
         _CodeLookup(165) = "&yen;"
         _CodeLookup(255) = "&yuml;"
 
-        Dim charcount As Integer
-        For charcount = 0 To _CodeLookup.Count - 1
-            ' After lowercasing, case pairs hold the same text, and IndexOf returns the first
-            ' match. So "&aelig;" resolves to 198, not 230, and mixed-case input such as
-            ' "&AElig;" is never found.
-            _CodeLookup(charcount) = _CodeLookup(charcount).ToLower
-        Next
-
     End Sub
 
     Public Sub New()
@@ -164,6 +156,7 @@ Public Class HTMLCharacterCodeFactory
             ' For a named entity, its position in the list is the character code.
             value = _CodeLookup.IndexOf(code)
             If value = -1 Then
+                code = _matchRegex.Match(code).Value
                 Try
                     ' The code is parsed from group 1, so "&#65;" gives 65. If parsing fails,
                     ' value stays -1 and Convert.ToChar throws an OverflowException. Codes
@@ -174,7 +167,7 @@ Public Class HTMLCharacterCodeFactory
                 End Try
             End If
 
-            ' The whole trimmed text becomes one character, while outer spaces are kept, so "
+            ' The found reference becomes one character, while the rest of the text is kept, so "
             ' &#65;  " becomes "  A  ".
             Return content.Replace(code, Convert.ToChar(value))
 

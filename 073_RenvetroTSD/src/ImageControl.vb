@@ -19,9 +19,10 @@ Public Class ImageControl
 
         Dim srcBmp As New Bitmap(destWidth, destHeight)
 
-        Dim g As Graphics = Graphics.FromImage(srcBmp)
+        Using g As Graphics = Graphics.FromImage(srcBmp)
 
-        g.DrawImage(imageSrc, 0, 0, srcBmp.Width + 1, srcBmp.Height + 1)
+            g.DrawImage(imageSrc, 0, 0, srcBmp.Width + 1, srcBmp.Height + 1)
+        End Using
 
         Return srcBmp
 

@@ -84,6 +84,8 @@ Namespace Interpreter
                     Next
                 End If
             Next
+
+            Return True
         End Function
 
         Private Sub ActualizeTagResolveStrategies(ByVal tagContext As Collection.DocTagCollection)

@@ -81,6 +81,7 @@ Namespace Interpreter
 
             End While
 
+            Return True
         End Function
 
         ''' <summary>
@@ -267,7 +268,7 @@ Namespace Interpreter
                             colTableNode1.Parent = rowTableNode
                             rowTableNode.Children.Add(colTableNode1)
                             colTableNode2.Parent = rowTableNode
-                            triggerIndex = 0
+                            triggerIndex = parentTag.Children.IndexOf(imageNode) + 1
                         Case Else ' center
                             rowTableNode.Children.Add(colTableNode1)
                             colTableNode1.Parent = rowTableNode
@@ -298,9 +299,8 @@ Namespace Interpreter
                         parentTag.Children.Remove(item)
                     Next
 
-                    ' The table is appended after all remaining children, not at the image's
-                    ' former position.
-                    parentTag.Children.Add(tableNode)
+                    ' The table is inserted at the image's former position.
+                    parentTag.Children.Insert(triggerIndex - 1, tableNode)
                     tableNode.Parent = parentTag
                 End If
             Next

@@ -17,12 +17,13 @@ Namespace Visitor
         End Sub
         ''' <summary>
         ''' Read this only after the last state has been visited. The tag still being built is
-        ''' appended here and is not cleared, so every read appends it again.
+        ''' appended here and then cleared, so it is appended only once.
         ''' </summary>
         Public ReadOnly Property DocTags() As DocTagCollection
             Get
                 If _currentTag IsNot Nothing Then
                     _docTagCollection.Add(_currentTag)
+                    _currentTag = Nothing
                 End If
                 Return _docTagCollection
             End Get

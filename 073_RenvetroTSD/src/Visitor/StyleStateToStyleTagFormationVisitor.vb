@@ -64,7 +64,6 @@ Namespace Visitor
         ''' </summary>
         Function visitClassedTagNameState(ByVal state As StyleStateBase) As Boolean Implements IStyleStateVisitor.visitClassedTagNameState
             If _styleAttribute IsNot Nothing Then
-                _parentClass.Attributes.Add(_styleAttribute)
                 _styleAttribute = Nothing
             End If
             _parentClass = New StyleClass
@@ -75,7 +74,6 @@ Namespace Visitor
 
         Function visitClassNameState(ByVal state As StyleStateBase) As Boolean Implements IStyleStateVisitor.visitClassNameState
             If _styleAttribute IsNot Nothing Then
-                _parentClass.Attributes.Add(_styleAttribute)
                 _styleAttribute = Nothing
             End If
             _parentClass = New StyleClass
@@ -104,7 +102,6 @@ Namespace Visitor
 
         Function visitStyleTagNameState(ByVal state As StyleStateBase) As Boolean Implements IStyleStateVisitor.visitStyleTagNameState
             If _styleAttribute IsNot Nothing Then
-                _parentClass.Attributes.Add(_styleAttribute)
                 _styleAttribute = Nothing
             End If
             _parentClass = New StyleClass

@@ -41,9 +41,8 @@ Namespace Visitor
 
             Dim mystate As AttributeState
             Dim classAdapter As StyleClassAdapter
-            ' This first pass has no Try. An align value Enum.Parse cannot match, e.g. "middle",
-            ' throws out of this method, and later attributes, tag defaults and classes are not
-            ' applied.
+            ' In this first pass an align or bgcolor value that cannot be parsed, e.g. "middle",
+            ' is skipped, and later attributes, tag defaults and classes are still applied.
             For Each mystate In docTag.DocStates.FindByState(GetType(AttributeState))
                 With mystate
                     Select Case mystate.PreAttributeMatch
@@ -54,12 +53,18 @@ Namespace Visitor
                         Case "height"
                             DirectCast(docTag, HTMLTag).Style.Height.Value = New DocUnit(Val(mystate.PostAttributeMatch))
                         Case "align"
-                            DirectCast(docTag, HTMLTag).Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
-                            DirectCast(docTag, HTMLTag).Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                            Try
+                                DirectCast(docTag, HTMLTag).Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                                DirectCast(docTag, HTMLTag).Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                            Catch ex As Exception
+                            End Try
                         Case "border"
                             DirectCast(docTag, HTMLTag).Style.Border.All = New LineDefinition(Drawing.Color.Black, New DocUnit(Val(mystate.PostAttributeMatch)))
                         Case "bgcolor"
-                            DirectCast(docTag, HTMLTag).Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(Val(mystate.PostAttributeMatch))
+                            Try
+                                DirectCast(docTag, HTMLTag).Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(mystate.PostAttributeMatch)
+                            Catch ex As Exception
+                            End Try
                         Case "style"
                             classAdapter = New StyleClassAdapter(mystate.PostAttributeMatch, DirectCast(docTag, HTMLTag).Style)
                             classAdapter.Adapt()
@@ -296,7 +301,7 @@ Namespace Visitor
                             Case "border"
                                 DirectCast(imageTag, ImageTag).Style.Border.All = New LineDefinition(Drawing.Color.Black, New DocUnit(Val(mystate.PostAttributeMatch)))
                             Case "bgcolor"
-                                DirectCast(imageTag, ImageTag).Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(Val(mystate.PostAttributeMatch))
+                                DirectCast(imageTag, ImageTag).Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(mystate.PostAttributeMatch)
                             Case "vspace"
                                 ' Unit(Double) makes a pixel Unit, so vspace="5" puts 5px above
                                 ' and below the image.
@@ -341,8 +346,8 @@ Namespace Visitor
         Public Function visitListItemListTag(ByVal listItemListTag As ListItemListTag) As Boolean Implements IDocTagVisitor.visitListItemListTag
 
             Dim myState As AttributeState
-            ' List attributes have no Try. An align value Enum.Parse rejects throws out of the
-            ' method before class and style are applied.
+            ' An align or bgcolor value that cannot be parsed is skipped, so class and style are
+            ' still applied.
             For Each myState In listItemListTag.DocStates.FindByState(GetType(AttributeState))
                 Select Case myState.PreAttributeMatch
                     Case "width"
@@ -350,12 +355,18 @@ Namespace Visitor
                     Case "height"
                         listItemListTag.Style.Height.Value = New DocUnit(Val(myState.PostAttributeMatch))
                     Case "align"
-                        listItemListTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
-                        listItemListTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
+                        Try
+                            listItemListTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
+                            listItemListTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
+                        Catch ex As Exception
+                        End Try
                     Case "border"
                         listItemListTag.Style.Border.All = New LineDefinition(Drawing.Color.Black, New DocUnit(Val(myState.PostAttributeMatch)))
                     Case "bgcolor"
-                        listItemListTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(Val(myState.PostAttributeMatch))
+                        Try
+                            listItemListTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(myState.PostAttributeMatch)
+                        Catch ex As Exception
+                        End Try
                 End Select
             Next
 
@@ -389,8 +400,8 @@ Namespace Visitor
         Public Function visitOrderedListTag(ByVal orderedListTag As OrderedListTag) As Boolean Implements IDocTagVisitor.visitOrderedListTag
 
             Dim myState As AttributeState
-            ' Same order and failure rules as visitListItemListTag: plain attributes with no Try,
-            ' then class and style in attribute order.
+            ' Same order and skipping rules as visitListItemListTag: plain attributes, then
+            ' class and style in attribute order.
             For Each myState In orderedListTag.DocStates.FindByState(GetType(AttributeState))
                 Select Case myState.PreAttributeMatch
                     Case "width"
@@ -398,12 +409,18 @@ Namespace Visitor
                     Case "height"
                         orderedListTag.Style.Height.Value = New DocUnit(Val(myState.PostAttributeMatch))
                     Case "align"
-                        orderedListTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
-                        orderedListTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
+                        Try
+                            orderedListTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
+                            orderedListTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
+                        Catch ex As Exception
+                        End Try
                     Case "border"
                         orderedListTag.Style.Border.All = New LineDefinition(Drawing.Color.Black, New DocUnit(Val(myState.PostAttributeMatch)))
                     Case "bgcolor"
-                        orderedListTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(Val(myState.PostAttributeMatch))
+                        Try
+                            orderedListTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(myState.PostAttributeMatch)
+                        Catch ex As Exception
+                        End Try
                 End Select
             Next
 
@@ -438,11 +455,10 @@ Namespace Visitor
                     Try
                         Select Case mystate.PreAttributeMatch
                             Case "width"
-                                ' A width counts as pixels only when its text is exactly the
-                                ' string form of its number. "600" gives "600px". Any text with
-                                ' more than the number, such as "80%" or "600px", becomes a
-                                ' percent of that number ("80%", "600%").
-                                If Val(mystate.PostAttributeMatch).ToString = mystate.PostAttributeMatch Then
+                                ' A width counts as percent only when its text contains "%",
+                                ' such as "80%". Any other text, such as "600" or "600px",
+                                ' gives pixels ("600px").
+                                If Not mystate.PostAttributeMatch.Contains("%") Then
                                     htmlTag.Style.Width.Value = New DocUnit(Val(mystate.PostAttributeMatch) & "px")
                                 Else
                                     htmlTag.Style.Width.Value = New DocUnit(Val(mystate.PostAttributeMatch) & "%")
@@ -455,7 +471,7 @@ Namespace Visitor
                             Case "border"
                                 htmlTag.Style.Border.All = New LineDefinition(Drawing.Color.Black, New DocUnit(Val(mystate.PostAttributeMatch)))
                             Case "bgcolor"
-                                htmlTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(Val(mystate.PostAttributeMatch))
+                                htmlTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(mystate.PostAttributeMatch)
                         End Select
                     Catch ex As Exception
                     End Try
@@ -482,10 +498,9 @@ Namespace Visitor
                                         htmlTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
                                         htmlTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
                                     Case "bgcolor"
-                                        ' Unlike the first pass, table and td colours are read
-                                        ' from the raw text, so "#336699" or a colour name is
-                                        ' parsed as written. This pass runs later, so its colour
-                                        ' is the one kept.
+                                        ' As in the first pass, the colour is read from the raw
+                                        ' text, so "#336699" or a colour name is parsed as
+                                        ' written.
                                         htmlTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(mystate.PostAttributeMatch)
                                     Case "border"
                                         ' Border.All here is the LineDefinition the first pass
@@ -592,8 +607,8 @@ Namespace Visitor
         Public Function visitUnOrderedListTag(ByVal unOrderedListTag As UnOrderedListTag) As Boolean Implements IDocTagVisitor.visitUnOrderedListTag
 
             Dim myState As AttributeState
-            ' Same order and failure rules as the other list visitors: plain attributes with no
-            ' Try, then class and style in attribute order.
+            ' Same order and skipping rules as the other list visitors: plain attributes, then
+            ' class and style in attribute order.
             For Each myState In unOrderedListTag.DocStates.FindByState(GetType(AttributeState))
                 Select Case myState.PreAttributeMatch
                     Case "width"
@@ -601,12 +616,18 @@ Namespace Visitor
                     Case "height"
                         unOrderedListTag.Style.Height.Value = New DocUnit(Val(myState.PostAttributeMatch))
                     Case "align"
-                        unOrderedListTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
-                        unOrderedListTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
+                        Try
+                            unOrderedListTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
+                            unOrderedListTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), myState.PostAttributeMatch, True)
+                        Catch ex As Exception
+                        End Try
                     Case "border"
                         unOrderedListTag.Style.Border.All = New LineDefinition(Drawing.Color.Black, New DocUnit(Val(myState.PostAttributeMatch)))
                     Case "bgcolor"
-                        unOrderedListTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(Val(myState.PostAttributeMatch))
+                        Try
+                            unOrderedListTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(myState.PostAttributeMatch)
+                        Catch ex As Exception
+                        End Try
                 End Select
             Next
 

@@ -155,7 +155,7 @@ Public Class TagToTreeTagFormationVisitor
                     stackRoot = _TagStack.Pop
 
                     While _TagStack.Count > 0 And (TypeOf (stackRoot) Is ContentDocTreeTag Or TypeOf (stackRoot) Is ImageDocTreeTag)
-                        subStack.Add(stackRoot)
+                        subStack.Insert(0, stackRoot)
                         stackRoot = _TagStack.Pop
                     End While
 
@@ -259,7 +259,7 @@ Public Class TagToTreeTagFormationVisitor
                 ' visited after parentDoc and enumerates them in visit order.
                 parentDoc = missedChildTagStack.Pop()
 
-                If TypeOf (parentDoc) Is ContentDocTreeTag = False And parentDoc.PostDocTag.DocStates.Count = 0 Then
+                If TypeOf (parentDoc) Is ContentDocTreeTag = False And TypeOf (parentDoc) Is ImageDocTreeTag = False And parentDoc.PostDocTag.DocStates.Count = 0 Then
                     'build an EndTag for the parents
                     parentDoc.PostDocTag.DocStates.Add(New StartCloseTagState("</"))
                     parentDoc.PostDocTag.DocStates.Add(New TagNameState(parentDoc.PreDocTag.Name))

@@ -71,8 +71,10 @@ Public Class TreeTagTestPlanFormationVisitor
 
         _testPlan.Add("Assert.IsTrue(ctype(" & text & "," & docTreeTag.GetType.FullName & ").Children.Count = " & docTreeTag.Children.Count & ")")
 
-        ' Parent must be set, so the root cannot be visited.
-        _testPlan.Add("Assert.IsTrue(typeof(ctype(" & text & "," & docTreeTag.GetType.FullName & ").Parent) is " & docTreeTag.Parent.GetType.FullName & ")")
+        ' The root has no parent, so its parent type is not checked.
+        If Not docTreeTag.Parent Is Nothing Then
+            _testPlan.Add("Assert.IsTrue(typeof(ctype(" & text & "," & docTreeTag.GetType.FullName & ").Parent) is " & docTreeTag.Parent.GetType.FullName & ")")
+        End If
 
         index = 0
         For Each Tag As IDocState In docTreeTag.PreDocTag.DocStates

@@ -259,8 +259,9 @@ Public Partial Class GridBase
                             ' .NET custom number formats always use "," for grouping and "."
                             ' for decimals. Formats written with the current culture's
                             ' separators are mapped back to these.
-                            If Not .CurrencyGroupSeparator = "," Then NumberFormat = NumberFormat.Replace(.CurrencyGroupSeparator, ",")
+                            If Not .CurrencyGroupSeparator = "," Then NumberFormat = NumberFormat.Replace(.CurrencyGroupSeparator, ChrW(0))
                             If Not .CurrencyDecimalSeparator = "." Then NumberFormat = NumberFormat.Replace(.CurrencyDecimalSeparator, ".")
+                            NumberFormat = NumberFormat.Replace(ChrW(0), ",")
 
                         End With
 

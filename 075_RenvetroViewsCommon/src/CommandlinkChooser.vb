@@ -22,6 +22,13 @@ Public Class CommandlinkChooser
         Set(ByVal value As System.Collections.Generic.IList(Of ISimpleItem))
             ' This adds one link per item in list order, top to bottom. The link's Name holds the
             ' item's key so a click can map back to the item.
+            For i As Integer = FlowLayoutPanel.Controls.Count - 1 To 0 Step -1
+                Dim OldLink As CommandLink = TryCast(FlowLayoutPanel.Controls(i), CommandLink)
+                If OldLink IsNot Nothing Then
+                    RemoveHandler OldLink.Click, AddressOf CommandLink_Click
+                    OldLink.Dispose()
+                End If
+            Next
             _choices = value
             For Each item In _choices
                 Dim Link As New CommandLink
@@ -61,6 +68,7 @@ Public Class CommandlinkChooser
 
     Public Property SelectedKey() As String Implements Renvetro.Collections.IChooser.SelectedKey
         Get
+            If SelectedChoice Is Nothing Then Return Nothing
             Return SelectedChoice.Key
         End Get
         Set(ByVal value As String)

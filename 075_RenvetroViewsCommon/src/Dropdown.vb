@@ -9,6 +9,7 @@ Public Class Dropdown
 
     Public Property SelectedItem As String
         Get
+            If ComboBox1.SelectedItem Is Nothing Then Return Nothing
             Return DirectCast(ComboBox1.SelectedItem, KeyValuePair(Of String, String)).Key
         End Get
         Set(val As String)
@@ -34,6 +35,7 @@ Public Class Dropdown
     Property List As Dictionary(Of String, String)
         Set(value As Dictionary(Of String, String))
             ComboBox1.ValueMember = "Value"
+            ComboBox1.DisplayMember = "Value"
             For Each Item As KeyValuePair(Of String, String) In value
                 ' Three W characters are added to each value's text as room beyond it; the combo
                 ' widens to the widest value and never shrinks.
@@ -57,7 +59,7 @@ Public Class Dropdown
     End Property
 
     Event PropertyChanged(sender As System.Object, e As System.ComponentModel.PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
-    Dim _LastSelectedIndex As Integer
+    Dim _LastSelectedIndex As Integer = -1
     Dim _SuppressPropertyChangeEvent As Boolean
 
     Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox1.SelectedIndexChanged

@@ -35,6 +35,7 @@ Public Class DropdownChooser
             ' selection also raises PropertyChanged. An empty list leaves SelectedChoice as
             ' Nothing.
             _choices = value
+            ComboBoxChoices.Items.Clear()
             For Each Item In _choices
                 ComboBoxChoices.Items.Add(Item)
             Next
@@ -57,6 +58,7 @@ Public Class DropdownChooser
 
     Public Property SelectedKey() As String Implements IChooser.SelectedKey
         Get
+            If SelectedChoice Is Nothing Then Return Nothing
             Return SelectedChoice.Key
         End Get
         Set(ByVal value As String)

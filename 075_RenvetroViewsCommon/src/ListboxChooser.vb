@@ -33,6 +33,7 @@ Public Class ListboxChooser
         End Get
         Set(value As IList(Of ISimpleItem))
             _Choices = value
+            Me.ListBox.Items.Clear()
             For Each Item As ISimpleItem In _Choices
                 Me.ListBox.Items.Add(Item)
             Next
@@ -89,6 +90,7 @@ Public Class ListboxChooser
 
     Property SelectedKey As String Implements IChooser.SelectedKey
         Get
+            If SelectedChoice Is Nothing Then Return Nothing
             Return SelectedChoice.Key
         End Get
         Set(value As String)

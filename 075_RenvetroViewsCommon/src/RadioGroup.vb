@@ -322,7 +322,7 @@ Public Class RadioGroup
     If Index + 1 < RadioSteps.Count AndAlso DirectCast(RadioSteps(Index), RadioStep).GuideMe Then
       CurrentStep = RadioSteps(Index + 1)
       Navigator.CanGoBack = True
-      Navigator.CanGoNext = Index + 1 < RadioSteps.Count
+      Navigator.CanGoNext = Index + 2 < RadioSteps.Count
       Return True
     End If
   End Function

@@ -7,19 +7,23 @@ Public Class Stacker
   Implements IEditableView
 
   ''' <summary>
-  ''' NavigateEvent is Navigate's delegate as it stands right now. Subscribers added to this stacker
-  ''' later do not reach children added earlier.
+  ''' Children's Navigate events are forwarded through ForwardNavigate, so subscribers added to this
+  ''' stacker later also reach children added earlier.
   ''' </summary>
   Private Sub MyBase_ControlAdded(ByVal sender As Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles Me.ControlAdded
     If TypeOf e.Control Is INavigator Then
-      AddHandler DirectCast(e.Control, INavigator).Navigate, NavigateEvent
+      AddHandler DirectCast(e.Control, INavigator).Navigate, AddressOf ForwardNavigate
     End If
   End Sub
 
   Private Sub MyBase_ControlRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles Me.ControlRemoved
     If TypeOf e.Control Is INavigator Then
-      RemoveHandler DirectCast(e.Control, INavigator).Navigate, NavigateEvent
+      RemoveHandler DirectCast(e.Control, INavigator).Navigate, AddressOf ForwardNavigate
     End If
+  End Sub
+
+  Private Sub ForwardNavigate(ByVal Sender As Object, ByVal EventArgs As NavigationEventArgs)
+    RaiseEvent Navigate(Sender, EventArgs)
   End Sub
 
   Public Sub Save() Implements IEditableView.Save
@@ -64,7 +68,7 @@ Public Class Stacker
   Private Sub Stacker_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
     For Each Control As Control In Children
       If TypeOf Control Is INavigator Then
-        RemoveHandler DirectCast(Control, INavigator).Navigate, NavigateEvent
+        RemoveHandler DirectCast(Control, INavigator).Navigate, AddressOf ForwardNavigate
       End If
     Next
   End Sub

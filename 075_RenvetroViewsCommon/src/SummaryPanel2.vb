@@ -90,11 +90,11 @@ Partial Public Class SummaryPanel2
     End Property
 
     Public Function GoBack() As Boolean Implements Wizard.IWizardHost.GoBack
-        ListWizard.GoBack()
+        Return ListWizard.GoBack()
     End Function
 
     Public Function GoNext() As Boolean Implements Wizard.IWizardHost.GoNext
-        ListWizard.GoNext()
+        Return ListWizard.GoNext()
     End Function
 
 

@@ -68,7 +68,7 @@ Public Class TaskProgressController
     Private Sub Notify()
         ' The division is done as Double and then rounded. For example, 1 of 3 gives 33.33,
         ' reported as 33, and 2 of 3 gives 66.67, reported as 67.
-        RaiseEvent PercentChanged(Me, New ProgressChangedEventArgs(Convert.ToInt32((100 * Completed) / Total), Nothing))
+        RaiseEvent PercentChanged(Me, New ProgressChangedEventArgs(If(Total = 0, 0, Convert.ToInt32((100 * Completed) / Total)), Nothing))
     End Sub
 
     Public Sub New()

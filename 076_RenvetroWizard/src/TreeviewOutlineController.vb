@@ -128,6 +128,7 @@ Public Class TreeviewOutlineController
                     ' Once Nodes is Nothing, every descendant is also left without a node.
                     If [Step].Enabled AndAlso [Step].Navigatable AndAlso Nodes IsNot Nothing Then
                         Dim Node As New TreeNodeStep([Step])
+                        If Not ShowStatuses Then Node.StateImageIndex = -1
                         Nodes.Add(Node)
                         AllNodes.Add([Step], Node)
                         If [Step].Children IsNot Nothing AndAlso TypeOf [Step].Children Is ISteps Then
@@ -236,10 +237,13 @@ Public Class TreeviewOutlineController
         Else
             Do
                 Dim Nodes() As TreeNode = Treeview.Nodes.Find(Item.Key, True)
-                If Nodes.Length > 0 Then
-                    ' Keys were made unique when the tree was built, so the first match is the
+                ' Find ignores letter case, so only a node whose name matches the key exactly is
+                ' taken.
+                Dim Match As TreeNode = Array.Find(Nodes, Function(Candidate As TreeNode) Candidate.Name = Item.Key)
+                If Match IsNot Nothing Then
+                    ' Keys were made unique when the tree was built, so the exact match is the
                     ' only one.
-                    PermissionToSelect = Nodes(0)
+                    PermissionToSelect = Match
                     Treeview.SelectedNode = PermissionToSelect
                     Exit Do
                 Else

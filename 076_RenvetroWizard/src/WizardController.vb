@@ -243,10 +243,10 @@ Public Class WizardController
         Else
             If ShowStep(NewStep) Then
                 If OldStep IsNot Nothing Then
-                    ' Only after NewStep shows successfully: it leaves ShownSteps, so its next
-                    ' showing runs Init again, and the page and step being left are removed and
+                    ' Only after NewStep shows successfully: the step being left leaves ShownSteps,
+                    ' so its next showing runs Init again, and its page and step are removed and
                     ' destroyed.
-                    ShownSteps.Remove(NewStep)
+                    ShownSteps.Remove(OldStep)
                     WizardView.RemoveStep(OldStep.Key)
                     OldStep.Destroy()
                 End If

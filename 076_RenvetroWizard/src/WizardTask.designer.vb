@@ -86,6 +86,7 @@ Partial Class WizardTask
         Me.Controls.Add(Me.LinkLabel)
         Me.Controls.Add(Me.CheckBox)
         Me.Controls.Add(Me.PictureBoxSelected)
+        Me.Controls.Add(Me.Space)
         Me.Margin = New System.Windows.Forms.Padding(0)
         Me.Name = "WizardTask"
         Me.Size = New System.Drawing.Size(323, 18)

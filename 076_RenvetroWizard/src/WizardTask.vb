@@ -48,7 +48,9 @@ Public Class WizardTask
 	Public Overrides Function GetPreferredSize(ByVal proposedSize As System.Drawing.Size) As System.Drawing.Size
 		' proposedSize is ignored. The text is measured in bold so the width also fits the
 		' selected state without resizing.
-		proposedSize = TextRenderer.MeasureText(Me.Text, GetFont(LinkLabel.Font, FontStyle.Bold))
+		Dim BoldFont As Font = GetFont(LinkLabel.Font, FontStyle.Bold)
+		proposedSize = TextRenderer.MeasureText(Me.Text, BoldFont)
+		If BoldFont IsNot LinkLabel.Font Then BoldFont.Dispose()
 		Dim Width As Integer = PictureBoxSelected.Width + PictureBoxSelected.Padding.Horizontal + LinkLabel.Left + LinkLabel.Padding.Horizontal + proposedSize.Width + Space.Width + Space.Padding.Horizontal
 		Dim Height As Integer = LinkLabel.Padding.Vertical + proposedSize.Height
 		' The height is never less than the selection marker's height.
@@ -70,6 +72,7 @@ Public Class WizardTask
 
 #Region "Selected"
 	Dim _Selected As Boolean
+	Private _OwnedFont As Font
 	Public Overridable Property Selected() As Boolean
 		Get
 			Return _Selected
@@ -86,7 +89,12 @@ Public Class WizardTask
 				PictureBoxSelected.Visible = value
 				' A new Font is built only when the bold state actually changes.
 				If (value = True And Not LinkLabel.Font.Bold) OrElse (value = False And LinkLabel.Font.Bold) Then
-					LinkLabel.Font = GetFont(LinkLabel.Font, CType(IIf(value, FontStyle.Bold, FontStyle.Regular), FontStyle))
+					Dim NewFont As Font = GetFont(LinkLabel.Font, CType(IIf(value, FontStyle.Bold, FontStyle.Regular), FontStyle))
+					If NewFont IsNot LinkLabel.Font Then
+						LinkLabel.Font = NewFont
+						If _OwnedFont IsNot Nothing Then _OwnedFont.Dispose()
+						_OwnedFont = NewFont
+					End If
 				End If
 			End If
 		End Set

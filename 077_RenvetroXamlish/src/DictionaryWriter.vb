@@ -10,6 +10,20 @@ Public Class DictionaryWriter : Implements IObjectWriter, IWriterConsumer
                 XmlWriter.WriteStartAttribute("Key")
                 _MasterWriter.WriteObject(KeyValue.Key, XmlWriter)
                 XmlWriter.WriteEndAttribute()
+                If _MasterWriter.CanWriteToString(KeyValue.Value.GetType) Then
+                    _MasterWriter.WriteObject(KeyValue.Value, XmlWriter)
+                Else
+                    ' The master writer wraps the value in an element named after its type, as this
+                    ' one is: only that element's attributes and content are copied into it.
+                    Dim Value As New System.Xml.XmlDocument
+                    Using ValueWriter As System.Xml.XmlWriter = Value.CreateNavigator.AppendChild
+                        _MasterWriter.WriteObject(KeyValue.Value, ValueWriter)
+                    End Using
+                    For Each Attribute As System.Xml.XmlAttribute In Value.DocumentElement.Attributes
+                        If Attribute.Name <> "Key" Then Attribute.WriteTo(XmlWriter)
+                    Next
+                    Value.DocumentElement.WriteContentTo(XmlWriter)
+                End If
                 XmlWriter.WriteEndElement()
             Else
                 ' Any other key is written as Item, containing a Key element followed by the

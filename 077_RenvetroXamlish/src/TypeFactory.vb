@@ -70,12 +70,14 @@ Public Class TypeFactory : Implements IDependencyFactory
         ' the lookup key.
         SubReader.Read()
         Dim Service As IFactory = GetService(SubReader.Name)
+        If Service Is Nothing Then Throw New XmlException("No type named '" & SubReader.Name & "' was found in the searched assemblies.")
         If TypeOf Service Is IDependencyFactory Then
             GetObject = CType(Service, IDependencyFactory).GetObject(SubReader, Factory)
         Else
             GetObject = Service.GetObject(SubReader)
         End If
-        ' Moves the outer reader on from its current position once the element has been handled.
+        ' Closing the subtree reader leaves the outer reader on the element's end; this then moves it on.
+        SubReader.Close()
         Reader.Read()
     End Function
 #End Region

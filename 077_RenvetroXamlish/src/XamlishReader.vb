@@ -105,6 +105,11 @@ Public Class XamlishReader
 
             End Try
         End While
+        Reader.MoveToElement()
+        If Reader.IsEmptyElement Then
+            Reader.Read()
+            Return firstObject
+        End If
         Reader.ReadStartElement()
 
         While MoveToItem(Reader)
@@ -164,6 +169,7 @@ Public Class XamlishReader
                                 Key = Reader.GetAttribute("Key")
                                 VALUE = GetElementValue(Reader, Factory)
                             Else
+                                Reader.ReadStartElement()
                                 While MoveToElement(Reader)
                                     If Reader.Name = "Key" Then
                                         Reader.ReadStartElement()
@@ -178,6 +184,7 @@ Public Class XamlishReader
                                     End If
 
                                 End While
+                                Reader.ReadEndElement()
 
                             End If
 

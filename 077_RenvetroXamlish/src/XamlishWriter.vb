@@ -32,7 +32,7 @@ Public Class XamlishWriter
 
         For Each Prop As System.Reflection.PropertyInfo In [Object].GetType.GetProperties
             ' Properties that are read-only or write-only are skipped.
-            If Prop.CanWrite AndAlso Prop.CanRead Then
+            If Prop.CanWrite AndAlso Prop.CanRead AndAlso Prop.GetIndexParameters.Length = 0 Then
                 Dim FieldValue As Object = Prop.GetValue([Object], Nothing)
                 If FieldValue IsNot Nothing Then
                     If _MasterWriter.CanWriteToString(FieldValue.GetType) Then

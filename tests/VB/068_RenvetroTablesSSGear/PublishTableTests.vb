@@ -28,4 +28,31 @@ Public Class PublishTableTests
         File.Delete(Html) : File.Delete(Docx)
     End Sub
 
+    ' A table published without one of its columns (print columns A, C and D of A2:D4) takes the
+    ' width of its hidden column C from C itself, not from the omitted B.
+    <Fact>
+    Public Sub HiddenColumnAfterAnOmittedOneKeepsItsOwnWidth()
+        Dim Book As New NPOI.HSSF.UserModel.HSSFWorkbook
+        Dim Sheet As NPOI.SS.UserModel.ISheet = Book.CreateSheet("Sales")
+        For c As Integer = 0 To 3
+            Sheet.SetColumnWidth(c, If(c = 1, 10, 30) * 256)
+        Next
+        Sheet.SetColumnHidden(2, True)
+        Dim Name As NPOI.SS.UserModel.IName = Book.CreateName()
+        Name.NameName = "db_sales"
+        Name.RefersToFormula = "Sales!$A$2:$D$4"
+        Dim Xls As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xls")
+        Using Out As FileStream = File.Create(Xls)
+            Book.Write(Out)
+        End Using
+        Dim Table As New Renvetro.Tables.SSGear.PublishTable
+        Table.SpreadsheetModel = New Renvetro.Tables.SSGear.SpreadsheetModel(New Renvetro.Tables.SSGear.XLSDocument(Xls))
+        Dim Definition As New Renvetro.Tables.Definitions.ClassicTableDefinition With {.PrintCols = "A,C:D"}
+        Definition.RangeNames.Add("db_sales")
+        Table.Display(Definition)
+        Dim ColumnA As SpreadsheetGear.IRange = CType(Table.SpreadsheetModel.CurrentWorkbook.InternalImplementationObject, SpreadsheetGear.IWorkbook).Worksheets("Sales").Cells("A1").EntireColumn
+        Assert.Equal(3 * ColumnA.Width, Table.GetTableWidthInPoints())
+        File.Delete(Xls)
+    End Sub
+
 End Class

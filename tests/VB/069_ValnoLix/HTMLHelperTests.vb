@@ -24,7 +24,7 @@ Public Class HTMLHelperTests
         Assert.Equal(223, panel.Controls.Count)
         Dim label = panel.Controls.Cast(Of Label).First(Function(l) l.Text = "A")
         chart.SelectEvent(label, EventArgs.Empty)
-        Assert.Equal("<FONT face=" & chart.bigFont.Name & ">A</FONT>", chart.GetSymbolHTML())
+        Assert.Equal("<FONT face=""" & chart.bigFont.Name & """>A</FONT>", chart.GetSymbolHTML())
     End Sub
 
 End Class

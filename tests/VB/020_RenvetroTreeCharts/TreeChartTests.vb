@@ -53,7 +53,7 @@ Public Class TreeChartTests
             Assert.Equal("CEO(Sales,Ops)", Shape(model.Nodes))
             ' The previous sibling is selected; the top can be neither deleted nor promoted.
             Assert.Same(ops, editor.SelectedItem)
-            Assert.Equal("Ops", CStr(editor.Treeview.Treeview.SelectedNode.Text))
+            Assert.Equal("Ops/Olga Kay", CStr(editor.Treeview.Treeview.SelectedNode.Text))
             editor.Treeview.SelectedItem = ceo
             Assert.False(editor.Commands("delete").Enabled())
             Assert.False(editor.Commands("promote").Enabled())

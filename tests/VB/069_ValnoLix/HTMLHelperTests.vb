@@ -27,4 +27,11 @@ Public Class HTMLHelperTests
         Assert.Equal("<FONT face=""" & chart.bigFont.Name & """>A</FONT>", chart.GetSymbolHTML())
     End Sub
 
+    ' Line spacing alone keeps the default 12pt after-spacing in the margin ahead of it.
+    <Fact>
+    Public Sub LineSpacingKeepsTheParagraphsSpacingAfter()
+        Dim format As New ValnoLix.ParagraphFormat With {.LineSpacing = ValnoLix.ParagraphFormat.ParaLineSpacing.OnePointFiveSpacing}
+        Assert.Equal("<P style=""MARGIN: 0in 0in 12pt; LINE-HEIGHT: 150%"">", format.CreateHTMLTag())
+    End Sub
+
 End Class

@@ -49,6 +49,16 @@ Public Class TextEditorTests
         Assert.Equal("<P>", WebBrowserFormatParagraphCommand.ReadParagraphFormat("", "").CreateHTMLTag())
     End Sub
 
+    ' A zoom level chosen before a page is loaded is kept for it.
+    <Fact>
+    Public Sub ZoomIsKeptWhileNoPageIsLoaded()
+        Using browser As New WebBrowser
+            Dim zoom As New WebBrowserZoomCommand("zoom", "zoom", browser)
+            zoom.Execute("150%")
+            Assert.Equal("150%", zoom.Value())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub FontSizeBoxPointsMapToTheSevenHTMLSizes()
         Assert.Equal({1, 1, 2, 3, 4, 4, 5, 6, 7, 7}, {6, 8, 10, 12, 14, 16, 18, 24, 36, 72}.Select(Function(pt) WebBrowserFontSizeCommand.GetHTMLSize(pt)).ToArray())

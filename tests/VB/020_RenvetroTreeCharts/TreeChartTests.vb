@@ -70,6 +70,19 @@ Public Class TreeChartTests
         End Using
     End Sub
 
+    ' Renaming with no entry selected leaves the chart as it is.
+    <Fact>
+    Public Sub RenameWithNoEntrySelectedDoesNothing()
+        Dim model As New TreeChartModel
+        model.Nodes.Add(Node("CEO", "Jane Roe"))
+        Using tree As New WrappedTreeview
+            tree.Model = model
+            tree.Treeview.SelectedNode = Nothing
+            Call New TreeviewCommand("rename", model, tree).Execute()
+            Assert.Equal("CEO", model.Nodes(0).Title)
+        End Using
+    End Sub
+
     ' A node's own children are removed from it; its siblings stay with the parent.
     <Fact>
     Public Sub RemovingChildrenTakesOnlyTheNodesOwnChildren()

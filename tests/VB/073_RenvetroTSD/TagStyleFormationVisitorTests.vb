@@ -1,0 +1,17 @@
+Imports Renvetro.TSD.Entity
+Imports Xunit
+
+Public Class TagStyleFormationVisitorTests
+
+    ' A table width given in pixels stays 600 pixels wide.
+    <Fact>
+    Public Sub TableWidthInPixelsStaysPixels()
+        Dim Doc As New StructuredTagDoc("<table width=""600px""><tr><td>x</td></tr></table>", New DocStyleEntity.DocStyle, New List(Of StyleClassEntity.StyleClass))
+        Doc.Process()
+
+        Dim Width = Doc.DocTreeTagInterpreter.Root.Children(0).Style.Width.Value
+        Assert.Equal(Web.UI.WebControls.UnitType.Pixel, Width.Type)
+        Assert.Equal(600.0, Width.Value)
+    End Sub
+
+End Class

@@ -56,11 +56,11 @@ Public Class SummaryPanel
     End Property
 
     Public Function GoBack() As Boolean Implements IWizardHost.GoBack
-        Call SuperSummary.GoBack()
+        Return SuperSummary.GoBack()
     End Function
 
     Public Function GoNext() As Boolean Implements IWizardHost.GoNext
-        Call SuperSummary.GoNext()
+        Return SuperSummary.GoNext()
 
     End Function
 

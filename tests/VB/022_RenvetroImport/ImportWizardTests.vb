@@ -215,4 +215,14 @@ Public Class ImportWizardTests
         Assert.Equal(False, [option].Expenses)
     End Sub
 
+    ' The import options' chooser, given a new list of options, lists only those and selects
+    ' the first of them.
+    <Fact>
+    Public Sub OptionsChooserGivenNewChoicesListsOnlyThose()
+        Dim Chooser As New Renvetro.Views.Common.ListboxChooser
+        Chooser.Choices = {New Renvetro.Collections.SimpleItem With {.Key = "Excel", .Name = "Excel"}}
+        Chooser.Choices = {New Renvetro.Collections.SimpleItem With {.Key = "Addin", .Name = "Add-in"}}
+        Assert.Equal("Addin", Chooser.SelectedKey)
+    End Sub
+
 End Class

@@ -47,6 +47,37 @@ Public Class WizardControllerTests
         Assert.Single(Closed)
     End Sub
 
+    Private Class CountingStep
+        Inherits WizardStepView
+        Public Inits As Integer
+        Public Overrides Sub Init()
+            Inits += 1
+        End Sub
+    End Class
+
+    ' A step left by Back is destroyed, so showing it again by Next runs its Init again.
+    <Fact>
+    Public Sub StepLeftByBackIsInitialisedAgain()
+        Dim Steps As New WizardSteps
+        Dim Second As New CountingStep With {.Key = "Second", .Title = "Second"}
+        Steps.Add(NewStep("First")) : Steps.Add(Second)
+        Dim Controller = NewController(Steps, New List(Of String))
+
+        Controller.GoNext() : Controller.GoNext() : Controller.GoBack()
+        Assert.True(Controller.GoNext())
+        Assert.Equal(2, Second.Inits)
+    End Sub
+
+    ' With no step that counts, progress is reported as nothing done.
+    <Fact>
+    Public Sub ProgressWithNoCountedStepIsZero()
+        Dim Percent As Integer = -1
+        Dim Progress As New TaskProgressController
+        AddHandler Progress.PercentChanged, Sub(s, e) Percent = e.ProgressPercentage
+        Progress.Steps = New WizardSteps
+        Assert.Equal(0, Percent)
+    End Sub
+
     <Fact>
     Public Sub ChooserGoesOnWithTheChosenSteps()
         Dim Choices As New Dictionary(Of String, WizardChoice)

@@ -65,6 +65,26 @@ Public Class XamlishTests
         Assert.Equal(12.0F, label.Font.Size)
     End Sub
 
+    ' A dictionary entry is written as its value's element with the key on it, and read back.
+    <Fact>
+    Public Sub DictionaryIsWrittenAndReadBack()
+        Dim text As New StringWriter
+        Using writer As XmlWriter = XmlWriter.Create(text, New XmlWriterSettings With {.OmitXmlDeclaration = True})
+            Call New MasterWriter().WriteObject(New Hashtable From {{"a", New System.Drawing.Size(3, 4)}}, writer)
+        End Using
+        Assert.Equal("<Hashtable><Size Key=""a"" Width=""3"" Height=""4"" /></Hashtable>", text.ToString)
+        Assert.Equal(New System.Drawing.Size(3, 4), CType(Read(text.ToString), Hashtable)("a"))
+    End Sub
+
+    ' A dictionary entry may give its key and its value as child elements.
+    <Fact>
+    Public Sub DictionaryEntriesWithKeyAndValueChildren()
+        Dim table As Hashtable = CType(Read("<Hashtable><Item><Key>b</Key><Value>x</Value></Item>" & _
+            "<Item><Key>c</Key><Value>y</Value></Item></Hashtable>"), Hashtable)
+        Assert.Equal("x", table("b"))
+        Assert.Equal("y", table("c"))
+    End Sub
+
     ' An unknown attribute is passed over; an unknown property element is an error.
     <Fact>
     Public Sub UnknownMembers()

@@ -53,7 +53,7 @@ Public Class TreeChartTests
             Assert.Equal("CEO(Sales,Ops)", Shape(model.Nodes))
             ' The previous sibling is selected; the top can be neither deleted nor promoted.
             Assert.Same(ops, editor.SelectedItem)
-            Assert.Equal("Ops", CStr(editor.Treeview.Treeview.SelectedNode.Text))
+            Assert.Equal("Ops/Olga Kay", CStr(editor.Treeview.Treeview.SelectedNode.Text))
             editor.Treeview.SelectedItem = ceo
             Assert.False(editor.Commands("delete").Enabled())
             Assert.False(editor.Commands("promote").Enabled())
@@ -67,6 +67,19 @@ Public Class TreeChartTests
                 Assert.Equal(Color.White.ToArgb(), bmp.GetPixel(bmp.Width - 1, bmp.Height - 1).ToArgb())
                 Assert.Contains(Enumerable.Range(0, bmp.Width), Function(x) bmp.GetPixel(x, 20).ToArgb() = Color.Black.ToArgb())
             End Using
+        End Using
+    End Sub
+
+    ' Renaming with no entry selected leaves the chart as it is.
+    <Fact>
+    Public Sub RenameWithNoEntrySelectedDoesNothing()
+        Dim model As New TreeChartModel
+        model.Nodes.Add(Node("CEO", "Jane Roe"))
+        Using tree As New WrappedTreeview
+            tree.Model = model
+            tree.Treeview.SelectedNode = Nothing
+            Call New TreeviewCommand("rename", model, tree).Execute()
+            Assert.Equal("CEO", model.Nodes(0).Title)
         End Using
     End Sub
 

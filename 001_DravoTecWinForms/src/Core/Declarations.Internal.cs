@@ -371,43 +371,43 @@ namespace DravoTec.WinForms.Internal
 
 	internal class ControlFactory
 	{
-		public static ComboBox CreateComboBox(object rtTable, string p1) { return default(ComboBox); }
-		public static CommandComboBox CreateCommandCombo(object rtTable, string p1, CommandCollection commands, int p3, int p4, int p5) { return default(CommandComboBox); }
-		public static Label CreateLabel(object rtTable, string p1) { return default(Label); }
-		public static CheckBox CreateCheckBox(object rtTable, string p1) { return default(CheckBox); }
-		public static CommandDropDown CreateColorPicker(object rtTable, string p1, CommandCollection commands, int p3, int p4) { return default(CommandDropDown); }
-		public static ComboBox CreatePaletteCombo(object rtTable, string p1) { return default(ComboBox); }
-		public static NumericUpDown CreateNumericUpDown(object rtTable, string p1) { return default(NumericUpDown); }
-		public static PictureBox CreatePictureBox(object rtTable, string p1) { return default(PictureBox); }
-		public static GroupBox CreateGroupBox(object rtTable, string p1, Control[] p2) { return default(GroupBox); }
-		public static void ApplyResources(object rtTable, DevStudioPromptDialog p1) { }
-		public static RadioButton CreateRadioButton(object rtTable, string p1) { return default(RadioButton); }
-		public static Button CreateButton(object rtTable, string p1) { return default(Button); }
+		public static ComboBox CreateComboBox(object rtTable, string name) { return default(ComboBox); }
+		public static CommandComboBox CreateCommandCombo(object rtTable, string name, CommandCollection commands, int p3, int p4, int p5) { return default(CommandComboBox); }
+		public static Label CreateLabel(object rtTable, string name) { return default(Label); }
+		public static CheckBox CreateCheckBox(object rtTable, string name) { return default(CheckBox); }
+		public static CommandDropDown CreateColorPicker(object rtTable, string name, CommandCollection commands, int p3, int colorArgb) { return default(CommandDropDown); }
+		public static ComboBox CreatePaletteCombo(object rtTable, string name) { return default(ComboBox); }
+		public static NumericUpDown CreateNumericUpDown(object rtTable, string name) { return default(NumericUpDown); }
+		public static PictureBox CreatePictureBox(object rtTable, string name) { return default(PictureBox); }
+		public static GroupBox CreateGroupBox(object rtTable, string name, Control[] controls) { return default(GroupBox); }
+		public static void ApplyResources(object rtTable, DevStudioPromptDialog dialog) { }
+		public static RadioButton CreateRadioButton(object rtTable, string name) { return default(RadioButton); }
+		public static Button CreateButton(object rtTable, string name) { return default(Button); }
 		/// <summary>
 		/// A plain stand-in for the vendor's properties dialog, which is not shipped: grids on the
 		/// parts a chart's custom format keeps (its series, axes and legend), opened on the part
 		/// asked for. The chart draws each change and reports them as the user's on OK.
 		/// </summary>
-		public static bool ShowPropertiesDialog(object chartHost, Chart p1, IUIObject p2, int pageNumber, object p4)
+		public static bool ShowPropertiesDialog(object chartHost, Chart chart, IUIObject context, int pageNumber, object resources)
 		{
-			object[] parts = { p1.AllSeries, p1.AxisX, p1.AxisY, p1.LegendBox };
+			object[] parts = { chart.AllSeries, chart.AxisX, chart.AxisY, chart.LegendBox };
 			string[] names = { "Series", "X Axis", "Y Axis", "Legend" };
 			using (Form form = new Form { Text = "Chart Properties", Size = new Size(420, 520), StartPosition = FormStartPosition.CenterParent }) {
 				TabControl tabs = new TabControl { Dock = DockStyle.Fill };
 				for (int i = 0; i < parts.Length; i++) {
 					PropertyGrid grid = new PropertyGrid { Dock = DockStyle.Fill, SelectedObject = parts[i] };
-					grid.PropertyValueChanged += delegate { p1.Invalidate(true); };
+					grid.PropertyValueChanged += delegate { chart.Invalidate(true); };
 					tabs.TabPages.Add(new TabPage(names[i]));
 					tabs.TabPages[i].Controls.Add(grid);
 				}
-				tabs.SelectedIndex = Math.Max(0, Array.IndexOf(parts, p2));
+				tabs.SelectedIndex = Math.Max(0, Array.IndexOf(parts, context));
 				Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK, Dock = DockStyle.Bottom };
 				form.AcceptButton = form.CancelButton = ok;
 				form.Controls.Add(tabs);
 				form.Controls.Add(ok);
-				form.ShowDialog(p1);
+				form.ShowDialog(chart);
 			}
-			p1.OnChangedByUser(new ChangedByUserEventArgs(p1));
+			chart.OnChangedByUser(new ChangedByUserEventArgs(chart));
 			return true;
 		}
 	}
@@ -1902,16 +1902,16 @@ namespace DravoTec.WinForms.Internal
 
 	public class ResourceLookup
 	{
-		public ResourceLookup(ResourceSet rsPrompt, Type p1) { }
-		public Label Label(string p0) { return default(Label); }
-		public ComboBox ComboBox(string p0) { return default(ComboBox); }
-		internal CommandDropDown ColorComboBox(string p0, CommandCollection commands, int p2, int p3) { return default(CommandDropDown); }
-		public CheckBox CheckBox(string p0) { return default(CheckBox); }
-		internal GroupBox GroupBox(string p0, CheckBox checkGridlines, Label lbTickmark, ComboBox cbTickmark, Label lbGridColor, CommandDropDown cbGridColor, Label lbGridStyle, ComboBox cbGridStyle, Label lbGridWeight, ComboBox cbGridWeight, CheckBox checkInterlaced, Label lbInterlacedColor, CommandDropDown cbInterlacedColor) { return default(GroupBox); }
-		public TextBox TextBox(string p0) { return default(TextBox); }
-		public NumericUpDown NumericUpDown(string p0) { return default(NumericUpDown); }
-		public GroupBox GroupBox(string p0, Label lbStep, TextBox textStep, Label lbMin, TextBox textMin, Label lbMax, TextBox textMax, Label lbDecimals, NumericUpDown udDecimals, Label lbFormat, ComboBox cbFormat, CheckBox checkLogarithmic) { return default(GroupBox); }
-		public GroupBox GroupBox(string p0, CheckBox check2Levels, Label lbLabelAngle, ComboBox cbLabelAngle) { return default(GroupBox); }
+		public ResourceLookup(ResourceSet rsPrompt, Type ownerType) { }
+		public Label Label(string name) { return default(Label); }
+		public ComboBox ComboBox(string name) { return default(ComboBox); }
+		internal CommandDropDown ColorComboBox(string name, CommandCollection commands, int p2, int colorArgb) { return default(CommandDropDown); }
+		public CheckBox CheckBox(string name) { return default(CheckBox); }
+		internal GroupBox GroupBox(string name, CheckBox checkGridlines, Label lbTickmark, ComboBox cbTickmark, Label lbGridColor, CommandDropDown cbGridColor, Label lbGridStyle, ComboBox cbGridStyle, Label lbGridWeight, ComboBox cbGridWeight, CheckBox checkInterlaced, Label lbInterlacedColor, CommandDropDown cbInterlacedColor) { return default(GroupBox); }
+		public TextBox TextBox(string name) { return default(TextBox); }
+		public NumericUpDown NumericUpDown(string name) { return default(NumericUpDown); }
+		public GroupBox GroupBox(string name, Label lbStep, TextBox textStep, Label lbMin, TextBox textMin, Label lbMax, TextBox textMax, Label lbDecimals, NumericUpDown udDecimals, Label lbFormat, ComboBox cbFormat, CheckBox checkLogarithmic) { return default(GroupBox); }
+		public GroupBox GroupBox(string name, CheckBox check2Levels, Label lbLabelAngle, ComboBox cbLabelAngle) { return default(GroupBox); }
 	}
 
 	/// <summary>

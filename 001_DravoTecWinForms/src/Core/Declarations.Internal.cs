@@ -498,7 +498,7 @@ namespace DravoTec.WinForms.Internal
 		public IAdornment Background { get; set; }
 		public Control.ControlCollection Controls { get; set; }
 		public Control Container { get; set; }
-		public void RecalcLayout(object p0, LayoutFlag p1) { }
+		public void RecalcLayout(object p0, LayoutFlag flags) { }
 		public Point Origin { get; set; }
 		public IAdornment Border { get; set; }
 		public int IgnoreLayout { get; set; }
@@ -506,8 +506,8 @@ namespace DravoTec.WinForms.Internal
 		public void BeginPaint(IGraphicsEx gr, ref Rectangle rc, PaintBar pb, out LayoutFlag lfIgnorePlotChanged, out LayoutFlag lfImageOldDirty) { lfIgnorePlotChanged = default(LayoutFlag); lfImageOldDirty = default(LayoutFlag); }
 		public void DoPaint(IGraphicsEx gr, ref Rectangle rc, PaintBar pb, LayoutFlag lfIgnorePlotChanged) { }
 		public bool HasSize { get; set; }
-		public void Paint(IGraphicsEx gx, ref Rectangle rect, PaintBar p2) { }
-		public DockableFrame(Chart p0) { }
+		public void Paint(IGraphicsEx gx, ref Rectangle rect, PaintBar pb) { }
+		public DockableFrame(Chart chart) { }
 	}
 
 	public delegate void DrawItemCmdEventHandler(object sender, DrawItemCmdEventArgs e);
@@ -526,7 +526,7 @@ namespace DravoTec.WinForms.Internal
 	{
 		public static string RichTextToPlainText(string text) { return default(string); }
 		public DrawText(Color textColor, StringAlignment textAlign, StringAlignment lineAlign, DrawTextStyles textStyle) { }
-		public DrawText(Color textColor, StringAlignment near, StringAlignment near2) { }
+		public DrawText(Color textColor, StringAlignment textAlign, StringAlignment lineAlign) { }
 		public void DrawString(IGraphicsEx gx, Font itemFont, string text, ref Rectangle r, Color color) { }
 		public void Dispose() { }
 		public DrawText(Color color, StringAlignment alignment, StringAlignment lineAlignment, DrawTextStyles styles, int rotation, bool p5) { }
@@ -675,15 +675,15 @@ namespace DravoTec.WinForms.Internal
 
 	public class HighlightLegendAttributes
 	{
-		public HighlightLegendAttributes(LegendBox p0) { }
+		public HighlightLegendAttributes(LegendBox legendBox) { }
 		public LegendBox Target { get; set; }
 		public Chart Control { get; set; }
-		public void OnVisibleChanged(bool p0) { }
-		public void OnMouseMoveEvent(MouseEventArgs arguments, LegendBox p1) { }
-		public void OnMouseClick(MouseEventArgs arguments, LegendBox p1) { }
-		public void OnMouseLeave(LegendBox p0) { }
-		public void OnMouseEnter(LegendBox p0) { }
-		public void OnMouseHover(LegendBox p0) { }
+		public void OnVisibleChanged(bool visible) { }
+		public void OnMouseMoveEvent(MouseEventArgs arguments, LegendBox legendBox) { }
+		public void OnMouseClick(MouseEventArgs arguments, LegendBox legendBox) { }
+		public void OnMouseLeave(LegendBox legendBox) { }
+		public void OnMouseEnter(LegendBox legendBox) { }
+		public void OnMouseHover(LegendBox legendBox) { }
 		public void SourceMode(HighlightModes mode) { }
 	}
 
@@ -1955,7 +1955,7 @@ namespace DravoTec.WinForms.Internal
 		public bool Rotated { get; set; }
 		public bool Enabled { get; set; }
 		public int Depth { get; set; }
-		public Attributes3D(Chart p0) { }
+		public Attributes3D(Chart chart) { }
 	}
 
 	/// <summary>Walks the commands of a collection in order.</summary>
@@ -1972,7 +1972,7 @@ namespace DravoTec.WinForms.Internal
 
 	public class AxisEventArgs : EventArgs
 	{
-		public AxisEventArgs(object p0) {  }
+		public AxisEventArgs(object axis) {  }
 	}
 
 

@@ -722,7 +722,7 @@ namespace DravoTec.WinForms.Internal
 	{
 		void OnAdornmentDirty(bool layout, bool recalc);
 		void RecalcLayout(bool recalc);
-		void DrawElement(IGraphicsEx p0, AdornmentElement element, ref Rectangle rect);
+		void DrawElement(IGraphicsEx graphics, AdornmentElement element, ref Rectangle rect);
 		IFrameAmbient FrameAmbient { get; }
 		void SetElementInfo(AdornmentElement background, ElementColor ec);
 	}
@@ -840,7 +840,7 @@ namespace DravoTec.WinForms.Internal
 		Font Font { get; set; }
 		CommandPaintStyle Style { get; set; }
 		void Dispose();
-		void Paint(ICommandCollection commands, IGraphicsEx gx, ref Rectangle itemRect, CommandPaintFlags cpf, ICommand command, HiliteFlags hf, ref CommandPaint gdi, int commandIndex, int p8);
+		void Paint(ICommandCollection commands, IGraphicsEx gx, ref Rectangle itemRect, CommandPaintFlags cpf, ICommand command, HiliteFlags hf, ref CommandPaint gdi, int commandIndex, int submenu);
 		void SetImage(Image image, int imageStep, int imageHeight);
 		Size SizeFull { get; }
 		Size SizeGap { get; }
@@ -848,7 +848,7 @@ namespace DravoTec.WinForms.Internal
 		int SelectorBox { get; }
 		void OnDrawItem(ICommandCollection cmds, DrawItemCmdEventArgs e, CommandPaintFlags flags, ICommand cmd, int nCmd);
 		void OnMeasureItem(ICommandCollection cmds, MeasureItemCmdEventArgs e, CommandPaintFlags flags, ICommand cmd, int nCmd);
-		void SyncSystem(bool p0, CommandStyles none);
+		void SyncSystem(bool p0, CommandStyles style);
 	}
 
 	public interface ICommandUI
@@ -934,13 +934,13 @@ namespace DravoTec.WinForms.Internal
 	{
 		void Polygon3D(object gx, Point3D[] gPts3, int count, Brush polyBrush, Pen polyPen);
 		void DrawLine(IGraphicsEx gx, Pen pen, object x, object y, object z, object x2, object y2, object z2);
-		bool IsVisible(int p0, int p1, int p2, out Point3D visible);
-		void Trapezoid(IGraphicsEx gx, Point3D startPoint, Point3D endPoint, object brushFill, object penBorder, Brush clippedBrush, Face face, object none, int p8, object p9);
+		bool IsVisible(int x, int y, int z, out Point3D visible);
+		void Trapezoid(IGraphicsEx gx, Point3D startPoint, Point3D endPoint, object brushFill, object penBorder, Brush clippedBrush, Face face, object flag, int p8, object p9);
 		void MoveTo3D(IGraphicsEx gx, int x1, object xyZero, int zFront);
 		void LineTo3D(IGraphicsEx gx, object penBorder, int x1, int y1, int zFront);
-		Point Project(ref Point3D p0);
+		Point Project(ref Point3D point);
 		void SelectColor(IGraphicsEx gx, Brush brush, Color color, BorderEffect none);
-		void Plane(IGraphicsEx gx, Point3D[] array, int p2, Brush brushFill, Pen p4);
+		void Plane(IGraphicsEx gx, Point3D[] points, int count, Brush brushFill, Pen penBorder);
 		void Cuboid(IGraphicsEx gx, Point3D pBeg, Point3D pEnd, Brush brushFill, Pen penBorder, Brush br, Face face, Flag3D flag);
 		void Cylinder(IGraphicsEx gx, Point3D pBeg, Point3D pEnd, Brush brushFill, Pen penBorder, Brush br, Face face, Flag3D flag);
 		void Cone(IGraphicsEx gx, Point3D pBeg, Point3D pEnd, Brush brushFill, Pen penBorder, Brush br, Face face, Flag3D flag, int angleBegin, int angleSweep);
@@ -952,7 +952,7 @@ namespace DravoTec.WinForms.Internal
 
 	public interface IFrameAmbient : IAmbientDisplay
 	{
-		void UpdateMargin(RepaintFlags p0);
+		void UpdateMargin(RepaintFlags flags);
 
 	}
 
@@ -981,8 +981,8 @@ namespace DravoTec.WinForms.Internal
 
 	public interface IGalleryTypeEx
 	{
-		bool CanActivate(int p0, int series);
-		void Activate(int galleryIndex, bool p1, int p2, Chart chart);
+		bool CanActivate(int gallery, int series);
+		void Activate(int galleryIndex, bool activate, int p2, Chart chart);
 	}
 
 	public interface IGraphicsEx : IDisposable
@@ -992,14 +992,14 @@ namespace DravoTec.WinForms.Internal
 		void FillRectangle(Brush brush, Rectangle rectangle);
 		Graphics Graphics { get; }
 		void DrawImage(Image imgLogo, int x, int y);
-		void DrawImage(Image imgDev, Rectangle rcDev, int p2, int p3, int width, int height, GraphicsUnit pixel, ImageAttributes ia);
+		void DrawImage(Image imgDev, Rectangle rcDev, int srcX, int srcY, int width, int height, GraphicsUnit unit, ImageAttributes ia);
 		void DrawImage(Image chartImage, RectangleF rcChart);
 		void DrawString(string sMessage, Font font, Brush textBrush, RectangleF rcWindow, StringFormat format);
 		int GetFontHeight(Font legendFont);
-		void DrawLine(Pen penBorder, int xSelector, int y, int xSelector2, int p4);
+		void DrawLine(Pen pen, int x1, int y1, int x2, int y2);
 		void FillRectangle(Brush brush, int x, int y, int gutterWidth, int h);
-		void DrawString(string text, Font font, Brush p2, int p3, int p4, StringFormat listFormat);
-		void RenderToolBarCommand(object iD, IUIObject p1, Rectangle rect);
+		void DrawString(string text, Font font, Brush brush, int x, int y, StringFormat listFormat);
+		void RenderToolBarCommand(object id, IUIObject uiObject, Rectangle rect);
 		void DrawImage(Image image, int x, int y, Rectangle source);
 		void DrawRectangle(Pen penBorder, int x, int y, int w, int h);
 		SmoothFlags Smooth { get; set; }
@@ -1031,7 +1031,7 @@ namespace DravoTec.WinForms.Internal
 	public interface ILabelCollection2
 	{
 		void Changed(int index, string text);
-		void SetLabel(int paletteIndex, string p1);
+		void SetLabel(int paletteIndex, string label);
 	}
 
 	public interface ILabelOwner
@@ -1126,8 +1126,8 @@ namespace DravoTec.WinForms.Internal
 	public interface IResourceSource
 	{
 		int GetInt();
-		Bitmap GetBitmap(string p0);
-		bool Has(string p0);
+		Bitmap GetBitmap(string name);
+		bool Has(string name);
 		void Close();
 		void Dispose();
 		AdornmentElement GetValue();
@@ -1988,7 +1988,7 @@ namespace DravoTec.WinForms.Internal
 
 	internal interface IGalleryTypeHitTest
 	{
-		bool HitTest(int gallerySeriesIndex, MarkHitDetector p1, int x, int y, out IUIObject iuiResult);
+		bool HitTest(int gallerySeriesIndex, MarkHitDetector detector, int x, int y, out IUIObject iuiResult);
 	}
 
 	public class AmbientUtils

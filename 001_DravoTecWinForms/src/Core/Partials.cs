@@ -116,6 +116,6 @@ namespace DravoTec.WinForms.Internal
 {
 	public sealed partial class PaintXP
 	{
-		public void SyncSystem(bool p0, CommandStyles none) { }
+		public void SyncSystem(bool p0, CommandStyles style) { }
 	}
 }

@@ -1301,7 +1301,7 @@ namespace DravoTec.WinForms.Internal
 		public ScaleInfoBase m_scaleInfo;
 		public int m_pointSign;
 		public int m_currentPoint;
-		public bool SelectPoint(int p0, object currentPoint, bool p2) { return default(bool); }
+		public bool SelectPoint(int series, object currentPoint, bool p2) { return default(bool); }
 		public void CreateGDIObjects(bool p0) { }
 		public AttributesBase m_attributesThis;
 		public ACCUMFLAG m_nAccumulate;
@@ -1311,7 +1311,7 @@ namespace DravoTec.WinForms.Internal
 		public int m_seriesSign;
 		public int m_currentSeries;
 		public bool m_bDetecting;
-		public void SelectSeries(int p0) { }
+		public void SelectSeries(int series) { }
 		public bool IsMulti(MultiFlag gallery) { return default(bool); }
 		public void DetectLoop(int p0, int p1, int p2) { }
 		public int GetNumberOfConsideredMultiGalleryGrids() { return default(int); }
@@ -1369,7 +1369,7 @@ namespace DravoTec.WinForms.Internal
 		public Outside m_clippedFlags;
 		public Region m_regionClip;
 		public int m_zDist;
-		public void DrawMarker(int xVal, int yVal, object p2, int diameter) { }
+		public void DrawMarker(int xVal, int yVal, object z, int diameter) { }
 		public Region m_regionFull;
 		public bool m_bBorders;
 		public int m_xyLastValue;
@@ -1388,8 +1388,8 @@ namespace DravoTec.WinForms.Internal
 		public Point m_previousPoint;
 		public bool m_hiddenLast;
 		public MarkerShape m_nOriginalMarkerShape;
-		public void DrawMarker(int a_1, int a_2, object z) { }
-		public void PaintCurrentPointLabel(object p0, bool p1) { }
+		public void DrawMarker(int x, int y, object z) { }
+		public void PaintCurrentPointLabel(object point, bool p1) { }
 		public int m_minXPix;
 		public int m_maxXPix;
 		public int m_nThisCluster;
@@ -1402,18 +1402,18 @@ namespace DravoTec.WinForms.Internal
 		public AttributesBase m_attributesSeries;
 		public AttributesBase m_markerAttributes;
 		public PaneCollection m_panes;
-		public void DrawFloorPlanes(Brush brush, int num1, int num2) { }
+		public void DrawFloorPlanes(Brush brush, int toPixel, int fromPixel) { }
 		public AttributesBase AttributesGlobal { get; set; }
 		public void EndPaint() { }
-		public Color DimmedColor(Color color2) { return default(Color); }
+		public Color DimmedColor(Color color) { return default(Color); }
 		public IHighlightManager m_highlightManager;
 		public void SetHighlight(bool p0) { }
 		public HighlightState m_highlightState;
-		public void DrawMark(int markX, int markY, int markerSize, int markHeight, bool p4) { }
+		public void DrawMark(int markX, int markY, int markerSize, int markHeight, bool drawLine) { }
 		public Rectangle m_rcChart;
 		public bool IsHighlightEnabled() { return default(bool); }
 		public Color MonochromeColor(Color colorText, HighlightState hls) { return default(Color); }
-		public static void DrawMarker(GraphicsEx gx, int p1, int p2, int p3, MarkerShape p4, SolidBrush brush, Pen pen, Pen pen2, bool p8, object p9, object p10, Color colPoint) { }
+		public static void DrawMarker(GraphicsEx gx, int x, int y, int size, MarkerShape shape, SolidBrush brush, Pen pen, Pen pen2, bool p8, object p9, object p10, Color colPoint) { }
 	}
 
 	[Flags]
@@ -1804,7 +1804,7 @@ namespace DravoTec.WinForms.Internal
 
 	public class PolygonBuilder
 	{
-		public static int a(Point3D[] pts3, Point3D[] gPts3, int yPix, int oldYPix, int p4) { return default(int); }
+		public static int a(Point3D[] pts3, Point3D[] gPts3, int yPix, int oldYPix, int cornerCount) { return default(int); }
 	}
 
 	public class NameMapper

@@ -1804,7 +1804,7 @@ namespace DravoTec.WinForms.Internal
 
 	public class PolygonBuilder
 	{
-		public static int a(Point3D[] pts3, Point3D[] gPts3, int yPix, int oldYPix, int cornerCount) { return default(int); }
+		public static int ClipToBand(Point3D[] pts3, Point3D[] gPts3, int yPix, int oldYPix, int cornerCount) { return default(int); }
 	}
 
 	public class NameMapper

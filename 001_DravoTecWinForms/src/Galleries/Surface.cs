@@ -194,7 +194,7 @@ namespace DravoTec.WinForms.Galleries {
                 yPix = axis.ValueToPixel(pmBase.m_scaleInfo, yPoint);
 
                 if (!splitCell) {
-                    int count = PolygonBuilder.a(pts3, gPts3, yPix, oldYPix, 4);
+                    int count = PolygonBuilder.ClipToBand(pts3, gPts3, yPix, oldYPix, 4);
                     if (count != 0) {
                         engine.Polygon3D(pmBase.m_gx, gPts3, count, polyBrush, polyPen);
                         this.DrawContourLines(pmBase.m_gx, engine, gPts3, count, oldYPix, contourPen);
@@ -205,7 +205,7 @@ namespace DravoTec.WinForms.Galleries {
                     pts3[1].x = prevX;
                     pts3[1].y = adjacentPrevY;
                     pts3[1].z = z2;
-                    int count = PolygonBuilder.a(pts3, gPts3, yPix, oldYPix, 3);
+                    int count = PolygonBuilder.ClipToBand(pts3, gPts3, yPix, oldYPix, 3);
                     if (count != 0) {
                         engine.Polygon3D(pmBase.m_gx, gPts3, count, polyBrush, polyPen);
                         this.DrawContourLines(pmBase.m_gx, engine, gPts3, count, oldYPix, contourPen);
@@ -215,7 +215,7 @@ namespace DravoTec.WinForms.Galleries {
                     pts3[1].x = x;
                     pts3[1].y = y;
                     pts3[1].z = z;
-                    count = PolygonBuilder.a(pts3, gPts3, yPix, oldYPix, 3);
+                    count = PolygonBuilder.ClipToBand(pts3, gPts3, yPix, oldYPix, 3);
                     if (count != 0) {
                         engine.Polygon3D(pmBase.m_gx, gPts3, count, polyBrush, polyPen);
                         this.DrawContourLines(pmBase.m_gx, engine, gPts3, count, oldYPix, contourPen);

@@ -939,7 +939,7 @@ namespace DravoTec.WinForms.Internal
 		void MoveTo3D(IGraphicsEx gx, int x1, object xyZero, int zFront);
 		void LineTo3D(IGraphicsEx gx, object penBorder, int x1, int y1, int zFront);
 		Point Project(ref Point3D point);
-		void SelectColor(IGraphicsEx gx, Brush brush, Color color, BorderEffect none);
+		void SelectColor(IGraphicsEx gx, Brush brush, Color color, BorderEffect effect);
 		void Plane(IGraphicsEx gx, Point3D[] points, int count, Brush brushFill, Pen penBorder);
 		void Cuboid(IGraphicsEx gx, Point3D pBeg, Point3D pEnd, Brush brushFill, Pen penBorder, Brush br, Face face, Flag3D flag);
 		void Cylinder(IGraphicsEx gx, Point3D pBeg, Point3D pEnd, Brush brushFill, Pen penBorder, Brush br, Face face, Flag3D flag);
@@ -987,7 +987,7 @@ namespace DravoTec.WinForms.Internal
 
 	public interface IGraphicsEx : IDisposable
 	{
-		SizeF MeasureString(string number, Font font);
+		SizeF MeasureString(string text, Font font);
 		object CurrentObject { get; set; }
 		void FillRectangle(Brush brush, Rectangle rectangle);
 		Graphics Graphics { get; }
@@ -1295,7 +1295,7 @@ namespace DravoTec.WinForms.Internal
 	public class PaintMarkBase
 	{
 		public GalleryProp m_dwTypeProp;
-		public bool IsFlag(AttributesFlags show3D) { return default(bool); }
+		public bool IsFlag(AttributesFlags flag) { return default(bool); }
 		public int m_firstPoint;
 		public int m_lastPoint;
 		public ScaleInfoBase m_scaleInfo;
@@ -1312,7 +1312,7 @@ namespace DravoTec.WinForms.Internal
 		public int m_currentSeries;
 		public bool m_bDetecting;
 		public void SelectSeries(int series) { }
-		public bool IsMulti(MultiFlag gallery) { return default(bool); }
+		public bool IsMulti(MultiFlag flag) { return default(bool); }
 		public void DetectLoop(int p0, int p1, int p2) { }
 		public int GetNumberOfConsideredMultiGalleryGrids() { return default(int); }
 		public AttributesBase m_currentAttributes;
@@ -1324,7 +1324,7 @@ namespace DravoTec.WinForms.Internal
 		public void RestoreRectangles() { }
 		public PaintMarkFlags m_flags;
 		public bool ShowMarkers { get; set; }
-		public bool IsStyle(ChartStyles onlyChart) { return default(bool); }
+		public bool IsStyle(ChartStyles style) { return default(bool); }
 		public bool m_detectStacked;
 		public AttributesBase m_globalAttributes;
 		public int m_nValues;
@@ -1346,7 +1346,7 @@ namespace DravoTec.WinForms.Internal
 		public AxesStyle m_axesStyle;
 		public Axis m_axisY;
 		public Axis m_axisX;
-		public Pen CreateBorderPen(Color backColor, BorderEffect opposite, out bool bDisposeLinePen) { bDisposeLinePen = default(bool); return default(Pen); }
+		public Pen CreateBorderPen(Color backColor, BorderEffect effect, out bool bDisposeLinePen) { bDisposeLinePen = default(bool); return default(Pen); }
 		public bool m_rotatedView;
 		public Pen CreatePenWithDimming(Line line, HighlightState highlightState) { return default(Pen); }
 		public int m_xyValue;
@@ -1798,7 +1798,7 @@ namespace DravoTec.WinForms.Internal
 
 	public class SimpleBorderCore
 	{
-		public static void DrawEdge(IGraphicsEx gx, ref Rectangle r, BorderCoreType windowFrame, BorderCoreFlag all, Color frameColor, bool p5) { }
+		public static void DrawEdge(IGraphicsEx gx, ref Rectangle r, BorderCoreType bt, BorderCoreFlag fFlags, Color frameColor, bool p5) { }
 		public static void CalcEdge(ref Rectangle rcEdge, BorderCoreType bt, BorderCoreFlag fFlags, bool p3) { }
 	}
 
@@ -1809,7 +1809,7 @@ namespace DravoTec.WinForms.Internal
 
 	public class NameMapper
 	{
-		public static string Map(string p0) { return default(string); }
+		public static string Map(string name) { return default(string); }
 	}
 
 	/// <summary>Names of types and assemblies as the persistence streams write them.</summary>

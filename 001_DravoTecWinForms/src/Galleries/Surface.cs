@@ -63,10 +63,10 @@ namespace DravoTec.WinForms.Galleries {
             }
         }
 
-        object IGalleryType.GetAttr(int gallery, GalleryAttribute id, object obj, PaintMarkBase pmBase) {
+        object IGalleryType.GetAttr(int gallery, GalleryAttribute id, object value, PaintMarkBase pmBase) {
             switch (id) {
                 case GalleryAttribute.DesignString:
-                    this.designString = obj as string;
+                    this.designString = value as string;
                     break;
                 case GalleryAttribute.DesignObject:
                     return new SurfaceDesign();
@@ -304,9 +304,9 @@ namespace DravoTec.WinForms.Galleries {
 
         int ILegendItemCollection.CountVisible() {
             Axis axis = this.ambient.GlobalAttributes.axisY;
-            double dummy1, dummy2;
-            axis.a(out dummy1, out dummy2, true);
-            double step = this.GetStep(axis, dummy1, dummy2);
+            double minValue, maxValue;
+            axis.a(out minValue, out maxValue, true);
+            double step = this.GetStep(axis, minValue, maxValue);
             // The same band count formula as in painting, using the axis limits.
             return (int)Math.Ceiling((axis.Max - axis.Min) / step);
         }

@@ -401,8 +401,8 @@ namespace DravoTec.WinForms.Galleries{
 				mPointX++;
 				int mY = this.mBordersArray[mPointX++];
 				int mX = this.mBordersArray[mPointX++];
-				int num2 = this.mBordersArray[mPointX++];
-				int count = Math.Abs(num2 - mX) - 1;
+				int endSlot = this.mBordersArray[mPointX++];
+				int count = Math.Abs(endSlot - mX) - 1;
 				if (count < 1)
 					continue;
 				if (!this.DetectXy(pm, mX, count, mY))
@@ -424,13 +424,13 @@ namespace DravoTec.WinForms.Galleries{
 			if (lineSize == 0) lineSize = 1;
 
 			double bias = (x -this.mPoints[left].X) / lineSize;
-			double num2 = (bias * this.mPoints[left + 1].Y) + ((1 - bias) * this.mPoints[left].Y);
+			double linearY = (bias * this.mPoints[left + 1].Y) + ((1 - bias) * this.mPoints[left].Y);
 
 			// This is the cubic spline formula: the straight line between the two knots plus
 			// h²/6·((t³−t)·C[i+1] + ((1−t)³−(1−t))·C[i]). With h = 20, t = 0.5, C[i] = C[i+1] =
 			// 0.1: each cubic term is −0.375, so the offset is 400·(−0.075)/6 = −5 pixels.
 			y = (this.GetA(left) * this.GetA(left) * ((Curve.GetDiscriminant(bias) * this.mC[left + 1]) + (Curve.GetDiscriminant(1 - bias) * this.mC[left]))) / (double)6;
-			pY=(int) (num2+y);
+			pY=(int) (linearY+y);
 
 			return pY;
 		}

@@ -29,19 +29,19 @@ namespace DravoTec.WinForms.Galleries
 		private double m_nLastHeight;
 		void Internal.IGalleryType.Paint(int mListIndex, Internal.PaintMarkBase pm, out int unitsPerSidePrev, out int unitsPerSideNext)
 		{
-			int num = pm.m_xyValue;
+			int yValue = pm.m_xyValue;
 			// Centres the bar within its slot, for example dist 20 and width 12 gives offset 4.
-			int num2 = pm.m_xyIndex + (pm.m_xyDist - pm.m_xyWidth) / 2;
+			int x = pm.m_xyIndex + (pm.m_xyDist - pm.m_xyWidth) / 2;
 			if (pm.m_currentPoint == pm.m_firstPoint)
 			{
 				m_nLastHeight = 0.0;
 			}
 			if (pm.m_bPaint)
 			{
-				Bar.DrawBarShape(pm, num2, num, pm.m_xyWidth, pm.m_minYPix, pm.m_p3DMarker.z, pm.m_zWidth, Internal.Face.All);
+				Bar.DrawBarShape(pm, x, yValue, pm.m_xyWidth, pm.m_minYPix, pm.m_p3DMarker.z, pm.m_zWidth, Internal.Face.All);
 				if (!pm.IsFlag(Internal.AttributesFlags.Show3D))
 				{
-					num2 += pm.m_xyWidth;
+					x += pm.m_xyWidth;
 				}
 				// A running-total segment needs a previous point and a positive total; the check
 				// on the total also prevents division by zero.
@@ -51,15 +51,15 @@ namespace DravoTec.WinForms.Galleries
 					// 300, max 100, total 50 and running total 25, the result is 300 - 25*200/50 =
 					// 200.
 					int nYPix = pm.m_minYPix - (int)(m_nLastHeight * (double)(pm.m_minYPix - pm.m_maxYPix) / pm.m_dTotalSeries);
-					int num4 = pm.m_minYPix - (int)((m_nLastHeight + pm.m_dMarkerValue) * (double)(pm.m_minYPix - pm.m_maxYPix) / pm.m_dTotalSeries);
-					Line.DrawSegment(pm, num2, num4, m_detectMarkerX, nYPix);
-					Line.PaintPoint(pm, m_detectMarkerX, nYPix, num2, num4, !pm.IsFlag(Internal.AttributesFlags.Show3D));
+					int nextYPix = pm.m_minYPix - (int)((m_nLastHeight + pm.m_dMarkerValue) * (double)(pm.m_minYPix - pm.m_maxYPix) / pm.m_dTotalSeries);
+					Line.DrawSegment(pm, x, nextYPix, m_detectMarkerX, nYPix);
+					Line.PaintPoint(pm, m_detectMarkerX, nYPix, x, nextYPix, !pm.IsFlag(Internal.AttributesFlags.Show3D));
 				}
 			}
 			// The running total and the previous x are updated even when nothing is painted, so
 			// the totals stay right for later points.
 			m_nLastHeight += pm.m_dMarkerValue;
-			m_detectMarkerX = num2;
+			m_detectMarkerX = x;
 			pm.m_xyIndex = pm.m_xyIndex + pm.m_scaleInfo.m_xSign * pm.m_xyDist / 2;
 			pm.GetPointPos();
 			unitsPerSidePrev = 0;

@@ -140,16 +140,16 @@ namespace DravoTec.WinForms.Galleries
 				ChartUtil.Swap(ref x2, ref x1);
 				ChartUtil.Swap(ref y2, ref y1);
 			}
-			Point3D[] array = new Point3D[4];
+			Point3D[] corners = new Point3D[4];
 			// The ribbon runs from the marker depth z to z plus m_zWidth. Corners 0 and 3 are at
 			// the front and corners 1 and 2 at the back.
-			array[0].z = (array[3].z = pm.m_p3DMarker.z);
-			array[1].z = (array[2].z = pm.m_p3DMarker.z + pm.m_zWidth);
-			array[2].x = (array[3].x = x1);
-			array[2].y = (array[3].y = y1);
-			array[0].x = (array[1].x = x2);
-			array[0].y = (array[1].y = y2);
-			pm.m_engine3D.Plane(pm.m_gx, array, 4, pm.m_brushFill, pm.m_bBorders ? pm.m_penMarker : null);
+			corners[0].z = (corners[3].z = pm.m_p3DMarker.z);
+			corners[1].z = (corners[2].z = pm.m_p3DMarker.z + pm.m_zWidth);
+			corners[2].x = (corners[3].x = x1);
+			corners[2].y = (corners[3].y = y1);
+			corners[0].x = (corners[1].x = x2);
+			corners[0].y = (corners[1].y = y2);
+			pm.m_engine3D.Plane(pm.m_gx, corners, 4, pm.m_brushFill, pm.m_bBorders ? pm.m_penMarker : null);
 		}
 
 		internal static void PaintPoint(PaintMarkBase pm, int lastX, int lastY, int x, int y, bool drawMarker)
@@ -173,11 +173,11 @@ namespace DravoTec.WinForms.Galleries
                     {
                         pm.DrawMarker(lastX, lastY, pm.m_p3DMarker.z);
                     }
-                    Point3D a_ = default(Point3D);
-                    a_.x = lastX;
-                    a_.y = lastY;
-                    a_.z = pm.m_p3DMarker.z;
-                    pm.PaintCurrentPointLabel(pm.m_engine3D.Project(ref a_), true);
+                    Point3D lastPoint = default(Point3D);
+                    lastPoint.x = lastX;
+                    lastPoint.y = lastY;
+                    lastPoint.z = pm.m_p3DMarker.z;
+                    pm.PaintCurrentPointLabel(pm.m_engine3D.Project(ref lastPoint), true);
                 }
             }
             // The last point has no later call, so it is painted here once its own attributes have

@@ -14,7 +14,7 @@ namespace DravoTec.WinForms.Internal.Highlight
 		#region IHighlightResolver Members
 		HighlightState IHighlightResolver.GetState( HighlightType itemType, object item )
 		{
-			bool flag = false;
+			bool matched = false;
 			SeriesPointInfo seriesPointInfo = null;
 			int point = this.point;
 			// item is cast with "as" and then dereferenced, so for these three item types it must
@@ -39,8 +39,8 @@ namespace DravoTec.WinForms.Internal.Highlight
 					{
 						return HighlightState.Normal;
 					}
-					flag = this.ResolveSeries( seriesPointInfo );
-					if ( flag )
+					matched = this.ResolveSeries( seriesPointInfo );
+					if ( matched )
 					{
 						return HighlightState.Highlighted;
 					}
@@ -60,17 +60,17 @@ namespace DravoTec.WinForms.Internal.Highlight
 					{
 						return HighlightState.Normal;
 					}
-					flag = this.ResolvePoint( seriesPointInfo );
-					return flag ? HighlightState.Highlighted : HighlightState.Dimmed;
+					matched = this.ResolvePoint( seriesPointInfo );
+					return matched ? HighlightState.Highlighted : HighlightState.Dimmed;
 				}
 				case HighlightType.SeriesPoint:
 				{
 					// Each target part that is set narrows the match. If neither is set the item
 					// is highlighted.
-					flag = true;
+					matched = true;
 					if ( this.firstSeries != -1 )
 					{
-						flag &= this.ResolveSeries( seriesPointInfo );
+						matched &= this.ResolveSeries( seriesPointInfo );
 					}
 					else if ( this.pane != null && this.chart.Series[seriesPointInfo.Series].Pane != this.pane )
 					{
@@ -78,9 +78,9 @@ namespace DravoTec.WinForms.Internal.Highlight
 					}
 					if ( point != -1 )
 					{
-						flag &= this.ResolvePoint( seriesPointInfo );
+						matched &= this.ResolvePoint( seriesPointInfo );
 					}
-					return flag ? HighlightState.Highlighted : HighlightState.Dimmed;
+					return matched ? HighlightState.Highlighted : HighlightState.Dimmed;
 				}
 				case HighlightType.Axis:
 				case HighlightType.AxisValue:
@@ -218,21 +218,21 @@ namespace DravoTec.WinForms.Internal.Highlight
 			}
 			else
 			{
-				int num;
-				int num2;
+				int first;
+				int count;
 				// One series can map to several display entries. This maps it to the half-open
 				// range [firstSeries, seriesEnd); e.g. first 3, count 2 gives 3 and 4.
-				chart.GetSeriesDisplayIndexes( series, out num, out num2 );
-				this.firstSeries = num;
-				this.seriesEnd = num + num2;
+				chart.GetSeriesDisplayIndexes( series, out first, out count );
+				this.firstSeries = first;
+				this.seriesEnd = first + count;
 			}
 			if ( chart != null && series != -1 && point == -1 )
 			{
 				// With series -1 this indexes Series[-1], so only a real series should reach this
 				// branch.
-				SeriesAttributes series2 = chart.Series[series];
-				this.axisY = series2.AxisY;
-				this.axisX = series2.AxisX;
+				SeriesAttributes seriesAttributes = chart.Series[series];
+				this.axisY = seriesAttributes.AxisY;
+				this.axisX = seriesAttributes.AxisX;
 			}
 			this.pane = pane;
 			this.inBetween = inBetween;
@@ -273,28 +273,28 @@ namespace DravoTec.WinForms.Internal.Highlight
 			{
 				return true;
 			}
-			int num = info.ForcePoint ? this.realPoint : this.point;
+			int target = info.ForcePoint ? this.realPoint : this.point;
 			if ( !this.connectedMarkers || !info.ConnectedMarkers )
 			{
-				return point == num;
+				return point == target;
 			}
 			if ( this.inBetween )
 			{
 				if ( info.InBetween )
 				{
-					return point == num;
+					return point == target;
 				}
 				// With connected markers, an in-between target also matches the element one index
 				// above it, e.g. target 4 matches points 4 and 5.
-				return point == num || point - 1 == num;
+				return point == target || point - 1 == target;
 			}
 			if ( !info.InBetween )
 			{
-				return point == num;
+				return point == target;
 			}
-			// Mirrored case: an in-between element matches target num and the one below it, e.g.
-			// num 4 matches 3 and 4.
-			return point == num || point == num - 1;
+			// Mirrored case: an in-between element matches the target and the one below it, e.g.
+			// target 4 matches 3 and 4.
+			return point == target || point == target - 1;
 		}
 
 		private bool ResolveSeries( SeriesPointInfo info )

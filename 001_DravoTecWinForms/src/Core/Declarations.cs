@@ -78,7 +78,7 @@ namespace DravoTec.WinForms
 		public IAmbient Ambient { get; set; }
 		internal ValueFormat GetValueFormat() { return default(ValueFormat); }
 		public Size GetLabelExtent(IGraphicsEx graphics, Font font, bool p2) { return default(Size); }
-		public void Repaint(RepaintFlags p0) { }
+		public void Repaint(RepaintFlags flags) { }
 		public bool IsAutoStep { get; set; }
 		public void Repaint() { }
 		public void InvertLimits() { }
@@ -88,7 +88,7 @@ namespace DravoTec.WinForms
 		public bool IsAutoScrolling(ScaleInfoBase scaleInfo) { return default(bool); }
 		public sbyte ToScaleValue(double baseValue) { return default(sbyte); }
 		public bool IsOpposed(ScaleInfoBase scaleInfo) { return default(bool); }
-		public Size GetLabelSize(IGraphicsEx gs, Font font, object p2, double p3, ValueFormat format) { return default(Size); }
+		public Size GetLabelSize(IGraphicsEx gs, Font font, object value, double p3, ValueFormat format) { return default(Size); }
 		public AxisGrids Grids { get; set; } = new AxisGrids();
 		public bool IsCategoryAxis() { return default(bool); }
 		public bool Visible { get; set; } = true;

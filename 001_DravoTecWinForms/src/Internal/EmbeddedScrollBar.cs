@@ -295,11 +295,11 @@ namespace DravoTec.WinForms.Internal
 			// the thumb and a small margin. For example, with a 100-pixel box, a 20-pixel thumb
 			// and Size 770, a 7-pixel drag moves the position by 7*770/77 = 70. The result is
 			// clamped to 0..Size.
-			int cur2=iPrevPos + (delta) * iTrackSize / (size - 3 - iThumbSize);
+			int newPos=iPrevPos + (delta) * iTrackSize / (size - 3 - iThumbSize);
             
-			cur2 = Math.Max( Math.Min( cur2, iTrackSize ), 0);
-			bool bUpdate=(iCurPos!=cur2);
-			iCurPos = cur2;
+			newPos = Math.Max( Math.Min( newPos, iTrackSize ), 0);
+			bool bUpdate=(iCurPos!=newPos);
+			iCurPos = newPos;
 
 			// With DelayMove the owner is not told during the drag. EndTrack sends a single update
 			// instead.

@@ -396,12 +396,12 @@ namespace DravoTec.WinForms.DataProviders
             {
                 // One descriptor per series, named by the heading and the series index, so "Sales"
                 // gives "Sales 0", "Sales 1" and so on.
-                PropertyDescriptor[] array = new PropertyDescriptor[this.seriesCount];
+                PropertyDescriptor[] descriptors = new PropertyDescriptor[this.seriesCount];
                 for (int i = 0; i < this.seriesCount; i++)
                 {
-                    array[i] = new RandomDataProvider.RandomFieldDescriptor(string.Concat(this.crossTabHeading, " ", i), typeof(double), i);
+                    descriptors[i] = new RandomDataProvider.RandomFieldDescriptor(string.Concat(this.crossTabHeading, " ", i), typeof(double), i);
                 }
-                return new PropertyDescriptorCollection(array);
+                return new PropertyDescriptorCollection(descriptors);
             }
             return null;
         }
@@ -478,13 +478,13 @@ namespace DravoTec.WinForms.DataProviders
                     count++;
                 }
             }
-            PropertyDescriptor[] array = new PropertyDescriptor[count];
+            PropertyDescriptor[] descriptors = new PropertyDescriptor[count];
             for (int i = 0; i < count; i++)
             {
                 if (this.itemProperties != null)
                 {
                     PropertyDescriptor propertyDescriptor = this.itemProperties[i];
-                    array[i] = new RandomDataProvider.RandomFieldDescriptor(propertyDescriptor.Name, propertyDescriptor.PropertyType, i);
+                    descriptors[i] = new RandomDataProvider.RandomFieldDescriptor(propertyDescriptor.Name, propertyDescriptor.PropertyType, i);
                 }
                 else if (!FieldMapCollection.IsNullOrEmpty(this.fieldMaps) && i < this.fieldMaps.Count)
                 {
@@ -499,11 +499,11 @@ namespace DravoTec.WinForms.DataProviders
                     {
                         type = this.dateRowHeading ? typeof(DateTime) : typeof(string);
                     }
-                    array[i] = new RandomDataProvider.RandomFieldDescriptor(fieldMap.Name, type, i);
+                    descriptors[i] = new RandomDataProvider.RandomFieldDescriptor(fieldMap.Name, type, i);
                 }
                 else if (!FieldMapCollection.IsNullOrEmpty(this.fieldMaps) && this.IsCrossTab)
                 {
-                    array[i] = new RandomDataProvider.RandomFieldDescriptor(string.Format(CultureInfo.CurrentCulture, "{0}{1}", new object[]
+                    descriptors[i] = new RandomDataProvider.RandomFieldDescriptor(string.Format(CultureInfo.CurrentCulture, "{0}{1}", new object[]
                     {
                         CrossTabFieldPrefix,
                         i
@@ -511,14 +511,14 @@ namespace DravoTec.WinForms.DataProviders
                 }
                 else if (i == 0 && (this.styles & RandomDataStyles.Labels) != RandomDataStyles.None)
                 {
-                    array[i] = new RandomDataProvider.RandomFieldDescriptor("Label", typeof(string), i);
+                    descriptors[i] = new RandomDataProvider.RandomFieldDescriptor("Label", typeof(string), i);
                 }
                 else
                 {
-                    array[i] = new RandomDataProvider.RandomFieldDescriptor(RandomDataProvider.GetFieldName(i), typeof(double), i);
+                    descriptors[i] = new RandomDataProvider.RandomFieldDescriptor(RandomDataProvider.GetFieldName(i), typeof(double), i);
                 }
             }
-            return new PropertyDescriptorCollection(array);
+            return new PropertyDescriptorCollection(descriptors);
         }
         object IDataProvider.Current
         {

@@ -30,24 +30,24 @@ namespace DravoTec.WinForms.Internal.Highlight
 
 		protected override HighlightState CheckDataValue( double value )
 		{
-			bool flag;
+			bool inRange;
 			// The range includes both ends, from <= value <= to. If from is greater than to,
 			// nothing matches.
 			if ( value >= this.from )
 			{
-				flag = ( value <= this.to );
+				inRange = ( value <= this.to );
 			}
 			else
 			{
-				flag = false;
+				inRange = false;
 			}
 			// shiftDown, set by the base class, inverts the range so values outside the section
 			// are highlighted.
 			if ( this.shiftDown )
 			{
-				flag = !flag;
+				inRange = !inRange;
 			}
-			if ( flag )
+			if ( inRange )
 			{
 				return HighlightState.Highlighted;
 			}

@@ -49,12 +49,12 @@ namespace DravoTec.WinForms.Internal
 
 		internal static void PopulateToolBar(ICommandCollection commands, IToolBar toolBar, bool compact, bool alternate)
 		{
-			int[] array;
+			int[] commandIds;
 			// A zero in these tables separates groups of buttons; every other entry is a command
 			// id passed straight to the toolbar.
 			if (compact)
 			{
-				array = new int[5]
+				commandIds = new int[5]
 				{
 					29470,
 					29457,
@@ -65,7 +65,7 @@ namespace DravoTec.WinForms.Internal
 			}
 			else if (!alternate)
 			{
-				array = new int[21]
+				commandIds = new int[21]
 				{
 					29513,
 					29457,
@@ -92,7 +92,7 @@ namespace DravoTec.WinForms.Internal
 			}
 			else
 			{
-				array = new int[19]
+				commandIds = new int[19]
 				{
 					29513,
 					29457,
@@ -116,7 +116,7 @@ namespace DravoTec.WinForms.Internal
 				};
 			}
 			toolBar.Commands = commands;
-			toolBar.Init(array);
+			toolBar.Init(commandIds);
 		}
 
 		internal static void ConfigureToolBar(ICommandCollection commands, IToolBar toolBar, bool compact, bool alternate)

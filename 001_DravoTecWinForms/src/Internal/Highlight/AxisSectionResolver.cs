@@ -30,24 +30,24 @@ namespace DravoTec.WinForms.Internal.Highlight
 
 		protected override HighlightState CheckDataValue( double value )
 		{
-			bool inRange;
+			bool highlighted;
 			// The range includes both ends, from <= value <= to. If from is greater than to,
 			// nothing matches.
 			if ( value >= this.from )
 			{
-				inRange = ( value <= this.to );
+				highlighted = ( value <= this.to );
 			}
 			else
 			{
-				inRange = false;
+				highlighted = false;
 			}
 			// shiftDown, set by the base class, inverts the range so values outside the section
 			// are highlighted.
 			if ( this.shiftDown )
 			{
-				inRange = !inRange;
+				highlighted = !highlighted;
 			}
-			if ( inRange )
+			if ( highlighted )
 			{
 				return HighlightState.Highlighted;
 			}

@@ -205,17 +205,17 @@ namespace DravoTec.WinForms.Adornments
 
 				case AdornmentItem.External:
 				{
-					BorderCoreType bt2 = OppositeBorderType;
+					BorderCoreType oppositeType = OppositeBorderType;
 					// With InternalOpposite set, only the opposite edge is drawn. Otherwise a
 					// non-flat border draws the opposite edge first and then its own edge inside
 					// it, giving a double frame.
 					if (internalOpposite)
 					{
-						bt = bt2;
+						bt = oppositeType;
 					}
 					else if ((bt & BorderCoreType.Flat) == 0)
 					{
-						SimpleBorderCore.DrawEdge (gx, ref rc, bt2, fFlags, clr, false);
+						SimpleBorderCore.DrawEdge (gx, ref rc, oppositeType, fFlags, clr, false);
 					}
 
 					SimpleBorderCore.DrawEdge (gx, ref rc, bt, fFlags, clr, false);

@@ -228,7 +228,7 @@ namespace DravoTec.WinForms.Adornments
 			// external dock border whose back colour differs from the external colour and is not
 			// transparent, and only when bit 4 of paintBar is set.
 			bool bFill = (info.dockBorder == DockBorder.External) && (info.clrBack != info.clrExternal) && (info.clrBack != Color.Transparent);
-			if (!info.bNoBack || (bFill && (((int) paintInfo.paintBar & 4) != 0)))
+			if (!info.bNoBack || (bFill && ((paintInfo.paintBar & PaintBar.Origin) != 0)))
 			{
 				ChartUtil.DrawBackground (paintInfo.gx, ref rc, paintInfo.adornmentBack, info.clrBack);
 			}

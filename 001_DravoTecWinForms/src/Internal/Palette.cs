@@ -27,9 +27,9 @@ namespace DravoTec.WinForms.Internal
             // User palettes persist their data directly because they may not be loadable again by
             // name.
             if (User) {
-                colors = (Color []) data.Serialize ("Colors", (object) colors, null, ObjFlags.Array);
-                Series = (byte []) data.Serialize ("Series", (object) Series, null, ObjFlags.Array);
-                Elem = (byte []) data.Serialize ("Elem", (object) Elem, null, ObjFlags.Array);
+                colors = (Color []) data.Serialize ("Colors", colors, null, ObjFlags.Array);
+                Series = (byte []) data.Serialize ("Series", Series, null, ObjFlags.Array);
+                Elem = (byte []) data.Serialize ("Elem", Elem, null, ObjFlags.Array);
                 return;
             }
 

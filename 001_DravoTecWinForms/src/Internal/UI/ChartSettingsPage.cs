@@ -114,7 +114,7 @@ namespace DravoTec.WinForms.Internal.UI
             udYAngle.Maximum = 180;
             udYAngle.Minimum = -180;
 
-            pictureRotate.Image  = (Image)Chart.GetResourceBitmap("Rotate.png", true);
+            pictureRotate.Image  = Chart.GetResourceBitmap("Rotate.png", true);
             ((Bitmap)pictureRotate.Image).MakeTransparent(Color.Magenta);
             m_bmpRotateBalls = (Bitmap)Chart.GetResourceBitmap("RotateBalls.png", true);
             m_bmpRotateBalls.MakeTransparent(Color.Magenta);

@@ -92,8 +92,8 @@ namespace DravoTec.WinForms.Adornments
 		/// <param name="resources">The resources.</param>
 		protected override void LoadImages(IResourceSource resources)
 		{
-			Bitmap b = (Bitmap)resources.GetBitmap("ImgBorder.bmp");
-			Bitmap mask = (Bitmap)resources.GetBitmap("ImgMask.bmp");
+			Bitmap b = resources.GetBitmap("ImgBorder.bmp");
+			Bitmap mask = resources.GetBitmap("ImgMask.bmp");
 			// Black pixels in the mask become transparent, so only the shape is drawn.
 			mask.MakeTransparent(Color.Black);
 			BorderSheet = SpriteSheet.Load(resources, b);
@@ -162,8 +162,8 @@ namespace DravoTec.WinForms.Adornments
 
 		public BorderStyleImages(IResourceSource resources, string place)
 		{
-			BorderImage = (Bitmap)resources.GetBitmap(String.Format("ImgBorder{0}.bmp", place));
-			MaskImage = (Bitmap)resources.GetBitmap(String.Format("ImgMask{0}.bmp", place));
+			BorderImage = resources.GetBitmap(String.Format("ImgBorder{0}.bmp", place));
+			MaskImage = resources.GetBitmap(String.Format("ImgMask{0}.bmp", place));
 			// Black pixels in the mask become transparent here too, so the style mask behaves like
 			// the stock mask.
 			MaskImage.MakeTransparent(Color.Black);

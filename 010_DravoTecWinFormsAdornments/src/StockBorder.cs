@@ -225,19 +225,19 @@ namespace DravoTec.WinForms.Adornments {
                 return true;
             }
 
-            Size itemSize , itemSize2 , itemSize3, itemSize4;
+            Size topSize , bottomSize , leftSize, rightSize;
 
-            itemSize = this.GetCellSize (BorderCell.Top);
-            itemSize2 = this.GetCellSize (BorderCell.Bottom);
-            itemSize3 = this.GetCellSize (BorderCell.Left);
-            itemSize4 = this.GetCellSize (BorderCell.Right);
+            topSize = this.GetCellSize (BorderCell.Top);
+            bottomSize = this.GetCellSize (BorderCell.Bottom);
+            leftSize = this.GetCellSize (BorderCell.Left);
+            rightSize = this.GetCellSize (BorderCell.Right);
 
             // E.g. a 100x80 rect with top 6, bottom 8, left 5, right 7 becomes X+5, Y+6, 88x66.
-            rect.Y += itemSize.Height;
-            rect.Height -= itemSize.Height + itemSize2.Height;
+            rect.Y += topSize.Height;
+            rect.Height -= topSize.Height + bottomSize.Height;
 
-            rect.X += itemSize3.Width;
-            rect.Width -= itemSize3.Width + itemSize4.Width;
+            rect.X += leftSize.Width;
+            rect.Width -= leftSize.Width + rightSize.Width;
 
             return true;
         }

@@ -292,11 +292,8 @@ namespace DravoTec.WinForms.Adornments {
                 }
             }
 
-            Rectangle rect1, rect2;
-            rect1 = bp[corner1].Bounds;
-            Size size1 = rect1.Size;
-            rect2 = bp[corner2].Bounds;
-            Size size2 = rect2.Size;
+            Size size1 = bp[corner1].Bounds.Size;
+            Size size2 = bp[corner2].Bounds.Size;
             return new Size(Math.Max(size1.Width, size2.Width), Math.Max(size1.Height, size2.Height));
         }
         #endregion

@@ -86,9 +86,9 @@ namespace DravoTec.WinForms.Internal.Highlight
 		/// <summary>
 		/// Swaps LessThan and GreaterThan; any other condition comes back unchanged.
 		/// </summary>
-		private static HighlightCondition ReverseCondition (HighlightCondition opposite)
+		private static HighlightCondition ReverseCondition (HighlightCondition condition)
 		{
-			switch (opposite)
+			switch (condition)
 			{
 				case HighlightCondition.LessThan:
 					return HighlightCondition.GreaterThan;
@@ -97,7 +97,7 @@ namespace DravoTec.WinForms.Internal.Highlight
 					return HighlightCondition.LessThan;
 			}
 
-			return opposite;
+			return condition;
 		}
 
 		protected virtual HighlightState CheckDataValue (double value)

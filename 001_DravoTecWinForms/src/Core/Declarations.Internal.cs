@@ -30,7 +30,7 @@ namespace DravoTec.WinForms.Internal
 		public Color _lookColor { get; set; }
 		internal static Rectangle GetRect(IResourceSource pe) { return default(Rectangle); }
 		public BorderPainterBase CloneBorder() { return default(BorderPainterBase); }
-		public static void ReadText(IResourceSource source, string p1, out string text) { text = default(string); }
+		public static void ReadText(IResourceSource source, string fileName, out string text) { text = default(string); }
 		public Rectangle tileOffset;
 		public PainterFlags flags;
 		public ElementAdornment[] elements;

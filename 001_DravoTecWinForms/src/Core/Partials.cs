@@ -21,7 +21,7 @@ namespace DravoTec.WinForms
 		public int GetDistance(int num3, int currentPoint) { return default(int); }
 		public bool IsZeroVisible() { return default(bool); }
 		public int ValueToPixel(double value) { return default(int); }
-		public void GetValueRange(out double val1, out double val2, bool p2) { val1 = default(double); val2 = default(double); }
+		public void GetValueRange(out double min, out double max, bool p2) { min = default(double); max = default(double); }
 		/// <summary>The lowest value the axis shows; NaN until set (then the data decide).</summary>
 		public double Min
 		{

@@ -30,16 +30,16 @@ namespace DravoTec.WinForms.DataProviders {
             }
         }
         PropertyDescriptorCollection IDataProvider.GetItemProperties() {
-            // One descriptor per schema row, in schema order, so the ordinal g matches the
+            // One descriptor per schema row, in schema order, so the ordinal matches the
             // reader's column ordinal.
-            int g = 0;
-            System.Data.DataTable h = this.dataReader.GetSchemaTable();
-            PropertyDescriptor[] i = new PropertyDescriptor[h.Rows.Count];
-            foreach (DataRow j in h.Rows) {
-                i[g] = new DataReaderColumnDescriptor((string)j["ColumnName"], g, (Type)j["DataType"]);
-                g++;
+            int ordinal = 0;
+            System.Data.DataTable schema = this.dataReader.GetSchemaTable();
+            PropertyDescriptor[] descriptors = new PropertyDescriptor[schema.Rows.Count];
+            foreach (DataRow row in schema.Rows) {
+                descriptors[ordinal] = new DataReaderColumnDescriptor((string)row["ColumnName"], ordinal, (Type)row["DataType"]);
+                ordinal++;
             }
-            return new PropertyDescriptorCollection(i);
+            return new PropertyDescriptorCollection(descriptors);
         }
         int IDataProvider.Position {
             get {
@@ -81,8 +81,8 @@ namespace DravoTec.WinForms.DataProviders {
             this.ordinal = ordinal;
         }
         public override object GetValue(object component) {
-            System.Data.IDataReader g = (System.Data.IDataReader)component;
-            return g.GetValue(this.ordinal);
+            System.Data.IDataReader reader = (System.Data.IDataReader)component;
+            return reader.GetValue(this.ordinal);
         }
     }
 }

@@ -359,39 +359,39 @@ namespace DravoTec.WinForms.DataProviders {
                 this.columnIndex = columnIndex;
             }
             public override object GetValue(object component) {
-                object q;
+                object value;
                 TextProvider textProvider = (TextProvider)component;
-                string p = textProvider.values[this.columnIndex];
+                string text = textProvider.values[this.columnIndex];
                 // Null and empty cells are both returned as null.
-                if (p == null)
+                if (text == null)
                     return null;
-                if (p.Length == 0)
+                if (text.Length == 0)
                     return null;
                 try {
-                    TypeCode r = System.Type.GetTypeCode(this.propertyType);
-                    switch (r) {
+                    TypeCode typeCode = System.Type.GetTypeCode(this.propertyType);
+                    switch (typeCode) {
                         case TypeCode.Double:
-                            q = double.Parse(p, textProvider.culture);
+                            value = double.Parse(text, textProvider.culture);
                             break;
                         case TypeCode.DateTime:
-                            q = System.DateTime.ParseExact(p, textProvider.dateFormat, textProvider.culture);
+                            value = System.DateTime.ParseExact(text, textProvider.dateFormat, textProvider.culture);
                             break;
                         case TypeCode.String:
-                            q = p;
+                            value = text;
                             break;
                         case TypeCode.Int32:
-                            q = int.Parse(p, textProvider.culture);
+                            value = int.Parse(text, textProvider.culture);
                             break;
                         case TypeCode.Decimal:
                         default:
-                            q = p;
+                            value = text;
                             break;
                     }
                 }
                 catch (FormatException) {
-                    q = p;
+                    value = text;
                 }
-                return q;
+                return value;
             }
         }
     }

@@ -1186,14 +1186,14 @@ namespace DravoTec.WinForms.Adornments
 			int partcorrection = 0;
 			// These adjustments must match Draw for the same area, or the panels will not line up
 			// with their painted frames.
-			bool b = (painterBase.flags & PainterFlags.MaskExternal) != 0;
+			bool maskExternal = (painterBase.flags & PainterFlags.MaskExternal) != 0;
 
-			if (b)
+			if (maskExternal)
 				painter.TryGetInnerRect( ref surroundingrect, true, painterBase);
 			
 			if (AdornmentHelper.IsVertical(userArea))
 			{
-				if (b)
+				if (maskExternal)
 					internalcorrection = painterBase.maskWidth;
 				else
 					internalcorrection = painterBase.vertBar.Width;
@@ -1213,7 +1213,7 @@ namespace DravoTec.WinForms.Adornments
 			}
 			else
 			{
-				if (b)
+				if (maskExternal)
 					internalcorrection = painterBase.maskHeight;
 				else
 					internalcorrection = painterBase.horzBar.Height;

@@ -33,8 +33,7 @@ namespace Renvetro.Forecaster
                 // The property is looked up on Row every time the name is set, so PropertyInfo
                 // always matches the current name. It is null if Row has no public property by
                 // that name.
-                PropertyInfo propertyInfo = typeof(Renvetro.Tables.Row).GetProperty(_dataPropertyName);
-                PropertyInfo = propertyInfo;
+                PropertyInfo = typeof(Renvetro.Tables.Row).GetProperty(_dataPropertyName);
             }
         }
         public string HeaderText

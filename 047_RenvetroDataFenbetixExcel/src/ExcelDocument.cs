@@ -76,53 +76,53 @@ namespace Renvetro.Data.Fenbetix.Excel {
         /// so the retry then opens the same file again.
         /// </summary>
         public string CreateTempFile(string fileName) {
-            Type tExcel = Type.GetTypeFromProgID("Excel.Application");
-            if (tExcel == null) {
+            Type excelType = Type.GetTypeFromProgID("Excel.Application");
+            if (excelType == null) {
                 return fileName;
             }
 
-            object objExcel = Activator.CreateInstance(tExcel);
-            string tFileName = MyProject.Computer.FileSystem.GetTempFileName();
+            object excel = Activator.CreateInstance(excelType);
+            string tempFileName = MyProject.Computer.FileSystem.GetTempFileName();
             // The temp file that was just created is deleted so that saveas writes to a free path.
-            if (MyProject.Computer.FileSystem.FileExists(tFileName)) {
-                MyProject.Computer.FileSystem.DeleteFile(tFileName);
+            if (MyProject.Computer.FileSystem.FileExists(tempFileName)) {
+                MyProject.Computer.FileSystem.DeleteFile(tempFileName);
             }
 
-            object wbook = null;
+            object workbook = null;
             try {
-                object data = NewLateBinding.LateGet(objExcel, null, "workbooks", new object[0], null, null, null);
+                object workbooks = NewLateBinding.LateGet(excel, null, "workbooks", new object[0], null, null, null);
 
-                object[] __params = new object[] { fileName };
+                object[] arguments = new object[] { fileName };
                 bool[] copyBack = new bool[] { true };
                 // The copy-back flags let the late-bound call write a changed argument back, which is
                 // then read into the local variable.
-                wbook = NewLateBinding.LateGet(data, null, "open", __params, null, null, copyBack);
+                workbook = NewLateBinding.LateGet(workbooks, null, "open", arguments, null, null, copyBack);
                 if (copyBack[0]) {
-                    fileName = (string)Conversions.ChangeType(__params[0], typeof(string));
+                    fileName = (string)Conversions.ChangeType(arguments[0], typeof(string));
                 }
 
                 // save a copy of the workbook in a temp location
-                __params = new object[] { tFileName, 56 };
+                arguments = new object[] { tempFileName, 56 };
                 copyBack = new bool[] { true, false };
-                NewLateBinding.LateCall(wbook, null, "saveas", __params, null, null, copyBack, true);
+                NewLateBinding.LateCall(workbook, null, "saveas", arguments, null, null, copyBack, true);
                 if (copyBack[0]) {
-                    tFileName = (string)Conversions.ChangeType(__params[0], typeof(string));
+                    tempFileName = (string)Conversions.ChangeType(arguments[0], typeof(string));
                 }
             }
             finally {
                 try {
-                    if (wbook != null) {
-                        NewLateBinding.LateCall(wbook, null, "close", new object[0], null, null, null, true);
+                    if (workbook != null) {
+                        NewLateBinding.LateCall(workbook, null, "close", new object[0], null, null, null, true);
                     }
                 }
                 finally {
                     // Quits the application it started so no background instance stays running after the
                     // copy is saved or the attempt fails.
-                    NewLateBinding.LateCall(objExcel, null, "quit", new object[0], null, null, null, true);
+                    NewLateBinding.LateCall(excel, null, "quit", new object[0], null, null, null, true);
                 }
             }
 
-            return tFileName;
+            return tempFileName;
         }
 
         static public bool SaveStreamToFile(Stream st, string path) {

@@ -127,24 +127,19 @@ namespace Renvetro.Data.Fenbetix.Excel {
 
         static public bool SaveStreamToFile(Stream st, string path) {
             var stream = new FileStream(path, FileMode.Create, FileAccess.Write);
-            var _BinaryReader = new BinaryReader(st);
-            var _BinaryWriter = new BinaryWriter(stream);
+            var reader = new BinaryReader(st);
+            var writer = new BinaryWriter(stream);
 
             // Rewinds the stream, so a stream that was already partly read is still copied from
             // its first byte.
             st.Position = 0;
             {
-                var withBlock = _BinaryReader;
-                byte[] bytes;
-
                 // Copies one byte at a time for st.Length bytes, so the stream must be seekable.
                 for (long i = 0, loopTo = st.Length - 1; i <= loopTo; i++) {
-                    bytes = new byte[1];
-                    bytes[0] = withBlock.ReadByte();
-                    _BinaryWriter.Write(bytes[0]);
+                    writer.Write(reader.ReadByte());
                 }
             }
-            _BinaryWriter.Close();
+            writer.Close();
             return false;
         }
 

@@ -25,8 +25,7 @@ namespace Renvetro.Data.Fenbetix.Excel {
             // Only the first document is used, and only when it is an ExcelDocument, so other
             // document types get no outlines.
             if (Documents != null && Documents.Count > 0) {
-                IDocument newDocument = Documents[0];
-                if (newDocument is ExcelDocument) {
+                if (Documents[0] is ExcelDocument) {
                     var factory = new ExcelDataFactory(this);
                     factory.InitializeOutlines();
                 }

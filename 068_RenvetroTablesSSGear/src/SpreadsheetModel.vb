@@ -92,7 +92,7 @@ Public Class SpreadsheetModel
             ' the previous workbook are no longer forwarded.
             _currentWorkbook = value
             If _xlsDocument IsNot Nothing Then
-                _xlsDocument.Document = CType(value, Object)
+                _xlsDocument.Document = value
             End If
         End Set
     End Property

@@ -171,8 +171,8 @@ Namespace Windows.Forms
             Dim i As Integer
             For i = strLength To 1 Step -1
                 If Not IsNumeric(Mid(displayRef, i, 1)) Then
-                    Dim num As Integer = Val(Microsoft.VisualBasic.Right(displayRef, (strLength - i))) + NumberOfRowsChange
-                    displayRef = Microsoft.VisualBasic.Left(displayRef, (strLength - (strLength - i))) + num.ToString
+                    Dim rowNumber As Integer = Val(Microsoft.VisualBasic.Right(displayRef, (strLength - i))) + NumberOfRowsChange
+                    displayRef = Microsoft.VisualBasic.Left(displayRef, (strLength - (strLength - i))) + rowNumber.ToString
                     _workbookView.DisplayReference = displayRef
                     Exit For
                 End If

@@ -140,12 +140,12 @@ Public Class ClearRangesCommand
     End Property
 
     Private Function GetProgress(ByVal currentItemNumber As Integer, ByVal itemCount As Integer) As Integer
-        Dim i As Integer = CInt((currentItemNumber / itemCount) * 100)
+        Dim progress As Integer = CInt((currentItemNumber / itemCount) * 100)
 
-        If i > 100 Then
-            i = 100
+        If progress > 100 Then
+            progress = 100
         End If
 
-        Return i
+        Return progress
     End Function
 End Class

@@ -139,13 +139,13 @@ Public Class ClearbackgroundColorsCommand
     ''' Percentage of items done, capped at 100. Example: 2 of 3 gives CInt(66.67) = 67.
     ''' </summary>
     Private Function GetProgress(ByVal currentItemNumber As Integer, ByVal itemCount As Integer) As Integer
-        Dim i As Integer = CInt((currentItemNumber / itemCount) * 100)
+        Dim progress As Integer = CInt((currentItemNumber / itemCount) * 100)
 
-        If i > 100 Then
-            i = 100
+        If progress > 100 Then
+            progress = 100
         End If
 
-        Return i
+        Return progress
     End Function
 
     Public Property Workbook() As IWorkbook

@@ -362,9 +362,9 @@ Public Class PublishTable
         ' are last-row and last-column offsets. Example: pageInfo rows 10 to 19, next range rows 5
         ' to 24 gives start -5 and end 5 + 20 - 10 - 1 = 14, so the box spans rows 5 to 24.
         Dim startRowIndex As Int64 = 0
-        Dim columnIndex As Int64 = 0
+        Dim startColumnIndex As Int64 = 0
         Dim endRowIndex As Int64 = 0
-        Dim columnCount As Int64 = 0
+        Dim endColumnIndex As Int64 = 0
 
         'The range is too small - increase it
         If pageRange.Row < pageInfo.Row Then
@@ -377,15 +377,15 @@ Public Class PublishTable
         End If
 
         If pageRange.Column < pageInfo.Column Then
-          columnIndex = pageRange.Column - pageInfo.Column
+          startColumnIndex = pageRange.Column - pageInfo.Column
         End If
         If pageRange.Column + pageRange.ColumnCount - 1 > pageInfo.Column + pageInfo.ColumnCount - 1 Then
-          columnCount = pageRange.Column + pageRange.ColumnCount - pageInfo.Column - 1
+          endColumnIndex = pageRange.Column + pageRange.ColumnCount - pageInfo.Column - 1
         Else
-          columnCount = pageInfo.ColumnCount - 1
+          endColumnIndex = pageInfo.ColumnCount - 1
         End If
 
-        pageInfo = pageInfo.Cells(startRowIndex, columnIndex, endRowIndex, columnCount)
+        pageInfo = pageInfo.Cells(startRowIndex, startColumnIndex, endRowIndex, endColumnIndex)
 
       End If
     Next

@@ -268,8 +268,7 @@ Namespace Windows.Forms
 			Get
 				' The sheet counts as protected whenever the view's Tag is Nothing. Any other Tag
 				' turns off every locked-cell check in this class.
-				Dim controlProtected As Boolean = (_workbookView.Tag Is Nothing)
-				Return controlProtected
+				Return (_workbookView.Tag Is Nothing)
 			End Get
 			Set(ByVal value As Boolean)
 

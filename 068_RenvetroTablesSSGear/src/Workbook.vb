@@ -721,11 +721,11 @@ Public Class Workbook
     ''' OverwriteLockedCells value is put back afterwards.
     ''' </summary>
     Public Sub SaveRangeItem(rangeItem As RangeItem, tableDefinition As TableDefinition) Implements IWorkbook.SaveRangeItem
-        Dim forceSave As Boolean = False
+        Dim previousOverwriteLockedCells As Boolean = False
         Dim range As SpreadsheetGear.IRange
         If TypeOf tableDefinition Is ClassicUserDefinedTableDefinition Then
             'special case forces save
-            forceSave = OverwriteLockedCells
+            previousOverwriteLockedCells = OverwriteLockedCells
             OverwriteLockedCells = True
             'special case worksheet range
             range = GetRange(tableDefinition.Title)
@@ -764,7 +764,7 @@ Public Class Workbook
         End Try
 
         If TypeOf tableDefinition Is ClassicUserDefinedTableDefinition Then
-            OverwriteLockedCells = forceSave
+            OverwriteLockedCells = previousOverwriteLockedCells
         End If
     End Sub
 
@@ -789,7 +789,7 @@ Public Class Workbook
 
     Private Sub SaveRangeItemSub(rangeItem As RangeItem, range As SpreadsheetGear.IRange, Optional tableDefinition As TableDefinition = Nothing)
 
-        Dim forceSave As Boolean = False
+        Dim wasProtected As Boolean = False
 
         ' Only IDs starting with "db" or "ps" are checked against the workbook set's culture.
         ' If validation fails, all of the item's number formats are cleared before writing.
@@ -810,7 +810,7 @@ Public Class Workbook
 
             ' Protection is lifted for the write and the previous state is put back in
             ' Finally, so it is restored even when the write fails.
-            forceSave = range.Worksheet.ProtectContents
+            wasProtected = range.Worksheet.ProtectContents
             range.Worksheet.ProtectContents = False
 
             Dim rows As Long = range.Rows.Count - 1
@@ -923,7 +923,7 @@ Public Class Workbook
         Catch ex As Exception
         Finally
             Try
-                range.Worksheet.ProtectContents = forceSave
+                range.Worksheet.ProtectContents = wasProtected
             Catch ex As Exception
             End Try
 
@@ -1235,9 +1235,9 @@ Public Class Workbook
 
     Public Sub InsertRows(range As SpreadsheetGear.IRange, numberOfInsertRows As Integer)
         If range IsNot Nothing Then
-            Dim forceSave As Boolean = False
+            Dim wasProtected As Boolean = False
             Try
-                forceSave = range.Worksheet.ProtectContents
+                wasProtected = range.Worksheet.ProtectContents
                 range.Worksheet.ProtectContents = False
                 ' The first two rows of the range, as entire worksheet rows, receive a
                 ' one-column table of numberOfInsertRows + 2 blank rows with InsertCells. For
@@ -1260,7 +1260,7 @@ Public Class Workbook
                 End Try
             Catch ex As Exception
             Finally
-                range.Worksheet.ProtectContents = forceSave
+                range.Worksheet.ProtectContents = wasProtected
             End Try
         End If
     End Sub
@@ -1278,10 +1278,10 @@ Public Class Workbook
                 Try
                     _internalWorkbook.WorkbookSet.GetLock()
                     range = range.Rows(numberOfInsertRows, 0).EntireRow
-                    Dim forceSave As Boolean = False
-                    forceSave = range.Worksheet.ProtectContents
+                    Dim wasProtected As Boolean = False
+                    wasProtected = range.Worksheet.ProtectContents
                     range.Delete()
-                    range.Worksheet.ProtectContents = forceSave
+                    range.Worksheet.ProtectContents = wasProtected
                 Catch ex As Exception
                 Finally
                     _internalWorkbook.WorkbookSet.ReleaseLock()
@@ -1850,8 +1850,8 @@ Public Class Workbook
             If range IsNot Nothing Then
                 If rowindex < range.RowCount Then
 
-                    Dim forceSave As Boolean = False
-                    forceSave = range.Worksheet.ProtectContents
+                    Dim wasProtected As Boolean = False
+                    wasProtected = range.Worksheet.ProtectContents
 
                     Dim e As New Renvetro.Tables.GetDefinitionEventArgs(rangeItem.ID)
                     RaiseEvent GetTableDef(Me, e)
@@ -1886,7 +1886,7 @@ Public Class Workbook
 
                     End Select
                     'reset the protect contents property
-                    range.Worksheet.ProtectContents = forceSave
+                    range.Worksheet.ProtectContents = wasProtected
                 End If
             End If
         Catch

@@ -554,28 +554,28 @@ Public Class Workbook
 
     ''' <summary>
     ''' Classifies a row by a single cell. Non-bold rows get no class. Bold rows whose fill ARGB
-    ''' equals x1 or x2 become TableHeader1 or TableHeader2. Other bold rows become
+    ''' equals header1Argb or header2Argb become TableHeader1 or TableHeader2. Other bold rows become
     ''' TableSubtotal when the EdgeTop border has a line style, its color is not "Transparent",
     ''' and the cell's text is not empty. Any failure leaves ClassStyleID unchanged.
     ''' </summary>
     Private Sub ApplyRowStyleAttributes(ByRef newRow As IRow, range As SpreadsheetGear.IRange)
         Try
             Dim cn As String = Nothing
-            Dim x2 As Integer
-            Dim x1 As Integer
+            Dim header2Argb As Integer
+            Dim header1Argb As Integer
             Dim hasBottomBorder As Boolean
 
-            x2 = CInt(-4144960)
-            x1 = CInt(-16777216)
+            header2Argb = CInt(-4144960)
+            header1Argb = CInt(-16777216)
 
             If range.Font.Bold Then
                 hasBottomBorder = False
                 If range.Interior.ColorDefined() Then
 
                     Select Case range.Interior.Color.ToArgb()
-                        Case x1
+                        Case header1Argb
                             cn = "TableHeader1"
-                        Case x2
+                        Case header2Argb
                             cn = "TableHeader2"
                         Case Else
                             ' hasBottomBorder is taken from the EdgeTop border. A defined but

@@ -565,8 +565,8 @@ Public Class Workbook
             Dim header1Argb As Integer
             Dim hasBottomBorder As Boolean
 
-            header2Argb = CInt(-4144960)
-            header1Argb = CInt(-16777216)
+            header2Argb = Color.Silver.ToArgb()
+            header1Argb = Color.Black.ToArgb()
 
             If range.Font.Bold Then
                 hasBottomBorder = False

@@ -1109,7 +1109,7 @@ Public Class Workbook
                             ' worksheet range. SaveRangeItem then inserts matching worksheet
                             ' rows, because these IDs start with "db_".
                             For i As Integer = 1 To rowDiff
-                                Dim newRow As Row = rngItem.Rows.InsertAfter(rngItem.Rows.Count - 1)
+                                rngItem.Rows.InsertAfter(rngItem.Rows.Count - 1)
                             Next
                             rngItem.ClearCellsWithFormulas()
                             rngItem.ClearAllFormats()

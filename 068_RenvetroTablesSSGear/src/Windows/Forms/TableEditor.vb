@@ -69,9 +69,9 @@ Public Class TableEditor
         Set(ByVal value As Boolean)
             ' The comparison uses the getter, so a pending "dirty" tag is taken in first. Setting
             ' True while only the tag was set raises no IsDirtyChanged.
-            Dim raiseEvent_Renamed As Boolean = (value <> Me.IsDirty)
+            Dim changed As Boolean = (value <> Me.IsDirty)
             _isDirty = value
-            If raiseEvent_Renamed Then
+            If changed Then
                 RaiseEvent IsDirtyChanged(Me, New EventArgs)
             End If
         End Set

@@ -385,8 +385,7 @@ Public Class TableEditor
     End Property
 
     Public Function CreateRowLevelSupportStrategy(ByVal helpColumn As Integer, ByVal insertRuleColumn As Integer) As Object Implements ISpreadsheetView.CreateRowLevelSupportStrategy
-        Dim strategy As New RowLevelSupportStrategy(helpColumn, insertRuleColumn)
-        Return strategy
+        Return New RowLevelSupportStrategy(helpColumn, insertRuleColumn)
     End Function
 
     ''' <summary>
@@ -548,8 +547,7 @@ Public Class TableEditor
 
 
     Private Sub _spreadsheetModel_PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Handles _spreadsheetModel.PropertyChanged
-        Dim propertyName As String = e.PropertyName
-        Select Case propertyName
+        Select Case e.PropertyName
             Case "ShowHeadings"
                 ' These property notifications come from the workbook, so the sender is cast to
                 ' IWorkbook.

@@ -654,9 +654,9 @@ Namespace Windows.Forms
                     _workbookView.ReleaseLock()
                 End Try
             Else
-                Dim reference2 As SpreadsheetGear.IRange = GetRange2(reference)
-                If reference2 IsNot Nothing Then
-                    _workbookView.RangeSelection = reference2
+                Dim referenceRange As SpreadsheetGear.IRange = GetRange2(reference)
+                If referenceRange IsNot Nothing Then
+                    _workbookView.RangeSelection = referenceRange
                 End If
             End If
         End Sub
@@ -699,10 +699,10 @@ Namespace Windows.Forms
                 ' an address on the active sheet.
                 _workbook.WorkbookSet.GetLock()
                 Dim returnValue As SpreadsheetGear.IRange
-                Dim worksheetName As SpreadsheetGear.IName = Nothing
-                worksheetName = _workbook.Names(key)
-                If worksheetName IsNot Nothing Then
-                    returnValue = worksheetName.RefersToRange
+                Dim definedName As SpreadsheetGear.IName = Nothing
+                definedName = _workbook.Names(key)
+                If definedName IsNot Nothing Then
+                    returnValue = definedName.RefersToRange
                     Return returnValue
                 End If
                 Dim sheet As SpreadsheetGear.IWorksheet = _workbook.Worksheets(key)

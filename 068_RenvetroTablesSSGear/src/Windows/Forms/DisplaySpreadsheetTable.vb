@@ -698,17 +698,14 @@ Namespace Windows.Forms
                 ' name, then worksheet name (its used range), then a sheet!address reference, then
                 ' an address on the active sheet.
                 _workbook.WorkbookSet.GetLock()
-                Dim returnValue As SpreadsheetGear.IRange
                 Dim definedName As SpreadsheetGear.IName = Nothing
                 definedName = _workbook.Names(key)
                 If definedName IsNot Nothing Then
-                    returnValue = definedName.RefersToRange
-                    Return returnValue
+                    Return definedName.RefersToRange
                 End If
                 Dim sheet As SpreadsheetGear.IWorksheet = _workbook.Worksheets(key)
                 If sheet IsNot Nothing Then
-                    returnValue = sheet.UsedRange
-                    Return returnValue
+                    Return sheet.UsedRange
                 End If
                 'if the above cases fail then get the range or the key
                 Try

@@ -55,7 +55,7 @@ Public Class DeleteRowsHelper
         If (_moveNRowsDown = 0) Then
           _moveNRowsDownHack = False
         End If
-      ElseIf ruleValue = 2 Then
+      ElseIf ruleValue = Renvetro.Tables.Windows.Forms.InsertRuleRowType.FirstRow Then
         _firstRowFlag = True
       End If
 

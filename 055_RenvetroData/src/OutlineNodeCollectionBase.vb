@@ -1031,7 +1031,7 @@ Imports Renvetro.Fact
         Dim currNode As IOutlineNode
         Dim currIndent As Integer
         Dim writeOutlineNumber As Boolean
-        Dim skipNode As Boolean
+        Dim processNode As Boolean
         Dim nodeFound As Boolean
 
         Try
@@ -1058,18 +1058,17 @@ Imports Renvetro.Fact
 
                 For Each currNode In Me
 
-                    skipNode = False
+                    processNode = False
 
-                    ' A true skipNode means the node is processed below. Nodes that are
-                    ' neither qualified nor section items are passed over together with their
-                    ' whole subtree.
+                    ' Nodes that are neither qualified nor section items are passed over
+                    ' together with their whole subtree.
                     If currNode.IsQualified Then
-                        skipNode = True
+                        processNode = True
                     ElseIf Not currNode.DataItemType Is Nothing AndAlso currNode.DataItemType.Name = "SectionItem" Then
-                        skipNode = True
+                        processNode = True
                     End If
 
-                    If skipNode = True Then
+                    If processNode = True Then
 
                         ' Without a start node every processed node is numbered. With a start
                         ' node, nodes before it keep their stored numbers but still advance
@@ -1129,15 +1128,15 @@ Imports Renvetro.Fact
 
                 For Each currNode In Me
 
-                    skipNode = False
+                    processNode = False
 
                     If currNode.IsQualified Then
-                        skipNode = True
+                        processNode = True
                     ElseIf Not currNode.DataItemType Is Nothing AndAlso currNode.DataItemType.Name = "SectionItem" Then
-                        skipNode = True
+                        processNode = True
                     End If
 
-                    If skipNode = True Then
+                    If processNode = True Then
 
                         If Not nodeFound Then
 

@@ -384,7 +384,7 @@ Partial Public Class OutlineNode
             If Me.Parent IsNot Nothing Then
                 ' Walks up the parents, so every node in a tree reports the root node's
                 ' collection.
-                Return CType(Me.Parent, IOutlineNode).RootOutline
+                Return Me.Parent.RootOutline
             Else
                 Return _rootOutline
             End If

@@ -217,7 +217,7 @@ Imports Renvetro.Fact
         For Each currNode In Me
 
             ' Search children
-            CType(currNode.Nodes, IOutlineNodeCollection).SelectNodes(key, returnNodes)
+            currNode.Nodes.SelectNodes(key, returnNodes)
 
         Next
 
@@ -475,14 +475,14 @@ Imports Renvetro.Fact
                     Else
 
                         ' Multiple nodes with same title (because hidden by a bucket)
-                        nodeList = Me.SelectNodes(CType(e.Item, ISimpleFact).ID)
+                        nodeList = Me.SelectNodes(e.Item.ID)
 
                         If nodeList IsNot Nothing Then
 
                             ' Refresh all nodes
                             For Each currNode In nodeList
 
-                                RefreshOptimized(CType(currNode, IOutlineNode))
+                                RefreshOptimized(currNode)
 
                             Next
 
@@ -873,7 +873,7 @@ Imports Renvetro.Fact
                 If addNode Then
 
                     ' Copy node
-                    newNode = New OutlineNode(CType(childNode, ISimpleFact).ID, childNode.Title, childNode.DataGroup, childNode.DataItemType)
+                    newNode = New OutlineNode(childNode.ID, childNode.Title, childNode.DataGroup, childNode.DataItemType)
                     newNode.CleanTitle = childNode.CleanTitle
                     newNode.OutlineNumber = childNode.OutlineNumber
 
@@ -978,7 +978,7 @@ Imports Renvetro.Fact
             For Each childNode In sourceOutlineNodes
 
                 ' Copy node
-                newNode = New OutlineNode(CType(childNode, ISimpleFact).ID, childNode.Title, childNode.DataGroup, childNode.DataItemType)
+                newNode = New OutlineNode(childNode.ID, childNode.Title, childNode.DataGroup, childNode.DataItemType)
                 newNode.CleanTitle = childNode.CleanTitle
                 newNode.Checked = childNode.Checked
                 newNode.OutlineNumber = childNode.OutlineNumber

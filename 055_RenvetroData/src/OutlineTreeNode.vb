@@ -130,7 +130,7 @@ Public Class OutlineTreeNode
     ''' </summary>
     Private Function GetRelationNode(ByVal outlineNode As IOutlineNode) As RelationNode
         If Not outlineNode.RelationNode Is Nothing Then Return outlineNode.RelationNode
-        Return New RelationNode(CType(outlineNode, ISimpleFact).ID, outlineNode.DataGroup.ID)
+        Return New RelationNode(outlineNode.ID, outlineNode.DataGroup.ID)
     End Function
 
     ''' <summary>
@@ -167,7 +167,7 @@ Public Class OutlineTreeNode
 
     Public Sub NotifyFactChanged(ByVal sender As Object, ByVal e As Renvetro.Fact.FactChangedEventArgs) Implements Renvetro.Fact.IFactChanged.NotifyFactChanged
         ' Change notifications for other facts are ignored.
-        If CType(e.Item, ISimpleFact).ID <> Me.ID Then Return
+        If e.Item.ID <> Me.ID Then Return
 
         Dim Fact As String = e.Item.ToString()
         ' CleanTitle keeps the bare fact text, and Title gets the outline number in front. For

@@ -43,15 +43,15 @@ Public MustInherit Class DataItem
         ' A fresh object of the runtime type is deserialized, then its members are copied onto
         ' this instance, so existing references to this object stay valid.
         Dim serializer As New System.Xml.Serialization.XmlSerializer(Me.GetType)
-        Dim type1 As Type
-        type1 = Me.GetType
+        Dim itemType As Type
+        itemType = Me.GetType
 
         Dim o As Object = serializer.Deserialize(stream)
         Dim q As System.Reflection.FieldInfo
         Dim v As Object
         ' Members that are Nothing in the XML copy keep their current values here. Value-type
         ' fields are never Nothing, so they are always overwritten.
-        For Each q In type1.GetFields
+        For Each q In itemType.GetFields
             v = q.GetValue(o)
             If Not (v Is Nothing) Then
                 q.SetValue(Me, v)
@@ -60,7 +60,7 @@ Public MustInherit Class DataItem
         Dim p As System.Reflection.PropertyInfo
         ' Properties are copied after fields, so property setters run last and see the fields
         ' already in place.
-        For Each p In type1.GetProperties
+        For Each p In itemType.GetProperties
             If p.CanWrite Then
                 v = p.GetValue(o, Nothing)
                 If Not (v Is Nothing) Then
@@ -105,7 +105,7 @@ Public MustInherit Class DataItem
     ''' restituisce il messaggio xml in formato stringa
     ''' </summary>
     Public Overridable Function Serialize() As String Implements IDataItem.Serialize
-        Dim efto As String
+        Dim firstLine As String
         Dim returnValue As String
         Dim stream As System.IO.Stream
         stream = New System.IO.MemoryStream(1024)
@@ -117,16 +117,16 @@ Public MustInherit Class DataItem
         ' The first line is read alone to detect the XML declaration. With "<?xml ...?>" on line
         ' one and "<X/>" after it, the result is "<X/>". A declaration is returned only when
         ' nothing follows it.
-        efto = reader.ReadLine
+        firstLine = reader.ReadLine
         returnValue = reader.ReadToEnd
-        If efto.StartsWith("<?xml version=") Then
+        If firstLine.StartsWith("<?xml version=") Then
             If returnValue.Length = 0 Then
-                returnValue = efto
+                returnValue = firstLine
             End If
         Else
             ' No declaration: the first line is joined back to the rest, without the line break
             ' that ReadLine removed.
-            returnValue = efto & returnValue
+            returnValue = firstLine & returnValue
         End If
         Return returnValue
     End Function

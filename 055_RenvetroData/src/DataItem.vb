@@ -297,12 +297,12 @@ Public MustInherit Class DataItem
             If _inNotifyFactChanged Then
                 Exit Sub
             End If
-            If CType(e.Item, Fact.ISimpleFact).ID = ID Then
+            If e.Item.ID = ID Then
                 ' A notification about this same instance is ignored; only another copy with the
                 ' same ID triggers a reload.
-                If Not Me Is CType(e.Item, Object) Then
+                If Not Me Is e.Item Then
                     _inNotifyFactChanged = True
-                    Dim cancelEventArgs As New Fact.FactRefreshCancelEventArgs(CType(e.Item, Fact.IFact))
+                    Dim cancelEventArgs As New Fact.FactRefreshCancelEventArgs(e.Item)
                     RaiseEvent OnRefresh(Me, cancelEventArgs)
                     ' OnRefresh handlers can veto the reload by setting Cancel.
                     If Not cancelEventArgs.Cancel Then

@@ -73,13 +73,12 @@ Partial Public Class DataItemCollection(Of T As IDataItem) : Inherits KeyedColle
                 Try
 
                     ' The key comes from the new item, or from the old item when the new one
-                    ' is Nothing. When both are Nothing no listener is called. The cast throws
-                    ' for a fact that is not an ISimpleFact, and that exception is swallowed.
+                    ' is Nothing. When both are Nothing no listener is called.
                     Dim key As String = Nothing
                     If (Not (item Is Nothing)) Then
-                        key = CType(item, Fact.ISimpleFact).ID
+                        key = item.ID
                     ElseIf (Not (oldItem Is Nothing)) Then
-                        key = CType(oldItem, Fact.ISimpleFact).ID
+                        key = oldItem.ID
                     Else
                         Return
                     End If

@@ -87,49 +87,49 @@ Partial Public Class DataItemCollection(Of T As IDataItem) : Inherits KeyedColle
                     ' With no subscribers the backing delegate is Nothing. The exception that
                     ' follows is caught below, so nothing is raised. Each handler is then
                     ' called on its own so it can be filtered.
-                    Dim _tmp As [Delegate]() = FactChangedEvent.GetInvocationList()
-                    Dim _doit As Boolean
-                    Dim ev As Fact.IFactCollection.FactChangedHandler
-                    For Each ev In _tmp
+                    Dim invocationList As [Delegate]() = FactChangedEvent.GetInvocationList()
+                    Dim isOkToInvoke As Boolean
+                    Dim handler As Fact.IFactCollection.FactChangedHandler
+                    For Each handler In invocationList
 
                         Try
 
                             ' A handler whose target implements IInvocationID gets the event
                             ' only when the key equals its ID or appears in its FactIDs. Other
                             ' handlers always get it.
-                            If (TypeOf ev.Target Is Fact.IInvocationID) Then
+                            If (TypeOf handler.Target Is Fact.IInvocationID) Then
 
                                 ' A fact is never told about its own change.
-                                If (item Is ev.Target) Then
-                                    _doit = False
+                                If (item Is handler.Target) Then
+                                    isOkToInvoke = False
                                     Exit Try
                                 End If
 
-                                Dim cri As Fact.IInvocationID = CType(ev.Target, Fact.IInvocationID)
-                                _doit = (key = cri.ID)
-                                If (Not (_doit)) Then
-                                    If (Not (cri.FactIDs Is Nothing)) Then
-                                        If (cri.FactIDs.ContainsKey(key)) Then
-                                            _doit = True
+                                Dim invocationID As Fact.IInvocationID = CType(handler.Target, Fact.IInvocationID)
+                                isOkToInvoke = (key = invocationID.ID)
+                                If (Not (isOkToInvoke)) Then
+                                    If (Not (invocationID.FactIDs Is Nothing)) Then
+                                        If (invocationID.FactIDs.ContainsKey(key)) Then
+                                            isOkToInvoke = True
                                         End If
                                     End If
                                 End If
-                                cri = Nothing
+                                invocationID = Nothing
 
                             Else
-                                _doit = True
+                                isOkToInvoke = True
                             End If
 
                         Catch
                             ' If the filter check throws, the handler still receives the
                             ' event.
-                            _doit = True
+                            isOkToInvoke = True
                         End Try
 
-                        If (_doit) Then
+                        If (isOkToInvoke) Then
                             ' An exception from a handler leaves the loop, so later handlers
                             ' miss this change.
-                            ev.Invoke(Me, e)
+                            handler.Invoke(Me, e)
                         End If
 
                     Next
@@ -327,11 +327,11 @@ Partial Public Class DataItemCollection(Of T As IDataItem) : Inherits KeyedColle
     ''' </summary>
     Public Sub Serialize(ByRef stream As System.IO.Stream) Implements IDataItemCollection.Serialize
 
-        Dim SR As New StreamWriter(stream)
-        SR.Write("<" & Me.GroupName)
-        SR.Write(" ID=""" & Me.ID & """")
-        SR.Write(">")
-        SR.Flush()
+        Dim sw As New StreamWriter(stream)
+        sw.Write("<" & Me.GroupName)
+        sw.Write(" ID=""" & Me.ID & """")
+        sw.Write(">")
+        sw.Flush()
 
         Dim di As T
         Using en As IEnumerator(Of T) = Me.GetEnumerator
@@ -343,8 +343,8 @@ Partial Public Class DataItemCollection(Of T As IDataItem) : Inherits KeyedColle
 
         End Using
 
-        SR.Write("</" & Me.GroupName & ">")
-        SR.Flush()
+        sw.Write("</" & Me.GroupName & ">")
+        sw.Flush()
 
     End Sub
 

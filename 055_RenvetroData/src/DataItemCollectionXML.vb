@@ -212,19 +212,19 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 				Dim DelegateList() As [Delegate] = FactChangedEvent.GetInvocationList
 				Dim IsOkToInvoke As Boolean
 
-				For Each obj As IFactCollection.FactChangedHandler In DelegateList
+				For Each handler As IFactCollection.FactChangedHandler In DelegateList
 					Try
-						If TypeOf (obj.Target) Is IInvocationID Then
+						If TypeOf (handler.Target) Is IInvocationID Then
 
 							' An item that listens to its own collection is not called back
 							' for its own change.
-							If item Is obj.Target Then
+							If item Is handler.Target Then
 								IsOkToInvoke = False
 								Continue For
 							End If
 
 
-							Dim invocationID As IInvocationID = obj.Target
+							Dim invocationID As IInvocationID = handler.Target
 							' For example, factID "Temp" reaches a listener whose ID is
 							' "Temp", or whose FactIDs map has the key "Temp".
 							IsOkToInvoke = (factID = invocationID.ID)
@@ -244,7 +244,7 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 					End Try
 
 					If IsOkToInvoke Then
-						obj.Invoke(Me, args)
+						handler.Invoke(Me, args)
 					End If
 
 				Next

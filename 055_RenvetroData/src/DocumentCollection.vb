@@ -93,11 +93,11 @@ Public Class DocumentCollection
 
         For Each doctype In DocTypes
             Try
-                Dim obj As Object() = New Object(0) {}
-                obj(0) = fileName
+                Dim args As Object() = New Object(0) {}
+                args(0) = fileName
 
 
-                Dim xmldoc As IDocument = DirectCast(Activator.CreateInstance(doctype, obj), IDocument)
+                Dim xmldoc As IDocument = DirectCast(Activator.CreateInstance(doctype, args), IDocument)
 
                 Me.Add(xmldoc)
 
@@ -114,11 +114,11 @@ Public Class DocumentCollection
 
         For Each doctype In DocTypes
             Try
-                Dim obj As Object() = New Object(0) {}
-                obj(0) = st
+                Dim args As Object() = New Object(0) {}
+                args(0) = st
 
 
-                Dim xmldoc As IDocument = DirectCast(Activator.CreateInstance(doctype, obj), IDocument)
+                Dim xmldoc As IDocument = DirectCast(Activator.CreateInstance(doctype, args), IDocument)
 
                 Me.Add(xmldoc)
 
@@ -139,10 +139,10 @@ Public Class DocumentCollection
 
         Try
             If GetType(IDocument).IsAssignableFrom(docType) Then
-                Dim obj As Object() = New Object(0) {}
-                obj(0) = fileName
+                Dim args As Object() = New Object(0) {}
+                args(0) = fileName
 
-                Dim xmldoc As IDocument = DirectCast(Activator.CreateInstance(docType, obj), IDocument)
+                Dim xmldoc As IDocument = DirectCast(Activator.CreateInstance(docType, args), IDocument)
 
                 Me.Add(xmldoc)
 

@@ -37,7 +37,7 @@ Public Class ObjectSerializer
                 _value = CType(value, DateTime).ToString("s")
                 Exit Sub
             ElseIf TypeOf (value) Is Double Or TypeOf (value) Is Single Or TypeOf (value) Is Decimal Then
-                _value = CStr(Convert.ToString(value, New CultureInfo("en-us")))
+                _value = Convert.ToString(value, New CultureInfo("en-us"))
                 Exit Sub
             ElseIf TypeOf (value) Is Styles.StyleFont Then
                 _value = SerializeValue(value)
@@ -180,8 +180,7 @@ Public Class ObjectSerializer
             Next
         End If
         Dim serializer As New XmlSerializer(foundType)
-        Dim t As Object = serializer.Deserialize(stream)
-        Return t
+        Return serializer.Deserialize(stream)
 
     End Function
 

@@ -91,14 +91,14 @@ Namespace Styles
         ''' </summary>
         Private Function ConvertTo(ByVal number As String) As Single
             Dim result As Single = 0
-            Dim r As Boolean = False
+            Dim converted As Boolean = False
             Try
                 result = Convert.ToSingle(number)
-                r = True
+                converted = True
             Catch ex As Exception
                 Dim a As Exception = ex
             End Try
-            If Not r Then
+            If Not converted Then
                 Dim nfi As NumberFormatInfo = CultureInfo.CurrentCulture.NumberFormat
                 number = number.Replace(".", nfi.CurrencyDecimalSeparator)
                 number = number.Replace(" ", nfi.CurrencyDecimalSeparator)

@@ -26,7 +26,7 @@ Namespace Styles
 
             ' Margins are written only when spacing before is above zero or spacing after differs
             ' from the 12pt default. When either applies, both margins are written.
-            If (Me.SpacingBefore > 0 Or Me.SpacingAfter <> defaultSpacingAfter) Then
+            If (Me.SpacingBefore > ParagraphSpacing.spacing0pt Or Me.SpacingAfter <> defaultSpacingAfter) Then
 
                 style = "margin-top: " & Me.SpacingBefore & "pt; "
                 style += "margin-bottom: " & Me.SpacingAfter & "pt"

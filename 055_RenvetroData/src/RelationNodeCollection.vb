@@ -471,8 +471,7 @@ Public Class RelationNodeCollection
             reader.Read()
             While reader.Name = "RelationNode"
                 Dim s As New XmlSerializer(GetType(RelationNode))
-                Dim o As Object = s.Deserialize(reader)
-                Me.Add(CType(o, RelationNode))
+                Me.Add(CType(s.Deserialize(reader), RelationNode))
                 reader.Read()
                 If reader.NodeType = XmlNodeType.EndElement Then
                     Exit While
@@ -499,9 +498,8 @@ Public Class RelationNodeCollection
 
         Dim n As RelationNode
         For Each n In Me
-            Dim t As Type = n.GetType
             ' Built from the runtime type so derived node types keep their own members.
-            Dim s As New XmlSerializer(t)
+            Dim s As New XmlSerializer(n.GetType)
             s.Serialize(writer, n, ns)
         Next
 

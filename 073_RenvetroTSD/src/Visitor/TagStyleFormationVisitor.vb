@@ -49,24 +49,24 @@ Namespace Visitor
                         Case "width"
                             ' Val keeps only the leading number, so width="50%" and width="50px"
                             ' both become DocUnit(50).
-                            DirectCast(docTag, HTMLTag).Style.Width.Value = New DocUnit(Val(mystate.PostAttributeMatch))
+                            docTag.Style.Width.Value = New DocUnit(Val(mystate.PostAttributeMatch))
                         Case "height"
-                            DirectCast(docTag, HTMLTag).Style.Height.Value = New DocUnit(Val(mystate.PostAttributeMatch))
+                            docTag.Style.Height.Value = New DocUnit(Val(mystate.PostAttributeMatch))
                         Case "align"
                             Try
-                                DirectCast(docTag, HTMLTag).Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
-                                DirectCast(docTag, HTMLTag).Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                                docTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                                docTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
                             Catch ex As Exception
                             End Try
                         Case "border"
-                            DirectCast(docTag, HTMLTag).Style.Border.All = New LineDefinition(Drawing.Color.Black, New DocUnit(Val(mystate.PostAttributeMatch)))
+                            docTag.Style.Border.All = New LineDefinition(Drawing.Color.Black, New DocUnit(Val(mystate.PostAttributeMatch)))
                         Case "bgcolor"
                             Try
-                                DirectCast(docTag, HTMLTag).Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(mystate.PostAttributeMatch)
+                                docTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(mystate.PostAttributeMatch)
                             Catch ex As Exception
                             End Try
                         Case "style"
-                            classAdapter = New StyleClassAdapter(mystate.PostAttributeMatch, DirectCast(docTag, HTMLTag).Style)
+                            classAdapter = New StyleClassAdapter(mystate.PostAttributeMatch, docTag.Style)
                             classAdapter.Adapt()
                         Case "class"
                             Dim foundClassDef As StyleClass = Nothing
@@ -79,7 +79,7 @@ Namespace Visitor
                                 End If
                             Next
                             If foundClassDef IsNot Nothing Then
-                                classAdapter = New StyleClassAdapter(foundClassDef, DirectCast(docTag, HTMLTag).Style)
+                                classAdapter = New StyleClassAdapter(foundClassDef, docTag.Style)
                                 classAdapter.Adapt()
                             End If
                     End Select
@@ -92,22 +92,22 @@ Namespace Visitor
                 Case "!--"
                 Case "!DOCTYPE"
                 Case "a"
-                    DirectCast(docTag, HTMLTag).Style.FontUnderLine.Value = True
-                    DirectCast(docTag, HTMLTag).Style.TextColor.Value = Drawing.Color.Blue
+                    docTag.Style.FontUnderLine.Value = True
+                    docTag.Style.TextColor.Value = Drawing.Color.Blue
                 Case "abbr"
                 Case "acronym"
                 Case "address"
                 Case "applet"
                 Case "area"
                 Case "b"
-                    DirectCast(docTag, HTMLTag).Style.FontBold.Value = True
+                    docTag.Style.FontBold.Value = True
                 Case "base"
                 Case "basefont"
                 Case "bdo"
                 Case "big"
-                    DirectCast(docTag, HTMLTag).Style.FontSize.Value = New DocUnit("20pt")
+                    docTag.Style.FontSize.Value = New DocUnit("20pt")
                 Case "blockquote"
-                    DirectCast(docTag, HTMLTag).Style.Padding.LEFT.Value = New DocUnit("10pt")
+                    docTag.Style.Padding.LEFT.Value = New DocUnit("10pt")
                 Case "body"
                 Case "br"
                 Case "button"
@@ -129,8 +129,8 @@ Namespace Visitor
                             Try
                                 Select Case mystate.PreAttributeMatch
                                     Case "align"
-                                        DirectCast(docTag, HTMLTag).Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
-                                        DirectCast(docTag, HTMLTag).Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                                        docTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                                        docTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
                                 End Select
                             Catch ex As Exception
                             End Try
@@ -139,7 +139,7 @@ Namespace Visitor
                 Case "dl"
                 Case "dt"
                 Case "em"
-                    DirectCast(docTag, HTMLTag).Style.FontItalic.Value = True
+                    docTag.Style.FontItalic.Value = True
                 Case "fieldset"
                 Case "font"
                     For Each mystate In docTag.DocStates.FindByState(GetType(AttributeState))
@@ -147,19 +147,19 @@ Namespace Visitor
                             Try
                                 Select Case mystate.PreAttributeMatch
                                     Case "size"
-                                        DirectCast(docTag, HTMLTag).Style.FontSize.Value = New DocUnit(Val(mystate.PostAttributeMatch))
+                                        docTag.Style.FontSize.Value = New DocUnit(Val(mystate.PostAttributeMatch))
                                     Case "name"
                                         ' Drawing.FontFamily throws ArgumentException for a family
                                         ' that is not installed; the Catch then leaves the font
                                         ' name as it was. "name" and "face" are handled alike.
-                                        DirectCast(docTag, HTMLTag).Style.FontName.Value = New DocFontFamily(New Drawing.FontFamily(mystate.PostAttributeMatch))
+                                        docTag.Style.FontName.Value = New DocFontFamily(New Drawing.FontFamily(mystate.PostAttributeMatch))
                                     Case "face"
-                                        DirectCast(docTag, HTMLTag).Style.FontName.Value = New DocFontFamily(New Drawing.FontFamily(mystate.PostAttributeMatch))
+                                        docTag.Style.FontName.Value = New DocFontFamily(New Drawing.FontFamily(mystate.PostAttributeMatch))
                                     Case "color"
                                         ' FromHtml reads "#RRGGBB" or a colour name. Text it
                                         ' cannot read throws and is dropped by the Catch, keeping
                                         ' the previous colour.
-                                        DirectCast(docTag, HTMLTag).Style.TextColor.Value = Drawing.ColorTranslator.FromHtml(mystate.PostAttributeMatch)
+                                        docTag.Style.TextColor.Value = Drawing.ColorTranslator.FromHtml(mystate.PostAttributeMatch)
 
                                 End Select
                             Catch ex As Exception
@@ -171,21 +171,21 @@ Namespace Visitor
                 Case "frameset"
                 Case "head"
                 Case "h1"
-                    DirectCast(docTag, HTMLTag).Style.FontSize.Value = New DocUnit("28pt")
+                    docTag.Style.FontSize.Value = New DocUnit("28pt")
                 Case "h2"
-                    DirectCast(docTag, HTMLTag).Style.FontSize.Value = New DocUnit("24pt")
+                    docTag.Style.FontSize.Value = New DocUnit("24pt")
                 Case "h3"
-                    DirectCast(docTag, HTMLTag).Style.FontSize.Value = New DocUnit("21pt")
+                    docTag.Style.FontSize.Value = New DocUnit("21pt")
                 Case "h4"
-                    DirectCast(docTag, HTMLTag).Style.FontSize.Value = New DocUnit("18pt")
+                    docTag.Style.FontSize.Value = New DocUnit("18pt")
                 Case "h5"
-                    DirectCast(docTag, HTMLTag).Style.FontSize.Value = New DocUnit("15pt")
+                    docTag.Style.FontSize.Value = New DocUnit("15pt")
                 Case "h6"
-                    DirectCast(docTag, HTMLTag).Style.FontSize.Value = New DocUnit("12pt")
+                    docTag.Style.FontSize.Value = New DocUnit("12pt")
                 Case "hr"
                 Case "html"
                 Case "i"
-                    DirectCast(docTag, HTMLTag).Style.FontItalic.Value = True
+                    docTag.Style.FontItalic.Value = True
                 Case "iframe"
                 Case "img"
                 Case "input"
@@ -212,8 +212,8 @@ Namespace Visitor
                             Try
                                 Select Case mystate.PreAttributeMatch
                                     Case "align"
-                                        DirectCast(docTag, HTMLTag).Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
-                                        DirectCast(docTag, HTMLTag).Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                                        docTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                                        docTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
                                 End Select
                             Catch ex As Exception
                             End Try
@@ -227,17 +227,17 @@ Namespace Visitor
                 Case "script"
                 Case "select"
                 Case "small"
-                    DirectCast(docTag, HTMLTag).Style.FontSize.Value = New DocUnit("6pt")
+                    docTag.Style.FontSize.Value = New DocUnit("6pt")
                 Case "span"
                 Case "strike"
-                    DirectCast(docTag, HTMLTag).Style.FontStrikeOut.Value = True
+                    docTag.Style.FontStrikeOut.Value = True
                 Case "strong"
-                    DirectCast(docTag, HTMLTag).Style.FontBold.Value = True
+                    docTag.Style.FontBold.Value = True
                 Case "style"
                 Case "sub"
-                    DirectCast(docTag, HTMLTag).Style.TextPosition.Value = TextPosition.SUBSCRIPT
+                    docTag.Style.TextPosition.Value = TextPosition.SUBSCRIPT
                 Case "sup"
-                    DirectCast(docTag, HTMLTag).Style.TextPosition.Value = TextPosition.SUPERSCRIPT
+                    docTag.Style.TextPosition.Value = TextPosition.SUPERSCRIPT
                 Case "table"
                 Case "tbody"
                 Case "td"
@@ -249,7 +249,7 @@ Namespace Visitor
                 Case "tr"
                 Case "tt"
                 Case "u"
-                    DirectCast(docTag, HTMLTag).Style.FontUnderLine.Value = True
+                    docTag.Style.FontUnderLine.Value = True
                 Case "ul"
                 Case "var"
             End Select
@@ -270,7 +270,7 @@ Namespace Visitor
                                 End If
                             Next
                             If tempClassDef IsNot Nothing Then
-                                classAdapter = New StyleClassAdapter(tempClassDef, DirectCast(docTag, HTMLTag).Style)
+                                classAdapter = New StyleClassAdapter(tempClassDef, docTag.Style)
                                 classAdapter.Adapt()
                             End If
                     End Select
@@ -281,7 +281,7 @@ Namespace Visitor
 
         Public Function visitImageListTag(ByVal imageTag As ImageTag) As Boolean Implements IDocTagVisitor.visitImageListTag
             'When Images are translated we do not need to apply an Align Style
-            DirectCast(imageTag, ImageTag).Style.HorizontalAlign.Value = Web.UI.WebControls.HorizontalAlign.NotSet
+            imageTag.Style.HorizontalAlign.Value = Web.UI.WebControls.HorizontalAlign.NotSet
             ' The align attribute below can still set an alignment again after the reset above.
             Dim mystate As AttributeState
             For Each mystate In imageTag.DocStates.FindByState(GetType(AttributeState))
@@ -292,24 +292,24 @@ Namespace Visitor
                                 ' Image sizes are always pixels: width="120" gives "120px", and
                                 ' width="50%" also gives "50px" because Val drops the percent
                                 ' sign.
-                                DirectCast(imageTag, ImageTag).Style.Width.Value = New DocUnit(Val(mystate.PostAttributeMatch) & "px")
+                                imageTag.Style.Width.Value = New DocUnit(Val(mystate.PostAttributeMatch) & "px")
                             Case "height"
-                                DirectCast(imageTag, ImageTag).Style.Height.Value = New DocUnit(Val(mystate.PostAttributeMatch) & "px")
+                                imageTag.Style.Height.Value = New DocUnit(Val(mystate.PostAttributeMatch) & "px")
                             Case "align"
-                                DirectCast(imageTag, ImageTag).Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
-                                DirectCast(imageTag, ImageTag).Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                                imageTag.Style.HorizontalAlign.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
+                                imageTag.Style.TextAlignHorz.Value = System.Enum.Parse(GetType(Web.UI.WebControls.HorizontalAlign), mystate.PostAttributeMatch, True)
                             Case "border"
-                                DirectCast(imageTag, ImageTag).Style.Border.All = New LineDefinition(Drawing.Color.Black, New DocUnit(Val(mystate.PostAttributeMatch)))
+                                imageTag.Style.Border.All = New LineDefinition(Drawing.Color.Black, New DocUnit(Val(mystate.PostAttributeMatch)))
                             Case "bgcolor"
-                                DirectCast(imageTag, ImageTag).Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(mystate.PostAttributeMatch)
+                                imageTag.Style.BgColor.Value = Drawing.ColorTranslator.FromHtml(mystate.PostAttributeMatch)
                             Case "vspace"
                                 ' Unit(Double) makes a pixel Unit, so vspace="5" puts 5px above
                                 ' and below the image.
-                                DirectCast(imageTag, ImageTag).Style.ImageStyle.VSpace.Value.TOP.Value = New Web.UI.WebControls.Unit(Val(mystate.PostAttributeMatch))
-                                DirectCast(imageTag, ImageTag).Style.ImageStyle.VSpace.Value.BOTTOM.Value = New Web.UI.WebControls.Unit(Val(mystate.PostAttributeMatch))
+                                imageTag.Style.ImageStyle.VSpace.Value.TOP.Value = New Web.UI.WebControls.Unit(Val(mystate.PostAttributeMatch))
+                                imageTag.Style.ImageStyle.VSpace.Value.BOTTOM.Value = New Web.UI.WebControls.Unit(Val(mystate.PostAttributeMatch))
                             Case "hspace"
-                                DirectCast(imageTag, ImageTag).Style.ImageStyle.VSpace.Value.LEFT.Value = New Web.UI.WebControls.Unit(Val(mystate.PostAttributeMatch))
-                                DirectCast(imageTag, ImageTag).Style.ImageStyle.VSpace.Value.RIGHT.Value = New Web.UI.WebControls.Unit(Val(mystate.PostAttributeMatch))
+                                imageTag.Style.ImageStyle.VSpace.Value.LEFT.Value = New Web.UI.WebControls.Unit(Val(mystate.PostAttributeMatch))
+                                imageTag.Style.ImageStyle.VSpace.Value.RIGHT.Value = New Web.UI.WebControls.Unit(Val(mystate.PostAttributeMatch))
 
                         End Select
                     Catch ex As Exception
@@ -332,11 +332,11 @@ Namespace Visitor
                             End If
                         Next
                         If tempClassDef IsNot Nothing Then
-                            classAdapter = New StyleClassAdapter(tempClassDef, DirectCast(imageTag, ImageTag).Style)
+                            classAdapter = New StyleClassAdapter(tempClassDef, imageTag.Style)
                             classAdapter.Adapt()
                         End If
                     ElseIf mystate.PreAttributeMatch = "style" Then
-                        classAdapter = New StyleClassAdapter(mystate.PostAttributeMatch, DirectCast(imageTag, ImageTag).Style)
+                        classAdapter = New StyleClassAdapter(mystate.PostAttributeMatch, imageTag.Style)
                         classAdapter.Adapt()
                     End If
                 End With

@@ -101,8 +101,8 @@ Namespace Interpreter
                                 If CType(.Parent, Renvetro.TSD.Entity.DocTreeTagEntity.DocTreeTag).Name <> destinationParent Then
                                     If .Parent.Parent IsNot Nothing Then
                                         Dim parentOfParentIndex As Integer = .Parent.Parent.Children.IndexOf(.Parent)
-                                        .Parent.Parent.Children.Insert(parentOfParentIndex, CType(PreOrderEnumerator.Current, Renvetro.TSD.Entity.DocComponentEntity.DocComponent))
-                                        .Parent.Children.Remove(CType(PreOrderEnumerator.Current, Renvetro.TSD.Entity.DocComponentEntity.DocComponent))
+                                        .Parent.Parent.Children.Insert(parentOfParentIndex, PreOrderEnumerator.Current)
+                                        .Parent.Children.Remove(PreOrderEnumerator.Current)
                                         .Parent = .Parent.Parent
                                         PreOrderEnumerator = New Renvetro.TSD.Entity.DocComponentEntity.DocComponentEnumerator.PreOrderEnumerator(root)
                                     End If
@@ -202,8 +202,8 @@ Namespace Interpreter
                         ' The node is inserted before it is removed, and Parent is reassigned
                         ' last. This order keeps Parent.Parent pointing at the old grandparent for
                         ' both lookups.
-                        currentNode.Parent.Parent.Children.Insert(CType(currentNode, Entity.DocTreeTagEntity.DocTreeTag).Parent.Parent.Children.IndexOf(CType(currentNode, Entity.DocTreeTagEntity.DocTreeTag).Parent) + 1, CType(currentNode, Entity.DocTreeTagEntity.DocTreeTag))
-                        currentNode.Parent.Children.Remove(CType(currentNode, Entity.DocTreeTagEntity.DocTreeTag))
+                        currentNode.Parent.Parent.Children.Insert(currentNode.Parent.Parent.Children.IndexOf(currentNode.Parent) + 1, currentNode)
+                        currentNode.Parent.Children.Remove(currentNode)
                         currentNode.Parent = currentNode.Parent.Parent
                         PreOrderEnumerator = New Renvetro.TSD.Entity.DocComponentEntity.DocComponentEnumerator.PreOrderEnumerator(parentTag)
                     End If

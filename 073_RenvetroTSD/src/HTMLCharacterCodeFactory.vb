@@ -141,7 +141,7 @@ Public Class HTMLCharacterCodeFactory
         ' True when a numeric reference appears anywhere in the text, or when the trimmed text
         ' equals a named entry. The length check keeps the empty filler entries from matching
         ' blank input.
-        If CType(_matchRegex.Match(contentTest).Length > 0, Boolean) Or (contentTest.Length > 0 AndAlso _CodeLookup.Contains(contentTest)) Then
+        If _matchRegex.Match(contentTest).Length > 0 Or (contentTest.Length > 0 AndAlso _CodeLookup.Contains(contentTest)) Then
             Return True
         Else
             Return False

@@ -70,13 +70,13 @@ Public Class TagToTreeTagFormationVisitor
     ''' then the popped entry is attached.
     ''' </summary>
     Private Sub FinalizeTagStack()
-        Dim Root As DocTreeTag
+        Dim poppedTag As DocTreeTag
         Dim stack As New Stack(Of DocTreeTag)
         Dim child, parent As DocTreeTag
 
         While _TagStack.Count > 0
             stack.Clear()
-            Root = _TagStack.Pop
+            poppedTag = _TagStack.Pop
 
             If _TagStack.Count > 0 Then
                 parent = _TagStack.Peek
@@ -89,7 +89,7 @@ Public Class TagToTreeTagFormationVisitor
                     parent = _TagStack.Peek
                 End While
 
-                Root.Parent = parent
+                poppedTag.Parent = parent
 
                 For Each child In stack
                     child.Parent = parent
@@ -97,7 +97,7 @@ Public Class TagToTreeTagFormationVisitor
                 Next
 
                 ' parent stays on the stack and is attached to its own parent in a later pass.
-                parent.Children.Add(Root)
+                parent.Children.Add(poppedTag)
             End If
         End While
 
@@ -130,7 +130,6 @@ Public Class TagToTreeTagFormationVisitor
     End Function
 
     Private Function visitDocTreeTag(ByVal docTag As DocTag, ByVal docTreeTag As DocTreeTag) As Boolean
-        Dim Root As DocTreeTag = docTreeTag
         Dim tempDocTreeTag As DocTreeTag
         Dim subStack As List(Of DocTreeTag)
         Dim stackRoot, child As DocTreeTag
@@ -138,8 +137,8 @@ Public Class TagToTreeTagFormationVisitor
         ' DocStates(0) must exist. A tag that starts with OpenTagState opens an element, and any
         ' other tag is treated as a close tag.
         If TypeOf (docTag.DocStates(0)) Is OpenTagState Then
-            Root.PreDocTag = docTag
-            _TagStack.Push(Root)
+            docTreeTag.PreDocTag = docTag
+            _TagStack.Push(docTreeTag)
         Else
             tempDocTreeTag = FinalizeTagOnStack(docTag)
 

@@ -104,25 +104,25 @@ Namespace Visitor
             _index = _index + 1
         End Function
 
-        Public Function visitOrderedListTag(HTMLTag As Entity.DocTagEntity.ListTagEntity.OrderedListTag) As Boolean Implements Interfaces.IDocTagVisitor.visitOrderedListTag
+        Public Function visitOrderedListTag(orderedListTag As Entity.DocTagEntity.ListTagEntity.OrderedListTag) As Boolean Implements Interfaces.IDocTagVisitor.visitOrderedListTag
             Dim i As Integer = 0
             _TestPlan.Add( _
-            "Assert.IsTrue(typeof(" & _parentObjectName & ".docTags(" & _index.ToString & ")) is " & HTMLTag.GetType.FullName.ToString & ")")
-            For Each state As Interfaces.IDocState In HTMLTag.docStates
-                _TestPlan.Add("Assert.IsTrue(" & _parentObjectName & ".docTags(" & _index.ToString & ").docStates(" & i.ToString & ").MatchContent.Replace("""""""", """")=""" & (HTMLTag.docStates(i).MatchContent).Replace("""", "") & """)")
-                _TestPlan.Add("Assert.IsTrue(typeof(" & _parentObjectName & ".docTags(" & _index.ToString & ").docStates(" & i.ToString & ")) is " & HTMLTag.docStates(i).GetType.FullName.ToString & ")")
+            "Assert.IsTrue(typeof(" & _parentObjectName & ".docTags(" & _index.ToString & ")) is " & orderedListTag.GetType.FullName.ToString & ")")
+            For Each state As Interfaces.IDocState In orderedListTag.docStates
+                _TestPlan.Add("Assert.IsTrue(" & _parentObjectName & ".docTags(" & _index.ToString & ").docStates(" & i.ToString & ").MatchContent.Replace("""""""", """")=""" & (orderedListTag.docStates(i).MatchContent).Replace("""", "") & """)")
+                _TestPlan.Add("Assert.IsTrue(typeof(" & _parentObjectName & ".docTags(" & _index.ToString & ").docStates(" & i.ToString & ")) is " & orderedListTag.docStates(i).GetType.FullName.ToString & ")")
                 i = i + 1
             Next
             _index = _index + 1
         End Function
 
-        Public Function visitUnOrderedListTag(HTMLTag As Entity.DocTagEntity.ListTagEntity.UnOrderedListTag) As Boolean Implements Interfaces.IDocTagVisitor.visitUnOrderedListTag
+        Public Function visitUnOrderedListTag(unOrderedListTag As Entity.DocTagEntity.ListTagEntity.UnOrderedListTag) As Boolean Implements Interfaces.IDocTagVisitor.visitUnOrderedListTag
             Dim i As Integer = 0
             _TestPlan.Add( _
-           "Assert.IsTrue(typeof(" & _parentObjectName & ".docTags(" & _index.ToString & ")) is " & HTMLTag.GetType.FullName.ToString & ")")
-            For Each state As Interfaces.IDocState In HTMLTag.docStates
-                _TestPlan.Add("Assert.IsTrue(" & _parentObjectName & ".docTags(" & _index.ToString & ").docStates(" & i.ToString & ").MatchContent.Replace("""""""", """")=""" & (HTMLTag.docStates(i).MatchContent).Replace("""", "") & """)")
-                _TestPlan.Add("Assert.IsTrue(typeof(" & _parentObjectName & ".docTags(" & _index.ToString & ").docStates(" & i.ToString & ")) is " & HTMLTag.docStates(i).GetType.FullName.ToString & ")")
+           "Assert.IsTrue(typeof(" & _parentObjectName & ".docTags(" & _index.ToString & ")) is " & unOrderedListTag.GetType.FullName.ToString & ")")
+            For Each state As Interfaces.IDocState In unOrderedListTag.docStates
+                _TestPlan.Add("Assert.IsTrue(" & _parentObjectName & ".docTags(" & _index.ToString & ").docStates(" & i.ToString & ").MatchContent.Replace("""""""", """")=""" & (unOrderedListTag.docStates(i).MatchContent).Replace("""", "") & """)")
+                _TestPlan.Add("Assert.IsTrue(typeof(" & _parentObjectName & ".docTags(" & _index.ToString & ").docStates(" & i.ToString & ")) is " & unOrderedListTag.docStates(i).GetType.FullName.ToString & ")")
                 i = i + 1
             Next
             _index = _index + 1

@@ -77,7 +77,7 @@ Namespace Interpreter
                 If TypeOf docTag Is Renvetro.TSD.Entity.DocTagEntity.ContentTag Then
                     For Each docState As Renvetro.TSD.Entity.DocStateEntity.ContentState In docTag.DocStates
                         If TypeOf docState Is Renvetro.TSD.Entity.DocStateEntity.ContentState Then
-                            With CType(docState, Renvetro.TSD.Entity.DocStateEntity.ContentState)
+                            With docState
                                 .MatchContent = resulttagFormationFactory.Process(.MatchContent)
                             End With
                         End If

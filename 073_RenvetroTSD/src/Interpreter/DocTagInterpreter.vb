@@ -65,7 +65,7 @@ Namespace Interpreter
             MarkupNoneGroupTags()
 
             ' Character codes are resolved only in ContentTag states, and only after styling.
-            Dim resulttagFormationFactory As New HTMLCharacterCodeFactory
+            Dim characterCodeFactory As New HTMLCharacterCodeFactory
 
             For Each docTag As Entity.DocTagEntity.DocTag In _DocTags
                 Try
@@ -78,7 +78,7 @@ Namespace Interpreter
                     For Each docState As Renvetro.TSD.Entity.DocStateEntity.ContentState In docTag.DocStates
                         If TypeOf docState Is Renvetro.TSD.Entity.DocStateEntity.ContentState Then
                             With docState
-                                .MatchContent = resulttagFormationFactory.Process(.MatchContent)
+                                .MatchContent = characterCodeFactory.Process(.MatchContent)
                             End With
                         End If
                     Next

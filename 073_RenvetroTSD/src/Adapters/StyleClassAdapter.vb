@@ -68,7 +68,7 @@ Namespace Adapters
             ' classes.
             For Each cls As StyleClass In classes
 
-                For Each a As StyleClassAttribute In cls.Attributes
+                For Each classAttribute As StyleClassAttribute In cls.Attributes
                     ' Each attribute gets its own Try, so a failure discards only that attribute
                     ' and the loop goes on with the next one. Any assignment the attribute already
                     ' made stays, though. For example, a "border" whose colour parses but whose
@@ -77,21 +77,21 @@ Namespace Adapters
                         ' Names not listed here match no branch and change nothing. The listed
                         ' cases with empty bodies are accepted and likewise leave the style
                         ' unchanged.
-                        Select Case a.Name
+                        Select Case classAttribute.Name
                             Case "background"
                                 ' Only the first value typed as Color is used. In "background:
                                 ' url(x) #fff" the url is ignored and #fff becomes the background
                                 ' colour.
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
                                     ' ColorTranslator.FromHtml takes "#rrggbb", the short "#rgb"
                                     ' form ("#f00" gives 255,0,0) and named colours. Text it
                                     ' cannot read throws, and the catch below skips the attribute.
-                                    _DocStyle.BgColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                    _DocStyle.BgColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
 
                             Case "background-color"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.BgColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.BgColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
 
                             Case "background-image"
@@ -101,93 +101,93 @@ Namespace Adapters
                             Case "background-repeat"
 
                             Case "border-top-color"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.Border.Top.LineColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.Border.Top.LineColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
 
                             Case "border-top-style"
 
                             Case "border-top-width"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
                                     ' The first Size value's text goes to DocUnit unchanged. A
                                     ' value DocUnit rejects throws and leaves the width as it was.
-                                    _DocStyle.Border.Top.LineWidth.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                    _DocStyle.Border.Top.LineWidth.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
 
                             Case "border-top"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.Border.Top.LineColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.Border.Top.LineColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Border.Top.LineWidth.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Border.Top.LineWidth.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
 
                             Case "border-bottom-color"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.Border.Bottom.LineColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.Border.Bottom.LineColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
 
                             Case "border-bottom-style"
 
                             Case "border-bottom-width"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Border.Bottom.LineWidth.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Border.Bottom.LineWidth.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
 
                             Case "border-bottom"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.Border.Bottom.LineColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.Border.Bottom.LineColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Border.Bottom.LineWidth.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Border.Bottom.LineWidth.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
 
                             Case "border-left-color"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.Border.Left.LineColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.Border.Left.LineColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
 
                             Case "border-left-style"
 
                             Case "border-left-width"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Border.Left.LineWidth.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Border.Left.LineWidth.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
 
                             Case "border-left"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.Border.Left.LineColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.Border.Left.LineColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Border.Left.LineWidth.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Border.Left.LineWidth.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
 
                             Case "border-right-color"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.Border.Right.LineColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.Border.Right.LineColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
 
                             Case "border-right-style"
 
                             Case "border-right-width"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Border.Right.LineWidth.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Border.Right.LineWidth.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
 
                             Case "border-right"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.Border.Right.LineColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.Border.Right.LineColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Border.Right.LineWidth.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Border.Right.LineWidth.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
 
                             ' One colour is set on all four sides. The right side is parsed once
                             ' and copied to the others, so "border-color: red blue" makes every
                             ' side red instead of giving each side its own value.
                             Case "border-color"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.Border.Right.LineColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.Border.Right.LineColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                     _DocStyle.Border.Left.LineColor.Value = _DocStyle.Border.Right.LineColor.Value
                                     _DocStyle.Border.Top.LineColor.Value = _DocStyle.Border.Right.LineColor.Value
                                     _DocStyle.Border.Bottom.LineColor.Value = _DocStyle.Border.Right.LineColor.Value
@@ -198,8 +198,8 @@ Namespace Adapters
                             ' Same as border-color. The first size is copied to all four sides, so
                             ' "border-width: 1px 3px" gives every side 1px.
                             Case "border-width"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Border.Right.LineWidth.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Border.Right.LineWidth.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                     _DocStyle.Border.Left.LineWidth.Value = _DocStyle.Border.Right.LineWidth.Value
                                     _DocStyle.Border.Top.LineWidth.Value = _DocStyle.Border.Right.LineWidth.Value
                                     _DocStyle.Border.Bottom.LineWidth.Value = _DocStyle.Border.Right.LineWidth.Value
@@ -209,14 +209,14 @@ Namespace Adapters
                             ' only one of them keeps the current value of the other, and the style
                             ' keyword is not applied.
                             Case "border"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.Border.Right.LineColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.Border.Right.LineColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                     _DocStyle.Border.Left.LineColor.Value = _DocStyle.Border.Right.LineColor.Value
                                     _DocStyle.Border.Top.LineColor.Value = _DocStyle.Border.Right.LineColor.Value
                                     _DocStyle.Border.Bottom.LineColor.Value = _DocStyle.Border.Right.LineColor.Value
                                 End If
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Border.Right.LineWidth.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Border.Right.LineWidth.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                     _DocStyle.Border.Left.LineWidth.Value = _DocStyle.Border.Right.LineWidth.Value
                                     _DocStyle.Border.Top.LineWidth.Value = _DocStyle.Border.Right.LineWidth.Value
                                     _DocStyle.Border.Bottom.LineWidth.Value = _DocStyle.Border.Right.LineWidth.Value
@@ -225,8 +225,8 @@ Namespace Adapters
                             Case "vertical-align"
 
                             Case "height"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Height.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Height.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
 
                             Case "max-height"
@@ -235,8 +235,8 @@ Namespace Adapters
 
 
                             Case "width"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.Width.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.Width.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
 
                             Case "max-width"
@@ -245,16 +245,16 @@ Namespace Adapters
                             Case "min-width"
 
                             Case "font-family"
-                                If a.HasTypeValue(StyleClassAttributeValueType.FontFamily) Then
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.FontFamily) Then
                                     ' Only the first FontFamily value is used, not any fallback
                                     ' list. Drawing.FontFamily throws for a family that is not
                                     ' installed, so the font name then stays unchanged.
-                                    _DocStyle.FontName.Value = New DocFontFamily(New Drawing.FontFamily(a.GetFirstValueByType(StyleClassAttributeValueType.FontFamily).FirstValue))
+                                    _DocStyle.FontName.Value = New DocFontFamily(New Drawing.FontFamily(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.FontFamily).FirstValue))
                                 End If
 
                             Case "font-size"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.FontSize.Value = New DocUnit((a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue))
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.FontSize.Value = New DocUnit((classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue))
                                 End If
 
                             Case "font-size-adjust"
@@ -265,8 +265,8 @@ Namespace Adapters
                             ' FontItalic as it was, so italic set by an earlier class or attribute
                             ' is never turned back off here.
                             Case "font-style"
-                                If a.HasTypeValue(StyleClassAttributeValueType.StyleCode) Then
-                                    Select Case a.GetFirstValueByType(StyleClassAttributeValueType.StyleCode).FirstValue
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.StyleCode) Then
+                                    Select Case classAttribute.GetFirstValueByType(StyleClassAttributeValueType.StyleCode).FirstValue
                                         Case "italic"
                                             _DocStyle.FontItalic.Value = True
                                     End Select
@@ -275,81 +275,81 @@ Namespace Adapters
                             Case "font-variant"
 
                             Case "font-weight"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.FontBold.Value = (a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue.StartsWith("bold") OrElse Val(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue) >= 600)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.FontBold.Value = (classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue.StartsWith("bold") OrElse Val(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue) >= 600)
                                 End If
 
                             Case "font"
                                 ' Each part of the shorthand is optional and applied on its own. A
                                 ' missing family, size or style keeps the current setting instead
                                 ' of resetting it.
-                                If a.HasTypeValue(StyleClassAttributeValueType.FontFamily) Then
-                                    _DocStyle.FontName.Value = New DocFontFamily(New Drawing.FontFamily(a.GetFirstValueByType(StyleClassAttributeValueType.FontFamily).FirstValue))
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.FontFamily) Then
+                                    _DocStyle.FontName.Value = New DocFontFamily(New Drawing.FontFamily(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.FontFamily).FirstValue))
                                 End If
-                                If a.HasTypeValue(StyleClassAttributeValueType.Size) Then
-                                    _DocStyle.FontSize.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Size) Then
+                                    _DocStyle.FontSize.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Size).FirstValue)
                                 End If
-                                If a.HasTypeValue(StyleClassAttributeValueType.StyleCode) Then
-                                    Select Case a.GetFirstValueByType(StyleClassAttributeValueType.StyleCode).FirstValue
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.StyleCode) Then
+                                    Select Case classAttribute.GetFirstValueByType(StyleClassAttributeValueType.StyleCode).FirstValue
                                         Case "italic"
                                             _DocStyle.FontItalic.Value = True
                                     End Select
                                 End If
 
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.FontBold.Value = (a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue.StartsWith("bold") OrElse Val(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue) >= 600)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.FontBold.Value = (classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue.StartsWith("bold") OrElse Val(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue) >= 600)
                                 End If
 
                             ' Margins read only values the interpreter typed as Weight. A value
                             ' typed only as Size matches no check here and leaves the margin
                             ' unchanged.
                             Case "margin-top"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.Margin.TOP.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.Margin.TOP.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
                                 End If
                             Case "margin-right"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.Margin.RIGHT.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.Margin.RIGHT.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
                                 End If
                             Case "margin-bottom"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.Margin.BOTTOM.Value = New DocUnit((a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.Margin.BOTTOM.Value = New DocUnit((classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
                                 End If
                             Case "margin-left"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.Margin.LEFT.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.Margin.LEFT.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
                                 End If
                             ' A single value goes to all four sides. With "margin: 1 2" only the
                             ' first value is read, so every side gets 1.
                             Case "margin"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.Margin.TOP.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.Margin.TOP.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
                                     _DocStyle.Margin.BOTTOM.Value = _DocStyle.Margin.TOP.Value
                                     _DocStyle.Margin.LEFT.Value = _DocStyle.Margin.TOP.Value
                                     _DocStyle.Margin.RIGHT.Value = _DocStyle.Margin.TOP.Value
                                 End If
 
                             Case "padding-top"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.Padding.TOP.Value = New DocUnit((a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.Padding.TOP.Value = New DocUnit((classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
                                 End If
                             Case "padding-right"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.Padding.RIGHT.Value = New DocUnit((a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.Padding.RIGHT.Value = New DocUnit((classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
                                 End If
                             Case "padding-bottom"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.Padding.BOTTOM.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.Padding.BOTTOM.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
                                 End If
                             Case "padding-left"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.Padding.LEFT.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.Padding.LEFT.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
                                 End If
                             ' Like margin, only the first Weight value is read and copied to top,
                             ' bottom, left and right.
                             Case "padding"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.Padding.TOP.Value = New DocUnit(a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.Padding.TOP.Value = New DocUnit(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue)
                                     _DocStyle.Padding.BOTTOM.Value = _DocStyle.Padding.TOP.Value
                                     _DocStyle.Padding.LEFT.Value = _DocStyle.Padding.TOP.Value
                                     _DocStyle.Padding.RIGHT.Value = _DocStyle.Padding.TOP.Value
@@ -358,8 +358,8 @@ Namespace Adapters
                             ' Sets the text colour, unlike background-color, which fills the area
                             ' behind it.
                             Case "color"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Color) Then
-                                    _DocStyle.TextColor.Value = ColorTranslator.FromHtml(a.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Color) Then
+                                    _DocStyle.TextColor.Value = ColorTranslator.FromHtml(classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Color).FirstValue)
                                 End If
 
                             Case "direction"
@@ -368,13 +368,13 @@ Namespace Adapters
                             ' Weight-typed values, one each, and each replaces any earlier
                             ' setting.
                             Case "line-height"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.LineHeight.Value = New DocUnit((a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.LineHeight.Value = New DocUnit((classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
                                 End If
 
                             Case "letter-spacing"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.LetterSpacing.Value = New DocUnit((a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.LetterSpacing.Value = New DocUnit((classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
                                 End If
 
                             Case "text-align"
@@ -396,8 +396,8 @@ Namespace Adapters
 
 
                             Case "word-spacing"
-                                If a.HasTypeValue(StyleClassAttributeValueType.Weight) Then
-                                    _DocStyle.WordSpacing.Value = New DocUnit((a.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
+                                If classAttribute.HasTypeValue(StyleClassAttributeValueType.Weight) Then
+                                    _DocStyle.WordSpacing.Value = New DocUnit((classAttribute.GetFirstValueByType(StyleClassAttributeValueType.Weight).FirstValue))
 
 
                                 End If

@@ -117,7 +117,7 @@ Namespace Entity.DocStyleEntity
             ' Positive pixel values are read back from the original text with Val, which stops at
             ' the first non-numeric character. For example, "16.5px" gives 16.5.
             If Me.Type = Web.UI.WebControls.UnitType.Pixel And w.Value > 0 Then
-                Me._Value = CDbl(Val(strValue))
+                Me._Value = Val(strValue)
             Else
                 Me._Value = w.Value
             End If

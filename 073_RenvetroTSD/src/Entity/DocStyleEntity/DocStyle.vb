@@ -116,7 +116,7 @@ Namespace Entity.DocStyleEntity
         ''' </summary>
         Public Function Clone() As Object Implements System.ICloneable.Clone
 
-            Return CType(Me.MemberwiseClone, DocStyle)
+            Return Me.MemberwiseClone
 
         End Function
 

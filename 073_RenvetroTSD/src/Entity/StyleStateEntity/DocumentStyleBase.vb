@@ -20,7 +20,7 @@ Namespace Entity.StyleStateEntity
             For Each field As FieldInfo In parentStyle.GetType().GetFields()
                 If Not field.IsLiteral Then
                     If field.FieldType.BaseType Is GetType(IStyleType) Then
-                        CType(field.GetValue(childStyle), IStyleType).SetParent(CType(field.GetValue(parentStyle), IStyleType))
+                        CType(field.GetValue(childStyle), IStyleType).SetParent(field.GetValue(parentStyle))
                     Else
                         _SetParent(field.GetValue(parentStyle), field.GetValue(childStyle))
                     End If

@@ -17,14 +17,14 @@ Public Class ImageControl
             destHeight = 1
         End If
 
-        Dim srcBmp As New Bitmap(destWidth, destHeight)
+        Dim destBmp As New Bitmap(destWidth, destHeight)
 
-        Using g As Graphics = Graphics.FromImage(srcBmp)
+        Using g As Graphics = Graphics.FromImage(destBmp)
 
-            g.DrawImage(imageSrc, 0, 0, srcBmp.Width + 1, srcBmp.Height + 1)
+            g.DrawImage(imageSrc, 0, 0, destBmp.Width + 1, destBmp.Height + 1)
         End Using
 
-        Return srcBmp
+        Return destBmp
 
     End Function
 

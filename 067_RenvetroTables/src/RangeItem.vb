@@ -286,8 +286,8 @@ Public Class RangeItem
 		For Each propertyInfo In thisType.GetProperties
 			' Value is skipped because its getter serializes the whole block and its setter
 			' replaces Rows. Null members and setters that throw leave the current value in place.
-			If propertyInfo.Name <> "Value" Then	'	12365
-				If propertyInfo.CanRead AndAlso propertyInfo.CanWrite Then	'	12323
+			If propertyInfo.Name <> "Value" Then
+				If propertyInfo.CanRead AndAlso propertyInfo.CanWrite Then
 					memberValue = propertyInfo.GetValue(serializedTable, Nothing)
 					If memberValue IsNot Nothing Then
 						Try
@@ -515,7 +515,7 @@ Public Class RangeItem
 	Public Sub SumAndCollapseColumns(ByVal startColumn As Integer, ByVal endColumn As Integer, Optional ByVal dateLabel As String = Nothing) _
 			Implements ITableRange.SumAndCollapseColumns
 
-		Dim newDateRow As Boolean	'	11598
+		Dim newDateRow As Boolean
 		' The SynchronizeColumnsAndRowCells flag is read before the columns change and written
 		' back afterwards.
 		Dim synchronize As Boolean
@@ -542,11 +542,11 @@ Public Class RangeItem
 				End If
 			Next
 
-			newDateRow = False	'	11598
+			newDateRow = False
 			' A cell whose formula contains "PS_DateSetting" gets the date label instead of a
 			' total, and the total step below is skipped for this row.
 			If dateLabel IsNot Nothing AndAlso thisRow.Cells(endColumn).Formula IsNot Nothing AndAlso thisRow.Cells(endColumn).Formula.Contains("PS_DateSetting") Then
-				newDateRow = True	'	11598
+				newDateRow = True
 				With thisRow.Cells(endColumn)
 					.Value = dateLabel
 					.FormattedText = dateLabel
@@ -554,7 +554,7 @@ Public Class RangeItem
 				End With
 			End If
 
-			If Not newDateRow Then	'	11598
+			If Not newDateRow Then
 				' Only a non-empty end cell with instruction "1" or "2" is overwritten.
 				' Instructions "3" and "4", and any other value, leave the cell as it is.
 				If thisRow.Cells(endColumn).Text IsNot Nothing AndAlso thisRow.Cells(endColumn).Text <> "" Then

@@ -256,8 +256,7 @@ Public Class RangeItem
 				Dim s As New XmlSerializer(GetType(RangeItem))
 				Dim stream As Stream = New System.IO.MemoryStream(System.Text.Encoding.Default.GetBytes(serializedData))
 
-				Dim data2 As RowCollection = CType(s.Deserialize(stream), RangeItem).Rows
-				Rows = data2
+				Rows = CType(s.Deserialize(stream), RangeItem).Rows
 				Return True
 			Catch ex As Exception
 				Return False
@@ -537,8 +536,7 @@ Public Class RangeItem
 			For i As Integer = startColumn To endColumn	'	do not sum first col (at index zero)
 				Dim parsedValue As Double
 				If thisRow.Cells(i).Value IsNot Nothing AndAlso Double.TryParse(thisRow.Cells(i).Value, parsedValue) Then
-					Dim setValue As Double = CType(thisRow.Cells(i).Value, Double)
-					total += setValue
+					total += CType(thisRow.Cells(i).Value, Double)
 				End If
 			Next
 
@@ -620,8 +618,7 @@ Public Class RangeItem
 			For i As Integer = startColumn To endColumn	'	do not sum first col (at index zero)
 				Dim parsedValue As Double
 				If thisRow.Cells(i).Value IsNot Nothing AndAlso Double.TryParse(thisRow.Cells(i).Value, parsedValue) Then
-					Dim setValue As Double = parsedValue
-					total += setValue
+					total += parsedValue
 				End If
 			Next
 

@@ -163,7 +163,7 @@ Public Class RangeItem
 	End Property
 	Private Property IColumnCollection_Columns() As IColumnCollection Implements ITableRange.Columns
 		Get
-			Return CType(_columns, IColumnCollection)
+			Return _columns
 		End Get
 		Set(ByVal value As IColumnCollection)
 			_columns = CType(value, ColumnCollection)

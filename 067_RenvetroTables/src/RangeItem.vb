@@ -727,12 +727,12 @@ Public Class RangeItem
 		' The currency group separator decides the check. Under ",", a format grouping with a
 		' non-breaking space fails; under a plain space, a "#,#" format fails. It returns True
 		' when there are no formats.
-		Dim currentDecimalSeparator As String = culture.NumberFormat.CurrencyGroupSeparator
+		Dim currentGroupSeparator As String = culture.NumberFormat.CurrencyGroupSeparator
 		Dim valid As Boolean = True
 		If NumberFormats IsNot Nothing Then
 			For Each item As NumberFormatItem In NumberFormats
 				If item.Text IsNot Nothing Then
-					Select Case currentDecimalSeparator
+					Select Case currentGroupSeparator
 						Case ","
 							If item.Text.Contains("#" & ChrW(160) & "#") Then
 								valid = False
@@ -779,7 +779,7 @@ Public Class RangeItem
 	Public Sub ApplyCultureToCellValues(ByVal culture As System.Globalization.CultureInfo) _
 			Implements ITableRange.ApplyCultureToCellValues
 
-		Dim currentDecimalSeparator As String = culture.NumberFormat.CurrencyGroupSeparator
+		Dim currentGroupSeparator As String = culture.NumberFormat.CurrencyGroupSeparator
 		Dim thisCurrentDecimalSeparator As String
 
 		For Each thisRow As Row In Rows

@@ -56,9 +56,7 @@ Namespace Definitions
         ''' </summary>
         Public Overridable Sub Deserialize(ByVal stream As Stream)
             Dim xs As XmlSerializer = New XmlSerializer(Me.GetType)
-            Dim objType As Type = Me.GetType()
-            Dim obj As Object = xs.Deserialize(stream)
-            Dim items As FormulaResets = obj
+            Dim items As FormulaResets = xs.Deserialize(stream)
             'This reduces duplication 
             For Each item As FormulaResetItem In items
                 Me.Add(item)

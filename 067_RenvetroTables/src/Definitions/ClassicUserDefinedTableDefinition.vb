@@ -175,7 +175,6 @@ Namespace Definitions
             workbook.OverwriteLockedCells = True
             Try
                 Dim userDefinedInfoRangeItem As RangeItem
-                Dim x As ClassicUserDefinedTableDefinition = Me
                 Dim tableDefinition As ClassicUserDefinedTableDefinition = Nothing
                 Dim userDefinedTableDefs As TableDefinitions = GetTableDefinitions(workbook)
                 Dim tableDefIndex As Integer

@@ -136,7 +136,7 @@ Public MustInherit Class AllItemsBase
     Public Sub DeleteAfterPrompt()
         Dim oResult As DialogResult
         If Not Me.InLabelEdit Then
-            ' KB 1909: Add an "Please Confirm" message before deleting node
+            ' Add an "Please Confirm" message before deleting node
             oResult = MessageBox.Show("Are you sure you want to permanently delete this item from your document?", "Delete From Outline", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
             If oResult = Windows.Forms.DialogResult.Yes Then
                 Me.Delete()

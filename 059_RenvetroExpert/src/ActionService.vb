@@ -304,9 +304,9 @@ Public Class SetPropertyService
         Dim targetFact As Renvetro.Fact.IFact = Nothing
         ' Set the property
         If propertyAction.FactGroup Is Nothing Then
-            targetFact = CType(ExpertModel.FactGroups(Renvetro.Fact.FactGroupsUnion.ALLGROUPS)(propertyAction.FactId), Renvetro.Fact.IFact)
+            targetFact = ExpertModel.FactGroups(Renvetro.Fact.FactGroupsUnion.ALLGROUPS)(propertyAction.FactId)
         Else
-            targetFact = CType(ExpertModel.FactGroups(propertyAction.FactGroup)(propertyAction.FactId), Renvetro.Fact.IFact)
+            targetFact = ExpertModel.FactGroups(propertyAction.FactGroup)(propertyAction.FactId)
         End If
         If targetFact IsNot Nothing Then
             Dim property_ As PropertyInfo = targetFact.GetType().GetProperty(propertyAction.PropertyName)

@@ -10,8 +10,7 @@ Public Class RuleGroupEnum
 
     Public Property ID() As String
         Get
-            Dim ruleGroupId As String = _groupID
-            Return ruleGroupId
+            Return _groupID
         End Get
         Set(ByVal Value As String)
             _groupID = Value

@@ -10,8 +10,7 @@ Public Class TriggerGroupEnum
 
     Public Property ID() As String
         Get
-            Dim triggerGroupId As String = _groupID
-            Return triggerGroupId
+            Return _groupID
         End Get
         Set(ByVal Value As String)
             _groupID = Value

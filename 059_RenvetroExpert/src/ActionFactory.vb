@@ -20,7 +20,7 @@ Public Class ActionFactory
         Dim myType As Type
         Dim executingAssembly As System.Reflection.Assembly
         Dim serializer As XmlSerializer
-        Dim Action1 As Action
+        Dim deserializedAction As Action
 
         Dim returnObject As Object = Nothing
 
@@ -51,8 +51,8 @@ Public Class ActionFactory
 
                 serializer = New XmlSerializer(myType)
                 returnObject = serializer.Deserialize(New XmlNodeReader(document.DocumentElement))
-                Action1 = CType(returnObject, Action)
-                AddHandler Action1.CallService, Me.ActionServiceHandler
+                deserializedAction = CType(returnObject, Action)
+                AddHandler deserializedAction.CallService, Me.ActionServiceHandler
 
             Catch e As Exception
             End Try

@@ -50,8 +50,8 @@ Public Class UnionRuleCollections
             Dim group As IRuleCollection
             For Each group In _RuleGroups
                 If start + group.Count > index Then
-                    Dim FactFact As IRule = group(index - start)
-                    If FactFact IsNot Nothing Then Return FactFact
+                    Dim found As IRule = group(index - start)
+                    If found IsNot Nothing Then Return found
                     Return Nothing
                 End If
                 start += group.Count
@@ -70,11 +70,11 @@ Public Class UnionRuleCollections
     Default Public Overloads Property Item(ByVal key As String) As IRule Implements IRuleCollection.Item
         Get
             Dim group As IRuleCollection
-            Dim FactFact As IRule
+            Dim found As IRule
             For Each group In _RuleGroups
                 If group.Contains(key) Then
-                    FactFact = group(key)
-                    Return FactFact
+                    found = group(key)
+                    Return found
                 End If
             Next
             Return Nothing

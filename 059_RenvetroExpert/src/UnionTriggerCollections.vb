@@ -23,11 +23,11 @@ Public Class UnionTriggerCollections
                 Dim i As Integer = 0
                 ' One slot for each requested group, in the order the names are given.
                 ReDim _triggerGroups(triggerGroupsUnion.TriggerGroups.Length - 1)
-                Dim trigGroupStr As TriggerGroupEnum
-                For Each trigGroupStr In triggerGroupsUnion.TriggerGroups
+                Dim triggerGroup As TriggerGroupEnum
+                For Each triggerGroup In triggerGroupsUnion.TriggerGroups
                     ' This order decides which group wins when a key exists in more than one
                     ' group.
-                    _triggerGroups(i) = TriggerGroupCollection(trigGroupStr)
+                    _triggerGroups(i) = TriggerGroupCollection(triggerGroup)
                     i += 1
                 Next
             Catch

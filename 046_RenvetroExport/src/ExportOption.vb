@@ -74,12 +74,12 @@ Public Class ExportOptionWord
     ''' first read.
     ''' </summary>
     Private Function GetWizard() As SimpleWizardSteps
-        Dim wızard As New SimpleWizardSteps
+        Dim wizard As New SimpleWizardSteps
 
         'chooses the document to export
         DocSelection = New DocumentSelection
         DocSelection.Init(_Document, _Outline)
-        wızard.Add(DocSelection)
+        wizard.Add(DocSelection)
 
         'chooses the file to export it to
         SelectFileStep = New SelectFile
@@ -87,12 +87,12 @@ Public Class ExportOptionWord
         SelectFileStep.DefaultFilename = GetDocumentTitle(_Document) & ".doc"
         SelectFileStep.SaveFileDialog.DefaultExt = ".doc"
         SelectFileStep.SaveFileDialog.Filter = "Microsoft Word 97-2003 Document (*.doc)|*.doc"
-        wızard.Add(SelectFileStep)
+        wizard.Add(SelectFileStep)
 
         FinishExport = New FinishExport()
-        wızard.Add(FinishExport)
+        wizard.Add(FinishExport)
 
-        Return wızard
+        Return wizard
     End Function
 
     Public Function GetDocumentTitle(ByVal Document As Renvetro.Document.IDocument) As String
@@ -249,12 +249,12 @@ Public Class ExportOptionRTF
     End Property
 
     Private Function GetWizard() As SimpleWizardSteps
-        Dim wızard As New SimpleWizardSteps
+        Dim wizard As New SimpleWizardSteps
 
         'chooses the document to export
         DocSelection = New DocumentSelection
         DocSelection.Init(_Document, _Outline)
-        wızard.Add(DocSelection)
+        wizard.Add(DocSelection)
 
         'chooses the file to export it to
         SelectFileStep = New SelectFile
@@ -262,12 +262,12 @@ Public Class ExportOptionRTF
         SelectFileStep.DefaultFilename = GetDocumentTitle(_Document) & ".rtf"
         SelectFileStep.SaveFileDialog.DefaultExt = ".rtf"
         SelectFileStep.SaveFileDialog.Filter = "Rich Text Format (*.rtf)|*.rtf"
-        wızard.Add(SelectFileStep)
+        wizard.Add(SelectFileStep)
 
         FinishExport = New FinishExport()
-        wızard.Add(FinishExport)
+        wizard.Add(FinishExport)
 
-        Return wızard
+        Return wizard
     End Function
 
     Public Function GetDocumentTitle(ByVal Document As Renvetro.Document.IDocument) As String

@@ -43,17 +43,17 @@ Public Class Exporter
             ExportOptionDataItems.Add(itm)
         Next
 
-        Dim ver As New Views.Common.ListboxChooser
-        ver.Title = "Select an export option below and click Next"
-        ver.Choices = ExportOptionDataItems
-        Dim xstp As New Wizard.Chooser.ChooserStep
-        xstp.Title = "Export Options"
-        xstp.View = ver
-        Dim wxch As New Wizard.Chooser.WizardChooser
-        wxch.ChooserStep = xstp
+        Dim chooser As New Views.Common.ListboxChooser
+        chooser.Title = "Select an export option below and click Next"
+        chooser.Choices = ExportOptionDataItems
+        Dim chooserStep As New Wizard.Chooser.ChooserStep
+        chooserStep.Title = "Export Options"
+        chooserStep.View = chooser
+        Dim wizardChooser As New Wizard.Chooser.WizardChooser
+        wizardChooser.ChooserStep = chooserStep
         WizardWindow.Text = "Export"
 
-        WizardWindow.ShowWizard(wxch, Parent)
+        WizardWindow.ShowWizard(wizardChooser, Parent)
         ' Clearing the WithEvents field detaches the help handlers from the finished wizard form.
         WizardWindow = Nothing
     End Sub

@@ -236,12 +236,12 @@ Public Class DocumentOutline
         If Not DataItemInfo Is Nothing Then
             With InsertToolStripMenuItem.DropDownItems
                 .Clear()
-                Dim e As System.Windows.Forms.ToolStripItem
+                Dim item As System.Windows.Forms.ToolStripItem
                 For Each t As Document.DataType In DataItemInfo.DataTypes
                     If t.CanBeInserted Then
-                        e = .Add(t.Name & "...", t.SmallImage, AddressOf InsertItem_Click)
-                        e.Name = t.Id
-                        e = Nothing
+                        item = .Add(t.Name & "...", t.SmallImage, AddressOf InsertItem_Click)
+                        item.Name = t.Id
+                        item = Nothing
                     End If
                 Next
             End With
@@ -249,9 +249,9 @@ Public Class DocumentOutline
                 .Clear()
                 For Each t As Document.DataType In DataItemInfo.DataTypes
                     If t.CanBeInserted Then
-                        Dim a As System.Windows.Forms.ToolStripItem = .Add(t.Name & "...", t.SmallImage, AddressOf InsertItem_Click)
-                        a.Name = t.Id
-                        a = Nothing
+                        Dim item As System.Windows.Forms.ToolStripItem = .Add(t.Name & "...", t.SmallImage, AddressOf InsertItem_Click)
+                        item.Name = t.Id
+                        item = Nothing
                     End If
                 Next
             End With
@@ -269,11 +269,11 @@ Public Class DocumentOutline
     ''' Types are not checked one by one here.
     ''' </summary>
     Private Sub InsertToolStripMenuItem_DropDownOpening(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertToolStripMenuItem.DropDownOpening, InsertToolStripDropDownButton.DropDownOpening
-        Dim a As Boolean = CanInsert()
+        Dim insertEnabled As Boolean = CanInsert()
         With InsertToolStripMenuItem.DropDownItems
             For Each t As Document.DataType In DataItemInfo.DataTypes
                 If .ContainsKey(t.Id) Then
-                    .Item(t.Id).Enabled = a
+                    .Item(t.Id).Enabled = insertEnabled
                 End If
             Next
         End With
@@ -303,13 +303,13 @@ Public Class DocumentOutline
         f.CanSelectNew = DataType.CanBeCreated
         ' The dialog receives an ID-to-title copy, so the outline node collection can be
         ' disposed right after the loop. Dictionary.Add throws if two nodes share an ID.
-        Dim s As New Dictionary(Of String, String)
-        Dim o As New Data.FilterOutlineNodes(DataType.GetOutlineNodes(_Document.ContentModel))
-        For Each node As Data.IOutlineNode In o.OutlineNodes
-            s.Add(node.ID, node.CleanTitle)
+        Dim existingItems As New Dictionary(Of String, String)
+        Dim nodeFilter As New Data.FilterOutlineNodes(DataType.GetOutlineNodes(_Document.ContentModel))
+        For Each node As Data.IOutlineNode In nodeFilter.OutlineNodes
+            existingItems.Add(node.ID, node.CleanTitle)
         Next
-        o.OutlineNodes.Dispose()
-        f.ExistingItems = s
+        nodeFilter.OutlineNodes.Dispose()
+        f.ExistingItems = existingItems
         ' New is preselected when the type can be created. Otherwise the only choice is an
         ' existing item.
         If f.CanSelectNew Then
@@ -351,8 +351,8 @@ Public Class DocumentOutline
 
     Public Function CanInsert(ByVal Node As System.Windows.Forms.TreeNode) As Boolean
         If Not Node Is Nothing Then
-            Dim a As Data.IOutlineNode = Node
-            Return DataItemInfo.DataTypes(a.DataGroup.ID).CanContainChildren
+            Dim outlineNode As Data.IOutlineNode = Node
+            Return DataItemInfo.DataTypes(outlineNode.DataGroup.ID).CanContainChildren
         Else
             Return False
         End If
@@ -369,8 +369,8 @@ Public Class DocumentOutline
     ''' </summary>
     Public Function CanInsert(ByVal DataType As Document.DataType, ByVal Node As System.Windows.Forms.TreeNode) As Boolean
         If Not Node Is Nothing Then
-            Dim a As Data.IOutlineNode = Node
-            If DataItemInfo.DataTypes(a.DataGroup.ID).CanContainChildren Then
+            Dim outlineNode As Data.IOutlineNode = Node
+            If DataItemInfo.DataTypes(outlineNode.DataGroup.ID).CanContainChildren Then
                 If Not DataType.CanBeCreated AndAlso Not DataType.CanBeInserted Then
                     Return False
                 Else

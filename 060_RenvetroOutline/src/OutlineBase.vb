@@ -221,13 +221,13 @@ Public Class OutlineBase
     End Sub
 
     Public Sub RenameItem(ByVal Node As System.Windows.Forms.TreeNode, ByVal Title As String)
-        Dim node2 As IOutlineNode = Node
-        Dim item As Object = node2.GetDataItem
+        Dim outlineNode As IOutlineNode = Node
+        Dim item As Object = outlineNode.GetDataItem
         item.Title = Title
         item.Save()
-        If node2.CleanTitle <> Title AndAlso node2.Title <> Title Then
-            node2.CleanTitle = Title
-            node2.Title = Title
+        If outlineNode.CleanTitle <> Title AndAlso outlineNode.Title <> Title Then
+            outlineNode.CleanTitle = Title
+            outlineNode.Title = Title
         End If
     End Sub
 

@@ -58,13 +58,13 @@ Partial Public Class AllItems
         Everything.Document = _Document
         Everything.Init()
         For Each Dg As DataGroup In _Document.DataItemInfo.DataGroups
-            Dim A As New AllItemsOfType
-            A.Document = _Document
-            A.DataGroup = Dg
-            A.Init()
-            OutlineToolStripComboBox.Items.Add(A)
-            A.Dock = DockStyle.Fill
-            Panel1.Controls.Add(A)
+            Dim TypeView As New AllItemsOfType
+            TypeView.Document = _Document
+            TypeView.DataGroup = Dg
+            TypeView.Init()
+            OutlineToolStripComboBox.Items.Add(TypeView)
+            TypeView.Dock = DockStyle.Fill
+            Panel1.Controls.Add(TypeView)
         Next
         ' Items.Clear reset the selection to -1, so this always raises SelectedIndexChanged, which
         ' shows Everything and sets ActiveOutline.

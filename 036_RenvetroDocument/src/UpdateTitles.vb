@@ -26,17 +26,17 @@ Public Class UpdateTitles
                     ' If holds fact names separated by commas and is met when any of them is
                     ' True. For example, "A,B" with A False and B True matches. A name missing
                     ' from Facts throws KeyNotFoundException.
-                    Dim ifFactExists As String() = item.If.Split(","c)
-                    Dim sampleBool As Boolean = True
-                    For Each f As String In ifFactExists
+                    Dim factNames As String() = item.If.Split(","c)
+                    Dim anyFactTrue As Boolean = True
+                    For Each f As String In factNames
                         If Me.Facts(f) Then
-                            sampleBool = True
+                            anyFactTrue = True
                             Exit For
                         Else
-                            sampleBool = False
+                            anyFactTrue = False
                         End If
                     Next
-                    If sampleBool Then
+                    If anyFactTrue Then
                         Me.UpdateTitle(t.Key, item.Data, DocumentInfo)
                         Exit For
                     End If

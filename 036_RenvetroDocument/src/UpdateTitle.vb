@@ -10,26 +10,26 @@ Public Class UpdateTitle
         ' A missing item or an item that is not a PlanItem leaves the document unchanged.
         Dim item As Renvetro.Data.IDataItem = DocumentInfo.Document.ContentModel.Data.DataGroups.GetDataItem(Me.ItemKey, True)
         If item Is Nothing = False AndAlso TypeOf item Is Renvetro.Data.PlanItem Then
-            Dim i As Renvetro.Data.PlanItem = CType(item, Renvetro.Data.PlanItem)
+            Dim planItem As Renvetro.Data.PlanItem = CType(item, Renvetro.Data.PlanItem)
             ' With IgnoreCustomTitles set, custom titles are never replaced.
-            If Me.IgnoreCustomTitles = False OrElse i.IsCustomTitle = False Then
-                If Me.Title <> i.Title Then
+            If Me.IgnoreCustomTitles = False OrElse planItem.IsCustomTitle = False Then
+                If Me.Title <> planItem.Title Then
                     Dim updateTitle As Boolean = True
                     ' The user is asked only for a custom title whose qualifiers evaluate
                     ' True, and Cancel keeps it. Other titles are replaced without asking.
-                    If i.IsCustomTitle AndAlso i.Qualifiers.Evaluate(DocumentInfo.Document.ContentModel.ExpertModel.ActionServicehandler) Then
-                        updateTitle = (MessageBox.Show(String.Format("We need to update your outline titles to support the Plan Setup change you just made. Would you like to replace your custom title ""{0}"" with the default title ""{1}""?", i.Title, Me.Title), "Replace Title?", MessageBoxButtons.OKCancel) = Windows.Forms.DialogResult.OK)
+                    If planItem.IsCustomTitle AndAlso planItem.Qualifiers.Evaluate(DocumentInfo.Document.ContentModel.ExpertModel.ActionServicehandler) Then
+                        updateTitle = (MessageBox.Show(String.Format("We need to update your outline titles to support the Plan Setup change you just made. Would you like to replace your custom title ""{0}"" with the default title ""{1}""?", planItem.Title, Me.Title), "Replace Title?", MessageBoxButtons.OKCancel) = Windows.Forms.DialogResult.OK)
                     End If
                     If updateTitle Then
-                        i.Title = Me.Title
+                        planItem.Title = Me.Title
                         ' Once replaced, the title no longer counts as custom, so later
                         ' updates change it freely.
-                        i.IsCustomTitle = False
-                        i.Save(False)
+                        planItem.IsCustomTitle = False
+                        planItem.Save(False)
                     End If
                 End If
             End If
-            i = Nothing
+            planItem = Nothing
         End If
     End Sub
 End Class

@@ -5,7 +5,7 @@ Public Class Merge
 
     Public Sub Run(ByVal DocumentInfo As DocumentEventArgs) Implements IDocumentAction.Run
         ' Checked before the merge, so a model that had no expert model gets a new one afterwards.
-        Dim expertModel As Boolean = NewContentModel.ExpertModel Is Nothing = False
+        Dim hadExpertModel As Boolean = NewContentModel.ExpertModel Is Nothing = False
 
         ' These groups are dropped from the open document so the merge does not carry them into
         ' the new model.
@@ -20,7 +20,7 @@ Public Class Merge
         End If
 
         NewContentModel.Data.Merge(DocumentInfo.Document.ContentModel.Data)
-        If expertModel = False Then
+        If hadExpertModel = False Then
             NewContentModel.InitializeExpertModel()
         End If
 

@@ -12,11 +12,11 @@ Public Class UpdateQualification
             ' Every item must be a DataItemQualify, or the loop cast throws.
             For Each item As Renvetro.Data.DataItemQualify In group
                 If Me.ContentModel.Data.DataGroups.Contains(group.ID) AndAlso Me.ContentModel.Data.DataGroups(group.ID).Contains(item.ID) Then
-                    Dim q As Renvetro.Data.DataItemQualify = Me.ContentModel.Data.DataGroups.Item(group.ID)(item.ID)
-                    item.IsReady = q.IsReady
-                    item.Qualifiers = q.Qualifiers
+                    Dim referenceItem As Renvetro.Data.DataItemQualify = Me.ContentModel.Data.DataGroups.Item(group.ID)(item.ID)
+                    item.IsReady = referenceItem.IsReady
+                    item.Qualifiers = referenceItem.Qualifiers
                     item.Save()
-                    q = Nothing
+                    referenceItem = Nothing
                 End If
             Next
         Next
@@ -26,15 +26,15 @@ Public Class UpdateQualification
                 ' Only qualifying settings take qualifiers; other settings, and settings of a group
                 ' the reference lacks, are skipped.
                 If TypeOf Item Is Renvetro.Data.SettingItemQualify AndAlso Me.ContentModel.Data.SettingGroups.Contains(Group.ID) Then
-                    Dim g As Renvetro.Data.ISettingItemCollection = Me.ContentModel.Data.SettingGroups.Item(Group.ID)
+                    Dim referenceGroup As Renvetro.Data.ISettingItemCollection = Me.ContentModel.Data.SettingGroups.Item(Group.ID)
                     ' Settings missing from the reference group keep their current qualifiers.
-                    If g.Contains(Item.ID) Then
-                        Dim i As Renvetro.Data.SettingItemQualify = g.Item(Item.ID)
-                        CType(Item, Renvetro.Data.SettingItemQualify).Qualifiers = i.Qualifiers
+                    If referenceGroup.Contains(Item.ID) Then
+                        Dim referenceSetting As Renvetro.Data.SettingItemQualify = referenceGroup.Item(Item.ID)
+                        CType(Item, Renvetro.Data.SettingItemQualify).Qualifiers = referenceSetting.Qualifiers
                         Item.Save()
-                        i = Nothing
+                        referenceSetting = Nothing
                     End If
-                    g = Nothing
+                    referenceGroup = Nothing
                 End If
             Next
         Next

@@ -298,11 +298,9 @@ Public Class DocumentObserver
                             ' implement IEditableFact, or the cast fails.
                             If HasChanged = True Then
                                 If TypeOf DataItem Is Renvetro.Data.PlanItem Then
-                                    Dim PlanItem As Renvetro.Data.PlanItem = CType(DataItem, Renvetro.Data.PlanItem)
-                                    PlanItem.Save(False)
+                                    CType(DataItem, Renvetro.Data.PlanItem).Save(False)
                                 ElseIf TypeOf DataItem Is Renvetro.Data.SettingItemQualify Then
-                                    Dim SettingItem As Renvetro.Data.SettingItemQualify = CType(DataItem, Renvetro.Data.SettingItemQualify)
-                                    SettingItem.SaveInternal()
+                                    CType(DataItem, Renvetro.Data.SettingItemQualify).SaveInternal()
                                 Else
                                     CType(DataItem, Renvetro.Fact.IEditableFact).Save()
                                 End If

@@ -117,9 +117,9 @@ Public Class TextEditorController
 
                 ' IMG sources are updated only after navigation, when the document's image
                 ' elements exist.
-                Dim id As Dictionary(Of String, String) = .Blobs.WriteFiles
+                Dim imageFiles As Dictionary(Of String, String) = .Blobs.WriteFiles
                 Dim imageElements As System.Windows.Forms.HtmlElementCollection = HTMLEditor.Document.GetElementsByTagName("IMG")
-                ValnoLix.Windows.Forms.HTMLHelper.UpdateImagesSrcAttribute(imageElements, id)
+                ValnoLix.Windows.Forms.HTMLHelper.UpdateImagesSrcAttribute(imageElements, imageFiles)
             End If
         End With
 

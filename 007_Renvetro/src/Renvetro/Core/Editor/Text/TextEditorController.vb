@@ -224,8 +224,7 @@ Public Class TextEditorController
                 Dim args() As Object
                 For Each dataItem As IDataItem In topicCol
                     current += 1
-                    Dim e1 As New System.ComponentModel.ProgressChangedEventArgs(GetProgress(current, total), "Applying settings to all topics...")
-                    OnProgressChanged(Me, e1)
+                    OnProgressChanged(Me, New System.ComponentModel.ProgressChangedEventArgs(GetProgress(current, total), "Applying settings to all topics..."))
 
                     '-- Strip formatting block.
                     args = New Object() {CType(dataItem, Renvetro.Data.Fenbetix.TextItem), removeFormattingInstruction}

@@ -71,7 +71,7 @@ Public Class RemoveFormattingCommand
                 For Each element In CType(.body.all, mshtml.IHTMLElementCollection)
                     With element
                         Try
-                            If CType(.style, Object) IsNot Nothing Then
+                            If .style IsNot Nothing Then
                                 With .style
                                     Select Case _instruction
                                         Case "RemoveFontFormatting"

@@ -53,12 +53,12 @@ Public Class ChangeCurrency
 
     Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
         If Not SuppressEvents Then
-            Dim __currency As String = ComboBox1.Text
+            Dim selectedCurrency As String = ComboBox1.Text
             ' Writes the field, not the property, so Init is not rerun from inside the event.
-            _currency = __currency
+            _currency = selectedCurrency
             RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Currency"))
             ' CurrentSpreadSheet must be set before the user can change the selection.
-            CurrentSpreadSheet.CurrentWorkbook.ApplyCurrencyFormat(__currency)
+            CurrentSpreadSheet.CurrentWorkbook.ApplyCurrencyFormat(selectedCurrency)
         End If
     End Sub
     Public Event PropertyChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged

@@ -173,9 +173,7 @@ Public Class IntegraImport : Inherits System.Windows.Forms.UserControl
     ''' </summary>
     Private Function ConvertToDecimal(ByVal obj As Object) As Decimal
         Try
-            Dim res As Decimal
-            res = CType(obj, Decimal)
-            Return res
+            Return CType(obj, Decimal)
         Catch ex As Exception
             Return 0D
         End Try

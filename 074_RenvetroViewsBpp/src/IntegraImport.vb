@@ -321,14 +321,14 @@ Public Class IntegraImport : Inherits System.Windows.Forms.UserControl
             Next
             Dim ktemp As String = keyword.Trim
             Dim ks As String() = ktemp.Split(" ")
-            Dim bonochars As String = ""
+            Dim keptWords As String = ""
             For Each k As String In ks
                 If Not k = "and" AndAlso Not k = "or" AndAlso Not k = "the" AndAlso k.Length > 1 Then
-                    If k.EndsWith("s") Then bonochars &= (" " & k.Substring(0, k.Length - 1))
-                    bonochars &= " " & k
+                    If k.EndsWith("s") Then keptWords &= (" " & k.Substring(0, k.Length - 1))
+                    keptWords &= " " & k
                 End If
             Next
-            ktemp = bonochars.Trim
+            ktemp = keptWords.Trim
             ks = ktemp.Split(" ")
 
             For Each candidate As Industry In Me.Industries

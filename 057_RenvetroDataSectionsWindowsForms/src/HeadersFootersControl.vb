@@ -468,7 +468,7 @@ Public Class HeadersFootersControl
     Private Sub txtCurrBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtCurrBox.KeyDown
         Dim Start As Integer, Finish As Integer
 
-        If e.KeyValue = 46 Then 'Delete key
+        If e.KeyValue = Keys.Delete Then 'Delete key
             Dim OrigStart As Integer = txtCurrBox.SelectionStart
             ' If the caret is right before "[", it steps into the field so InsideField finds it.
             ' Delete then removes the whole field instead of one character.
@@ -493,7 +493,7 @@ Public Class HeadersFootersControl
         Dim Start As Integer, Finish As Integer
 
         If InsideField(Start, Finish, txtCurrBox) Then
-            If e.KeyChar = Chr(8) AndAlso txtCurrBox.SelectionStart <> 0 Then ' This is the Backspace key
+            If e.KeyChar = ControlChars.Back AndAlso txtCurrBox.SelectionStart <> 0 Then ' This is the Backspace key
                 TakeOut(Start, Finish) ' Then take it out of the field
                 e.Handled = True
                 Exit Sub

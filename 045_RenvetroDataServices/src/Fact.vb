@@ -12,9 +12,9 @@ Public Class ExclusiveIf
     Implements IDisposable
 
     Public Overrides Function Add(ByVal value As Object) As Integer
-        Dim I1 As [If] = DirectCast(value, [If])
-        AddHandler I1.PropertyChanged, AddressOf OnChanged
-        Return MyBase.Add(I1)
+        Dim Entry As [If] = DirectCast(value, [If])
+        AddHandler Entry.PropertyChanged, AddressOf OnChanged
+        Return MyBase.Add(Entry)
     End Function
 
     Private Sub OnChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
@@ -24,18 +24,18 @@ Public Class ExclusiveIf
     End Sub
 
     Public Overrides Sub Clear()
-        Dim I1 As [If]
+        Dim Entry As [If]
         ' Handlers are detached before the entries are dropped, so removed entries no longer raise
         ' Value on this list.
-        For Each I1 In Me
-            RemoveHandler I1.PropertyChanged, AddressOf OnChanged
+        For Each Entry In Me
+            RemoveHandler Entry.PropertyChanged, AddressOf OnChanged
         Next
         MyBase.Clear()
     End Sub
 
     Public Overrides Sub Remove(ByVal obj As Object)
-        Dim I1 As [If] = DirectCast(obj, [If])
-        RemoveHandler I1.PropertyChanged, AddressOf OnChanged
+        Dim Entry As [If] = DirectCast(obj, [If])
+        RemoveHandler Entry.PropertyChanged, AddressOf OnChanged
         MyBase.Remove(obj)
     End Sub
 
@@ -45,10 +45,10 @@ Public Class ExclusiveIf
     End Sub
 
     Public Overrides Sub RemoveRange(ByVal index As Integer, ByVal count As Integer)
-        Dim I1 As Integer
+        Dim i As Integer
         ' Removes from the highest index down, so earlier indices stay valid while removing.
-        For I1 = index + count - 1 To index Step -1
-            RemoveAt(I1)
+        For i = index + count - 1 To index Step -1
+            RemoveAt(i)
         Next
     End Sub
 
@@ -64,14 +64,14 @@ Public Class ExclusiveIf
 
     Public Property Value() As Object Implements Renvetro.Fact.ISimpleFact.Value
         Get
-            Dim I1 As [If]
-            For Each I1 In Me
+            Dim Entry As [If]
+            For Each Entry In Me
                 ' Order of adding matters, because the first entry whose condition holds wins. An
                 ' entry with no Fact always matches, so it acts as the default branch and should
                 ' be added last. If nothing matches, the getter ends without a Return and yields
                 ' Nothing.
-                If I1.Fact Is Nothing OrElse I1.EvaluateCondition Then
-                    Return I1.Result
+                If Entry.Fact Is Nothing OrElse Entry.EvaluateCondition Then
+                    Return Entry.Result
                 End If
             Next
         End Get
@@ -113,9 +113,9 @@ Public Class Fact
     Public Facts As IGetFact
 
     Public Function GetFact() As ISimpleFact
-        Dim I1 As ISimpleFact
-        I1 = Facts.GetFact(FactId)
-        If I1 Is Nothing AndAlso TypeOf Facts Is Renvetro.Fact.FactGroupCollection Then
+        Dim Result As ISimpleFact
+        Result = Facts.GetFact(FactId)
+        If Result Is Nothing AndAlso TypeOf Facts Is Renvetro.Fact.FactGroupCollection Then
             ' A fact is created only when the lookup failed, the source is a FactGroupCollection,
             ' and a default or type is given. Otherwise Nothing is returned.
             If DefaultValue IsNot Nothing OrElse Type IsNot Nothing Then
@@ -141,13 +141,13 @@ Public Class Fact
                     NewFact.Value = DefaultValue
                 End If
                 Group.Save(NewFact)
-                I1 = NewFact
+                Result = NewFact
             End If
         End If
-        If TypeOf I1 Is IFact Then
-            DirectCast(I1, IFact).AddHandlerForRefresh()
+        If TypeOf Result Is IFact Then
+            DirectCast(Result, IFact).AddHandlerForRefresh()
         End If
-        Return I1
+        Return Result
     End Function
 
     Public Overridable Function ProvideValue() As Object Implements IMarkupExtension.ProvideValue
@@ -179,11 +179,11 @@ End Class
     Public Facts As New List(Of ISimpleFact)
 
     Public Function GetFact(ByVal ID As String) As ISimpleFact Implements IGetFact.GetFact
-        Dim I1 As ISimpleFact
-        For Each I1 In Facts
+        Dim Candidate As ISimpleFact
+        For Each Candidate In Facts
             ' Returns the first match by ID, or Nothing when no fact matches.
-            If I1.ID = ID Then
-                Return I1
+            If Candidate.ID = ID Then
+                Return Candidate
             End If
         Next
     End Function
@@ -212,12 +212,12 @@ Public Class FactExpression
 
     Public Property Value() As Object Implements Renvetro.Fact.ISimpleFact.Value
         Get
-            Dim I1 As Boolean
+            Dim Result As Boolean
             Select Case Comparison
                 Case 0
-                    I1 = True
+                    Result = True
                 Case 1
-                    I1 = False
+                    Result = False
             End Select
 
             For Each NewFact As Renvetro.Fact.ISimpleFact In Me
@@ -227,19 +227,19 @@ Public Class FactExpression
                         ' Comparison 1 is OR, starting at False and stopping at the first True.
                         ' For an empty list AND gives True and OR gives False. Any other
                         ' Comparison value gives False before [Not] is applied.
-                        I1 = I1 And DirectCast(NewFact.Value, Boolean)
-                        If Not I1 Then Exit For
+                        Result = Result And DirectCast(NewFact.Value, Boolean)
+                        If Not Result Then Exit For
                     Case 1
-                        I1 = I1 Or DirectCast(NewFact.Value, Boolean)
-                        If I1 Then Exit For
+                        Result = Result Or DirectCast(NewFact.Value, Boolean)
+                        If Result Then Exit For
                 End Select
             Next
 
             ' [Not] is applied after combining, so [Not] with AND gives NAND.
             If [Not] = True Then
-                I1 = Not I1
+                Result = Not Result
             End If
-            Return I1
+            Return Result
         End Get
         Set(ByVal value As Object)
             Throw New ApplicationException("Property is readonly")
@@ -268,19 +268,19 @@ End Class
 
     Private Function GetVariables(ByVal Text As String) As System.Collections.ArrayList
         If Text.Contains("#") Then
-            Dim I1 As New System.Collections.ArrayList
-            Dim I2 As Integer = 0
-            Dim SubString As String = Text.Substring(I2)
+            Dim Names As New System.Collections.ArrayList
+            Dim Start As Integer = 0
+            Dim SubString As String = Text.Substring(Start)
             ' Names sit between pairs of "#". For "Port #Name# on #Host#" this gives Name and
             ' Host. Every "#" must have a partner, or the length passed to Substring is -1.
             While SubString.Contains("#")
-                I2 = Text.IndexOf("#", I2)
-                Dim I3 As Integer = Text.Substring(I2 + 1).IndexOf("#")
-                I1.Add(Text.Substring(I2 + 1, I3))
-                I2 = I2 + I3 + 2
-                SubString = Text.Substring(I2)
+                Start = Text.IndexOf("#", Start)
+                Dim Length As Integer = Text.Substring(Start + 1).IndexOf("#")
+                Names.Add(Text.Substring(Start + 1, Length))
+                Start = Start + Length + 2
+                SubString = Text.Substring(Start)
             End While
-            Return I1
+            Return Names
         Else
             Return New ArrayList
         End If
@@ -302,18 +302,18 @@ End Class
         Get
             ' Handlers from the previous read are removed before the new ones are added, so
             ' reading Value repeatedly does not stack subscriptions.
-            For Each I1 As ISimpleFact In CachedFacts
-                RemoveHandler DirectCast(I1, INotifyPropertyChanged).PropertyChanged, AddressOf Fact_PropertyChanged
+            For Each Cached As ISimpleFact In CachedFacts
+                RemoveHandler DirectCast(Cached, INotifyPropertyChanged).PropertyChanged, AddressOf Fact_PropertyChanged
             Next
             CachedFacts.Clear()
             Dim St As String = Text
-            For Each I2 As String In GetVariables(St)
+            For Each Variable As String In GetVariables(St)
                 ' Sources are tried in list order. A source returning Nothing is skipped, and the
                 ' first fact found supplies the value. A fact whose value is Nothing throws rather
                 ' than falling through to the next source. A name no source knows stays in the
                 ' text with its "#" marks.
                 For Each DS As IGetFact In DataSources
-                    Dim Fact As ISimpleFact = DS.GetFact(I2)
+                    Dim Fact As ISimpleFact = DS.GetFact(Variable)
                     If TypeOf Fact Is INotifyPropertyChanged Then
                         CachedFacts.Add(Fact)
                         AddHandler DirectCast(Fact, INotifyPropertyChanged).PropertyChanged, AddressOf Fact_PropertyChanged
@@ -323,10 +323,10 @@ End Class
                         If Val IsNot Nothing Then
                             ' Replace swaps every occurrence of the placeholder at once, so a
                             ' repeated name is already gone when it comes round again.
-                            St = St.Replace("#" & I2 & "#", Val.ToString)
+                            St = St.Replace("#" & Variable & "#", Val.ToString)
                             Exit For
                         Else
-                            Throw New ApplicationException("FactValue for variable: '" & I2 & "' is nothing.")
+                            Throw New ApplicationException("FactValue for variable: '" & Variable & "' is nothing.")
                         End If
 
                     End If
@@ -381,13 +381,13 @@ End Class
         Else
             IfValue = Convert.ChangeType(Value, FactValue.GetType)
         End If
-        Dim I1 As Boolean
+        Dim IsEqual As Boolean
 
-        I1 = FactValue.Equals((IfValue))
+        IsEqual = FactValue.Equals((IfValue))
         If [Not] = True Then
-            Return Not I1
+            Return Not IsEqual
         Else
-            Return I1
+            Return IsEqual
         End If
 
     End Function
@@ -505,16 +505,16 @@ End Class
     End Sub
 
     Private Sub InitFactHandlers()
-        Dim I As New List(Of String)
-        Dim I1 As IFactCollection
-        Dim S1 As String
-        For Each I2 As KeyValuePair(Of String, ParseLongID) In _FactIds
-            S1 = I2.Value.GroupID
+        Dim SubscribedGroups As New List(Of String)
+        Dim Group As IFactCollection
+        Dim GroupId As String
+        For Each Pair As KeyValuePair(Of String, ParseLongID) In _FactIds
+            GroupId = Pair.Value.GroupID
             ' Each fact group is subscribed once, however many of the ids belong to it.
-            If Not I.Contains(S1) Then
-                I.Add(S1)
-                I1 = _ExpertModel.FactGroups(S1)
-                AddHandler I1.FactChanged, AddressOf FactChanged
+            If Not SubscribedGroups.Contains(GroupId) Then
+                SubscribedGroups.Add(GroupId)
+                Group = _ExpertModel.FactGroups(GroupId)
+                AddHandler Group.FactChanged, AddressOf FactChanged
             End If
         Next
     End Sub

@@ -37,7 +37,7 @@ Public Class FindCommand
             Me.Clear()
             Me.Dialog = New FindDialog
 
-            CType(Me.Dialog, Object).Command = Me
+            Me.Dialog.Command = Me
 
             Dim rgCurrentSelection As mshtml.IHTMLTxtRange
 

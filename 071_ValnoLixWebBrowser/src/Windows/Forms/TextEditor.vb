@@ -538,7 +538,7 @@ Namespace Windows.Forms
         ''' </summary>
         Private Sub RefreshBodyStyle(ByVal bodyStyle As StyleItem)
             If (Not bodyStyle Is Nothing) AndAlso Not WebBrowser1.Document Is Nothing AndAlso Not WebBrowser1.Document.Body Is Nothing Then
-                Dim body As mshtml.HTMLBody = CType(CType(WebBrowser1.Document.Body.DomElement, Object), mshtml.HTMLBody)
+                Dim body As mshtml.HTMLBody = CType(WebBrowser1.Document.Body.DomElement, mshtml.HTMLBody)
                 body.style.fontFamily = bodyStyle.Font.Name
 
                 If bodyStyle.Font.Italic Then

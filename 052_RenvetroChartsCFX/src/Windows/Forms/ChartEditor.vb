@@ -116,23 +116,23 @@ Public Class ChartEditor
             Me.UseStacking = .UseStacking
             ' A value of 0 only turns 3D off. Any other value leaves the current 3D state, which
             ' is enabled by default.
-            If .Dimensions = 0 Then
+            If .Dimensions = ChartDimensionsEnum.two Then
                 Me.Use3D = False
             End If
         End With
 
         ' The pie filler is tested first, so pie charts ignore UseDataSeriesInRow. The Gantt and
         ' bubble fillers are reached only when series are laid out in columns.
-        If ChartType = 2 Then
+        If ChartType = ChartTypeEnum.pie Then
 
             PopulateChart = AddressOf PopulateChartDataForPie
         ElseIf UseDataSeriesInRow Then
 
             PopulateChart = AddressOf PopulateChartDataSeriesInRows
-        ElseIf ChartType = 3 Then
+        ElseIf ChartType = ChartTypeEnum.gantt Then
             PopulateChart = AddressOf PopulateChartDataForGantt
 
-        ElseIf ChartType = 4 Then
+        ElseIf ChartType = ChartTypeEnum.bubble Then
 
             PopulateChart = AddressOf PopulateChartDataForBubble
         Else
@@ -171,10 +171,10 @@ Public Class ChartEditor
                 ' Every series of type 0 is brought to the front, and its type is moved to the
                 ' head of a rebuilt list. The list keeps the same count, so the loop bound fixed
                 ' at the start stays in range.
-                If chartTypes.Items(i) = 0 Then
+                If chartTypes.Items(i) = ChartTypeEnum.clusterbar Then
                     Chart1.Series.Item(i).BringToFront()
                     Dim NewChartTypes As New CombinationChartTypes, ChartType As ChartTypeEnum
-                    NewChartTypes.Items.Add(0)
+                    NewChartTypes.Items.Add(ChartTypeEnum.clusterbar)
                     chartTypes.Items.RemoveAt(i)
                     For Each ChartType In chartTypes.Items
                         NewChartTypes.Items.Add(ChartType)
@@ -1015,7 +1015,7 @@ Public Class ChartEditor
                     PopulateChart = AddressOf PopulateChartDataForPie
                 ElseIf UseDataSeriesInRow Then
                     PopulateChart = AddressOf PopulateChartDataSeriesInRows
-                ElseIf _chartDefinition.ChartType = 3 Then
+                ElseIf _chartDefinition.ChartType = ChartTypeEnum.gantt Then
                     PopulateChart = AddressOf PopulateChartDataForGantt
                 Else
                     PopulateChart = AddressOf PopulateChartDataSeriesInColumns

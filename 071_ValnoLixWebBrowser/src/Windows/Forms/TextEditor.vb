@@ -395,7 +395,7 @@ Namespace Windows.Forms
             If ((Not pEvtObj.altKey) AndAlso Not (pEvtObj.ctrlKey)) Then
                 Select Case pEvtObj.keyCode
                     ' Key codes 112 to 123 are F1 to F12.
-                    Case 112 To 123
+                    Case System.Windows.Forms.Keys.F1 To System.Windows.Forms.Keys.F12
                         ' Function keys don't change the document
                     Case Else
                         Me.IsDirty = True

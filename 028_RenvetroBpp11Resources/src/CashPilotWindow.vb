@@ -308,25 +308,25 @@ Partial Public Class CashPilotWindow
 
         Setting = DirectCast(Settings("InventoryOnHand"), Renvetro.Data.NameValueItem)
         With DirectCast(Setting, Renvetro.Data.NameValueItem)
-            .Value = CType(OriginalInventoryOnHand, Double)
+            .Value = OriginalInventoryOnHand
             .Save()
         End With
 
         Setting = DirectCast(Settings("InventoryPurchase"), Renvetro.Data.NameValueItem)
         With DirectCast(Setting, Renvetro.Data.NameValueItem)
-            .Value = CType(OriginalInventoryPurchase, Integer)
+            .Value = OriginalInventoryPurchase
             .Save()
         End With
 
         Setting = DirectCast(Settings("PaymentDelay"), Renvetro.Data.NameValueItem)
         With DirectCast(Setting, Renvetro.Data.NameValueItem)
-            .Value = CType(OriginalPaymentDelay, Integer)
+            .Value = OriginalPaymentDelay
             .Save()
         End With
 
         Setting = DirectCast(Settings("CollectionDays"), Renvetro.Data.NameValueItem)
         With DirectCast(Setting, Renvetro.Data.NameValueItem)
-            .Value = CType(OriginalCollectionDays, Integer)
+            .Value = OriginalCollectionDays
             .Save()
         End With
 
@@ -334,7 +334,7 @@ Partial Public Class CashPilotWindow
         ' Setting Percent
         With DirectCast(Setting, Renvetro.Data.NameValueItem)
             ' The original is already a fraction, so it is written back without dividing by 100.
-            .Value = CType(OriginalSalesOnCreditPercent, Double)
+            .Value = OriginalSalesOnCreditPercent
             .Save()
         End With
 

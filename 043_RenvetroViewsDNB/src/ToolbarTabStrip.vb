@@ -52,7 +52,7 @@ Public Class ToolbarTabStrip
         NewTab.Name = View.ID
         NewTab.Text = View.Text
         NewTab.CheckOnClick = True
-        AddHandler DirectCast(NewTab, ToolStripButton).CheckedChanged, AddressOf ToolStripItem_CheckedChanged
+        AddHandler NewTab.CheckedChanged, AddressOf ToolStripItem_CheckedChanged
         MyBase.Items.Add(NewTab)
         ' Separators are not buttons, so SelectTab and ClearTabs pass over them.
         MyBase.Items.Add(New ToolStripSeparator)

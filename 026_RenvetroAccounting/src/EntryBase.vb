@@ -165,8 +165,7 @@ Public Class EntryBase
     ''' gives 12.5, "12abc" gives 12, Nothing gives 0.
     ''' </summary>
     Public Function GetValue() As Double
-        Dim d As Double = Val(Value)
-        Return d
+        Return Val(Value)
     End Function
 
     ''' <summary>

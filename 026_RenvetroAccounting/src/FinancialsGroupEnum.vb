@@ -11,8 +11,7 @@ Public Class FinancialsGroupEnum
 
     Public Property [ID]() As String
         Get
-            Dim groupID As String = _groupID
-            Return groupID
+            Return _groupID
         End Get
         Set(ByVal value As String)
             _groupID = value

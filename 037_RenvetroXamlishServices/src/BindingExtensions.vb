@@ -12,24 +12,21 @@ Public Class Point : Implements Xamlish.IMarkupExtension
     Public X, Y As Integer
 
     Public Function ProvideValue() As Object Implements Xamlish.IMarkupExtension.ProvideValue
-        Dim p = New System.Drawing.Point(X, Y)
-        Return p
+        Return New System.Drawing.Point(X, Y)
     End Function
 
 End Class
 Public Class Size : Implements Xamlish.IMarkupExtension
     Public Width, Height As Integer
     Public Function ProvideValue() As Object Implements Xamlish.IMarkupExtension.ProvideValue
-        Dim s = New System.Drawing.Size(Width, Height)
-        Return s
+        Return New System.Drawing.Size(Width, Height)
     End Function
 End Class
 Public Class Padding : Implements Xamlish.IMarkupExtension
     Public Top, Left, Right, Bottom As Integer
     Public Function ProvideValue() As Object Implements Xamlish.IMarkupExtension.ProvideValue
         ' Windows Forms Padding takes left, top, right, bottom, so the fields are reordered here.
-        Dim p = New System.Windows.Forms.Padding(Left, Top, Right, Bottom)
-        Return p
+        Return New System.Windows.Forms.Padding(Left, Top, Right, Bottom)
     End Function
 End Class
 Public Class TypeCast : Implements Xamlish.IMarkupExtension

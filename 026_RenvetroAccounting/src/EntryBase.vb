@@ -47,15 +47,15 @@ Public Class EntryBase
 
     End Sub
     Public Sub Deserialize(ByVal serializedData As String)
-        Dim stream1 As New MemoryStream(Len(serializedData))
-        Dim writer1 As New StreamWriter(stream1)
-        writer1.Write(serializedData)
-        writer1.Flush()
+        Dim stream As New MemoryStream(Len(serializedData))
+        Dim writer As New StreamWriter(stream)
+        writer.Write(serializedData)
+        writer.Flush()
         ' Rewound so the serializer reads from the start instead of the end of the written
         ' text.
-        writer1.BaseStream.Position = 0
-        Deserialize(writer1.BaseStream)
-        writer1.Close()
+        writer.BaseStream.Position = 0
+        Deserialize(writer.BaseStream)
+        writer.Close()
     End Sub
 
     ''' <summary>

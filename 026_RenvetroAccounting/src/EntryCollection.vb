@@ -114,11 +114,11 @@ Public Class EntryCollection(Of T As EntryBase)
 
         Dim d As Dictionary(Of String, Integer) = New Dictionary(Of String, Integer)
 
-        Dim date1 As New DateTime(Left(startDate, 4), Right(startDate, 2), 1)
+        Dim monthDate As New DateTime(Left(startDate, 4), Right(startDate, 2), 1)
         Dim index As Integer
         For index = 0 To numberOfMonths - 1
-            d.Add(date1.Year & Format(date1.Month, "00"), index + columnOffset)
-            date1 = date1.AddMonths(1)
+            d.Add(monthDate.Year & Format(monthDate.Month, "00"), index + columnOffset)
+            monthDate = monthDate.AddMonths(1)
         Next
         Return d
     End Function
@@ -246,9 +246,9 @@ Public Class EntryCollection(Of T As EntryBase)
         ' The same name and month absorbs the value: adding 100 then 50 for Rent in 202103
         ' leaves one entry of 150.
         If Me.Contains(GetKeyForItem(entry)) Then
-            Dim entry2 As T = Me.Item(GetKeyForItem(entry))
-            entry2.SetValue(entry2.GetValue + value)
-            entry = entry2
+            Dim existing As T = Me.Item(GetKeyForItem(entry))
+            existing.SetValue(existing.GetValue + value)
+            entry = existing
 
         Else
 
@@ -263,12 +263,12 @@ Public Class EntryCollection(Of T As EntryBase)
     ''' Only the two exact declaration forms below are removed; the wrapper element has none.
     ''' </summary>
     Public Function Serialize() As String
-        Dim stream1 As Stream = New MemoryStream(1024)
-        Serialize(stream1)
-        stream1.Position = 0
+        Dim stream As Stream = New MemoryStream(1024)
+        Serialize(stream)
+        stream.Position = 0
 
 
-        Dim sr As New StreamReader(stream1)
+        Dim sr As New StreamReader(stream)
         Dim result As String = sr.ReadToEnd
         'Serializing an XMLDocument automatically adds new headers, which shouldn't happen when serializing
         'more than one XMLdocument.

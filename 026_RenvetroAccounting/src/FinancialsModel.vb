@@ -134,13 +134,13 @@ Public Class FinancialsModel
 
 
     Public Shared Function CreateFinancialsModel(ByVal serializedData As String) As FinancialsModel
-        Dim stream1 As Stream = New MemoryStream(Len(serializedData))
-        Dim writer1 As New StreamWriter(stream1)
-        writer1.Write(serializedData)
-        writer1.Flush()
-        writer1.BaseStream.Position = 0
-        CreateFinancialsModel = FinancialsModel.CreateFinancialsModel(writer1.BaseStream)
-        writer1.Close()
+        Dim stream As Stream = New MemoryStream(Len(serializedData))
+        Dim writer As New StreamWriter(stream)
+        writer.Write(serializedData)
+        writer.Flush()
+        writer.BaseStream.Position = 0
+        CreateFinancialsModel = FinancialsModel.CreateFinancialsModel(writer.BaseStream)
+        writer.Close()
     End Function
 
     ''' <summary>

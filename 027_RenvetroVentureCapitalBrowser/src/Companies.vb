@@ -106,30 +106,30 @@ Public Class Companies
     ''' stage. Results share the same Company objects.
     ''' </summary>
     Public Function SearchByStage(ByVal Stage As String) As Companies
-        Dim New1 As New Companies
+        Dim Matches As New Companies
         For Each comp As Company In Me
-            If comp.stage.Contains(Stage) OrElse comp.stage.Contains("Flexible") Then New1.Add(comp)
+            If comp.stage.Contains(Stage) OrElse comp.stage.Contains("Flexible") Then Matches.Add(comp)
         Next
-        Return New1
+        Return Matches
     End Function
 
     Public Function SearchByLocation(ByVal Location As String) As Companies
-        Dim New1 As New Companies
+        Dim Matches As New Companies
         For Each comp As Company In Me
-            If comp.location.Contains(Location) OrElse comp.location.Contains("Flexible") Then New1.Add(comp)
+            If comp.location.Contains(Location) OrElse comp.location.Contains("Flexible") Then Matches.Add(comp)
         Next
-        Return New1
+        Return Matches
     End Function
 
     Public Function SearchByIndustry(ByVal Industry As Industry) As Companies
-        Dim New1 As New Companies
+        Dim Matches As New Companies
         For Each comp As Company In Me
             If comp.industry.Contains(Industry) Then
-                New1.Add(comp)
+                Matches.Add(comp)
             Else
                 For Each ind As Industry In comp.industry
                     If ind.Description = "Flexible" Then
-                        New1.Add(comp)
+                        Matches.Add(comp)
                         ' Stopping here keeps a company from being added twice, which the ID key
                         ' would reject.
                         Exit For
@@ -137,7 +137,7 @@ Public Class Companies
                 Next
             End If
         Next
-        Return New1
+        Return Matches
     End Function
 
     ''' <summary>
@@ -145,11 +145,11 @@ Public Class Companies
     ''' 900000.
     ''' </summary>
     Public Function SearchByNeeds(ByVal Min As Integer, ByVal Max As Integer) As Companies
-        Dim New1 As New Companies
+        Dim Matches As New Companies
         For Each comp As Company In Me
-            If Overlap(comp.mininvestment, comp.maxinvestment, Min, Max) Then New1.Add(comp)
+            If Overlap(comp.mininvestment, comp.maxinvestment, Min, Max) Then Matches.Add(comp)
         Next
-        Return New1
+        Return Matches
     End Function
 
 #End Region

@@ -25,17 +25,17 @@ Public Class NativeMethods
     ''' <summary>
     ''' Set a style (http://msdn.microsoft.com/en-us/library/bb760149(v=VS.85).aspx)
     ''' </summary>
-    Friend Const TVM_SETEXTENDEDSTYLE As Integer = &H1100 + 44
+    Friend Const TVM_SETEXTENDEDSTYLE As Integer = TV_FIRST + 44
 
     ''' <summary>
     ''' Retreive a style (http://msdn.microsoft.com/en-us/library/bb774793(v=VS.85).aspx)
     ''' </summary>
-    Friend Const TVM_GETEXTENDEDSTYLE As Integer = &H1100 + 45
+    Friend Const TVM_GETEXTENDEDSTYLE As Integer = TV_FIRST + 45
 
     ''' <summary>
     ''' Set autoscroll Info
     ''' </summary>
-    Friend Const TVM_SETAUTOSCROLLINFO As Integer = &H1100 + 59
+    Friend Const TVM_SETAUTOSCROLLINFO As Integer = TV_FIRST + 59
 
     ''' <summary>
     ''' Treeview without horizontal scrolling (http://msdn.microsoft.com/en-us/library/bb760016(v=VS.85).aspx)

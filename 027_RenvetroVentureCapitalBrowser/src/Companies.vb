@@ -24,9 +24,9 @@ Public Class Companies
         Dim serializer As XmlSerializer
         ' Clearing first makes a load replace the current contents instead of appending to them.
         Me.Clear()
-        Dim xampe As String = reader.GetAttribute("Currency")
+        Dim currencyAttribute As String = reader.GetAttribute("Currency")
 
-        If Not String.IsNullOrEmpty(xampe) Then Me.Currency = xampe
+        If Not String.IsNullOrEmpty(currencyAttribute) Then Me.Currency = currencyAttribute
 
         Dim s As String = reader.GetAttribute("AllowState")
 

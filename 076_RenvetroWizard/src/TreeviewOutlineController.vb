@@ -73,9 +73,9 @@ Public Class TreeviewOutlineController
     ''' are rebuilt from the steps already registered.
     ''' </summary>
     Private Sub Redraw(ByVal Initialize As Boolean)
-        Dim PostIItem As IStep = Nothing
+        Dim SelectedStep As IStep = Nothing
         If Treeview.SelectedNode IsNot Nothing Then
-            PostIItem = CType(Treeview.SelectedNode, TreeNodeStep).Step
+            SelectedStep = CType(Treeview.SelectedNode, TreeNodeStep).Step
         End If
         Treeview.BeginUpdate()
         If Initialize Then
@@ -90,10 +90,10 @@ Public Class TreeviewOutlineController
         Treeview.EndUpdate()
         ' Restores the previous selection if that step still has a node. IgnoreClick and
         ' PermissionToSelect let this selection through BeforeSelect without raising ShowItem.
-        If PostIItem IsNot Nothing Then
+        If SelectedStep IsNot Nothing Then
             IgnoreClick = True
-            If AllNodes.ContainsKey(PostIItem) Then
-                PermissionToSelect = AllNodes(PostIItem)
+            If AllNodes.ContainsKey(SelectedStep) Then
+                PermissionToSelect = AllNodes(SelectedStep)
                 Treeview.SelectedNode = PermissionToSelect
             End If
             IgnoreClick = False
@@ -207,11 +207,11 @@ Public Class TreeviewOutlineController
         If TypeOf ReferenceItem.Children Is ISteps Then
             For Each [Step] As IStep In CType(ReferenceItem.Children, ISteps)
                 If [Step].Enabled AndAlso [Step].Navigatable Then
-                    Dim Status2 As TaskStatusEnum = GetTaskStatus([Step])
-                    If Status2 <> TaskStatusEnum.NotApplicable Then
-                        If Status2 = TaskStatusEnum.NotStarted AndAlso (Status = TaskStatusEnum.NotStarted OrElse Status = TaskStatusEnum.NotApplicable) Then
+                    Dim ChildStatus As TaskStatusEnum = GetTaskStatus([Step])
+                    If ChildStatus <> TaskStatusEnum.NotApplicable Then
+                        If ChildStatus = TaskStatusEnum.NotStarted AndAlso (Status = TaskStatusEnum.NotStarted OrElse Status = TaskStatusEnum.NotApplicable) Then
                             Status = TaskStatusEnum.NotStarted
-                        ElseIf Status2 = TaskStatusEnum.Complete AndAlso (Status = TaskStatusEnum.Complete OrElse Status = TaskStatusEnum.NotApplicable) Then
+                        ElseIf ChildStatus = TaskStatusEnum.Complete AndAlso (Status = TaskStatusEnum.Complete OrElse Status = TaskStatusEnum.NotApplicable) Then
                             Status = TaskStatusEnum.Complete
                         Else
                             Status = TaskStatusEnum.InProgress

@@ -281,10 +281,10 @@ Public Class WizardController
 
             ' Detached so the hidden step can no longer drive Next/Back.
             If TypeOf CurrentStep Is IWizardNavigator Then
-                Dim Step2 As IWizardNavigator = CType(CurrentStep, IWizardNavigator)
-                RemoveHandler Step2.OnNext, AddressOf Navigator_OnNext
-                RemoveHandler Step2.OnBack, AddressOf Navigator_OnBack
-                Step2 = Nothing
+                Dim StepNavigator As IWizardNavigator = CType(CurrentStep, IWizardNavigator)
+                RemoveHandler StepNavigator.OnNext, AddressOf Navigator_OnNext
+                RemoveHandler StepNavigator.OnBack, AddressOf Navigator_OnBack
+                StepNavigator = Nothing
             End If
 
         End If
@@ -317,12 +317,12 @@ Public Class WizardController
                 .Show()
 
                 If TypeOf NewStep Is IWizardNavigator Then
-                    Dim Step2 As IWizardNavigator = CType(NewStep, IWizardNavigator)
+                    Dim StepNavigator As IWizardNavigator = CType(NewStep, IWizardNavigator)
                     ' Such a step can call Next/Back itself. If it does so while this navigation
                     ' is still running, GoNext/GoBack return False because Navigating is set.
-                    AddHandler Step2.OnNext, AddressOf Navigator_OnNext
-                    AddHandler Step2.OnBack, AddressOf Navigator_OnBack
-                    Step2 = Nothing
+                    AddHandler StepNavigator.OnNext, AddressOf Navigator_OnNext
+                    AddHandler StepNavigator.OnBack, AddressOf Navigator_OnBack
+                    StepNavigator = Nothing
                 End If
 
                 If Not DoneNavigatingEvent Then RaiseEvent Navigated(Me, NavigationInfo)

@@ -105,7 +105,7 @@ Public Class TaskProgressController
             ' A step that is NotApplicable at load time is never tracked, even if its status
             ' changes later.
             If TypeOf [Step] Is ITaskStatus AndAlso CType([Step], ITaskStatus).Status <> TaskStatusEnum.NotApplicable Then
-                Dim Task As New Task(CType([Step], IStep))
+                Dim Task As New Task([Step])
                 AddHandler Task.PropertyChanged, AddressOf Task_PropertyChanged
                 RememberedSteps.Add(Task)
                 ' Non-participating tasks are still remembered, so they can be counted if they

@@ -32,7 +32,7 @@ Public Class TaskWizard
         ' This call is required by the designer.
         InitializeComponent()
         ' Must follow InitializeComponent, which creates Treeview1.
-        Me.WizardOutline.Treeview = DirectCast(Me.Treeview1, TreeView)
+        Me.WizardOutline.Treeview = Me.Treeview1
         ' Add any initialization after the InitializeComponent() call.
 
     End Sub

@@ -369,8 +369,8 @@ Partial Public Class Desktop
         Child = New RelationNode(ParsLongID.ID, ParsLongID.GroupID)
 
         If Not String.IsNullOrEmpty(SectionId) Then
-            Dim ParsLongID2 As New Fact.ParseLongID(SectionId)
-            Parent = New RelationNode(ParsLongID2.ID, ParsLongID2.GroupID)
+            Dim ParsedSectionID As New Fact.ParseLongID(SectionId)
+            Parent = New RelationNode(ParsedSectionID.ID, ParsedSectionID.GroupID)
             Parent.Nodes.Add(Child)
             Relations.Add(Parent)
         Else

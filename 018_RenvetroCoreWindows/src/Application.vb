@@ -489,10 +489,9 @@ Public Class Application
         End Try
     End Function
     Private Sub Startup_OpenSample(sender As Object, e As OpenSampleEventArgs)
-        Dim owner As Object = sender
         ' The sample browser is shown only when the Acrobat check passes; otherwise the open
         ' is cancelled.
-        If AcrobatHelper.CheckForAcrobat(owner, UserSettings.AcrobatWarning) Then
+        If AcrobatHelper.CheckForAcrobat(sender, UserSettings.AcrobatWarning) Then
             Dim SampleBrowser As ISampleBrowser = Product.SampleBrowser
             ' Import is off here because Import targets CurrentDocument, and at the startup
             ' screen no document is open yet.
@@ -523,9 +522,7 @@ Public Class Application
     Public Function StartNewDocument(ByVal Template As Template) As Boolean
         ''' set the template
         Product.ProductSettings.GetFact("Template").value = Template.Key
-        Dim Filename As String 
-        Filename = Template.Filename
-        Return DocumentContext.CreateDocument(Filename)
+        Return DocumentContext.CreateDocument(Template.Filename)
     End Function
     Private Sub UserTemplates_TemplateAction(ByVal sender As Object, ByVal TemplateAction As Templates.TemplateActionEventArgs) Handles UserTemplates.UnregisterTemplate, UserTemplates.RegisterTemplate
         ' Registering or unregistering a template is persisted immediately.

@@ -9,7 +9,7 @@ Public Class AcrobatHelper
     Public Shared Function CheckForAcrobat(ByVal Parent As Object, ByRef AcrobatWarning As Boolean) As Boolean
         Const _Message As String = "Adobe Reader was not detected but is required for this feature to work properly. Download the latest version from" & " http://www.adobe.com/products/reader."
         Dim msg As SuperMessageBox
-        Dim p As System.Windows.Forms.IWin32Window
+        Dim Owner As System.Windows.Forms.IWin32Window
 
         If AcrobatWarning Then
             'Check for reader in the registry 
@@ -20,15 +20,15 @@ Public Class AcrobatHelper
                 msg.Description = _Message
                 msg.Text = "Adobe Reader Required"
                 If TypeOf Parent Is System.Windows.Forms.IWin32Window Then
-                    p = Parent
+                    Owner = Parent
                 Else
                     ' Any other parent shows the dialog without an owner.
-                    p = Nothing
+                    Owner = Nothing
                 End If
                 ' Cancel returns False, so the PDF is not opened; OK continues even without a
                 ' reader.
                 Try
-                    If msg.ShowDialog(p) = DialogResult.OK Then
+                    If msg.ShowDialog(Owner) = DialogResult.OK Then
                         If msg.DontShowAgain Then
                             ' Clearing the caller's flag makes later calls skip the registry check and
                             ' return True.

@@ -41,19 +41,19 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
     ''' <param name="docTreeTag">The plain text content as a Doc tag</param>
     ''' <returns>Returns false for false following</returns>
     Public Function visitContentDocTreeTag(ByVal docTreeTag As TSD.Entity.DocTreeTagEntity.DocTreeTag) As Boolean Implements TSD.Interfaces.IDocTreeTagVisitor.visitContentDocTreeTag
-        Dim temp As C1.C1Preview.RenderObject, _
+        Dim parentRender As C1.C1Preview.RenderObject, _
             content As C1.C1Preview.RenderParagraph = Nothing
 
         ' The parent must have been visited already; otherwise its entry in _col is missing and
         ' this lookup returns Nothing.
-        temp = _col(docTreeTag.Parent)
+        parentRender = _col(docTreeTag.Parent)
 
         ' Text that follows another text run or an inline image is appended to that last
         ' paragraph, so adjacent runs flow as one paragraph instead of stacking. The exact type
         ' test excludes subclasses of RenderParagraph.
-        If temp.Children.Count > 0 Then
-            If temp.Children(temp.Children.Count - 1).GetType Is GetType(C1.C1Preview.RenderParagraph) Then
-                content = temp.Children(temp.Children.Count - 1)
+        If parentRender.Children.Count > 0 Then
+            If parentRender.Children(parentRender.Children.Count - 1).GetType Is GetType(C1.C1Preview.RenderParagraph) Then
+                content = parentRender.Children(parentRender.Children.Count - 1)
             End If
         End If
 
@@ -62,7 +62,7 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
             ' A tag is registered only when a new paragraph is made. When the text joins an
             ' existing paragraph, _col gets no entry for this tag.
             _col(docTreeTag) = content 'create a link for rendering children
-            temp.Children.Add(content)
+            parentRender.Children.Add(content)
         End If
 
         ' When the paragraph is reused, this restyles the whole shared paragraph with the current
@@ -80,10 +80,10 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
     ''' </summary>
     ''' <remarks>The render object for pre start details will be determined when the current start Doc tag is rendered (i.e. the very first html open tag) </remarks>
     Public Function visitHTMLDocTreeTag(ByVal docTreeTag As TSD.Entity.DocTreeTagEntity.DocTreeTag) As Boolean Implements TSD.Interfaces.IDocTreeTagVisitor.visitHTMLDocTreeTag
-        Dim temp As C1.C1Preview.RenderObject, _
+        Dim parentRender As C1.C1Preview.RenderObject, _
             render As C1.C1Preview.RenderObject = Nothing
 
-        temp = _col(docTreeTag.Parent)
+        parentRender = _col(docTreeTag.Parent)
 
         'does the parent equal to null, if so the current statement represents the highest start tag the component
         'hence the style of the root component should be taken on
@@ -239,13 +239,13 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
         'no render object has been created for a tag, therefore the parent object is considered the render object
         'for children
         If render Is Nothing Then
-            _col(docTreeTag) = temp
+            _col(docTreeTag) = parentRender
         Else
             ' This applies only to render objects created in this method, never to inherited
             ' containers.
             render.Style.LineSpacing = 100
             _col(docTreeTag) = render 'create a link for rendering children
-            temp.Children.Add(render)
+            parentRender.Children.Add(render)
         End If
 
     End Function
@@ -260,9 +260,9 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
          i As Integer, _
          comp As TSD.Entity.DocComponentEntity.DocComponent, _
          bullet As C1.C1Preview.ParagraphImage, _
-         temp As C1.C1Preview.RenderObject
+         parentRender As C1.C1Preview.RenderObject
 
-        temp = _col(itemListTreeTag.Parent)
+        parentRender = _col(itemListTreeTag.Parent)
 
         MapComponentStyleToRenderObject(itemListTreeTag.Style, blankRender)
         ItemText = New C1.C1Preview.RenderParagraph
@@ -325,7 +325,7 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
         ' Children of the li go into blankRender, while the table that holds it is added to the
         ' parent container.
         _col(itemListTreeTag) = blankRender 'create a link for rendering children
-        temp.Children.Add(table)
+        parentRender.Children.Add(table)
 
     End Function
 
@@ -334,9 +334,9 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
     ''' </summary>
     Public Function visitOrderedListDocTreeTag(ByVal orderedListTreeTag As TSD.Entity.DocTreeTagEntity.ListDocTreeTagEntity.OrderedListDocTreeTag) As Boolean Implements TSD.Interfaces.IDocTreeTagVisitor.visitOrderedListDocTreeTag
         Dim render As C1.C1Preview.RenderObject = New C1.C1Preview.RenderArea, _
-            temp As C1.C1Preview.RenderObject
+            parentRender As C1.C1Preview.RenderObject
 
-        temp = _col(orderedListTreeTag.Parent)
+        parentRender = _col(orderedListTreeTag.Parent)
 
         ' Only a list with a direct li child gets its own area. Otherwise the list is transparent
         ' and its children use the parent container.
@@ -355,9 +355,9 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
                 End If
             End With
             _col(orderedListTreeTag) = render 'create a link for rendering children
-            temp.Children.Add(render)
+            parentRender.Children.Add(render)
         Else
-            _col(orderedListTreeTag) = temp
+            _col(orderedListTreeTag) = parentRender
         End If
 
     End Function
@@ -371,10 +371,10 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
     ''' 2) Logic for 'td' doc tags: Searches for the table parent and set a cell within the componentone table
     ''' </remarks>
     Public Function visitTableDocTreeTag(ByVal tableTreeTag As TSD.Entity.DocTreeTagEntity.TableDocTreeTag) As Boolean Implements TSD.Interfaces.IDocTreeTagVisitor.visitTableDocTreeTag
-        Dim temp As C1.C1Preview.RenderObject, _
+        Dim parentRender As C1.C1Preview.RenderObject, _
             render As C1.C1Preview.RenderObject = Nothing
 
-        temp = _col(tableTreeTag.Parent)
+        parentRender = _col(tableTreeTag.Parent)
 
         ' A table gets a RenderTable, and a tr maps to the same container as its parent, so rows
         ' add no render object. A td gets a cell area placed by row and column index.
@@ -385,13 +385,13 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
             CType(render, C1.C1Preview.RenderTable).ColumnSizingMode = C1.C1Preview.TableSizingModeEnum.Star
             CType(render, C1.C1Preview.RenderTable).RowSizingMode = C1.C1Preview.TableSizingModeEnum.Star
             ' A single space is added to the parent ahead of every table.
-            temp.Children.Add(New C1.C1Preview.RenderText(" "))
+            parentRender.Children.Add(New C1.C1Preview.RenderText(" "))
 
-            temp.Children.Add(render)
+            parentRender.Children.Add(render)
             CType(render, C1.C1Preview.RenderTable).SplitHorzBehavior = C1.C1Preview.SplitBehaviorEnum.SplitIfLarge
             _col(tableTreeTag) = render
         ElseIf tableTreeTag.PreDocTag.Name = "tr" Then
-            _col(tableTreeTag) = temp
+            _col(tableTreeTag) = parentRender
         ElseIf tableTreeTag.PreDocTag.Name = "td" Then
             'Then start a cell
             render = New C1.C1Preview.RenderArea
@@ -518,9 +518,9 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
     ''' </summary>
     Public Function visitUnOrderedListDocTreeTag(ByVal unOrderedListTreeTag As TSD.Entity.DocTreeTagEntity.ListDocTreeTagEntity.UnOrderedListDocTreeTag) As Boolean Implements TSD.Interfaces.IDocTreeTagVisitor.visitUnOrderedListDocTreeTag
         Dim render As C1.C1Preview.RenderObject = Nothing, _
-            temp As C1.C1Preview.RenderObject
+            parentRender As C1.C1Preview.RenderObject
 
-        temp = _col(unOrderedListTreeTag.Parent)
+        parentRender = _col(unOrderedListTreeTag.Parent)
 
         ' Only a list with a direct li child gets its own area. Otherwise the list is transparent
         ' and its children use the parent container.
@@ -539,9 +539,9 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
                 End If
             End With
             _col(unOrderedListTreeTag) = render 'create a link for rendering children
-            temp.Children.Add(render)
+            parentRender.Children.Add(render)
         Else
-            _col(unOrderedListTreeTag) = temp
+            _col(unOrderedListTreeTag) = parentRender
         End If
 
     End Function
@@ -549,11 +549,11 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
     ''' visitImageDocTreeTag
     ''' </summary>
     Public Function visitImageDocTreeTag(ByVal imageTreeTag As TSD.Entity.DocTreeTagEntity.ImageDocTreeTag) As Boolean Implements TSD.Interfaces.IDocTreeTagVisitor.visitImageDocTreeTag
-        Dim temp As C1.C1Preview.RenderObject, _
+        Dim parentRender As C1.C1Preview.RenderObject, _
             render As C1.C1Preview.RenderObject = Nothing, _
             img As Drawing.Image
 
-        temp = _col(imageTreeTag.Parent)
+        parentRender = _col(imageTreeTag.Parent)
 
         img = Nothing
         ' IDs match case-insensitively. The loop does not stop at a match, so with duplicate IDs
@@ -591,9 +591,9 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
                 End If
 
                 'A horizontal alignment should not break two words, therefore add an ID to a current render paragragraph
-                If temp.Children.Count > 0 Then
-                    If temp.Children(temp.Children.Count - 1).GetType Is GetType(C1.C1Preview.RenderParagraph) Then
-                        render = temp.Children(temp.Children.Count - 1)
+                If parentRender.Children.Count > 0 Then
+                    If parentRender.Children(parentRender.Children.Count - 1).GetType Is GetType(C1.C1Preview.RenderParagraph) Then
+                        render = parentRender.Children(parentRender.Children.Count - 1)
                     End If
                 End If
                 If render Is Nothing Then
@@ -601,7 +601,7 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
                     CType(render, C1.C1Preview.RenderParagraph).SplitHorzBehavior = C1.C1Preview.SplitBehaviorEnum.SplitIfNeeded
                     CType(render, C1.C1Preview.RenderParagraph).SplitVertBehavior = C1.C1Preview.SplitBehaviorEnum.SplitIfNeeded
                     _col(imageTreeTag) = render 'create a link for rendering children
-                    temp.Children.Add(render)
+                    parentRender.Children.Add(render)
                 End If
                 MapComponentStyleToRenderObject(imageTreeTag.Style, render)
                 Dim resizedImg As Drawing.Image = ResizePhyiscalImage(img, imageTreeTag.Style.Width.Value, imageTreeTag.Style.Height.Value)
@@ -617,11 +617,11 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
                 render.Width = TSD.Converter.DocUnitConverter.ConvertToComponentOneUnit(imageTreeTag.Style.Width.Value)
                 render.Height = TSD.Converter.DocUnitConverter.ConvertToComponentOneUnit(imageTreeTag.Style.Height.Value)
                 _col(imageTreeTag) = render 'create a link for rendering children
-                temp.Children.Add(render)
+                parentRender.Children.Add(render)
             End If
             ' This overwrites the entry set above. The children of an image are therefore always
             ' attached to the enclosing container, never to the paragraph or the RenderImage.
-            _col(imageTreeTag) = temp 'create a link for rendering children
+            _col(imageTreeTag) = parentRender 'create a link for rendering children
         End If
         Return Nothing
     End Function

@@ -381,7 +381,7 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
         If tableTreeTag.PreDocTag.Name = "table" Then
             render = New C1.C1Preview.RenderTable
             render.Width = "100%"
-            CType(render, C1.C1Preview.RenderObject).Style.TextAlignHorz = C1.C1Preview.AlignHorzEnum.Left
+            render.Style.TextAlignHorz = C1.C1Preview.AlignHorzEnum.Left
             CType(render, C1.C1Preview.RenderTable).ColumnSizingMode = C1.C1Preview.TableSizingModeEnum.Star
             CType(render, C1.C1Preview.RenderTable).RowSizingMode = C1.C1Preview.TableSizingModeEnum.Star
             ' A single space is added to the parent ahead of every table.
@@ -483,7 +483,7 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
                     structuralTable.Cells(closestVertPos, closestHorPos).CellStyle.Spacing.All = TSD.Converter.DocUnitConverter.ConvertToComponentOneUnit(tableTreeTag.Style.TableStyle.CellSpacing.Value)
                     ' Copies the table's borders as they are at this moment. Border settings
                     ' applied to the table later do not reach this cell.
-                    structuralTable.Cells(closestVertPos, closestHorPos).Style.Borders = CType(structuralTable, C1.C1Preview.RenderObject).Style.Borders
+                    structuralTable.Cells(closestVertPos, closestHorPos).Style.Borders = structuralTable.Style.Borders
                 End If
             End If
 

@@ -16,13 +16,12 @@ Public Class DocComponentToC1RenderObjectFormationVisitor
         _col(_parent) = New C1.C1Preview.RenderArea
         'assign the parent component so to have a link for rendering all child components
         MapComponentStyleToRenderObject(Root.Style, _col(_parent))
-        Dim ParentRenderArea As C1.C1Preview.RenderArea, _
-            temp As New C1.C1Preview.Unit("100%")
+        Dim ParentRenderArea As C1.C1Preview.RenderArea
 
         ParentRenderArea = _col(_parent)
 
         With ParentRenderArea
-            .Width = temp
+            .Width = New C1.C1Preview.Unit("100%")
             .Stacking = 2 'try to render horizontally
         End With
 

@@ -25,13 +25,13 @@ Public MustInherit Class RenderPublishImageNode
             ro = ApplyPageBreakRule(ro, node)
 
             'use the Most Appropriate Publishnode for Table or Chart Nodes
-            Dim pubNodeTable As PublishImageNode
+            Dim imageNode As PublishImageNode
             Dim tableRender As C1.C1Preview.RenderTable
 
             Dim streamMS As New MemoryStream
-            pubNodeTable = node
+            imageNode = node
 
-            pubNodeTable.Image.WriteToStream(streamMS)
+            imageNode.Image.WriteToStream(streamMS)
             streamMS.Position = 0
 
 
@@ -61,14 +61,14 @@ Public MustInherit Class RenderPublishImageNode
             tableRender.Style.Padding.Left = New C1.C1Preview.Unit(PublishSectionNodeStack.Peek.Head.PageSetup.Margins.ContentIndent + 0.25, C1.C1Preview.UnitTypeEnum.Inch)
             tableRender.Style.Padding.Right = New C1.C1Preview.Unit(0.25, C1.C1Preview.UnitTypeEnum.Inch)
 
-            Dim IM As Image
+            Dim cellImage As Image
             ' Image.FromStream needs its stream to stay open for the life of the image, so
             ' streamMS is not closed here.
-            IM = Image.FromStream(streamMS)
+            cellImage = Image.FromStream(streamMS)
 
 
             Dim cellRender As C1.C1Preview.TableCell = tableRender.Cells(0, 0)
-            tableRender.Cells(0, 0).Image = IM
+            tableRender.Cells(0, 0).Image = cellImage
             ' Stretching both ways with KeepAspectRatio scales the image to the cell without
             ' distorting it.
             cellRender.Style.ImageAlign.KeepAspectRatio = True

@@ -40,13 +40,13 @@ Public Class RenderPublishOrgChartNode : Inherits RenderPublishImageNode
                 If TypeOf PublishProvider Is C1PdfExportProvider Then 'for pdfExport only
 
                     Dim bmp As New Bitmap(stream)
-                    Dim stream2 As Stream = New MemoryStream()
-                    bmp.Save(stream2, ImageFormat.Bmp)
+                    Dim bitmapStream As Stream = New MemoryStream()
+                    bmp.Save(bitmapStream, ImageFormat.Bmp)
                     bmp.Dispose()
                     ' Rewind the re-encoded copy as well, since Image.FromStream reads from the
                     ' current position.
-                    stream2.Position = 0
-                    stream = stream2
+                    bitmapStream.Position = 0
+                    stream = bitmapStream
                 End If
 
             End If

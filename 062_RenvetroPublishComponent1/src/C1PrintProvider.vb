@@ -38,15 +38,15 @@ Public Class C1PrintProvider
         End If
 
         If Me.UseDialog Then
-            Dim dialog1 As New PrintDialog
-            dialog1.Document = New PrintDocument
-            dialog1.AllowSomePages = True
+            Dim dialog As New PrintDialog
+            dialog.Document = New PrintDocument
+            dialog.AllowSomePages = True
             ' The document is built only after OK, so cancelling the dialog costs no
             ' generation; printing then uses the dialog's settings, including the page range
             ' that AllowSomePages lets the user choose.
-            If dialog1.ShowDialog() = DialogResult.OK Then
+            If dialog.ShowDialog() = DialogResult.OK Then
                 MyBase.Go(args)
-                MyBase.Print(dialog1.PrinterSettings, True)
+                MyBase.Print(dialog.PrinterSettings, True)
             End If
         Else
             ' Without a dialog, the PrinterSettings field is used as it stands.

@@ -25,7 +25,7 @@ Public Class StyleConverter
 
     Public ReadOnly Property DocStyle() As DocStyleEntity.DocStyle
         Get
-            Return CType(_docStyle, DocStyleEntity.DocStyle)
+            Return _docStyle
         End Get
     End Property
 

@@ -149,22 +149,22 @@ Public Class RenderHTMLTableFactory
         If Me.HTMLTable.Width IsNot Nothing AndAlso Right(Me.HTMLTable.Width, 1) = "%" Then
             rtable.Width = Me.HTMLTable.Width
         End If
-        Dim itr As New HTMLtoRTF(Me.Font)
-        Dim resumebuf As String
+        Dim converter As New HTMLtoRTF(Me.Font)
+        Dim rtfText As String
 
         ' Cells fill the grid by position in model order, and j restarts at 0 for each row.
         For Each row As HTMLRow In HTMLTable.Rows
             For Each cell As HTMLCell In row.Cells
                 Dim tableCell As C1.C1Preview.TableCell = rtable.Cells.Item(i, j)
-                resumebuf = itr.Convert(cell.Text)
+                rtfText = converter.Convert(cell.Text)
                 ' A cell with no converted text still gets a single-space text object, so the cell
                 ' renders.
-                If resumebuf Is Nothing Then
+                If rtfText Is Nothing Then
                     Dim rtext As New C1.C1Preview.RenderText
                     rtext.Text = " "
                     tableCell.RenderObject = rtext
                 Else
-                    Dim rrichtext As New C1.C1Preview.RenderRichText(resumebuf)
+                    Dim rrichtext As New C1.C1Preview.RenderRichText(rtfText)
                     rrichtext.Style.Padding.All = pad
                     tableCell.RenderObject = rrichtext
                 End If

@@ -127,23 +127,20 @@ Public Class RenderHTMLTableFactory
         cellText = Replace(cellText, "&", "&amp;")
         cellText = Replace(cellText, "<", "&lt;")
         cellText = Replace(cellText, ">", "&gt;")
-        Dim cell As String = tdString.Substring(0, i + 1) & _
-                             cellText & _
-                             tdString.Substring(j)
-        Return cell
+        Return tdString.Substring(0, i + 1) & _
+               cellText & _
+               tdString.Substring(j)
     End Function
     Public Function Convert() As C1.C1Preview.RenderTable
         Dim i As Integer
         Dim j As Integer
-        Dim ld As C1.C1Preview.LineDef
         Dim rtable As New C1.C1Preview.RenderTable
 
         i = 0
         j = 0
         ' CellPadding is read as quarter millimetres, so CellPadding 8 gives "2mm".
         Dim pad As New C1.C1Preview.Unit((Me.HTMLTable.CellPadding / 4) & "mm")
-        ld = GetLineDef(Me.HTMLTable.Border)
-        rtable.Style.GridLines.All = ld
+        rtable.Style.GridLines.All = GetLineDef(Me.HTMLTable.Border)
         ' Only percentage widths are passed on. Any other width leaves the table at its default
         ' width.
         If Me.HTMLTable.Width IsNot Nothing AndAlso Right(Me.HTMLTable.Width, 1) = "%" Then

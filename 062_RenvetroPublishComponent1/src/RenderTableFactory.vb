@@ -47,15 +47,15 @@ Public Class RenderTableFactory
         Dim borderSize As New Unit("1mm")
 
         For Each row As HTMLRow In Me.HTMLTable.Rows
-            For Each colorCell As HTMLCell In row.Cells
+            For Each cell As HTMLCell In row.Cells
                 Dim tableCell As TableCell = ret.Cells(currRow, currCol)
                 ' If this is a blank cell, put a padded space in -- that keeps the boarders from doing strange things.
                 Dim rText As New RenderText
                 rText.Style.Padding.Left = borderSize
-                If colorCell.Text Is Nothing Then
+                If cell.Text Is Nothing Then
                     rText.Text = " "
                 Else
-                    rText.Text = colorCell.Text
+                    rText.Text = cell.Text
                 End If
                 tableCell.RenderObject = rText
                 currCol += 1
@@ -223,10 +223,10 @@ Public Class RenderTableFactory
                 ' Cells missing from a shorter HTML row are skipped.
                 If j < HTMLTable.Rows(i).Cells.Count AndAlso HTMLTable.Rows(i).Cells(j).Style IsNot Nothing Then
                     Dim rawStyle = HTMLTable.Rows(i).Cells(j).Style
-                    Dim ras As New Renvetro.Tables.HTML.HTMLInlineStyleParser(rawStyle)
-                    If ras.Alignment Is AlignmentEnumClass.MiddleLeft Then
+                    Dim inlineStyle As New Renvetro.Tables.HTML.HTMLInlineStyleParser(rawStyle)
+                    If inlineStyle.Alignment Is AlignmentEnumClass.MiddleLeft Then
                         renderTable.Cells(i, j).Style.TextAlignHorz = AlignHorzEnum.Left
-                    ElseIf ras.Alignment Is AlignmentEnumClass.MiddleCenter Then
+                    ElseIf inlineStyle.Alignment Is AlignmentEnumClass.MiddleCenter Then
                         renderTable.Cells(i, j).Style.TextAlignHorz = AlignHorzEnum.Center
                     Else
                         ' Anything other than MiddleLeft or MiddleCenter, including no alignment,
@@ -238,7 +238,7 @@ Public Class RenderTableFactory
                         ' Column widths come from the first row only, scaled by the table's
                         ' percentage. A "40%" cell in a 50% table gives 20%. Val of a non-numeric
                         ' width gives 0.
-                        Dim newWidth As Integer = CType(Val(Replace(ras.Width, "%", "")), Integer)
+                        Dim newWidth As Integer = CType(Val(Replace(inlineStyle.Width, "%", "")), Integer)
                         newWidth = (newWidth * widthPercentage) \ 100
                         renderTable.Cols(j).Width = CStr(newWidth) + "%"
                     End If

@@ -251,8 +251,7 @@ Public Class RenderTableFactory
     Private Sub ApplyTableStyle(ByVal renderTable As C1.C1Preview.RenderTable, ByVal styleItem As StyleItem)
         ApplyStyleItemColors(renderTable.Style, styleItem)
         ApplyStyleItemBorders(renderTable.Style, styleItem)
-        Dim styleFont As Font = styleItem.Font.Font
-        renderTable.Style.Font = styleFont
+        renderTable.Style.Font = styleItem.Font.Font
     End Sub
 
     ''' <summary>
@@ -380,9 +379,7 @@ Public Class RenderTableFactory
             ' Uses only the section's "Table" style, not the node's StyleID. Returns Nothing when
             ' there is no section or no such style.
             If Me.PublishSectionNode IsNot Nothing AndAlso Me.PublishSectionNode.Head.Styles.Contains("Table") Then
-                Dim ret As StyleItem = Me.PublishSectionNode.Head.Styles("Table")
-
-                Return ret.Font.Font
+                Return Me.PublishSectionNode.Head.Styles("Table").Font.Font
             End If
             Return Nothing
         End Get

@@ -209,8 +209,7 @@ Public MustInherit Class C1PublishProvider
             ' carries on.
             Try
                 _progressCounter += 1
-                Dim args1 As New ProgressChangedEventArgs(GetProgress(_progressCounter, _totalCount), "Generating publish document...")
-                RaiseEvent ProgressChanged(Me, args1)
+                RaiseEvent ProgressChanged(Me, New ProgressChangedEventArgs(GetProgress(_progressCounter, _totalCount), "Generating publish document..."))
             Catch
             End Try
         End If
@@ -219,8 +218,7 @@ Public MustInherit Class C1PublishProvider
     Private Sub ProgressComplete()
         If UseProgressNotification Then
             Try
-                Dim args1 As New ProgressChangedEventArgs(100, "Publish document finished...")
-                RaiseEvent ProgressChanged(Me, args1)
+                RaiseEvent ProgressChanged(Me, New ProgressChangedEventArgs(100, "Publish document finished..."))
             Catch
             End Try
         End If

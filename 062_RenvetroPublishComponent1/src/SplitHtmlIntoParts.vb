@@ -122,19 +122,19 @@ Public Class SplitHtmlIntoParts
             If part1 IsNot Nothing Then
                 ret.Add(part1)
             End If
-            Dim rtn As ImageWrapper = Nothing
+            Dim imagePart As ImageWrapper = Nothing
             Dim part2 As String = htmlString.Substring(imageStart, imageEnd - imageStart + 1)
             If part2 IsNot Nothing Then
-                rtn = New ImageWrapper(part2, embeddedImages)
-                ret.Add(rtn)
+                imagePart = New ImageWrapper(part2, embeddedImages)
+                ret.Add(imagePart)
             End If
             Dim part3 As String = htmlString.Substring(imageEnd + 1, htmlString.Length - (imageEnd + 1))
             ' TweakStringParts strips leading close tags such as "</P></BLOCKQUOTE>" from part3.
             ' Because part1 is already in ret, only the shortened part3 affects the output. A
             ' closing BLOCKQUOTE among those tags centres the image.
             Dim hackString = TweakStringParts(part1, part3)
-            If rtn IsNot Nothing AndAlso hackString.IndexOf("</BLOCKQUOTE", StringComparison.OrdinalIgnoreCase) > -1 Then
-                rtn.Alignment = C1.C1Preview.AlignHorzEnum.Center
+            If imagePart IsNot Nothing AndAlso hackString.IndexOf("</BLOCKQUOTE", StringComparison.OrdinalIgnoreCase) > -1 Then
+                imagePart.Alignment = C1.C1Preview.AlignHorzEnum.Center
             End If
             Dim part3Objects As Collection(Of Object) = GetParts(part3, embeddedImages)
             If part3Objects IsNot Nothing Then

@@ -129,7 +129,7 @@ Public Class FenbeTixModel
         ' to take a snapshot of all the xml data for the plan
         If Not Me.Documents Is Nothing AndAlso Me.Documents.Count > 0 Then  'I hope this is the one current document
 
-            Dim OorDC As IDocument = CType(Me.Documents.Item(0), IDocument)
+            Dim OorDC As IDocument = Me.Documents.Item(0)
             If TypeOf OorDC Is XMLDataDocument Then
                 Dim factFactory As New FenbeTixFactoryXML(Me)
                 factFactory.InitializeExpertModel()
@@ -147,7 +147,7 @@ Public Class FenbeTixModel
         ' create the initial outline data to answer inquiries for the expert system
         If Not Me.Documents Is Nothing AndAlso Me.Documents.Count > 0 Then  'I hope this is the one current document
 
-            Dim OorDC As IDocument = CType(Me.Documents.Item(0), IDocument)
+            Dim OorDC As IDocument = Me.Documents.Item(0)
             If TypeOf OorDC Is XMLDataDocument Then
                 Dim factFactory As New FenbeTixFactoryXML(Me)
                 factFactory.InitializeOutlines()

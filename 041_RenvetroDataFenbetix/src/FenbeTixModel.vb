@@ -129,8 +129,8 @@ Public Class FenbeTixModel
         ' to take a snapshot of all the xml data for the plan
         If Not Me.Documents Is Nothing AndAlso Me.Documents.Count > 0 Then  'I hope this is the one current document
 
-            Dim OorDC As IDocument = Me.Documents.Item(0)
-            If TypeOf OorDC Is XMLDataDocument Then
+            Dim firstDocument As IDocument = Me.Documents.Item(0)
+            If TypeOf firstDocument Is XMLDataDocument Then
                 Dim factFactory As New FenbeTixFactoryXML(Me)
                 factFactory.InitializeExpertModel()
             End If
@@ -147,8 +147,8 @@ Public Class FenbeTixModel
         ' create the initial outline data to answer inquiries for the expert system
         If Not Me.Documents Is Nothing AndAlso Me.Documents.Count > 0 Then  'I hope this is the one current document
 
-            Dim OorDC As IDocument = Me.Documents.Item(0)
-            If TypeOf OorDC Is XMLDataDocument Then
+            Dim firstDocument As IDocument = Me.Documents.Item(0)
+            If TypeOf firstDocument Is XMLDataDocument Then
                 Dim factFactory As New FenbeTixFactoryXML(Me)
                 factFactory.InitializeOutlines()
             End If

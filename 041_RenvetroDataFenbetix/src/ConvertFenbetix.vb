@@ -213,10 +213,8 @@ Public Class ConvertFenbetix
     ''' </summary>
     Private Sub ConvertSub()
         ' avoid code duplication by putting conversion here.
-        Dim readerTest As System.Xml.XmlReader
         While Reader.Read()
-            readerTest = Reader()
-            WriteNode(readerTest, Writer)
+            WriteNode(Reader, Writer)
         End While
         Writer.Flush()
     End Sub

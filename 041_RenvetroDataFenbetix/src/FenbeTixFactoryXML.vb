@@ -435,9 +435,8 @@ Public Class FenbeTixFactoryXML
         ' New relationship structure
         relationshipCollection = New RelationNodeCollection()
         relationshipCollection.Deserialize(relationshipsXML)
-        Dim getRelations As New SaveRelationNodesXML(relationshipsXML)
         ' The save strategy is given the same element the nodes were read from.
-        relationshipCollection.SaveRelationNodesStrategy = getRelations
+        relationshipCollection.SaveRelationNodesStrategy = New SaveRelationNodesXML(relationshipsXML)
 
         Return relationshipCollection
 

@@ -236,38 +236,38 @@ Public Class TopicSettingsWrapper
     ''' alignment is set to TopLeft.
     ''' </summary>
     Private Function GetDefaultDocumentStyle() As StyleItem
-        Dim _changed As Boolean
-        Dim _defaultdocumentStyle As StyleItem
-        Dim _documentStyles As StyleCollection
+        Dim changed As Boolean
+        Dim documentStyle As StyleItem
+        Dim docStyles As StyleCollection
         If _settings.Contains("Styles") Then
             _documentStylesSetting = _settings("Styles")
-            _documentStyles = DirectCast(DirectCast(_documentStylesSetting, NameValueItem).Value, StyleCollection)
+            docStyles = DirectCast(DirectCast(_documentStylesSetting, NameValueItem).Value, StyleCollection)
         Else
-            _documentStyles = StyleCollection.CreateDefaultDocumentStyles()
+            docStyles = StyleCollection.CreateDefaultDocumentStyles()
             'Create a default document style
-            _documentStylesSetting = _settings.Add("Styles", _documentStyles)
+            _documentStylesSetting = _settings.Add("Styles", docStyles)
         End If
 
-        _defaultdocumentStyle = Nothing
+        documentStyle = Nothing
 
-        If _documentStyles.Contains("Document") Then
-            _defaultdocumentStyle = _documentStyles("Document") 'For now the document is just Document and all paragraphs have the same style options
+        If docStyles.Contains("Document") Then
+            documentStyle = docStyles("Document") 'For now the document is just Document and all paragraphs have the same style options
         Else
-            _defaultdocumentStyle = New StyleItem("Document") 'For now the document is just Document and all paragraphs have the same style options
-            _defaultdocumentStyle.Alignment = AlignmentEnumClass.TopLeft
+            documentStyle = New StyleItem("Document") 'For now the document is just Document and all paragraphs have the same style options
+            documentStyle.Alignment = AlignmentEnumClass.TopLeft
             ' During construction _defaultFont is still Nothing at this point, so a new
             ' Document style gets Arial 10.
-            _defaultdocumentStyle.Font = Me.DefaultFont
-            _documentStyles.Add(_defaultdocumentStyle)
+            documentStyle.Font = Me.DefaultFont
+            docStyles.Add(documentStyle)
         End If
-        _changed = False
-        With _defaultdocumentStyle
+        changed = False
+        With documentStyle
             If .Spacing Is Nothing Then
                 .Spacing = New StyleSpacing
                 .Spacing.SpacingAfter = ParagraphSpacing.Medium
                 .Spacing.SpacingBefore = ParagraphSpacing.Small
                 .Spacing.LineSpacing = LineSpacing.Single
-                _changed = True
+                changed = True
             End If
             If .Alignment Is Nothing Then
                 .Alignment = AlignmentEnumClass.TopLeft
@@ -295,10 +295,10 @@ Public Class TopicSettingsWrapper
 
         ' Saved only when spacing was added. A new Document style has none, so creating one
         ' always saves, while filling in only the alignment does not.
-        If _changed Then
+        If changed Then
             _documentStylesSetting.Save()
         End If
-        Return _defaultdocumentStyle
+        Return documentStyle
     End Function
 
     Public ReadOnly Property DocumentStyles As StyleCollection

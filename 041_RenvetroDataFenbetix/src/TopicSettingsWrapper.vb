@@ -307,8 +307,7 @@ Public Class TopicSettingsWrapper
             ' StyleCollection.
             If _settings.Contains("Styles") Then
                 Try
-                    Dim _documentStyles As StyleCollection = DirectCast(DirectCast(_settings("Styles"), NameValueItem).Value, StyleCollection)
-                    Return _documentStyles
+                    Return DirectCast(DirectCast(_settings("Styles"), NameValueItem).Value, StyleCollection)
                 Catch ex As Exception
                     Return Nothing
                 End Try

@@ -335,34 +335,34 @@ Public Class TableSettingsWrapper
     ''' </summary>
     Private Sub ProcessOldSettings()
         If Settings.Contains("currencysymbol") Then
-            DirectCast(Settings("currencysymbol"), SettingItem).Remove()
+            Settings("currencysymbol").Remove()
         End If
         If Settings.Contains("showrowheading") Then
-            DirectCast(Settings("showrowheading"), SettingItem).Remove()
+            Settings("showrowheading").Remove()
         End If
 
         If Settings.Contains("showcolheading") Then
-            DirectCast(Settings("showcolheading"), SettingItem).Remove()
+            Settings("showcolheading").Remove()
         End If
 
         If Settings.Contains("showgridlines") Then
-            DirectCast(Settings("showgridlines"), SettingItem).Remove()
+            Settings("showgridlines").Remove()
         End If
 
         If Settings.Contains("entrycellformat") Then
-            DirectCast(Settings("entrycellformat"), SettingItem).Remove()
+            Settings("entrycellformat").Remove()
         End If
 
         If Settings.Contains("entrycellformat2") Then
-            DirectCast(Settings("entrycellformat2"), SettingItem).Remove()
+            Settings("entrycellformat2").Remove()
         End If
 
         If Settings.Contains("lockcolumnheaders") Then
-            DirectCast(Settings("lockcolumnheaders"), SettingItem).Remove()
+            Settings("lockcolumnheaders").Remove()
         End If
 
         If Settings.Contains("tablefont") Then
-            DirectCast(Settings("tablefont"), SettingItem).Remove()
+            Settings("tablefont").Remove()
         End If
     End Sub
 

@@ -171,18 +171,18 @@ Public Class TopicSettingsWrapper
 
     Private Sub ProcessOldSettings()
         If Settings.Contains("paradoublespace") Then
-            DirectCast(Settings("paradoublespace"), SettingItem).Remove()
+            Settings("paradoublespace").Remove()
         End If
 
         If Settings.Contains("defaultfont") Then
-            DirectCast(Settings("defaultfont"), SettingItem).Remove()
+            Settings("defaultfont").Remove()
         End If
 
         If Settings.Contains("defaultFontOrgchart") Then
-            DirectCast(Settings("defaultFontOrgchart"), SettingItem).Remove()
+            Settings("defaultFontOrgchart").Remove()
         End If
         If Settings.Contains("formatParagraph") Then
-            DirectCast(Settings("formatParagraph"), SettingItem).Remove()
+            Settings("formatParagraph").Remove()
         End If
 
     End Sub
@@ -210,7 +210,7 @@ Public Class TopicSettingsWrapper
 
     Public Function GetDefaultFontSettings() As Dictionary(Of String, SettingItem)
         Dim _defaultFontSetting As New Dictionary(Of String, SettingItem)
-        _defaultFontSetting.Add("DefaultFont", DirectCast(_settings("DefaultFont"), SettingItem))
+        _defaultFontSetting.Add("DefaultFont", _settings("DefaultFont"))
 
         Return _defaultFontSetting
     End Function

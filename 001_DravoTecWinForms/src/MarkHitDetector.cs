@@ -38,29 +38,29 @@ namespace DravoTec.WinForms {
 
 		public int DrawAxisLine(bool atBack, double value, Axis axis, bool vertical, Line line, bool draw, HighlightState state) {
 			Pen pen = this.CreatePenWithDimming(line, state);
-			int num = axis.ValueToPixel(value);
+			int pixel = axis.ValueToPixel(value);
 			if (!vertical) {
 				// Returns -1 when the value falls outside the chart rectangle, so callers can tell
 				// the line was not drawn; the pen is still disposed.
-				if (num < this.m_scaleInfo.m_rcChart.top || num > this.m_scaleInfo.m_rcChart.bottom)
-					num = -1;
+				if (pixel < this.m_scaleInfo.m_rcChart.top || pixel > this.m_scaleInfo.m_rcChart.bottom)
+					pixel = -1;
 				else if (draw)
-					this.DrawWallEdges(pen, num, atBack);
+					this.DrawWallEdges(pen, pixel, atBack);
 			} else {
-				if (num < this.m_scaleInfo.m_rcChart.left || num > this.m_scaleInfo.m_rcChart.right)
-					num = -1;
+				if (pixel < this.m_scaleInfo.m_rcChart.left || pixel > this.m_scaleInfo.m_rcChart.right)
+					pixel = -1;
 				else if (draw)
-					this.DrawFloorEdges(pen, num, atBack);
+					this.DrawFloorEdges(pen, pixel, atBack);
 			}
 			pen.Dispose();
-			return num;
+			return pixel;
 		}
 
 		public void DrawWallEdges(Pen pen, int position, bool atBack) {
 			// The sign of the 3-D X offset decides which side edge counts as the back one.
-			bool z = this.m_scaleInfo.m_x3DSig >= 0 ? atBack : !atBack;
-			var points = new PaneEnumerator(this.m_scaleInfo.m_bHorizontal ? this.m_panes : null, this.m_scaleInfo);
-			foreach (Rectangle rect in points) {
+			bool right = this.m_scaleInfo.m_x3DSig >= 0 ? atBack : !atBack;
+			var paneRects = new PaneEnumerator(this.m_scaleInfo.m_bHorizontal ? this.m_panes : null, this.m_scaleInfo);
+			foreach (Rectangle rect in paneRects) {
 				if (IsFlag(AttributesFlags.Show3D)) {
 					int depth;
 					// Back lines sit at the wall depth; front lines sit at depth 0, or at m_zMax
@@ -72,7 +72,7 @@ namespace DravoTec.WinForms {
 					else
 						depth = this.m_scaleInfo.m_zMax;
 					this.m_engine3D.DrawLine(this.m_gx, pen, rect.Left, position, depth, rect.Right - 1, position, depth);
-					int x = z ? rect.Right - 1 : rect.Left;
+					int x = right ? rect.Right - 1 : rect.Left;
 					this.m_engine3D.DrawLine(this.m_gx, pen, x, position, 0, x, position, this.m_scaleInfo.m_zMax);
 				} else
 					this.m_gx.DrawLine(pen, rect.Left, position, rect.Right, position);
@@ -80,8 +80,8 @@ namespace DravoTec.WinForms {
 		}
 
 		public void DrawFloorEdges(Pen pen, int position, bool atBack) {
-			var points = new PaneEnumerator(this.m_scaleInfo.m_bHorizontal ? null : this.m_panes, this.m_scaleInfo);
-			foreach (Rectangle rect in points) {
+			var paneRects = new PaneEnumerator(this.m_scaleInfo.m_bHorizontal ? null : this.m_panes, this.m_scaleInfo);
+			foreach (Rectangle rect in paneRects) {
 				if (IsFlag(AttributesFlags.Show3D)) {
 					int depth;
 					if (atBack)
@@ -102,39 +102,39 @@ namespace DravoTec.WinForms {
 		}
 
 		public void FillAxisRange(Brush brush, Color color, double from, double to, Axis axis) {
-			double val1;
-			double val2;
-			axis.GetValueRange(out val1, out val2, true);
+			double min;
+			double max;
+			axis.GetValueRange(out min, out max, true);
 			// Both ends are clamped to the axis range first, so a band wholly outside the range
 			// collapses to from == to and nothing is drawn.
-			from = ChartUtil.Clamp(from, val1, val2);
-			to = ChartUtil.Clamp(to, val1, val2);
+			from = ChartUtil.Clamp(from, min, max);
+			to = ChartUtil.Clamp(to, min, max);
 			if (from == to)
 				return;
 			this.m_engine3D.SelectColor(this.m_gx, brush, color, BorderEffect.None);
-			int num1 = axis.ValueToPixel(to);
+			int toPixel = axis.ValueToPixel(to);
 			// One pixel is taken off the "from" end so the filled band does not overlap the pixel
 			// row of the line at that value; "to" keeps its own pixel.
-			int num2 = axis.ValueToPixel(from) - 1;
+			int fromPixel = axis.ValueToPixel(from) - 1;
 			if (axis.IsHorizontal(this.m_scaleInfo))
-				this.DrawFloorPlanes(brush, num1, num2);
+				this.DrawFloorPlanes(brush, toPixel, fromPixel);
 			else
-				this.DrawWallPlanes(brush, num1, num2);
+				this.DrawWallPlanes(brush, toPixel, fromPixel);
 		}
 
 		private void DrawWallPlanes(Brush brush, int top, int bottom) {
 			int zWall = m_scaleInfo.m_zWall;
 			int xWall = m_scaleInfo.m_xWall;
-			Point3D[] points1 = new Point3D[4];
-			points1[0].z = points1[1].z = points1[2].z = points1[3].z = zWall;
-			points1[0].y = points1[1].y = top;
-			points1[2].y = points1[3].y = bottom;
-			Point3D[] points3 = new Point3D[4];
-			points3[0].x = points3[1].x = points3[2].x = points3[3].x = xWall;
-			points3[1].z = points3[2].z = 0;
-			points3[0].z = points3[3].z = m_scaleInfo.m_zMax;
-			points3[0].y = points3[1].y = top;
-			points3[2].y = points3[3].y = bottom;
+			Point3D[] wallPoints = new Point3D[4];
+			wallPoints[0].z = wallPoints[1].z = wallPoints[2].z = wallPoints[3].z = zWall;
+			wallPoints[0].y = wallPoints[1].y = top;
+			wallPoints[2].y = wallPoints[3].y = bottom;
+			Point3D[] sideWallPoints = new Point3D[4];
+			sideWallPoints[0].x = sideWallPoints[1].x = sideWallPoints[2].x = sideWallPoints[3].x = xWall;
+			sideWallPoints[1].z = sideWallPoints[2].z = 0;
+			sideWallPoints[0].z = sideWallPoints[3].z = m_scaleInfo.m_zMax;
+			sideWallPoints[0].y = sideWallPoints[1].y = top;
+			sideWallPoints[2].y = sideWallPoints[3].y = bottom;
 			Pen pen = new Pen(brush);
 			try {
 				PaneCollection panes;
@@ -145,20 +145,20 @@ namespace DravoTec.WinForms {
 				foreach (Rectangle rectangle in (new PaneEnumerator(panes, m_scaleInfo))) {
 					// Polygon x runs one pixel inside the pane on each side, so the band stays
 					// inside the pane frame.
-					int num17 = rectangle.Left + 1;
-					points1[3].x = num17;
-					points1[0].x = num17;
-					int num18 = rectangle.Right - 1;
-					points1[2].x = num18;
-					points1[1].x = num18;
-					this.m_engine3D.Polygon3D(this.m_gx, points1, 4, brush, pen);
+					int left = rectangle.Left + 1;
+					wallPoints[3].x = left;
+					wallPoints[0].x = left;
+					int right = rectangle.Right - 1;
+					wallPoints[2].x = right;
+					wallPoints[1].x = right;
+					this.m_engine3D.Polygon3D(this.m_gx, wallPoints, 4, brush, pen);
 				}
 			} finally {
 				pen.Dispose();
 			}
 			// The side wall plane is only drawn in 3-D.
 			if (IsFlag(AttributesFlags.Show3D))
-				this.m_engine3D.Plane(this.m_gx, points3, 4, brush, null);
+				this.m_engine3D.Plane(this.m_gx, sideWallPoints, 4, brush, null);
 		}
 	}
 }

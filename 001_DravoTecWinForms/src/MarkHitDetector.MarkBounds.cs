@@ -8,21 +8,21 @@ namespace DravoTec.WinForms {
 
     internal sealed partial class MarkHitDetector : PaintMarkBase {
         public bool DetectMarkBounds(Point point, bool locateMarker, out Rectangle bounds, bool useControlRect) {
-            ScaleInfoBase base2 = this.m_scaleInfo;
-            int num3 = base2.m_xyDist;
+            ScaleInfoBase scaleInfo = this.m_scaleInfo;
+            int distance = scaleInfo.m_xyDist;
             // Unless m_uniformSpacing is set, the per-point distance from the X axis replaces the uniform
             // spacing.
             if (!this.m_uniformSpacing) {
-                num3 = this.m_axisX.GetDistance(num3, this.m_currentPoint);
+                distance = this.m_axisX.GetDistance(distance, this.m_currentPoint);
             }
             int cx;
             // The last visible point of a connected gallery gets width 1, as it has no next point
             // to reach.
-            if ((this.m_currentPoint == base2.m_nScrollPos + base2.m_nNumMark - 1) && ((this.m_dwTypeProp & GalleryProp.Connected) != 0)) {
+            if ((this.m_currentPoint == scaleInfo.m_nScrollPos + scaleInfo.m_nNumMark - 1) && ((this.m_dwTypeProp & GalleryProp.Connected) != 0)) {
                 cx = 1;
             }
             else {
-                cx = num3 + 1;
+                cx = distance + 1;
             }
             if ((this.m_dwTypeProp & GalleryProp.Connected) != 0) {
                 // In connected galleries the width is negated for a negative point while painting,
@@ -31,100 +31,100 @@ namespace DravoTec.WinForms {
                     cx = -cx;
                 }
             }
-            RECT bd = useControlRect ? base2.m_rcControl : base2.m_rcChart;
+            RECT bd = useControlRect ? scaleInfo.m_rcControl : scaleInfo.m_rcChart;
             // Locating resets the depth to the full z range, so the box spans all series.
             if (locateMarker) {
                 this.m_xyIndex = this.GetMarkerPos(this.m_currentSeries, this.m_currentPoint, out this.m_dXValue);
                 this.m_p3DMarker.z = 0;
-                this.m_zWidth = base2.m_zMax;
+                this.m_zWidth = scaleInfo.m_zMax;
             }
             int pos = this.m_xyIndex;
             // Centered, non-connected marks straddle their position; e.g. distance 40 with xSign 1
             // moves pos back by 20.
             if (((this.m_dwTypeProp & GalleryProp.Centered) != 0) && ((this.m_dwTypeProp & GalleryProp.Connected) == 0)) {
-                pos -= base2.m_xSign * num3 / 2;
+                pos -= scaleInfo.m_xSign * distance / 2;
             }
             RECT bc = new RECT();
             if (this.IsFlag(AttributesFlags.Show3D)) {
                 // The eight corners of the marker's box, from the chart edges through the depth
                 // m_zWidth. Their projected bounding rectangle is the hit area.
-                Point3D[] pd1 = new Point3D[8];
+                Point3D[] corners = new Point3D[8];
                 // Sentinels for the min/max loop. This assumes projected coordinates fall within
                 // 0..20000.
                 bc.left = 20000;
                 bc.top = 20000;
                 bc.right = 0;
                 bc.bottom = 0;
-                if (!base2.m_bHorizontal) {
-                    pd1[0].x = pos;
-                    pd1[0].y = bd.top;
-                    pd1[0].z = this.m_p3DMarker.z;
-                    pd1[1].x = pd1[0].x + cx;
-                    pd1[1].y = pd1[0].y;
-                    pd1[1].z = pd1[0].z;
-                    pd1[2].x = pd1[0].x;
-                    pd1[2].y = pd1[0].y;
-                    pd1[2].z = pd1[0].z + this.m_zWidth;
-                    pd1[3].x = pd1[1].x;
-                    pd1[3].y = pd1[1].y;
-                    pd1[3].z = pd1[2].z;
-                    pd1[4].x = pd1[0].x;
-                    pd1[4].y = bd.bottom;
-                    pd1[4].z = pd1[0].z;
-                    pd1[5].x = pd1[1].x;
-                    pd1[5].y = pd1[4].y;
-                    pd1[5].z = pd1[1].z;
-                    pd1[6].x = pd1[2].x;
-                    pd1[6].y = pd1[4].y;
-                    pd1[6].z = pd1[2].z;
-                    pd1[7].x = pd1[3].x;
-                    pd1[7].y = pd1[4].y;
-                    pd1[7].z = pd1[3].z;
+                if (!scaleInfo.m_bHorizontal) {
+                    corners[0].x = pos;
+                    corners[0].y = bd.top;
+                    corners[0].z = this.m_p3DMarker.z;
+                    corners[1].x = corners[0].x + cx;
+                    corners[1].y = corners[0].y;
+                    corners[1].z = corners[0].z;
+                    corners[2].x = corners[0].x;
+                    corners[2].y = corners[0].y;
+                    corners[2].z = corners[0].z + this.m_zWidth;
+                    corners[3].x = corners[1].x;
+                    corners[3].y = corners[1].y;
+                    corners[3].z = corners[2].z;
+                    corners[4].x = corners[0].x;
+                    corners[4].y = bd.bottom;
+                    corners[4].z = corners[0].z;
+                    corners[5].x = corners[1].x;
+                    corners[5].y = corners[4].y;
+                    corners[5].z = corners[1].z;
+                    corners[6].x = corners[2].x;
+                    corners[6].y = corners[4].y;
+                    corners[6].z = corners[2].z;
+                    corners[7].x = corners[3].x;
+                    corners[7].y = corners[4].y;
+                    corners[7].z = corners[3].z;
                 }
                 else {
-                    pd1[0].x = bd.left;
-                    pd1[0].y = pos;
-                    pd1[0].z = this.m_p3DMarker.z;
-                    pd1[1].x = pd1[0].x;
+                    corners[0].x = bd.left;
+                    corners[0].y = pos;
+                    corners[0].z = this.m_p3DMarker.z;
+                    corners[1].x = corners[0].x;
                     // In horizontal charts the width runs up the y axis, hence the subtraction.
-                    pd1[1].y = pd1[0].y - cx;
-                    pd1[1].z = pd1[0].z;
-                    pd1[2].x = pd1[0].x;
-                    pd1[2].y = pd1[0].y;
-                    pd1[2].z = pd1[0].z + this.m_zWidth;
-                    pd1[3].x = pd1[1].x;
-                    pd1[3].y = pd1[1].y;
-                    pd1[3].z = pd1[2].z;
-                    pd1[4].x = bd.right;
-                    pd1[4].y = pd1[0].y;
-                    pd1[4].z = pd1[0].z;
-                    pd1[5].x = bd.right;
-                    pd1[5].y = pd1[1].y;
-                    pd1[5].z = pd1[1].z;
-                    pd1[6].x = bd.right;
-                    pd1[6].y = pd1[2].y;
-                    pd1[6].z = pd1[2].z;
-                    pd1[7].x = bd.right;
-                    pd1[7].y = pd1[3].y;
-                    pd1[7].z = pd1[3].z;
+                    corners[1].y = corners[0].y - cx;
+                    corners[1].z = corners[0].z;
+                    corners[2].x = corners[0].x;
+                    corners[2].y = corners[0].y;
+                    corners[2].z = corners[0].z + this.m_zWidth;
+                    corners[3].x = corners[1].x;
+                    corners[3].y = corners[1].y;
+                    corners[3].z = corners[2].z;
+                    corners[4].x = bd.right;
+                    corners[4].y = corners[0].y;
+                    corners[4].z = corners[0].z;
+                    corners[5].x = bd.right;
+                    corners[5].y = corners[1].y;
+                    corners[5].z = corners[1].z;
+                    corners[6].x = bd.right;
+                    corners[6].y = corners[2].y;
+                    corners[6].z = corners[2].z;
+                    corners[7].x = bd.right;
+                    corners[7].y = corners[3].y;
+                    corners[7].z = corners[3].z;
                 }
                 for (int index = 0; index < 8; index++) {
-                    Point empty = this.m_engine3D.Project(ref pd1[index]);
-                    if (empty.X > bc.right) {
-                        bc.right = empty.X;
+                    Point projected = this.m_engine3D.Project(ref corners[index]);
+                    if (projected.X > bc.right) {
+                        bc.right = projected.X;
                     }
-                    if (empty.X < bc.left) {
-                        bc.left = empty.X;
+                    if (projected.X < bc.left) {
+                        bc.left = projected.X;
                     }
-                    if (empty.Y > bc.bottom) {
-                        bc.bottom = empty.Y;
+                    if (projected.Y > bc.bottom) {
+                        bc.bottom = projected.Y;
                     }
-                    if (empty.Y < bc.top) {
-                        bc.top = empty.Y;
+                    if (projected.Y < bc.top) {
+                        bc.top = projected.Y;
                     }
                 }
             }
-            else if (!base2.m_bHorizontal) {
+            else if (!scaleInfo.m_bHorizontal) {
                 bc.left = pos;
                 bc.right = pos + cx;
                 bc.top = bd.top;

@@ -213,12 +213,12 @@ namespace DravoTec.WinForms
                 case CommandId.Font:
                     {
                         Font font = (Font)GetAttributeValue(Internal.AttributeCode.PointLabels_Font);
-                        Font font2 = ChartUtil.EditFont(font, ref closeMenu);
+                        Font newFont = ChartUtil.EditFont(font, ref closeMenu);
                         // Writes only when the font helper returned a different instance, so a
                         // cancelled or unchanged choice leaves the attributes untouched.
-                        if (font2 != font)
+                        if (newFont != font)
                         {
-                            SetAttributeValue(Internal.AttributeCode.PointLabels_Font, font2);
+                            SetAttributeValue(Internal.AttributeCode.PointLabels_Font, newFont);
                         }
                         return;
                     }
@@ -342,14 +342,14 @@ namespace DravoTec.WinForms
             AxisX axisX = null;
             AxisY axisY = null;
             ambient.GetSeriesAxes(series, out axisX, out axisY);
-            double num = axisX.PixelToValue(scaleInfoRO, x);
-            double num2 = axisY.PixelToValue(scaleInfoRO, y);
+            double xValue = axisX.PixelToValue(scaleInfoRO, x);
+            double yValue = axisY.PixelToValue(scaleInfoRO, y);
             // The offset keeps the grab point fixed relative to the marker: clicking 3 units above
             // a value of 10 gives offsetY 3, so the point stays at 10 until the mouse moves. On
             // log axes there is no offset, and the value follows the cursor directly.
             if (axisY.LogBase == 0.0)
             {
-                this.offsetY = num2 - scaleInfoRO.m_data.Y[series, point];
+                this.offsetY = yValue - scaleInfoRO.m_data.Y[series, point];
             }
             else
             {
@@ -361,7 +361,7 @@ namespace DravoTec.WinForms
             {
                 if (axisX.LogBase == 0.0)
                 {
-                    this.offsetX = num - scaleInfoRO.m_data.X[series, point];
+                    this.offsetX = xValue - scaleInfoRO.m_data.X[series, point];
                 }
                 else
                 {
@@ -392,43 +392,43 @@ namespace DravoTec.WinForms
             AxisX axisX = null;
             AxisY axisY = null;
             ambient.GetSeriesAxes(series, out axisX, out axisY);
-            double value = axisX.PixelToValue(scaleInfoRO, x) - offsetX;
-            double num = axisY.PixelToValue(scaleInfoRO, y) - offsetY;
+            double xValue = axisX.PixelToValue(scaleInfoRO, x) - offsetX;
+            double yValue = axisY.PixelToValue(scaleInfoRO, y) - offsetY;
             CultureInfo culture = ambient.Culture;
             // Handlers see the proposed Y as culture-formatted text first; setting Handled vetoes
             // the write and the stored value is shown instead.
-            PointLabelEventArgs pointLabelEventArgs = new PointLabelEventArgs(num.ToString(culture), series, point, axisY);
+            PointLabelEventArgs pointLabelEventArgs = new PointLabelEventArgs(yValue.ToString(culture), series, point, axisY);
             chart.OnDataChangedByUser(pointLabelEventArgs);
-            bool flag = false;
+            bool changed = false;
             // Y and X writes are batched between Suspend/ResumeUpdate so a single update follows
             // both.
             scaleInfoRO.m_data.SuspendUpdate();
             if (pointLabelEventArgs.Handled)
             {
-                num = scaleInfoRO.m_data.Y[series, point];
+                yValue = scaleInfoRO.m_data.Y[series, point];
             }
             else
             {
-                scaleInfoRO.m_data.Y[series, point] = num;
-                flag = true;
+                scaleInfoRO.m_data.Y[series, point] = yValue;
+                changed = true;
             }
             if (scaleInfoRO.m_bUseXData)
             {
-                pointLabelEventArgs = new PointLabelEventArgs(value.ToString(culture), series, point, axisX);
+                pointLabelEventArgs = new PointLabelEventArgs(xValue.ToString(culture), series, point, axisX);
                 chart.OnDataChangedByUser(pointLabelEventArgs);
                 if (pointLabelEventArgs.Handled)
                 {
-                    value = scaleInfoRO.m_data.X[series, point];
+                    xValue = scaleInfoRO.m_data.X[series, point];
                 }
                 else
                 {
-                    scaleInfoRO.m_data.X[series, point] = value;
-                    flag = true;
+                    scaleInfoRO.m_data.X[series, point] = xValue;
+                    changed = true;
                 }
             }
             scaleInfoRO.m_data.ResumeUpdate();
             // When every edit was vetoed, neither the tooltip nor the repaint is updated.
-            if (!flag)
+            if (!changed)
             {
                 return;
             }
@@ -437,11 +437,11 @@ namespace DravoTec.WinForms
                 string text = null;
                 if (scaleInfoRO.m_bUseXData)
                 {
-                    text = string.Format(culture, "{0},{1}", axisX.q().FormatNumber(value), axisY.q().FormatNumber(num));
+                    text = string.Format(culture, "{0},{1}", axisX.q().FormatNumber(xValue), axisY.q().FormatNumber(yValue));
                 }
                 else
                 {
-                    text = axisY.q().FormatNumber(num);
+                    text = axisY.q().FormatNumber(yValue);
                 }
                 chart.DrawWindow.ShowText(text);
             }

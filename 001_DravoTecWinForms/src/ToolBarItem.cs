@@ -47,26 +47,24 @@ namespace DravoTec.WinForms
         /// </summary>
         void IPersistable.Serialize(bool serialize, IPersistBase persist)
         {
-            int val = 0;
-            int num2;
+            int id = 0;
             if (serialize)
             {
                 if (this.command != null)
                 {
-                    num2 = this.command.ID;
+                    id = this.command.ID;
                 }
                 else
                 {
-                    num2 = -1;
+                    id = -1;
                 }
-                val = num2;
             }
-            persist.Serialize("Cmd", ref val, 0);
+            persist.Serialize("Cmd", ref id, 0);
             if (!serialize)
             {
                 // Loading goes through CommandId so a toolbar-bound item resolves its command and
                 // selector state immediately.
-                this.CommandId = val;
+                this.CommandId = id;
             }
         }
 
@@ -120,7 +118,7 @@ namespace DravoTec.WinForms
             {
                 ICommandCollection commands;
                 int subIndex;
-                int num2;
+                int count;
                 if (value == -1)
                 {
                     // -1 means "no command" on both the id and the index side.
@@ -144,8 +142,8 @@ namespace DravoTec.WinForms
                         if ((this.command.Style & CommandStyles.VirtualList) != CommandStyles.VirtualList)
                         {
                             subIndex = 0;
-                            num2 = subCommands.Count;
-                            while (subIndex < num2)
+                            count = subCommands.Count;
+                            while (subIndex < count)
                             {
                                 if (commands[subCommands[subIndex]].Checked)
                                 {

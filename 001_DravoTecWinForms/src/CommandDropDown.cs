@@ -31,22 +31,21 @@ namespace DravoTec.WinForms
 
 		private void	OnDraw(Graphics graphics)
 		{
-			HiliteFlags		flags3;
-			CommandPaint	paint2;
-			Rectangle		rect1, rect2;
+			HiliteFlags		hilite;
+			CommandPaint	paint;
+			Rectangle		rect;
 
-			rect1 = this.ClientRectangle;
-			rect2 = ChartUtil.AdjustRect(graphics, rect1, this.Enabled);
-			flags3 = this.Focused ? HiliteFlags.On : HiliteFlags.Off;
-			paint2 = new CommandPaint();
+			rect = ChartUtil.AdjustRect(graphics, this.ClientRectangle, this.Enabled);
+			hilite = this.Focused ? HiliteFlags.On : HiliteFlags.Off;
+			paint = new CommandPaint();
 
-			paint2.brushBack = this.Enabled ? SystemBrushes.Window : SystemBrushes.Control;
+			paint.brushBack = this.Enabled ? SystemBrushes.Window : SystemBrushes.Control;
 			// Trimming one pixel of width and one on every side keeps the painted content off the
 			// control border.
-			rect2.Width -= 1;
-			rect2.Inflate(-1, -1);
-			IGraphicsEx ex4 = new GraphicsEx(graphics);
-			commands.Painter.Paint(commands, ex4, ref rect2, CommandPaintFlags.NoSelector | CommandPaintFlags.NoListSel | CommandPaintFlags.ComboEdit | CommandPaintFlags.Combo, cmd, flags3, ref paint2, nPushID, nSubmenu);
+			rect.Width -= 1;
+			rect.Inflate(-1, -1);
+			IGraphicsEx gx = new GraphicsEx(graphics);
+			commands.Painter.Paint(commands, gx, ref rect, CommandPaintFlags.NoSelector | CommandPaintFlags.NoListSel | CommandPaintFlags.ComboEdit | CommandPaintFlags.Combo, cmd, hilite, ref paint, nPushID, nSubmenu);
 		}
 
 		protected override void OnPaint(PaintEventArgs e)

@@ -134,12 +134,12 @@ namespace DravoTec.WinForms
 	{
 		ICommand		cmd;
 		int				nCommand;
-		CommandEntry	pack_2;
+		CommandEntry	entry;
 		int				nDepth;
 
 		internal CommandMenuItem(ICommandCollection commands, CommandEntry p_pack, ICommand cmdInit, int nID) : base ()
 		{
-			pack_2 = p_pack;
+			entry = p_pack;
 			OwnerDraw = true;
 			// An id of -1 is a grid filler cell: it stays disabled and has no command.
 			if(nID == -1)
@@ -185,15 +185,15 @@ namespace DravoTec.WinForms
 			int					nColumn, nRow, nTotal;
 
 			Menu.MenuItemCollection col = p_menu.MenuItems;
-			CommandEntry pack2 = new CommandEntry(p_commands, p_cmd, p_handlerPush, p_bExternalHandler, p_handlerFetch, p_uiObject);
+			CommandEntry entry = new CommandEntry(p_commands, p_cmd, p_handlerPush, p_bExternalHandler, p_handlerFetch, p_uiObject);
 			// All items get depth 0, so menu text is never indented here.
 			int nDepth = 0; // depth is always 0 for menus
-			ISubCommandList cmdsSub = pack2.Command.SubCommands;
+			ISubCommandList cmdsSub = entry.Command.SubCommands;
 			int subCount = cmdsSub.Count;
-			bool transposed = (pack2.Style & CommandStyles.Transposed) != 0;
+			bool transposed = (entry.Style & CommandStyles.Transposed) != 0;
 
 			// Without PreferImage the items form one row of subCount cells, shown as a plain list.
-			if((pack2.Style & CommandStyles.PreferImage) == 0)
+			if((entry.Style & CommandStyles.PreferImage) == 0)
 			{
 				bGrid = false;
 				nWidth = subCount;
@@ -201,7 +201,7 @@ namespace DravoTec.WinForms
 			}
 			else
 			{
-				cmdArgs = new CommandsEventArgs(pack2.Command.ID, -1);
+				cmdArgs = new CommandsEventArgs(entry.Command.ID, -1);
 				cmdArgs.nNotify = CommandEventNotify.Size;
 
 				if(p_handlerFetch != null)
@@ -240,7 +240,7 @@ namespace DravoTec.WinForms
 				else
 					nListCommand = -1;
 
-				if(nListCommand == -1 || (pack2.Style & CommandStyles.VirtualList) != 0)
+				if(nListCommand == -1 || (entry.Style & CommandStyles.VirtualList) != 0)
 				{
 					itemCommand = null;
 					nID = nListCommand;
@@ -258,7 +258,7 @@ namespace DravoTec.WinForms
 					}
 				}
 
-				item = new CommandMenuItem(p_commands, pack2, itemCommand, nID);
+				item = new CommandMenuItem(p_commands, entry, itemCommand, nID);
 				item.nDepth = nDepth;
 
 				// Break starts a new menu column at each row start, laying the items out as a
@@ -286,19 +286,19 @@ namespace DravoTec.WinForms
 		{
 			CommandPaintFlags	flags;
 
-			flags = pack_2.PaintFlags;
+			flags = entry.PaintFlags;
 			if(nDepth != 0)
 				flags |= CommandPaintFlags.IndentText;
-			pack_2.Commands.Painter.OnDrawItem(pack_2.Commands, ChartUtil.AdjustDrawItemEventArgs(e, null, nCommand), flags, cmd, nCommand);
+			entry.Commands.Painter.OnDrawItem(entry.Commands, ChartUtil.AdjustDrawItemEventArgs(e, null, nCommand), flags, cmd, nCommand);
 		}
 
 		private void FillCommand(out ICommand p_cmd, out int p_id)
 		{
 			// Owner-drawn entries are measured as the parent command, not the item's own.
-			if(pack_2.IsOwnerDraw)
+			if(entry.IsOwnerDraw)
 			{
-				p_cmd = pack_2.Command;
-				p_id = pack_2.CommandId;
+				p_cmd = entry.Command;
+				p_id = entry.CommandId;
 			}
 			else
 			{
@@ -318,11 +318,11 @@ namespace DravoTec.WinForms
 
 			measureArgs = ChartUtil.AdjustMeasureItemEventArgs(e, null, nItem, e.Index);
 
-			flags = pack_2.PaintFlags;
+			flags = entry.PaintFlags;
 			if(nDepth != 0)
 				flags |= CommandPaintFlags.IndentText;
 
-			pack_2.Commands.Painter.OnMeasureItem(pack_2.Commands, measureArgs, flags, cmd, nItem);
+			entry.Commands.Painter.OnMeasureItem(entry.Commands, measureArgs, flags, cmd, nItem);
 
 			e.ItemWidth = measureArgs.ItemWidth;
 			e.ItemHeight = measureArgs.ItemHeight;
@@ -337,19 +337,19 @@ namespace DravoTec.WinForms
 
 			// Virtual-list entries are pushed with a negated offset to mark them as list
 			// positions.
-			if((pack_2.Style & CommandStyles.VirtualList) != 0)
+			if((entry.Style & CommandStyles.VirtualList) != 0)
 				nSubOffset = -nCommand;
 			else
 				nSubOffset = nCommand;
 
 			// With no handler the collection runs the command itself.
-			if(pack_2.PrimaryHandler == null)
+			if(entry.PrimaryHandler == null)
 			{
-				pack_2.Commands.PushCommand((object)null, nSubOffset, cmd, true, pack_2.UiOwner);
+				entry.Commands.PushCommand((object)null, nSubOffset, cmd, true, entry.UiOwner);
 				return;
 			}
 
-			if(!pack_2.UsesExternalHandler)
+			if(!entry.UsesExternalHandler)
 			{
 				args = new CommandsEventArgs((object)null, cmd.ID, nCommand, -1, -1);
 				ui = null;
@@ -359,7 +359,7 @@ namespace DravoTec.WinForms
 				int		nSubID;
 				ISubCommandList cmdsSub;
 
-				nPopupID = pack_2.Commands.ProcessPush(this, nSubOffset, cmd, out nSubID);
+				nPopupID = entry.Commands.ProcessPush(this, nSubOffset, cmd, out nSubID);
 				cmdsSub = cmd.SubCommands;
 				// A command with sub-commands reports its own id and the popup id; a leaf reports
 				// popup and sub id.
@@ -369,8 +369,8 @@ namespace DravoTec.WinForms
 					args = new CommandsEventArgs(nPopupID, nSubID);
 				ui = this.GetContextMenu().SourceControl;
 			}
-			args.uiObject = pack_2.UiOwner;
-			pack_2.PrimaryHandler(ui, args);
+			args.uiObject = entry.UiOwner;
+			entry.PrimaryHandler(ui, args);
 		}
 	}
 }

@@ -24,12 +24,12 @@ namespace DravoTec.WinForms
 		public void	PopulateItems(int selector, int firstItem, int count)
 		{
 			Command	cmd;
-			ComboBox.ObjectCollection array;
+			ComboBox.ObjectCollection items;
 			ISubCommandList subList;
 			int nIndex;
 			int nItem;
 
-			array		= this.Items;
+			items		= this.Items;
 			subList		= null;
 			// A selector command with a custom list restricts shown items to that list.
 			if(selector != -1)
@@ -77,7 +77,7 @@ namespace DravoTec.WinForms
 
 				if(include)
 				{
-					nIndex = array.Add(firstItem);
+					nIndex = items.Add(firstItem);
 					if(cmd.Checked)
 						SelectedIndex = nIndex;
 				}
@@ -96,11 +96,11 @@ namespace DravoTec.WinForms
 			foreach(int nID in subList)
 			{
 				int nCommand = commands.GetCommandIndexFromID(nID);
-				if(array.Contains(nCommand))
+				if(items.Contains(nCommand))
 					continue;
 
 				cmd = commands.GetCommandFromIndex(nCommand);
-				nIndex = array.Add(nCommand);
+				nIndex = items.Add(nCommand);
 				if(cmd.Checked)
 					SelectedIndex = nIndex;
 			}

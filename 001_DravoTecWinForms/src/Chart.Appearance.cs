@@ -446,16 +446,16 @@ namespace DravoTec.WinForms {
                 return extraStyles;
             }
             set {
-                DravoTec.WinForms.Internal.RepaintFlags er = ExtraStyleRepaintFlags;
-                ChartStyles mq = extraStyles;
+                DravoTec.WinForms.Internal.RepaintFlags repaintFlags = ExtraStyleRepaintFlags;
+                ChartStyles oldStyles = extraStyles;
                 this.SetExtraStyles(value);
                 // Only a change in the structure or scaling style bits triggers a full repaint. Any
                 // other style bit just repaints.
-                if ((extraStyles & StructureStyle) != (mq & StructureStyle) || (extraStyles & ScalingStyle) != (mq & ScalingStyle)) {
+                if ((extraStyles & StructureStyle) != (oldStyles & StructureStyle) || (extraStyles & ScalingStyle) != (oldStyles & ScalingStyle)) {
                     this.Repaint(DravoTec.WinForms.Internal.RepaintFlags.Everything);
                 }
-                if (er != 0) {
-                    this.Repaint(er);
+                if (repaintFlags != 0) {
+                    this.Repaint(repaintFlags);
                 }
             }
         }

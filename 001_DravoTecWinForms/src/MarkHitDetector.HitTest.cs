@@ -36,15 +36,15 @@ namespace DravoTec.WinForms {
 				int pointSizeY = (m_scaleInfo.m_rcChart.bottom - m_scaleInfo.m_rcChart.top) / fullHeight;
 				int pointIndexX = (x - m_scaleInfo.m_rcChart.left) / pointSizeX;
 				int pointIndexY = (y - m_scaleInfo.m_rcChart.top) / pointSizeY;
-				int z;
+				int cellIndex;
 				// Row-major cell index under the mouse: row 1, column 0 with 2 columns is cell 2.
-				z = pointIndexY * pointCountCatHalf + pointIndexX;
+				cellIndex = pointIndexY * pointCountCatHalf + pointIndexX;
 
 				if (!IsMulti(DravoTec.WinForms.Internal.MultiFlag.Gallery) && m_scaleInfo.m_visibleSeriesCount == seriesCount) {
 					// When every series is visible and there is no per-series gallery, each cell
 					// holds the same number of required series, so the cell index maps to a series
 					// by multiplication.
-					m_currentSeries = z * m_currentAttributes.GetReqSeries();
+					m_currentSeries = cellIndex * m_currentAttributes.GetReqSeries();
 				} else {
 					int visibleIndex = 0;
 					int start = 0;
@@ -53,7 +53,7 @@ namespace DravoTec.WinForms {
 					while (start < seriesCount) {
 						SeriesAttributes sa = m_chart.GetSeriesAttributes(start);
 						if (sa.Visible) {
-							if (visibleIndex >= z)
+							if (visibleIndex >= cellIndex)
 								break;
 							visibleIndex++;
 						}
@@ -68,7 +68,7 @@ namespace DravoTec.WinForms {
 				if (m_currentSeries >= seriesCount)
 					return null;
 
-				DetectLoop(pointCountCatHalf, z, (int)m_currentAttributes.volume);
+				DetectLoop(pointCountCatHalf, cellIndex, (int)m_currentAttributes.volume);
 			}
 
 			LoadSeriesAttributes(m_currentSeries);
@@ -76,13 +76,13 @@ namespace DravoTec.WinForms {
 			int gallerySeriesIndex = m_currentAttributes.galleryIndex;
 			DravoTec.WinForms.Internal.IGalleryType gt = m_currentAttributes.galleryType;
 			bool hitLG = false;
-			DravoTec.WinForms.Internal.IGalleryTypeHitTest cgt1 = gt as DravoTec.WinForms.Internal.IGalleryTypeHitTest;
+			DravoTec.WinForms.Internal.IGalleryTypeHitTest hitTester = gt as DravoTec.WinForms.Internal.IGalleryTypeHitTest;
 			iuiResult = null;
 
 			// Galleries with their own hit test decide the hit; the rest are replayed through
 			// Paint in detection mode, where zero for both out values marks a hit.
-			if (cgt1 != null) {
-				if (cgt1.HitTest(gallerySeriesIndex, this, x, y, out iuiResult))
+			if (hitTester != null) {
+				if (hitTester.HitTest(gallerySeriesIndex, this, x, y, out iuiResult))
 					hitLG = true;
 			} else {
 				int newPoint;

@@ -459,19 +459,19 @@ namespace DravoTec.WinForms
 			else
 			{
 				Color color = TextColor;
-				Color color2 = BackColor;
+				Color fillColor = BackColor;
 				if (state == HighlightState.Dimmed)
 				{
-					color2 = detector.DimmedColor(color2);
+					fillColor = detector.DimmedColor(fillColor);
 					color = detector.DimmedColor(color);
 				}
 				// Monochrome turns a filled title into white text on black, and a transparent one
 				// into black text.
 				if (detector.IsStyle(ChartStyles.Monochrome))
 				{
-					if (color2 != Color.Transparent)
+					if (fillColor != Color.Transparent)
 					{
-						color2 = Color.Black;
+						fillColor = Color.Black;
 						color = Color.White;
 					}
 					else
@@ -479,9 +479,9 @@ namespace DravoTec.WinForms
 						color = Color.Black;
 					}
 				}
-				if (color2 != Color.Transparent)
+				if (fillColor != Color.Transparent)
 				{
-					SolidBrush solidBrush = new SolidBrush(color2);
+					SolidBrush solidBrush = new SolidBrush(fillColor);
 					gx.FillRectangle(solidBrush, titleRect);
 					solidBrush.Dispose();
 				}

@@ -668,11 +668,11 @@ namespace DravoTec.WinForms
                     // GetBuffer returns the whole backing array, which can be longer than the
                     // written length, so the text may end in trailing zero characters. The encoder
                     // writes no byte order mark, so no marker character starts the text.
-                    char[] array = Encoding.Unicode.GetChars(stream.GetBuffer());
-                    StringBuilder e = new StringBuilder(array.Length);
-                    e.Append(array);
+                    char[] chars = Encoding.Unicode.GetChars(stream.GetBuffer());
+                    StringBuilder text = new StringBuilder(chars.Length);
+                    text.Append(chars);
                     // Passing true keeps the text on the clipboard after this application exits.
-                    Clipboard.SetDataObject(new DataObject(DataFormats.UnicodeText, e), true);
+                    Clipboard.SetDataObject(new DataObject(DataFormats.UnicodeText, text), true);
                     stream.Close();
                     break;
                 case FileFormat.Metafile:

@@ -295,23 +295,23 @@ namespace DravoTec.WinForms
 		/// <summary>
 		/// Calculates two integers close to the square root of a number whose product holds it.
 		/// </summary>
-		/// <param name="num">Number of items to distribute.</param>
+		/// <param name="count">Number of items to distribute.</param>
 		/// <param name="M">Floor of the square root.</param>
 		/// <param name="P">Ceiling of the square root, increased by one when the product is too small.</param>
-		public static void GetFloorAndCeilingSqrt(int num, out int M, out int P) 
+		public static void GetFloorAndCeilingSqrt(int count, out int M, out int P) 
 		{
 			double D;
-			D = Math.Sqrt(num);
+			D = Math.Sqrt(count);
 			M = (int)Math.Floor(D);
 			P = (int)Math.Ceiling(D);
-			// Floor times ceiling can be smaller than num. For num=7, floor and ceiling of the
+			// Floor times ceiling can be smaller than count. For count=7, floor and ceiling of the
 			// root are 2 and 3, whose product 6 is too small, so P becomes 4. For a perfect square
-			// such as 9, M = P = 3. For num=0 the result is 0 and 0.
-			if (M * P < num)
+			// such as 9, M = P = 3. For count=0 the result is 0 and 0.
+			if (M * P < count)
 				++P;
 		}
 
-		#region p : calculates the distance amongst two points
+		#region GetDistance : calculates the distance amongst two points
 
 		/// <summary>
 		/// Calculates the distance amongst two points.

@@ -63,7 +63,7 @@ namespace DravoTec.WinForms {
                 psBase.Serialize("LabelAngle", ref labelAngle, (short)0);
                 base.SerializeSectionBase(psBase);
                 psBase.Serialize("FirstLabel", ref this.firstLabel, 0);
-                line = (Line)(object)(psBase.Serialize("Line", line, "Line", ObjFlags.CreateThruAmbient));
+                line = (Line)psBase.Serialize("Line", line, "Line", ObjFlags.CreateThruAmbient);
 
                 axisPosition = (AxisPosition)psBase.Serialize("Position", axisPosition, DefaultsToNear() ? AxisPosition.Near : AxisPosition.Far);
                 psBase.Serialize("Separation", ref separation, 4);
@@ -77,13 +77,13 @@ namespace DravoTec.WinForms {
             }
 
             if((rcFileContents & FileContents.Text) != 0) {
-                customLabels = (ILabelCollection)(object)psBase.Serialize("Labels", customLabels, "LabelCollection", ObjFlags.CreateIfMissing);
-                keyLabelCollection = (ILabelCollection)(object)psBase.Serialize("KeyLabels", keyLabelCollection, "LabelCollection", ObjFlags.CreateIfMissing);
+                customLabels = (ILabelCollection)psBase.Serialize("Labels", customLabels, "LabelCollection", ObjFlags.CreateIfMissing);
+                keyLabelCollection = (ILabelCollection)psBase.Serialize("KeyLabels", keyLabelCollection, "LabelCollection", ObjFlags.CreateIfMissing);
                 // After labels are loaded, UseData is set from the current scale type, so the
                 // collections match whether this axis is a data scale.
                 if(!bSaving) {
-                    if(customLabels != null) { ((LabelCollection)(object)customLabels).UseData = IsDataScale(); }
-                    if(keyLabelCollection != null) { ((LabelCollection)(object)keyLabelCollection).UseData = IsDataScale(); }
+                    if(customLabels != null) { ((LabelCollection)customLabels).UseData = IsDataScale(); }
+                    if(keyLabelCollection != null) { ((LabelCollection)keyLabelCollection).UseData = IsDataScale(); }
                 }
             }
 
@@ -119,7 +119,7 @@ namespace DravoTec.WinForms {
                         customSteps = new double[0];
                     }
                 }
-                customSteps = (double[])(object)psBase.Serialize("CustomSteps", customSteps, string.Empty, ObjFlags.NotCreateIfMissing);
+                customSteps = (double[])psBase.Serialize("CustomSteps", customSteps, string.Empty, ObjFlags.NotCreateIfMissing);
                 // An empty step array counts as no custom steps. This keeps CreateDataProvider
                 // from building a CustomStepsProvider with nothing in it.
                 if(customSteps != null && customSteps.Length == 0) {
@@ -141,11 +141,11 @@ namespace DravoTec.WinForms {
             }
 
             if((rcFileContents & FileContents.Titles) != 0) {
-                title = (Title)(object)psBase.Serialize("Title", title, "Title", ObjFlags.None);
+                title = (Title)psBase.Serialize("Title", title, "Title", ObjFlags.None);
             }
 
             if((rcFileContents & FileContents.AxisSections) != 0) {
-                sections = (AxisSectionCollection)(object)psBase.Serialize("Sections", sections, "AxisSectionCollection", ObjFlags.CreateIfMissing);
+                sections = (AxisSectionCollection)psBase.Serialize("Sections", sections, "AxisSectionCollection", ObjFlags.CreateIfMissing);
                 // A loaded sections collection must be pointed back to this axis. The same is done
                 // for custom grid lines below.
                 if(!bSaving) {
@@ -158,7 +158,7 @@ namespace DravoTec.WinForms {
             // Bit 0x8000 of the file contents gates custom grid lines; there is no named
             // FileContents flag for it, so the raw mask is tested directly.
             if((psBase.FileContents & 0x8000) != 0) {
-                customGridLines = (CustomGridLineCollection)(object)psBase.Serialize("CustomGridlines", customGridLines, "CustomGridLineCollection", ObjFlags.CreateIfMissing);
+                customGridLines = (CustomGridLineCollection)psBase.Serialize("CustomGridlines", customGridLines, "CustomGridLineCollection", ObjFlags.CreateIfMissing);
                 if(!bSaving) {
                     if(customGridLines != null) {
                         customGridLines.Axis = this;

@@ -133,11 +133,11 @@ namespace DravoTec.WinForms {
                 // When disposing, the adornments are released and set to null. Otherwise the
                 // defaults are put back, border first and then background.
                 if (disposing) {
-                    ChartUtil.SafeDispose((object)Background);
+                    ChartUtil.SafeDispose(Background);
                     Background = null;
-                    ChartUtil.SafeDispose((object)Border);
+                    ChartUtil.SafeDispose(Border);
                     Border = null;
-                    ChartUtil.SafeDispose((object)adornment);
+                    ChartUtil.SafeDispose(adornment);
                     adornment = null;
                 } else {
                     SetDefaultBorder();
@@ -190,7 +190,7 @@ namespace DravoTec.WinForms {
             // data source settings
             if ((changes & AttributeChanges.q) != 0) {
                 if (disposing)
-                    ChartUtil.SafeDispose((object)dataSourceSettings);
+                    ChartUtil.SafeDispose(dataSourceSettings);
                 dataSourceSettings = null;
             }
 

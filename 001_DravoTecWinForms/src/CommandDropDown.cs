@@ -345,13 +345,13 @@ namespace DravoTec.WinForms
 			// With no handler the collection runs the command itself.
 			if(entry.PrimaryHandler == null)
 			{
-				entry.Commands.PushCommand((object)null, nSubOffset, cmd, true, entry.UiOwner);
+				entry.Commands.PushCommand(null, nSubOffset, cmd, true, entry.UiOwner);
 				return;
 			}
 
 			if(!entry.UsesExternalHandler)
 			{
-				args = new CommandsEventArgs((object)null, cmd.ID, nCommand, -1, -1);
+				args = new CommandsEventArgs(null, cmd.ID, nCommand, -1, -1);
 				ui = null;
 			}
 			else

@@ -239,8 +239,8 @@ namespace DravoTec.WinForms
 				sinA = 0;
 				cosA = 1;
 			}
-			yValue = (double)(ht2 + ht1 * sinA);
-			xValue = (double)(wd2 + wd1 * cosA);
+			yValue = ht2 + ht1 * sinA;
+			xValue = wd2 + wd1 * cosA;
 		}
 
 		/// <summary>

@@ -78,7 +78,7 @@ namespace DravoTec.WinForms
 				return AxisPaint.None;
 			}
 			// A zero label size means nothing is drawn and nothing can be hit.
-			if (this.labelSize == 0.0)
+			if (this.stepSetting == 0.0)
 			{
 				return AxisPaint.None;
 			}
@@ -174,7 +174,7 @@ namespace DravoTec.WinForms
 					axisPaintInfo.highlightGridState = HighlightState.Normal;
 				}
 				int drawTextParam = this.a(detector, rects, ref axisPaintInfo, out var drawTextStyle);
-				Size size = this.a(labelSize, axisPaintInfo.clipped, axisPaintInfo.bHorz, axisPaintInfo.useTwoLevels, axisPaintInfo.szLabel);
+				Size size = this.a(stepSetting, axisPaintInfo.clipped, axisPaintInfo.bHorz, axisPaintInfo.useTwoLevels, axisPaintInfo.szLabel);
 				axisPaintInfo.rcLabel = a(axisPaintInfo.alignment, axisPaintInfo.lineAlignment, size);
 				if ((axisStyles & AxisStyles.SingleLine) != AxisStyles.None || !axisPaintInfo.hasLabels || axisPaintInfo.useTwoLevels)
 				{

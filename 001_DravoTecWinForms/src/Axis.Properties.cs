@@ -176,10 +176,10 @@ namespace DravoTec.WinForms
             }
             else
             {
-                // With no labels or shared X data, the key width is sized from baseValue truncated
+                // With no labels or shared X data, the key width is sized from maxValidated truncated
                 // to int. It stands in for the widest point number.
                 fixedWidth = true;
-                string number = ((int)baseValue).ToString(Ambient.Culture);
+                string number = ((int)maxValidated).ToString(Ambient.Culture);
                 keySize = graphics.MeasureString(number, font).ToSize();
             }
 
@@ -196,7 +196,7 @@ namespace DravoTec.WinForms
 
             fixedWidth = true;
             string mask = Ambient.GetStringFromTable("LegMask.Values");
-            string text = string.Format(Ambient.Culture, mask, (int)baseValue);
+            string text = string.Format(Ambient.Culture, mask, (int)maxValidated);
             return graphics.MeasureString(text, font).ToSize();
         }
 
@@ -258,11 +258,11 @@ namespace DravoTec.WinForms
                 // it is not serialized.
                 if (IsAutoStep && Ambient != null && Ambient.DesignMode)
                     return 0d;
-                return labelSize;
+                return stepSetting;
             }
             set
             {
-                labelSize = value;
+                stepSetting = value;
                 // A negative step is stored but triggers no repaint.
                 if (value >= 0d)
                     Repaint(RepaintFlags.Scale | RepaintFlags.Layout);
@@ -367,11 +367,11 @@ namespace DravoTec.WinForms
         [NotifyParentProperty(true)]
         public double LabelValue
         {
-            get { return labelSpacing; }
+            get { return labelValue; }
             set
             {
                 // A zero spacing is stored as 1, as with ScaleUnit.
-                labelSpacing = value == 0d ? 1d : value;
+                labelValue = value == 0d ? 1d : value;
                 Repaint(repaintFlags | RepaintFlags.Scale | RepaintFlags.Layout);
             }
         }

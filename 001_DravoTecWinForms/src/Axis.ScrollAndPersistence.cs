@@ -12,14 +12,14 @@ namespace DravoTec.WinForms {
         {
             isPrimary = bPermanent;
             labelsFormat = new ValueFormat(Ambient);
-            scaleUnit = labelSpacing = 1;
+            scaleUnit = labelValue = 1;
             axisStyles = AxisStyles.Default;
-            // dataMin is MinValidated and baseValue is MaxValidated. Setting min to +MaxValue and
-            // max to -MaxValue leaves the validated range empty until it is computed. dataRange
+            // Setting min to +MaxValue and max to -MaxValue leaves the validated range empty until
+            // it is computed. dataRange
             // and maxSetting, which hold the saved Min and Max, start at the same sentinels that
             // Serialize treats as defaults.
-            dataMin = dataRange = double.MaxValue;
-            baseValue = maxSetting = -double.MaxValue;
+            minValidated = dataRange = double.MaxValue;
+            maxValidated = maxSetting = -double.MaxValue;
             calculatedPixelsPerUnit = 1;
             separation = 4;
 
@@ -106,10 +106,10 @@ namespace DravoTec.WinForms {
                 // Step and MinorStep use 0 as their default when they are non-negative. A negative
                 // value is its own default, so non-negative values are written unless they are 0,
                 // and negative values are left out.
-                psBase.Serialize("Step", ref labelSize, labelSize >= 0 ? 0 : labelSize);
+                psBase.Serialize("Step", ref stepSetting, stepSetting >= 0 ? 0 : stepSetting);
                 psBase.Serialize("MinorStep", ref minorStep, minorStep >= 0 ? 0 : minorStep);
                 psBase.Serialize("ScaleUnit", ref scaleUnit, 1);
-                psBase.Serialize("LabelValue", ref labelSpacing, 1);
+                psBase.Serialize("LabelValue", ref labelValue, 1);
                 psBase.Serialize("PixelsPerUnit", ref autoScrollSize, 0.0);
                 if(!bSaving) {
                     // On load, an empty array stands in for a missing CustomSteps. The empty array
@@ -233,16 +233,16 @@ namespace DravoTec.WinForms {
         /// Gets or sets the validated minimum value for the axis.
         /// </summary>
         protected double MinValidated {
-            get { return dataMin; }
-            set { dataMin = value; }
+            get { return minValidated; }
+            set { minValidated = value; }
         }
 
         /// <summary>
         /// Gets or sets the validated maximum value for the axis.
         /// </summary>
         protected double MaxValidated {
-            get { return baseValue; }
-            set { baseValue = value; }
+            get { return maxValidated; }
+            set { maxValidated = value; }
         }
 
         /// <summary>
@@ -289,15 +289,15 @@ namespace DravoTec.WinForms {
             // When min is above max, the validated range is inverted, so the clamp runs the other
             // way. In either direction, if the clamped view is empty or reversed, the call returns
             // without changing anything.
-            if(dataMin > baseValue) {
-                min = Math.Min(min, dataMin);
-                max = Math.Max(max, baseValue);
+            if(minValidated > maxValidated) {
+                min = Math.Min(min, minValidated);
+                max = Math.Max(max, maxValidated);
                 if(min <= max) {
                     return;
                 }
             } else {
-                min = Math.Max(min, dataMin);
-                max = Math.Min(max, baseValue);
+                min = Math.Max(min, minValidated);
+                max = Math.Min(max, maxValidated);
                 if(min >= max) {
                     return;
                 }

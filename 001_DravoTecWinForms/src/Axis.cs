@@ -38,15 +38,15 @@ namespace DravoTec.WinForms
 		AxisStyles axisStyles;
 		double dataRange;
 		double maxSetting;
-		double dataMin;
-		double baseValue;
+		double minValidated;
+		double maxValidated;
 		double minView;
 		double maxView;
 		double calculatedPixelsPerUnit;
 		double autoScrollSize;
 		double logBase;
 		IAxisScale axisData;
-		double labelSize;
+		double stepSetting;
 		double minorStep;
 		double paddingSize;
 		double[] customSteps;
@@ -57,7 +57,7 @@ namespace DravoTec.WinForms
 		double labelWidth;
 		ValueFormat labelsFormat;
 		ValueFormat dataFormat;
-		double labelSpacing;
+		double labelValue;
 		double scaleUnit;
 		int firstLabel;
 		short labelAngle;
@@ -101,7 +101,7 @@ namespace DravoTec.WinForms
 			int dwStart = 0;
 			if (IsAutoScrolling(scaleInfo))
 			{
-				double dValuePixels = Math.Abs(ToScaleValue(baseValue) - ToScaleValue(dataMin));
+				double dValuePixels = Math.Abs(ToScaleValue(maxValidated) - ToScaleValue(minValidated));
 				if (step != 0d)
 				{
 					double dInterval = scaleInfo.LogicalToPhysical(autoScrollSize);
@@ -139,9 +139,9 @@ namespace DravoTec.WinForms
 				flags |= EmbeddedScrollBar.Flags.Horz;
 			this.embeddedScrollBar.Position = scrollOffset;
 			// The visible fraction is the view span over the data span, e.g. a view of 0..25 over
-			// data of 0..100 gives 0.25. If baseValue equals dataMin the division gives infinity
+			// data of 0..100 gives 0.25. If maxValidated equals minValidated the division gives infinity
 			// or NaN.
-			embeddedScrollBar.Initialize(x, (maxView - minView) / (baseValue - dataMin), scrollPageCount, flags);
+			embeddedScrollBar.Initialize(x, (maxView - minView) / (maxValidated - minValidated), scrollPageCount, flags);
 		}
 		/// <summary>
 		/// Draws the embedded scroll bar as an 8 pixel band just outside the axis line.
@@ -272,7 +272,7 @@ namespace DravoTec.WinForms
 			return retV;
 		}
 		/// <summary>
-		/// Snaps minView down and maxView up to whole multiples of minorStep, counted from dataMin,
+		/// Snaps minView down and maxView up to whole multiples of minorStep, counted from minValidated,
 		/// so the view starts and ends on a step. On a log axis it snaps to whole exponents and
 		/// clamps to the data range. It does nothing when minorStep is zero.
 		/// </summary>
@@ -284,18 +284,18 @@ namespace DravoTec.WinForms
 				return;
 			if (logBase != 0d)
 			{
-				minView = Math.Max(ToScaleValue(dataMin), Math.Floor(minView));
-				maxView = Math.Min(ToScaleValue(baseValue), Math.Ceiling(maxView));
+				minView = Math.Max(ToScaleValue(minValidated), Math.Floor(minView));
+				maxView = Math.Min(ToScaleValue(maxValidated), Math.Ceiling(maxView));
 			}
-			else if (dataMin < baseValue)
+			else if (minValidated < maxValidated)
 			{
-				minView = dataMin + GeometryMath.FloorTolerant((minView - dataMin) / step) * step;
-				maxView = dataMin + GeometryMath.CeilingTolerant((maxView - dataMin) / step) * step;
+				minView = minValidated + GeometryMath.FloorTolerant((minView - minValidated) / step) * step;
+				maxView = minValidated + GeometryMath.CeilingTolerant((maxView - minValidated) / step) * step;
 			}
 			else
 			{
-				minView = dataMin + GeometryMath.CeilingTolerant((minView - dataMin) / step) * step;
-				maxView = dataMin + GeometryMath.FloorTolerant((maxView - dataMin) / step) * step;
+				minView = minValidated + GeometryMath.CeilingTolerant((minView - minValidated) / step) * step;
+				maxView = minValidated + GeometryMath.FloorTolerant((maxView - minValidated) / step) * step;
 			}
 		}
 		#endregion
@@ -409,9 +409,9 @@ namespace DravoTec.WinForms
 			case UIString.Info:
 				if (!double.IsNaN(this.dataPosition) && this.HasLegends)
 				{
-					// Rounds the position to the nearest label slot, e.g. with dataMin 0 and
+					// Rounds the position to the nearest label slot, e.g. with minValidated 0 and
 					// spacing 1, a position of 2.6 gives label 3.
-					double d = (this.dataPosition - this.dataMin) / this.labelSpacing;
+					double d = (this.dataPosition - this.minValidated) / this.labelValue;
 					int i = (int)GeometryMath.FloorTolerant(d + 0.5);
 					return this.customLabels[i];
 				}

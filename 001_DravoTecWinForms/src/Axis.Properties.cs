@@ -334,7 +334,7 @@ namespace DravoTec.WinForms
             get { return calculatedPixelsPerUnit; }
             set
             {
-                autoScrollSize = value;
+                pixelsPerUnit = value;
                 Repaint(RepaintFlags.Scale | RepaintFlags.Layout);
             }
         }
@@ -346,17 +346,17 @@ namespace DravoTec.WinForms
         {
             // AutoScroll is true exactly when a pixels-per-unit size is set. Turning it on keeps
             // an existing size and only falls back to 40 when none is set.
-            get { return autoScrollSize != 0d; }
+            get { return pixelsPerUnit != 0d; }
             set
             {
                 if (value)
                 {
-                    if (autoScrollSize == 0d)
-                        autoScrollSize = 40d;
+                    if (pixelsPerUnit == 0d)
+                        pixelsPerUnit = 40d;
                 }
                 else
                 {
-                    autoScrollSize = 0d;
+                    pixelsPerUnit = 0d;
                 }
                 Repaint(repaintFlags | RepaintFlags.Layout);
             }

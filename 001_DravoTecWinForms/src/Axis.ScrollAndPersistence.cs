@@ -28,9 +28,9 @@ namespace DravoTec.WinForms {
             line = new Line(ElementColor.Color);
             axisIndex = -1;
 
-            lastValue = 1.5;
+            lineSpacing = 1.5;
             dataPosition = double.NaN;
-            labelPrecision = 100;
+            maxSizePercentage = 100;
             labelTrimming = System.Drawing.StringTrimming.None;
         }
 
@@ -67,11 +67,11 @@ namespace DravoTec.WinForms {
 
                 axisPosition = (AxisPosition)psBase.Serialize("Position", axisPosition, DefaultsToNear() ? AxisPosition.Near : AxisPosition.Far);
                 psBase.Serialize("Separation", ref separation, 4);
-                psBase.Serialize("LineSpacing", ref lastValue, 1.5);
+                psBase.Serialize("LineSpacing", ref lineSpacing, 1.5);
                 // MaxSizePercentage and LabelTrimming exist only in file version 5 and later.
                 // Older data keeps the values set by the constructor, 100 and None.
                 if(psBase.FileVersion >= 5) {
-                    psBase.Serialize("MaxSizePercentage", ref labelPrecision, 100);
+                    psBase.Serialize("MaxSizePercentage", ref maxSizePercentage, 100);
                     labelTrimming = (System.Drawing.StringTrimming)psBase.Serialize("LabelTrimming", labelTrimming, System.Drawing.StringTrimming.None);
                 }
             }
@@ -110,7 +110,7 @@ namespace DravoTec.WinForms {
                 psBase.Serialize("MinorStep", ref minorStep, minorStep >= 0 ? 0 : minorStep);
                 psBase.Serialize("ScaleUnit", ref scaleUnit, 1);
                 psBase.Serialize("LabelValue", ref labelValue, 1);
-                psBase.Serialize("PixelsPerUnit", ref autoScrollSize, 0.0);
+                psBase.Serialize("PixelsPerUnit", ref pixelsPerUnit, 0.0);
                 if(!bSaving) {
                     // On load, an empty array stands in for a missing CustomSteps. The empty array
                     // is turned back into null below, so null stays the only way of saying "no
@@ -136,8 +136,8 @@ namespace DravoTec.WinForms {
 
             if((rcFileContents & FileContents.ScrollZoomInfo) != 0) {
                 psBase.Serialize("ScrollPosition", ref scrollOffset, 0);
-                psBase.Serialize("Zoomed", ref isDragging, false);
-                psBase.Serialize("PixelsPerUnitBeforeZoom", ref labelWidth, 0.0);
+                psBase.Serialize("Zoomed", ref zoomed, false);
+                psBase.Serialize("PixelsPerUnitBeforeZoom", ref pixelsPerUnitBeforeZoom, 0.0);
             }
 
             if((rcFileContents & FileContents.Titles) != 0) {
@@ -310,7 +310,7 @@ namespace DravoTec.WinForms {
 
             // An explicit view clears the pixels-per-unit setting, so the view range sets the
             // scale instead.
-            autoScrollSize = 0;
+            pixelsPerUnit = 0;
             autoScale = true;
             flags = RepaintFlags.UpdateMetrics | RepaintFlags.UpdateManager;
 
@@ -341,9 +341,9 @@ namespace DravoTec.WinForms {
         public void Zoom(double min, double max) {
             // The pre-zoom PixelsPerUnit is saved only on the first Zoom, so later zooms do not
             // overwrite the value that ZoomOff restores.
-            if(!isDragging) {
-                isDragging = true;
-                labelWidth = autoScrollSize;
+            if(!zoomed) {
+                zoomed = true;
+                pixelsPerUnitBeforeZoom = pixelsPerUnit;
             }
             SetScrollView(min, max);
             AdjustScaleRange();
@@ -356,11 +356,11 @@ namespace DravoTec.WinForms {
             RepaintFlags flags = RepaintFlags.None;
 
             // ZoomOff does nothing unless Zoom was called first.
-            if(!isDragging) {
+            if(!zoomed) {
                 return;
             }
-            autoScrollSize = labelWidth;
-            isDragging = false;
+            pixelsPerUnit = pixelsPerUnitBeforeZoom;
+            zoomed = false;
             flags = RepaintFlags.UpdateMetrics | RepaintFlags.UpdateManager | RepaintFlags.Zoom;
             // Only data axes need the scroll bar updated when zoom is removed.
             if(IsDataScale()) {
@@ -405,9 +405,9 @@ namespace DravoTec.WinForms {
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
         [Browsable(false)]
         public double LineSpacing {
-            get { return lastValue; }
+            get { return lineSpacing; }
             set {
-                lastValue = value;
+                lineSpacing = value;
                 this.Repaint(RepaintFlags.UpdateMetrics | repaintFlags);
             }
         }
@@ -418,9 +418,9 @@ namespace DravoTec.WinForms {
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
         [Browsable(false)]
         public int MaxSizePercentage {
-            get { return labelPrecision; }
+            get { return maxSizePercentage; }
             set {
-                labelPrecision = value;
+                maxSizePercentage = value;
                 this.Repaint(RepaintFlags.UpdateMetrics | repaintFlags);
             }
         }

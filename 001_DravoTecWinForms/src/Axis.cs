@@ -43,7 +43,7 @@ namespace DravoTec.WinForms
 		double minView;
 		double maxView;
 		double calculatedPixelsPerUnit;
-		double autoScrollSize;
+		double pixelsPerUnit;
 		double logBase;
 		IAxisScale axisData;
 		double stepSetting;
@@ -53,16 +53,16 @@ namespace DravoTec.WinForms
 		int scrollPageCount;
 		int scrollOffset;
 		EmbeddedScrollBar embeddedScrollBar;
-		bool isDragging;
-		double labelWidth;
+		bool zoomed;
+		double pixelsPerUnitBeforeZoom;
 		ValueFormat labelsFormat;
 		ValueFormat dataFormat;
 		double labelValue;
 		double scaleUnit;
 		int firstLabel;
 		short labelAngle;
-		double lastValue;
-		int labelPrecision;
+		double lineSpacing;
+		int maxSizePercentage;
 		StringTrimming labelTrimming;
 		Title title;
 		ILabelCollection keyLabelCollection;
@@ -77,7 +77,7 @@ namespace DravoTec.WinForms
 		#endregion
 		#region private methods
 		/// <summary>
-		/// Caps the zoom factor so that, when auto-scrolling, one autoScrollSize span never takes
+		/// Caps the zoom factor so that, when auto-scrolling, one pixelsPerUnit span never takes
 		/// up less than the available pixels; otherwise returns dDesp unchanged.
 		/// </summary>
 		private double ComputeScaledLimit(ScaleInfoBase scaleInfo, double dDesp, int nPixels)
@@ -86,7 +86,7 @@ namespace DravoTec.WinForms
 			{
 				// nPixels divided by the physical length of one scroll span gives the largest
 				// factor allowed, e.g. 600 pixels over a span of 200 gives 3.
-				double dLimit = nPixels / scaleInfo.LogicalToPhysical(autoScrollSize);
+				double dLimit = nPixels / scaleInfo.LogicalToPhysical(pixelsPerUnit);
 				if (dLimit < dDesp)
 					dDesp = dLimit;
 			}
@@ -104,7 +104,7 @@ namespace DravoTec.WinForms
 				double dValuePixels = Math.Abs(ToScaleValue(maxValidated) - ToScaleValue(minValidated));
 				if (step != 0d)
 				{
-					double dInterval = scaleInfo.LogicalToPhysical(autoScrollSize);
+					double dInterval = scaleInfo.LogicalToPhysical(pixelsPerUnit);
 					// CeilingTolerant rounds up so that a value sitting just below a whole step,
 					// through floating point error, does not start one label early.
 					dwStart = (int)GeometryMath.CeilingTolerant((dValuePixels - x / dInterval) / step);

@@ -45,8 +45,8 @@ namespace DravoTec.WinForms
             // written.
             pb.Serialize("From", ref this.fromValue, double.NegativeInfinity);
             pb.Serialize("To", ref this.toValue, double.PositiveInfinity);
-            pb.Serialize("FromOpen", ref this.from, false);
-            pb.Serialize("ToOpen", ref this.to, false);
+            pb.Serialize("FromOpen", ref this.fromOpen, false);
+            pb.Serialize("ToOpen", ref this.toOpen, false);
             pb.Serialize("Inverse", ref this.inverse, false);
             pb.Serialize("Active", ref this.active, true);
             // The data element is read back by return value rather than by reference.
@@ -89,11 +89,11 @@ namespace DravoTec.WinForms
         {
             get
             {
-                return from;
+                return fromOpen;
             }
             set
             {
-                from = value;
+                fromOpen = value;
                 Changed();
             }
         }
@@ -123,11 +123,11 @@ namespace DravoTec.WinForms
 		{
 			get
 			{
-				return to;
+				return toOpen;
 			}
 			set
 			{
-				to = value;
+				toOpen = value;
 				Changed();
 			}
 		}
@@ -192,12 +192,12 @@ namespace DravoTec.WinForms
 
 			// An open bound excludes the bound itself. For From 10 to 20: closed gives 10 and 20
 			// inside; FromOpen makes 10 fail; ToOpen makes 20 fail.
-			if (from)
+			if (fromOpen)
 				failFrom = value <= fromValue;
 			else
 				failFrom = value < fromValue;
 
-			if (this.to)
+			if (this.toOpen)
 				failTo = value >= this.toValue;
 			else
 				failTo = value > this.toValue;
@@ -259,8 +259,8 @@ namespace DravoTec.WinForms
 
 		private double fromValue;
 		private double toValue;
-		private bool from;
-		private bool to;
+		private bool fromOpen;
+		private bool toOpen;
 		private bool inverse;
 		private bool active;
 		private DataElement element;

@@ -108,13 +108,13 @@ namespace DravoTec.WinForms
 			{
 				// The current value is written when saving, and the loaded value is applied only
 				// when reading. Older streams keep the default.
-				bool alwaysShow = this.PlotAreaOnly;
+				bool plotAreaOnly = this.PlotAreaOnly;
 
-				stm.Serialize("PlotAreaOnly", ref alwaysShow, true);
+				stm.Serialize("PlotAreaOnly", ref plotAreaOnly, true);
 
 				if (!bWrite)
 				{
-					this.PlotAreaOnly = alwaysShow;
+					this.PlotAreaOnly = plotAreaOnly;
 				}
 			}
 

@@ -213,8 +213,7 @@ namespace DravoTec.WinForms
 
 				DrawText dt = new DrawText(colorText, sfAlign, sfLineAlign, DrawTextStyles.SingleLine, nAngle, true);
 				string text = this.BuildText(_axis);
-				SizeF szf = gx.MeasureString(text, font);
-				Size sz = szf.ToSize();
+				Size sz = gx.MeasureString(text, font).ToSize();
 				// Two logical units of padding are kept between the label and the rectangle ends
 				// along the line.
 				int nMarginLogical = scaleInfo.LogicalToPhysical(2);

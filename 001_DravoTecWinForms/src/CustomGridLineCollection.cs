@@ -65,8 +65,7 @@ namespace DravoTec.WinForms {
 
                 if((repaintFlags & cgRepaintFlags) != 0) {
                     Rectangle cgRect = new Rectangle(0, 0, 0, 0);
-                    SizeF szf = gg.MeasureString(customGridLine.BuildText(axis), customGridLine.Font);
-                    Size sz = szf.ToSize();
+                    Size sz = gg.MeasureString(customGridLine.BuildText(axis), customGridLine.Font).ToSize();
                     // Adds 4 pixels to the measured text width as padding, so an 80-pixel label
                     // reserves a row 84 pixels wide.
                     ChartUtil.GetRowRect(ref cgRect, cgRepaintFlags, sz.Width + 4);

@@ -230,16 +230,16 @@ namespace DravoTec.WinForms
 			string format;
 			if(stepQuarters) {
 				int quarter=(D.Month-1)/3+1;
-				format=dateFormat.Replace("{q}",quarter.ToString((IFormatProvider)culture));
+				format=dateFormat.Replace("{q}",quarter.ToString(culture));
 			}
 			else format=dateFormat;
 
 			// show the year only when it changes
 			if(stepMonths && lastYear!=year) {
 				lastYear=year;
-				return D.ToString(format+yearFormat,(IFormatProvider)culture);
+				return D.ToString(format+yearFormat,culture);
 			}
-			return D.ToString(format,(IFormatProvider)culture);
+			return D.ToString(format,culture);
 		}
 
 		// each row holds:

@@ -654,12 +654,10 @@ namespace DravoTec.WinForms {
         }
         else if (m_backColor.IsFromAmbient) {
           Chart chart = (Chart)m_ambient;
-          Color backColor2 = chart.PlotAreaColor;
-          chart.PlotAreaColor = ChartUtil.ApplyAlpha(backColor2.A, m_ambient.GetPaletteColor(e.nID2));
+          chart.PlotAreaColor = ChartUtil.ApplyAlpha(chart.PlotAreaColor.A, m_ambient.GetPaletteColor(e.nID2));
         }
         else {
-          Color backColor2 = m_backColor.Get(null);
-          BackColor = ChartUtil.ApplyAlpha(backColor2.A, businessColor);
+          BackColor = ChartUtil.ApplyAlpha(m_backColor.Get(null).A, businessColor);
         }
         break;
       default:

@@ -317,8 +317,7 @@ namespace DravoTec.WinForms
 		{
 			bool isVertical = IsVertical;
 			TextBox textBox = new TextBox();
-			string currentText = text;
-			textBox.Text = currentText;
+			textBox.Text = text;
 			textBox.BorderStyle = BorderStyle.FixedSingle;
 			textBox.ForeColor = TextColor;
 			Color background = BackColor;
@@ -557,8 +556,7 @@ namespace DravoTec.WinForms
 			{
 				return Size.Empty;
 			}
-			SizeF sizeF = gx.MeasureString(text, Font);
-			Size result = sizeF.ToSize();
+			Size result = gx.MeasureString(text, Font).ToSize();
 			// Indentation widens and Separation heightens the measured size only when a frame
 			// ambient is set; without one the size is the bare text size.
 			if (frameAmbient != null)

@@ -25,7 +25,7 @@ namespace DravoTec.WinForms
 		{
 			double value;
 			int index;
-			AxisSection axisSection2;
+			AxisSection candidate;
 			if (sections != null)
 			{
 				int count;
@@ -53,12 +53,12 @@ namespace DravoTec.WinForms
 					value = this.PixelToValue(pixel);
 					for (index = sections.Count - 1; index >= 0; index--)
 					{
-						axisSection2 = sections[index];
+						candidate = sections[index];
 						// Both bounds are inclusive, so a value equal to a shared boundary matches
 						// the later section.
-						if (value <= axisSection2.To && value >= axisSection2.From)
+						if (value <= candidate.To && value >= candidate.From)
 						{
-							return axisSection2;
+							return candidate;
 						}
 					}
 				}

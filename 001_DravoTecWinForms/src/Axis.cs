@@ -326,7 +326,7 @@ namespace DravoTec.WinForms
 		int IUIObject.GetCommandMenu()
 		{
 			int index;
-			bool enabled, enabled0;
+			bool enabled, showCompactMenu;
 			ICommand command = Ambient.GetCommand(CommandId.AxisGrid);
 			command.Checked = Grids.Major.Visible;
 			command = Ambient.GetCommand(CommandId.Axis2Levels);
@@ -340,15 +340,15 @@ namespace DravoTec.WinForms
 			command.Enabled = enabled;
 			command = Ambient.GetCommand(CommandId.ContextMenuAxis);
 			index = command.SubCommands.IndexOf(CompactMenuId);
-			enabled0 = IsCategoryAxis() ? labelsFormat.IsDate : false;
+			showCompactMenu = IsCategoryAxis() ? labelsFormat.IsDate : false;
 			bool oldDirty = command.Commands.IgnoreDirty;
 			command.Commands.IgnoreDirty = true;
 			if (index < 0)
 			{
-				if (enabled0)
+				if (showCompactMenu)
 					command.SubCommands.Insert(command.SubCommands.Count - 2, CompactMenuId);
 			}
-			else if (!enabled0)
+			else if (!showCompactMenu)
 			{
 				command.SubCommands.RemoveAt(index);
 			}

@@ -73,8 +73,8 @@ namespace DravoTec.WinForms {
             {
             double[][] samples = null;
             int n;
-            int nmin1 = 0;
-            int nmin2 = 0;
+            int keptSeries = 0;
+            int keptPoints = 0;
 
             if (@shared)
                 {
@@ -93,25 +93,25 @@ namespace DravoTec.WinForms {
 
             if (samples != null)
                 {
-                nmin1 = Math.Min(seriesCount, this.seriesCount);
-                nmin2 = Math.Min(pointCount, this.pointCount);
+                keptSeries = Math.Min(seriesCount, this.seriesCount);
+                keptPoints = Math.Min(pointCount, this.pointCount);
 
                 // When the point count is unchanged, existing series arrays are reused as they
                 // are, not copied.
                 if (pointCount == this.pointCount)
                     {
-                    for (n = 0; n < nmin1; n++)
+                    for (n = 0; n < keptSeries; n++)
                         {
                         points[n] = samples[n];
                         }
                     }
                 else
                     {
-                    for (n = 0; n < nmin1; n++)
+                    for (n = 0; n < keptSeries; n++)
                         {
                         points[n] = new double[pointCount];
 
-                        for (int m = 0; m < nmin2; m++)
+                        for (int m = 0; m < keptPoints; m++)
                             {
                             points[n][m] = samples[n][m];
                             }
@@ -119,7 +119,7 @@ namespace DravoTec.WinForms {
                         // fill the new points with hidden values
                         if (allocHidden)
                             {
-                            for (int m = nmin2; m < pointCount; m++)
+                            for (int m = keptPoints; m < pointCount; m++)
                                 {
                                 points[n][m] = 1E108;
                                 }
@@ -128,9 +128,9 @@ namespace DravoTec.WinForms {
                     }
                 }
 
-            // Series beyond the old count get fresh arrays. When there were no old samples, nmin1
+            // Series beyond the old count get fresh arrays. When there were no old samples, keptSeries
             // is 0 and every series is new.
-            for (n = nmin1; n < seriesCount; n++)
+            for (n = keptSeries; n < seriesCount; n++)
                 {
                 points[n] = new double[pointCount];
 

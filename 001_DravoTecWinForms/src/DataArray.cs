@@ -121,7 +121,7 @@ namespace DravoTec.WinForms {
                             {
                             for (int m = keptPoints; m < pointCount; m++)
                                 {
-                                points[n][m] = 1E108;
+                                points[n][m] = Chart.Hidden;
                                 }
                             }
                         }
@@ -139,7 +139,7 @@ namespace DravoTec.WinForms {
                     {
                     for (int m = 0; m < pointCount; m++)
                         {
-                        points[n][m] = 1E108;
+                        points[n][m] = Chart.Hidden;
                         }
                     }
                 }
@@ -247,12 +247,12 @@ namespace DravoTec.WinForms {
                 // Indices past the stored size return the hidden value 1E108 instead of throwing.
                 if (series >= seriesCount)
                     {
-                    return 1E108;
+                    return Chart.Hidden;
                     }
 
                 if (point >= pointCount)
                     {
-                    return 1E108;
+                    return Chart.Hidden;
                     }
 
                 // The point index goes through the data's mapping before the array is read.

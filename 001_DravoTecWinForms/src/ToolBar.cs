@@ -695,28 +695,28 @@ namespace DravoTec.WinForms
 			if (!ownChange || syncSelectors)
 			{
 				int subIndex;
-				int tb = FindSelectorItem(e.nPos, e.nID, out subIndex);
-				if (tb != -1)
+				int itemIndex = FindSelectorItem(e.nPos, e.nID, out subIndex);
+				if (itemIndex != -1)
 				{
 					if (syncSelectors)
 					{
-						ICommand cmd = this.items[tb].Command;
+						ICommand cmd = this.items[itemIndex].Command;
 						if (((cmd.Style & CommandStyles.Selector) != 0) && (subIndex >= 0))
 							SelectSubCommand(cmd, subIndex);
 						else if (ownChange)
 							return;
 					}
-					InvalidateItem(tb);
+					InvalidateItem(itemIndex);
 				}
 			}
 			// A second id and position describe another affected command, and its item is
 			// repainted as well.
 			if (e.nID2 != -1)
 			{
-				int tbPanel;
-				int tb2 = FindSelectorItem(e.nPos2, e.nID2, out tbPanel);
-				if (tb2 != -1)
-					InvalidateItem(tb2);
+				int secondSubIndex;
+				int secondItemIndex = FindSelectorItem(e.nPos2, e.nID2, out secondSubIndex);
+				if (secondItemIndex != -1)
+					InvalidateItem(secondItemIndex);
 			}
 		}
 

@@ -969,15 +969,15 @@ namespace DravoTec.WinForms
 				return;
 			}
 
-			int df;
+			int availableHeight;
 
 			if ((this.style & LegendBoxStyles.HidePartial) == 0)
 			{
-				df = size.Height + this.rowGap;
+				availableHeight = size.Height + this.rowGap;
 			}
 			else
 			{
-				df = size.Height + this.cMarginY - ExternalGap;
+				availableHeight = size.Height + this.cMarginY - ExternalGap;
 			}
 
 			// Columns that fit across, capped at the item count so a wide bar with few items does
@@ -986,7 +986,7 @@ namespace DravoTec.WinForms
 			int maxColumns = Math.Min(this.itemCount, size.Width / this.maxWidth);
 			// Rows that fit down the bar. Without HidePartial one rowGap is added back because the
 			// last row needs no gap below it, so a partly visible row may still count.
-			int maxRows = Math.Min(this.itemCount, df / this.maxHeight);
+			int maxRows = Math.Min(this.itemCount, availableHeight / this.maxHeight);
 
 			if (ChartUtil.IsVerticalDock(da))
 			{

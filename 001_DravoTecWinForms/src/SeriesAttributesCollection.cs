@@ -111,35 +111,35 @@ namespace DravoTec.WinForms
 			//
 			// count series in cache
 			//
-			int cs = data.Series;
-			int s = Count;
+			int newCount = data.Series;
+			int oldCount = Count;
 
 			// Grows or shrinks the collection so it holds exactly data.Series items. Existing
 			// items keep their settings, and only the tail is added or removed.
-			if (cs == s)
+			if (newCount == oldCount)
 				return;
 
-			if (cs > s)
+			if (newCount > oldCount)
 			{
 				//
 				// Add more series to the collection
 				//
-				for (int i=s;i<cs;Add(NewItem()),i++);
+				for (int i=oldCount;i<newCount;Add(NewItem()),i++);
 			}
 			else
 				//
 				// Remove dead series from the collection
 				//
-				for (int i=cs;i<s;RemoveAt(cs),i++);
+				for (int i=newCount;i<oldCount;RemoveAt(newCount),i++);
 		}
 
 		internal void RemoveAndShiftPositions (int ser)
 		{
-			// Count is read before the removal, so the loop walks the ss - 1 items that remain
+			// Count is read before the removal, so the loop walks the oldCount - 1 items that remain
 			// from ser onward. Each one moves down one slot and its indexes are shifted to match.
-			int ss = Count;
+			int oldCount = Count;
 			RemoveAt(ser);
-			for (int i=ser;i<ss-1;i++)
+			for (int i=ser;i<oldCount-1;i++)
 			{
 				this[i].OriginalPosition -= 1;
 				this[i].Series -= 1;

@@ -73,7 +73,7 @@ namespace DravoTec.WinForms
 		internal AxisPaint PaintAxis(MarkHitDetector detector, Rectangle[] rects, ref RepaintFlags repaint, AxisPaint paint, out AxisSection section)
 		{
 			section = null;
-			if (!this.j())
+			if (!this.ShouldPaint())
 			{
 				return AxisPaint.None;
 			}
@@ -86,7 +86,7 @@ namespace DravoTec.WinForms
 			ScaleInfoBase scaleInfo = detector.m_scaleInfo;
 			IGraphicsEx gx = detector.m_gx;
 			bool show3D = detector.IsFlag(AttributesFlags.Show3D);
-			AxisPaintInfo axisPaintInfo = this.a(scaleInfo, gx, show3D, rects);
+			AxisPaintInfo axisPaintInfo = this.PreparePaintInfo(scaleInfo, gx, show3D, rects);
 			if (axisPaintInfo.scrollBarVisible)
 			{
 				// While hit-testing, a hit on the embedded scroll bar ends the test before
@@ -129,7 +129,7 @@ namespace DravoTec.WinForms
 				{
 					if ((this.axisStyles & AxisStyles.DetectArea) != 0)
 					{
-						axisPaintInfo.axisPaintRet = this.a(detector, ref axisPaintInfo, ref section);
+						axisPaintInfo.axisPaintRet = this.HitTestArea(detector, ref axisPaintInfo, ref section);
 						// A detect-area hit test replaces gridline and label painting for this
 						// pass.
 						paintGridAndLabels = false;
@@ -165,7 +165,7 @@ namespace DravoTec.WinForms
 				Color textColor = color;
 				Color labelColor = color;
 				Color interlacedColor = this.Grids.InterlacedColor;
-				highlightState = this.a(detector, ref labelColor, ref interlacedColor);
+				highlightState = this.ApplyHighlightColors(detector, ref labelColor, ref interlacedColor);
 				axisPaintInfo.highlightGridState = highlightState;
 				// Highlighted is lowered to Normal for the grid only; the unchanged state is still
 				// passed to the title.
@@ -173,9 +173,9 @@ namespace DravoTec.WinForms
 				{
 					axisPaintInfo.highlightGridState = HighlightState.Normal;
 				}
-				int drawTextParam = this.a(detector, rects, ref axisPaintInfo, out var drawTextStyle);
-				Size size = this.a(stepSetting, axisPaintInfo.clipped, axisPaintInfo.bHorz, axisPaintInfo.useTwoLevels, axisPaintInfo.szLabel);
-				axisPaintInfo.rcLabel = a(axisPaintInfo.alignment, axisPaintInfo.lineAlignment, size);
+				int drawTextParam = this.GetLabelTextStyle(detector, rects, ref axisPaintInfo, out var drawTextStyle);
+				Size size = this.ComputeLabelSize(stepSetting, axisPaintInfo.clipped, axisPaintInfo.bHorz, axisPaintInfo.useTwoLevels, axisPaintInfo.szLabel);
+				axisPaintInfo.rcLabel = GetLabelRect(axisPaintInfo.alignment, axisPaintInfo.lineAlignment, size);
 				if ((axisStyles & AxisStyles.SingleLine) != AxisStyles.None || !axisPaintInfo.hasLabels || axisPaintInfo.useTwoLevels)
 				{
 					drawTextStyle |= DrawTextStyles.SingleLine;
@@ -208,14 +208,14 @@ namespace DravoTec.WinForms
 				}
 				double minValue;
 				double maxValue;
-				this.a(out minValue, out maxValue, true);
+				this.GetLimits(out minValue, out maxValue, true);
 				SectionAttributes attributes = default(SectionAttributes);
 				attributes.drawText = new DrawText(labelColor, axisPaintInfo.alignment, axisPaintInfo.lineAlignment, drawTextStyle, drawTextParam);
 				attributes.drawText.Trimming = this.labelTrimming;
 				attributes.font = ambientFont.Get(this.Ambient);
 				attributes.colorInterlaced = interlacedColor;
 				attributes.interlaced = this.Grids.Interlaced;
-				this.a(detector, rects, repaint, paint, ref attributes, ref axisPaintInfo, minValue, maxValue);
+				this.PaintGridAndLabels(detector, rects, repaint, paint, ref attributes, ref axisPaintInfo, minValue, maxValue);
 				section = axisPaintInfo.axisSection;
 				// Labels use the highlight colour, but the text drawn after them goes back to the
 				// plain text colour.
@@ -236,10 +236,10 @@ namespace DravoTec.WinForms
 			repaint |= repaintFlags;
 			if ((paint & AxisPaint.Title) != AxisPaint.None)
 			{
-				this.a(detector, paintRect, ref axisPaintInfo, highlightState);
+				this.PaintTitle(detector, paintRect, ref axisPaintInfo, highlightState);
 			}
 			gx.CurrentObject = null;
-			this.a(detector, paint, ref axisPaintInfo);
+			this.FinishPaint(detector, paint, ref axisPaintInfo);
 			return axisPaintInfo.axisPaintRet;
 		}
 	}

@@ -88,7 +88,7 @@ namespace DravoTec.WinForms {
                 for (int i = 0; i < axes.Length; ++i) {
                     Axis axis = axes[i];
                     if ((changes & AttributeChanges.b) != 0)
-                        axis.ac();
+                        axis.Reset();
                     if ((changes & AttributeChanges.c) != 0)
                         axis.DisposeCustomGridLines();
                 }
@@ -110,7 +110,7 @@ namespace DravoTec.WinForms {
 
                 Axis[] axes = this.GetAxes(true);
                 for (int i = 0; i < axes.Length; ++i) {
-                    axes[i].t();
+                    axes[i].ClearText();
                 }
             }
 

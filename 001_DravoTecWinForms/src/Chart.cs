@@ -42,7 +42,7 @@ namespace DravoTec.WinForms
 			IData data = chartData; int j = Math.Max(row,0); int ii = Math.Max(col,0);
 			SeriesAttributes sa = this.GetSeriesAttributes(j);
 			Axis axisX = sa.AxisX, axisY = sa.AxisY;
-			ValueFormat formatX = axisX.q(), formatY = axisY.q();
+			ValueFormat formatX = axisX.GetDataFormat(), formatY = axisY.GetDataFormat();
 			Gallery gallery = sa.Gallery;
 			GalleryProp galleryProp = sa.TypeProp;
 			int seriesSize = data.Points;

@@ -437,11 +437,11 @@ namespace DravoTec.WinForms
                 string text = null;
                 if (scaleInfoRO.m_bUseXData)
                 {
-                    text = string.Format(culture, "{0},{1}", axisX.q().FormatNumber(xValue), axisY.q().FormatNumber(yValue));
+                    text = string.Format(culture, "{0},{1}", axisX.GetDataFormat().FormatNumber(xValue), axisY.GetDataFormat().FormatNumber(yValue));
                 }
                 else
                 {
-                    text = axisY.q().FormatNumber(yValue);
+                    text = axisY.GetDataFormat().FormatNumber(yValue);
                 }
                 chart.DrawWindow.ShowText(text);
             }

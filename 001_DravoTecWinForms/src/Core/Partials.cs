@@ -42,15 +42,15 @@ namespace DravoTec.WinForms
 		public int DistanceToPixel(double pos) { return default(int); }
 		internal ValueFormat GetFormatter() { return labelsFormat; }
 		public Pane GetPane() { return default(Pane); }
-		public bool j() { return default(bool); }
+		public bool ShouldPaint() { return default(bool); }
 		internal void b(MarkHitDetector detector, Rectangle[] rects, ref AxisPaintInfo axisPaintInfo) { }
 		public Color TextColor { get; set; }
-		public void ac() { }
-		public void t() { }
+		public void Reset() { }
+		public void ClearText() { }
 		public bool YAxis { get; set; }
 		public int ValueToPixel(ScaleInfoBase scaleInfo, double yPoint) { return default(int); }
 		public double CurrentStep { get; set; }
-		public ValueFormat q() { return default(ValueFormat); }
+		public ValueFormat GetDataFormat() { return default(ValueFormat); }
 		public double ToLogValue(double min) { return default(double); }
 		/// <summary>The value at a pixel of the plot (the scale's own coordinates).</summary>
 		internal double PixelToValue(ScaleInfoBase scaleInfo, int pixel) { return PixelToValue(pixel); }
@@ -84,18 +84,18 @@ namespace DravoTec.WinForms
 		}
 
 		object IUIObject.GetValue(UIValue value) { return value == UIValue.Color ? (object)TextColor : null; }
-		public AxisPaintInfo a(ScaleInfoBase scaleInfo, IGraphicsEx gx, bool show3D, Rectangle[] rects) { return default(AxisPaintInfo); }
-		internal AxisPaint a(MarkHitDetector detector, ref AxisPaintInfo axisPaintInfo, ref AxisSection section) { return default(AxisPaint); }
-		internal HighlightState a(MarkHitDetector detector, ref Color labelColor, ref Color interlacedColor) { return default(HighlightState); }
-		internal int a(MarkHitDetector detector, Rectangle[] rects, ref AxisPaintInfo axisPaintInfo, out DrawTextStyles drawTextStyle) { drawTextStyle = DrawTextStyles.None; return 0; }
-		public Size a(double labelSize, bool clipped, bool bHorz, bool useTwoLevels, Size szLabel) { return default(Size); }
-		public Rectangle a(StringAlignment alignment, StringAlignment lineAlignment, Size size) { return default(Rectangle); }
-		internal void a(out double minValue, out double maxValue, bool view) { minValue = Min; maxValue = Max; }
-		internal void a(MarkHitDetector detector, Rectangle[] rects, RepaintFlags repaint, AxisPaint paint, ref SectionAttributes attributes, ref AxisPaintInfo axisPaintInfo, double minValue, double maxValue) { }
+		public AxisPaintInfo PreparePaintInfo(ScaleInfoBase scaleInfo, IGraphicsEx gx, bool show3D, Rectangle[] rects) { return default(AxisPaintInfo); }
+		internal AxisPaint HitTestArea(MarkHitDetector detector, ref AxisPaintInfo axisPaintInfo, ref AxisSection section) { return default(AxisPaint); }
+		internal HighlightState ApplyHighlightColors(MarkHitDetector detector, ref Color labelColor, ref Color interlacedColor) { return default(HighlightState); }
+		internal int GetLabelTextStyle(MarkHitDetector detector, Rectangle[] rects, ref AxisPaintInfo axisPaintInfo, out DrawTextStyles drawTextStyle) { drawTextStyle = DrawTextStyles.None; return 0; }
+		public Size ComputeLabelSize(double labelSize, bool clipped, bool bHorz, bool useTwoLevels, Size szLabel) { return default(Size); }
+		public Rectangle GetLabelRect(StringAlignment alignment, StringAlignment lineAlignment, Size size) { return default(Rectangle); }
+		internal void GetLimits(out double minValue, out double maxValue, bool view) { minValue = Min; maxValue = Max; }
+		internal void PaintGridAndLabels(MarkHitDetector detector, Rectangle[] rects, RepaintFlags repaint, AxisPaint paint, ref SectionAttributes attributes, ref AxisPaintInfo axisPaintInfo, double minValue, double maxValue) { }
 		internal void a(MarkHitDetector detector, ref AxisPaintInfo axisPaintInfo, ref SectionAttributes attributes, int xAct, int yAct) { }
 		public void a(Rectangle[] rects, ref AxisPaintInfo axisPaintInfo) { }
-		internal void a(MarkHitDetector detector, Rectangle paintRect, ref AxisPaintInfo axisPaintInfo, HighlightState highlightState) { }
-		internal void a(MarkHitDetector detector, AxisPaint paint, ref AxisPaintInfo axisPaintInfo) { }
+		internal void PaintTitle(MarkHitDetector detector, Rectangle paintRect, ref AxisPaintInfo axisPaintInfo, HighlightState highlightState) { }
+		internal void FinishPaint(MarkHitDetector detector, AxisPaint paint, ref AxisPaintInfo axisPaintInfo) { }
 	}
 }
 

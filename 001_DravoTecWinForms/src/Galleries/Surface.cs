@@ -305,7 +305,7 @@ namespace DravoTec.WinForms.Galleries {
         int ILegendItemCollection.CountVisible() {
             Axis axis = this.ambient.GlobalAttributes.axisY;
             double minValue, maxValue;
-            axis.a(out minValue, out maxValue, true);
+            axis.GetLimits(out minValue, out maxValue, true);
             double step = this.GetStep(axis, minValue, maxValue);
             // The same band count formula as in painting, using the axis limits.
             return (int)Math.Ceiling((axis.Max - axis.Min) / step);
@@ -366,7 +366,7 @@ namespace DravoTec.WinForms.Galleries {
 
             Axis axis = pm.m_axisY;
             double step = this.GetStep(axis, pm.m_minY, pm.m_maxY);
-            ValueFormat format = axis.q();
+            ValueFormat format = axis.GetDataFormat();
             StringBuilder range = new StringBuilder();
             // Both ends are padded to the width of the wider formatted axis limit so that the
             // ranges line up in the legend.
@@ -390,7 +390,7 @@ namespace DravoTec.WinForms.Galleries {
         Size ILegendItemCollection.GetTextExtent(IGraphicsEx gs, Font font, out bool autoMultiLine, out Size offset) {
             offset = Size.Empty;
             Axis axis = this.ambient.GlobalAttributes.axisY;
-            ValueFormat format = axis.q();
+            ValueFormat format = axis.GetDataFormat();
             int maxWidth = Math.Max(format.FormatNumber(axis.Max).Length, format.FormatNumber(axis.Min).Length);
             // Measures the widest possible entry using digit placeholders for both padded numbers
             // and the separator.

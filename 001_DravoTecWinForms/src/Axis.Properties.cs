@@ -475,9 +475,9 @@ namespace DravoTec.WinForms
                 // double.MaxValue marks a range that has not been set. Otherwise the limits are
                 // swapped when the stored order contradicts the new direction, so min and max
                 // follow the inversion. This happens before the style flag changes.
-                if (dataRange != double.MaxValue)
+                if (minSetting != double.MaxValue)
                 {
-                    if (value ? dataRange < maxSetting : dataRange > maxSetting)
+                    if (value ? minSetting < maxSetting : minSetting > maxSetting)
                         InvertLimits();
                 }
                 SetStyle(AxisStyles.Inverted, value);

@@ -15,10 +15,10 @@ namespace DravoTec.WinForms {
             scaleUnit = labelValue = 1;
             axisStyles = AxisStyles.Default;
             // Setting min to +MaxValue and max to -MaxValue leaves the validated range empty until
-            // it is computed. dataRange
+            // it is computed. minSetting
             // and maxSetting, which hold the saved Min and Max, start at the same sentinels that
             // Serialize treats as defaults.
-            minValidated = dataRange = double.MaxValue;
+            minValidated = minSetting = double.MaxValue;
             maxValidated = maxSetting = -double.MaxValue;
             calculatedPixelsPerUnit = 1;
             separation = 4;
@@ -97,10 +97,10 @@ namespace DravoTec.WinForms {
                 // value equal to the default is left out. With AutoScale on, the default passed is
                 // the current value.
                 if((axisStyles & AxisStyles.AutoScale) == 0) {
-                    psBase.Serialize("Min", ref dataRange, double.MaxValue);
+                    psBase.Serialize("Min", ref minSetting, double.MaxValue);
                     psBase.Serialize("Max", ref maxSetting, -double.MaxValue);
                 } else {
-                    psBase.Serialize("Min", ref dataRange, dataRange);
+                    psBase.Serialize("Min", ref minSetting, minSetting);
                     psBase.Serialize("Max", ref maxSetting, maxSetting);
                 }
                 // Step and MinorStep use 0 as their default when they are non-negative. A negative

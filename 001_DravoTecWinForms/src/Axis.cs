@@ -36,7 +36,7 @@ namespace DravoTec.WinForms
 		bool autoScale;
 		RepaintFlags repaintFlags;
 		AxisStyles axisStyles;
-		double dataRange;
+		double minSetting;
 		double maxSetting;
 		double minValidated;
 		double maxValidated;

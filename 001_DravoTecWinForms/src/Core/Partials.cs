@@ -25,8 +25,8 @@ namespace DravoTec.WinForms
 		/// <summary>The lowest value the axis shows; NaN until set (then the data decide).</summary>
 		public double Min
 		{
-			get { return dataRange == double.MaxValue ? double.NaN : dataRange; }
-			set { dataRange = double.IsNaN(value) ? double.MaxValue : value; Repaint(RepaintFlags.Scale | RepaintFlags.Layout); }
+			get { return minSetting == double.MaxValue ? double.NaN : minSetting; }
+			set { minSetting = double.IsNaN(value) ? double.MaxValue : value; Repaint(RepaintFlags.Scale | RepaintFlags.Layout); }
 		}
 
 		/// <summary>The highest value the axis shows; NaN until set (then the data decide).</summary>

@@ -314,7 +314,7 @@ namespace DravoTec.WinForms
                         return false;
                     }
                 }
-                if (m_chart.a(attributeCode))
+                if (m_chart.OnAttributeChange(attributeCode))
                 {
                     // With the mask cleared, HasMultiFlag is false for every flag. Later changes
                     // are not prompted, and ComputeHorizontal no longer treats the gallery as set

@@ -343,7 +343,7 @@ namespace DravoTec.WinForms
 		}
 
 		/// <summary>Whether changing the attribute on all series drops what single series set.</summary>
-		internal bool a(AttributeCode attributeCode)
+		internal bool OnAttributeChange(AttributeCode attributeCode)
 		{
 			return attributeCode == AttributeCode.Gallery;
 		}

@@ -351,7 +351,7 @@ namespace DravoTec.WinForms.Internal.UI
                     s.RemoveAttribute(_attr);
             }
             // After the attributes are removed, the chart is notified with DelayedMultiMask.
-            m_ch.a(AttributeCode.DelayedMultiMask);
+            m_ch.OnAttributeChange(AttributeCode.DelayedMultiMask);
 		}
 
 		/// <summary>

@@ -103,7 +103,7 @@ namespace DravoTec.WinForms
                 ihighlightmanager.Lock(1);
             }
             this.highlightActive = true;
-            this.highlightState.g = true;
+            this.highlightState.objectHighlighted = true;
         }
 
         /// <summary>

@@ -296,7 +296,7 @@ namespace DravoTec.WinForms
 
 	public class HighlightStateInfo
 	{
-		public bool g;
+		public bool objectHighlighted;
 	}
 
 	public class View3D

@@ -138,7 +138,7 @@ namespace DravoTec.WinForms
 
 		protected override bool PaintClient(PaintBar paint, ref PaintInfo paintInfo)
 		{
-			PaintItems(paintInfo.gx, paintInfo.r);
+			PaintItems(paintInfo.gx, paintInfo.rBar);
 			return true;
 		}
 

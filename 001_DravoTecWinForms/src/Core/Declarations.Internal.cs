@@ -1283,7 +1283,7 @@ namespace DravoTec.WinForms.Internal
 	public struct PaintInfo
 	{
 		public IGraphicsEx gx;
-		public Rectangle r;
+		public Rectangle rBar;
 		public PaintBar paintBar;
 		public Rectangle rClient;
 		public Rectangle rMain;

@@ -334,9 +334,9 @@ namespace DravoTec.WinForms.DataProviders
 	internal enum ParseFlags
 	{
 		None = 0,
-		a = 0x1,
-		b = 0x2,
-		d = 0x8
+		Numeric = 0x1,
+		Text = 0x2,
+		EndOfLine = 0x8
 	}
 }
 

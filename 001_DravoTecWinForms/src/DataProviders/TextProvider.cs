@@ -71,7 +71,7 @@ namespace DravoTec.WinForms.DataProviders {
                 for (int column = 0; column < columnCount; column++) {
                     flags = this.ParseField(currentLine, length, ref position, false);
                     this.values[column] = token;
-                    if ((flags & ParseFlags.d) != 0) {
+                    if ((flags & ParseFlags.EndOfLine) != 0) {
                         column++;
                         while (column < columnCount) {
                             this.values[column] = null;
@@ -134,7 +134,7 @@ namespace DravoTec.WinForms.DataProviders {
                 if (type != typeof(string)) {
                     allStrings = false;
                 }
-                if ((flags & ParseFlags.d) != 0) {
+                if ((flags & ParseFlags.EndOfLine) != 0) {
                     break;
                 }
                 column++;
@@ -327,14 +327,14 @@ namespace DravoTec.WinForms.DataProviders {
             this.token = this.buffer.ToString();
             if (detectType) {
                 if (numeric) {
-                    flags |= ParseFlags.a;
+                    flags |= ParseFlags.Numeric;
                 } else {
-                    flags |= ParseFlags.b;
+                    flags |= ParseFlags.Text;
                 }
             }
-            // ParseFlags.d marks that the line is used up, which ends column scanning.
+            // ParseFlags.EndOfLine marks that the line is used up, which ends column scanning.
             if (position == length) {
-                flags |= ParseFlags.d;
+                flags |= ParseFlags.EndOfLine;
             }
             return flags;
         }
@@ -342,7 +342,7 @@ namespace DravoTec.WinForms.DataProviders {
             System.DateTime date;
             // Numeric fields are doubles; text fields are dates if they parse with dateFormat,
             // otherwise strings.
-            if ((flags & ParseFlags.a) != 0) {
+            if ((flags & ParseFlags.Numeric) != 0) {
                 return typeof(double);
             }
             if (token == null) {

@@ -41,7 +41,7 @@ namespace DravoTec.WinForms {
             }
 
             // series attributes
-            if ((changes & AttributeChanges.g) != 0) {
+            if ((changes & AttributeChanges.SeriesAttributes) != 0) {
                 if (seriesAttributes != null) {
                     ((IDisposable)seriesAttributes).Dispose();
                     seriesAttributes.Clear();
@@ -49,7 +49,7 @@ namespace DravoTec.WinForms {
                 }
                 // Dropping the series attributes also forces the point attributes to be dropped
                 // further down, so point data never outlives the series it belonged to.
-                changes |= AttributeChanges.o;
+                changes |= AttributeChanges.PointAttributes;
                 if (globalAttributes != null) {
                     // The multi mask is cleared together with the series attributes, which keeps
                     // HasMultiAttributes false until both are rebuilt.
@@ -58,7 +58,7 @@ namespace DravoTec.WinForms {
             }
 
             // point attributes
-            if ((changes & AttributeChanges.o) != 0) {
+            if ((changes & AttributeChanges.PointAttributes) != 0) {
                 if (pointAttributes != null) {
                     ((IDisposable)pointAttributes).Dispose();
                     pointAttributes.Clear();
@@ -67,7 +67,7 @@ namespace DravoTec.WinForms {
             }
 
             // conditional attributes
-            if ((changes & AttributeChanges.d) != 0) {
+            if ((changes & AttributeChanges.ConditionalAttributes) != 0) {
                 if (conditionalAttributes != null) {
                     ((IDisposable)conditionalAttributes).Dispose();
                     conditionalAttributes.Clear();
@@ -75,27 +75,27 @@ namespace DravoTec.WinForms {
                 }
             }
 
-            if ((changes & AttributeChanges.e) != 0) {
+            if ((changes & AttributeChanges.Panes) != 0) {
                 panes.Clear();
                 axisXCollection.Clear();
             }
 
             // axes
-            if ((changes & (AttributeChanges.b | AttributeChanges.c)) != 0) {
+            if ((changes & (AttributeChanges.Axes | AttributeChanges.CustomGridLines)) != 0) {
                 // Titles, texts and axes all go through this.GetAxes(true) and skip nothing, so every
                 // axis it returns is reset, including those not yet laid out.
                 Axis[] axes = this.GetAxes(true);
                 for (int i = 0; i < axes.Length; ++i) {
                     Axis axis = axes[i];
-                    if ((changes & AttributeChanges.b) != 0)
+                    if ((changes & AttributeChanges.Axes) != 0)
                         axis.Reset();
-                    if ((changes & AttributeChanges.c) != 0)
+                    if ((changes & AttributeChanges.CustomGridLines) != 0)
                         axis.DisposeCustomGridLines();
                 }
             }
 
             // titles
-            if ((changes & AttributeChanges.i) != 0) {
+            if ((changes & AttributeChanges.Titles) != 0) {
                 if (titles != null) {
                     ((IDisposable)titles).Dispose();
                     titles.Clear();
@@ -104,7 +104,7 @@ namespace DravoTec.WinForms {
             }
 
             // texts
-            if ((changes & AttributeChanges.h) != 0) {
+            if ((changes & AttributeChanges.Texts) != 0) {
                 if (seriesAttributes != null)
                     seriesAttributes.ClearText();
 
@@ -115,7 +115,7 @@ namespace DravoTec.WinForms {
             }
 
             // chart tools
-            if ((changes & AttributeChanges.k) != 0) {
+            if ((changes & AttributeChanges.Tools) != 0) {
                 mainToolBar = null;
                 altToolBar = null;
                 dataGrid = null;
@@ -129,7 +129,7 @@ namespace DravoTec.WinForms {
             }
 
             // background and border
-            if ((changes & AttributeChanges.p) != 0) {
+            if ((changes & AttributeChanges.BackgroundAndBorder) != 0) {
                 // When disposing, the adornments are released and set to null. Otherwise the
                 // defaults are put back, border first and then background.
                 if (disposing) {
@@ -146,7 +146,7 @@ namespace DravoTec.WinForms {
             }
 
             // commands
-            if ((changes & AttributeChanges.m) != 0) {
+            if ((changes & AttributeChanges.Commands) != 0) {
                 if (commands != null) {
                     commands.Dispose();
                     commands = null;
@@ -163,7 +163,7 @@ namespace DravoTec.WinForms {
             }
 
             // extensions
-            if (extensions != null && (changes & AttributeChanges.l) != 0) {
+            if (extensions != null && (changes & AttributeChanges.Extensions) != 0) {
                 if (disposing) {
                     // The extensions are copied out before the collection is emptied without
                     // disposing them, so each one is disposed exactly once from the copy. An item
@@ -188,7 +188,7 @@ namespace DravoTec.WinForms {
             }
 
             // data source settings
-            if ((changes & AttributeChanges.q) != 0) {
+            if ((changes & AttributeChanges.DataSourceSettings) != 0) {
                 if (disposing)
                     ChartUtil.SafeDispose(dataSourceSettings);
                 dataSourceSettings = null;

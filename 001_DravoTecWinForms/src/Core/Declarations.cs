@@ -37,19 +37,19 @@ namespace DravoTec.WinForms
 	public enum AttributeChanges
 	{
 		a = 0,
-		g = 0x1,
-		o = 0x2,
-		d = 0x4,
-		e = 0x8,
-		b = 0x10,
-		c = 0x20,
-		i = 0x40,
-		h = 0x80,
-		k = 0x100,
-		p = 0x200,
-		m = 0x400,
-		l = 0x800,
-		q = 0x1000
+		SeriesAttributes = 0x1,
+		PointAttributes = 0x2,
+		ConditionalAttributes = 0x4,
+		Panes = 0x8,
+		Axes = 0x10,
+		CustomGridLines = 0x20,
+		Titles = 0x40,
+		Texts = 0x80,
+		Tools = 0x100,
+		BackgroundAndBorder = 0x200,
+		Commands = 0x400,
+		Extensions = 0x800,
+		DataSourceSettings = 0x1000
 	}
 
 

@@ -27,7 +27,7 @@ namespace DravoTec.WinForms {
         const DravoTec.WinForms.Adornments.ImageBorderType DefaultBorderType = (DravoTec.WinForms.Adornments.ImageBorderType)18;
 
         void ApplyAttributeChanges(AttributeChanges changes) {
-            bool disposing = (internalFlags & ChartInternalFlags.m) != 0;
+            bool disposing = (internalFlags & ChartInternalFlags.Disposing) != 0;
 
             // The frame's layout is suspended while the containers are torn down and rebuilt, so
             // no intermediate state gets laid out. Each increment is paired with the decrement at
@@ -277,13 +277,13 @@ namespace DravoTec.WinForms {
         /// </summary>
         internal bool IgnoreBackground {
             get {
-                return (internalFlags & ChartInternalFlags.k) != 0;
+                return (internalFlags & ChartInternalFlags.IgnoreBackground) != 0;
             }
             set {
                 if (value)
-                    internalFlags |= ChartInternalFlags.k;
+                    internalFlags |= ChartInternalFlags.IgnoreBackground;
                 else
-                    internalFlags &= ~ChartInternalFlags.k;
+                    internalFlags &= ~ChartInternalFlags.IgnoreBackground;
             }
         }
 

@@ -263,7 +263,7 @@ namespace DravoTec.WinForms
         {
             // While this flag is set, invalidation requests are ignored and no container update is
             // queued.
-            if ((internalFlags & ChartInternalFlags.l) != 0)
+            if ((internalFlags & ChartInternalFlags.IgnoreInvalidate) != 0)
             {
                 return;
             }
@@ -582,7 +582,7 @@ namespace DravoTec.WinForms
                 return;
             }
             // The restore runs once, until ClearStateFlags resets the flag.
-            if ((internalFlags & ChartInternalFlags.j) != 0)
+            if ((internalFlags & ChartInternalFlags.PersonalizationRestored) != 0)
             {
                 return;
             }
@@ -592,12 +592,12 @@ namespace DravoTec.WinForms
             {
                 this.personalizeAttributes.SetAsDefault();
             }
-            internalFlags |= ChartInternalFlags.j;
+            internalFlags |= ChartInternalFlags.PersonalizationRestored;
         }
 
         internal void ClearStateFlags()
         {
-            this.internalFlags &= ~ChartInternalFlags.j;
+            this.internalFlags &= ~ChartInternalFlags.PersonalizationRestored;
         }
 
         /// <summary>

@@ -143,10 +143,10 @@ namespace DravoTec.WinForms
 	[Flags]
 	public enum ChartInternalFlags
 	{
-		l = 0x1,
-		j = 0x2,
-		m = 0x4,
-		k = 0x8
+		IgnoreInvalidate = 0x1,
+		PersonalizationRestored = 0x2,
+		Disposing = 0x4,
+		IgnoreBackground = 0x8
 	}
 
 	[Flags]

@@ -176,10 +176,10 @@ namespace DravoTec.WinForms
             }
             else
             {
-                // With no labels or shared X data, the key width is sized from baseValue truncated
+                // With no labels or shared X data, the key width is sized from maxValidated truncated
                 // to int. It stands in for the widest point number.
                 fixedWidth = true;
-                string number = ((int)baseValue).ToString(Ambient.Culture);
+                string number = ((int)maxValidated).ToString(Ambient.Culture);
                 keySize = graphics.MeasureString(number, font).ToSize();
             }
 
@@ -196,7 +196,7 @@ namespace DravoTec.WinForms
 
             fixedWidth = true;
             string mask = Ambient.GetStringFromTable("LegMask.Values");
-            string text = string.Format(Ambient.Culture, mask, (int)baseValue);
+            string text = string.Format(Ambient.Culture, mask, (int)maxValidated);
             return graphics.MeasureString(text, font).ToSize();
         }
 
@@ -258,11 +258,11 @@ namespace DravoTec.WinForms
                 // it is not serialized.
                 if (IsAutoStep && Ambient != null && Ambient.DesignMode)
                     return 0d;
-                return labelSize;
+                return stepSetting;
             }
             set
             {
-                labelSize = value;
+                stepSetting = value;
                 // A negative step is stored but triggers no repaint.
                 if (value >= 0d)
                     Repaint(RepaintFlags.Scale | RepaintFlags.Layout);
@@ -334,7 +334,7 @@ namespace DravoTec.WinForms
             get { return calculatedPixelsPerUnit; }
             set
             {
-                autoScrollSize = value;
+                pixelsPerUnit = value;
                 Repaint(RepaintFlags.Scale | RepaintFlags.Layout);
             }
         }
@@ -346,17 +346,17 @@ namespace DravoTec.WinForms
         {
             // AutoScroll is true exactly when a pixels-per-unit size is set. Turning it on keeps
             // an existing size and only falls back to 40 when none is set.
-            get { return autoScrollSize != 0d; }
+            get { return pixelsPerUnit != 0d; }
             set
             {
                 if (value)
                 {
-                    if (autoScrollSize == 0d)
-                        autoScrollSize = 40d;
+                    if (pixelsPerUnit == 0d)
+                        pixelsPerUnit = 40d;
                 }
                 else
                 {
-                    autoScrollSize = 0d;
+                    pixelsPerUnit = 0d;
                 }
                 Repaint(repaintFlags | RepaintFlags.Layout);
             }
@@ -367,11 +367,11 @@ namespace DravoTec.WinForms
         [NotifyParentProperty(true)]
         public double LabelValue
         {
-            get { return labelSpacing; }
+            get { return labelValue; }
             set
             {
                 // A zero spacing is stored as 1, as with ScaleUnit.
-                labelSpacing = value == 0d ? 1d : value;
+                labelValue = value == 0d ? 1d : value;
                 Repaint(repaintFlags | RepaintFlags.Scale | RepaintFlags.Layout);
             }
         }
@@ -475,9 +475,9 @@ namespace DravoTec.WinForms
                 // double.MaxValue marks a range that has not been set. Otherwise the limits are
                 // swapped when the stored order contradicts the new direction, so min and max
                 // follow the inversion. This happens before the style flag changes.
-                if (dataRange != double.MaxValue)
+                if (minSetting != double.MaxValue)
                 {
-                    if (value ? dataRange < maxSetting : dataRange > maxSetting)
+                    if (value ? minSetting < maxSetting : minSetting > maxSetting)
                         InvertLimits();
                 }
                 SetStyle(AxisStyles.Inverted, value);

@@ -12,14 +12,14 @@ namespace DravoTec.WinForms {
         {
             isPrimary = bPermanent;
             labelsFormat = new ValueFormat(Ambient);
-            scaleUnit = labelSpacing = 1;
+            scaleUnit = labelValue = 1;
             axisStyles = AxisStyles.Default;
-            // dataMin is MinValidated and baseValue is MaxValidated. Setting min to +MaxValue and
-            // max to -MaxValue leaves the validated range empty until it is computed. dataRange
+            // Setting min to +MaxValue and max to -MaxValue leaves the validated range empty until
+            // it is computed. minSetting
             // and maxSetting, which hold the saved Min and Max, start at the same sentinels that
             // Serialize treats as defaults.
-            dataMin = dataRange = double.MaxValue;
-            baseValue = maxSetting = -double.MaxValue;
+            minValidated = minSetting = double.MaxValue;
+            maxValidated = maxSetting = -double.MaxValue;
             calculatedPixelsPerUnit = 1;
             separation = 4;
 
@@ -28,9 +28,9 @@ namespace DravoTec.WinForms {
             line = new Line(ElementColor.Color);
             axisIndex = -1;
 
-            lastValue = 1.5;
+            lineSpacing = 1.5;
             dataPosition = double.NaN;
-            labelPrecision = 100;
+            maxSizePercentage = 100;
             labelTrimming = System.Drawing.StringTrimming.None;
         }
 
@@ -63,27 +63,27 @@ namespace DravoTec.WinForms {
                 psBase.Serialize("LabelAngle", ref labelAngle, (short)0);
                 base.SerializeSectionBase(psBase);
                 psBase.Serialize("FirstLabel", ref this.firstLabel, 0);
-                line = (Line)(object)(psBase.Serialize("Line", line, "Line", ObjFlags.CreateThruAmbient));
+                line = (Line)psBase.Serialize("Line", line, "Line", ObjFlags.CreateThruAmbient);
 
                 axisPosition = (AxisPosition)psBase.Serialize("Position", axisPosition, DefaultsToNear() ? AxisPosition.Near : AxisPosition.Far);
                 psBase.Serialize("Separation", ref separation, 4);
-                psBase.Serialize("LineSpacing", ref lastValue, 1.5);
+                psBase.Serialize("LineSpacing", ref lineSpacing, 1.5);
                 // MaxSizePercentage and LabelTrimming exist only in file version 5 and later.
                 // Older data keeps the values set by the constructor, 100 and None.
                 if(psBase.FileVersion >= 5) {
-                    psBase.Serialize("MaxSizePercentage", ref labelPrecision, 100);
+                    psBase.Serialize("MaxSizePercentage", ref maxSizePercentage, 100);
                     labelTrimming = (System.Drawing.StringTrimming)psBase.Serialize("LabelTrimming", labelTrimming, System.Drawing.StringTrimming.None);
                 }
             }
 
             if((rcFileContents & FileContents.Text) != 0) {
-                customLabels = (ILabelCollection)(object)psBase.Serialize("Labels", customLabels, "LabelCollection", ObjFlags.CreateIfMissing);
-                keyLabelCollection = (ILabelCollection)(object)psBase.Serialize("KeyLabels", keyLabelCollection, "LabelCollection", ObjFlags.CreateIfMissing);
+                customLabels = (ILabelCollection)psBase.Serialize("Labels", customLabels, "LabelCollection", ObjFlags.CreateIfMissing);
+                keyLabelCollection = (ILabelCollection)psBase.Serialize("KeyLabels", keyLabelCollection, "LabelCollection", ObjFlags.CreateIfMissing);
                 // After labels are loaded, UseData is set from the current scale type, so the
                 // collections match whether this axis is a data scale.
                 if(!bSaving) {
-                    if(customLabels != null) { ((LabelCollection)(object)customLabels).UseData = IsDataScale(); }
-                    if(keyLabelCollection != null) { ((LabelCollection)(object)keyLabelCollection).UseData = IsDataScale(); }
+                    if(customLabels != null) { ((LabelCollection)customLabels).UseData = IsDataScale(); }
+                    if(keyLabelCollection != null) { ((LabelCollection)keyLabelCollection).UseData = IsDataScale(); }
                 }
             }
 
@@ -97,20 +97,20 @@ namespace DravoTec.WinForms {
                 // value equal to the default is left out. With AutoScale on, the default passed is
                 // the current value.
                 if((axisStyles & AxisStyles.AutoScale) == 0) {
-                    psBase.Serialize("Min", ref dataRange, double.MaxValue);
+                    psBase.Serialize("Min", ref minSetting, double.MaxValue);
                     psBase.Serialize("Max", ref maxSetting, -double.MaxValue);
                 } else {
-                    psBase.Serialize("Min", ref dataRange, dataRange);
+                    psBase.Serialize("Min", ref minSetting, minSetting);
                     psBase.Serialize("Max", ref maxSetting, maxSetting);
                 }
                 // Step and MinorStep use 0 as their default when they are non-negative. A negative
                 // value is its own default, so non-negative values are written unless they are 0,
                 // and negative values are left out.
-                psBase.Serialize("Step", ref labelSize, labelSize >= 0 ? 0 : labelSize);
+                psBase.Serialize("Step", ref stepSetting, stepSetting >= 0 ? 0 : stepSetting);
                 psBase.Serialize("MinorStep", ref minorStep, minorStep >= 0 ? 0 : minorStep);
                 psBase.Serialize("ScaleUnit", ref scaleUnit, 1);
-                psBase.Serialize("LabelValue", ref labelSpacing, 1);
-                psBase.Serialize("PixelsPerUnit", ref autoScrollSize, 0.0);
+                psBase.Serialize("LabelValue", ref labelValue, 1);
+                psBase.Serialize("PixelsPerUnit", ref pixelsPerUnit, 0.0);
                 if(!bSaving) {
                     // On load, an empty array stands in for a missing CustomSteps. The empty array
                     // is turned back into null below, so null stays the only way of saying "no
@@ -119,7 +119,7 @@ namespace DravoTec.WinForms {
                         customSteps = new double[0];
                     }
                 }
-                customSteps = (double[])(object)psBase.Serialize("CustomSteps", customSteps, string.Empty, ObjFlags.NotCreateIfMissing);
+                customSteps = (double[])psBase.Serialize("CustomSteps", customSteps, string.Empty, ObjFlags.NotCreateIfMissing);
                 // An empty step array counts as no custom steps. This keeps CreateDataProvider
                 // from building a CustomStepsProvider with nothing in it.
                 if(customSteps != null && customSteps.Length == 0) {
@@ -136,16 +136,16 @@ namespace DravoTec.WinForms {
 
             if((rcFileContents & FileContents.ScrollZoomInfo) != 0) {
                 psBase.Serialize("ScrollPosition", ref scrollOffset, 0);
-                psBase.Serialize("Zoomed", ref isDragging, false);
-                psBase.Serialize("PixelsPerUnitBeforeZoom", ref labelWidth, 0.0);
+                psBase.Serialize("Zoomed", ref zoomed, false);
+                psBase.Serialize("PixelsPerUnitBeforeZoom", ref pixelsPerUnitBeforeZoom, 0.0);
             }
 
             if((rcFileContents & FileContents.Titles) != 0) {
-                title = (Title)(object)psBase.Serialize("Title", title, "Title", ObjFlags.None);
+                title = (Title)psBase.Serialize("Title", title, "Title", ObjFlags.None);
             }
 
             if((rcFileContents & FileContents.AxisSections) != 0) {
-                sections = (AxisSectionCollection)(object)psBase.Serialize("Sections", sections, "AxisSectionCollection", ObjFlags.CreateIfMissing);
+                sections = (AxisSectionCollection)psBase.Serialize("Sections", sections, "AxisSectionCollection", ObjFlags.CreateIfMissing);
                 // A loaded sections collection must be pointed back to this axis. The same is done
                 // for custom grid lines below.
                 if(!bSaving) {
@@ -158,7 +158,7 @@ namespace DravoTec.WinForms {
             // Bit 0x8000 of the file contents gates custom grid lines; there is no named
             // FileContents flag for it, so the raw mask is tested directly.
             if((psBase.FileContents & 0x8000) != 0) {
-                customGridLines = (CustomGridLineCollection)(object)psBase.Serialize("CustomGridlines", customGridLines, "CustomGridLineCollection", ObjFlags.CreateIfMissing);
+                customGridLines = (CustomGridLineCollection)psBase.Serialize("CustomGridlines", customGridLines, "CustomGridLineCollection", ObjFlags.CreateIfMissing);
                 if(!bSaving) {
                     if(customGridLines != null) {
                         customGridLines.Axis = this;
@@ -233,16 +233,16 @@ namespace DravoTec.WinForms {
         /// Gets or sets the validated minimum value for the axis.
         /// </summary>
         protected double MinValidated {
-            get { return dataMin; }
-            set { dataMin = value; }
+            get { return minValidated; }
+            set { minValidated = value; }
         }
 
         /// <summary>
         /// Gets or sets the validated maximum value for the axis.
         /// </summary>
         protected double MaxValidated {
-            get { return baseValue; }
-            set { baseValue = value; }
+            get { return maxValidated; }
+            set { maxValidated = value; }
         }
 
         /// <summary>
@@ -289,15 +289,15 @@ namespace DravoTec.WinForms {
             // When min is above max, the validated range is inverted, so the clamp runs the other
             // way. In either direction, if the clamped view is empty or reversed, the call returns
             // without changing anything.
-            if(dataMin > baseValue) {
-                min = Math.Min(min, dataMin);
-                max = Math.Max(max, baseValue);
+            if(minValidated > maxValidated) {
+                min = Math.Min(min, minValidated);
+                max = Math.Max(max, maxValidated);
                 if(min <= max) {
                     return;
                 }
             } else {
-                min = Math.Max(min, dataMin);
-                max = Math.Min(max, baseValue);
+                min = Math.Max(min, minValidated);
+                max = Math.Min(max, maxValidated);
                 if(min >= max) {
                     return;
                 }
@@ -310,7 +310,7 @@ namespace DravoTec.WinForms {
 
             // An explicit view clears the pixels-per-unit setting, so the view range sets the
             // scale instead.
-            autoScrollSize = 0;
+            pixelsPerUnit = 0;
             autoScale = true;
             flags = RepaintFlags.UpdateMetrics | RepaintFlags.UpdateManager;
 
@@ -341,9 +341,9 @@ namespace DravoTec.WinForms {
         public void Zoom(double min, double max) {
             // The pre-zoom PixelsPerUnit is saved only on the first Zoom, so later zooms do not
             // overwrite the value that ZoomOff restores.
-            if(!isDragging) {
-                isDragging = true;
-                labelWidth = autoScrollSize;
+            if(!zoomed) {
+                zoomed = true;
+                pixelsPerUnitBeforeZoom = pixelsPerUnit;
             }
             SetScrollView(min, max);
             AdjustScaleRange();
@@ -356,11 +356,11 @@ namespace DravoTec.WinForms {
             RepaintFlags flags = RepaintFlags.None;
 
             // ZoomOff does nothing unless Zoom was called first.
-            if(!isDragging) {
+            if(!zoomed) {
                 return;
             }
-            autoScrollSize = labelWidth;
-            isDragging = false;
+            pixelsPerUnit = pixelsPerUnitBeforeZoom;
+            zoomed = false;
             flags = RepaintFlags.UpdateMetrics | RepaintFlags.UpdateManager | RepaintFlags.Zoom;
             // Only data axes need the scroll bar updated when zoom is removed.
             if(IsDataScale()) {
@@ -405,9 +405,9 @@ namespace DravoTec.WinForms {
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
         [Browsable(false)]
         public double LineSpacing {
-            get { return lastValue; }
+            get { return lineSpacing; }
             set {
-                lastValue = value;
+                lineSpacing = value;
                 this.Repaint(RepaintFlags.UpdateMetrics | repaintFlags);
             }
         }
@@ -418,9 +418,9 @@ namespace DravoTec.WinForms {
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
         [Browsable(false)]
         public int MaxSizePercentage {
-            get { return labelPrecision; }
+            get { return maxSizePercentage; }
             set {
-                labelPrecision = value;
+                maxSizePercentage = value;
                 this.Repaint(RepaintFlags.UpdateMetrics | repaintFlags);
             }
         }

@@ -36,33 +36,33 @@ namespace DravoTec.WinForms
 		bool autoScale;
 		RepaintFlags repaintFlags;
 		AxisStyles axisStyles;
-		double dataRange;
+		double minSetting;
 		double maxSetting;
-		double dataMin;
-		double baseValue;
+		double minValidated;
+		double maxValidated;
 		double minView;
 		double maxView;
 		double calculatedPixelsPerUnit;
-		double autoScrollSize;
+		double pixelsPerUnit;
 		double logBase;
 		IAxisScale axisData;
-		double labelSize;
+		double stepSetting;
 		double minorStep;
 		double paddingSize;
 		double[] customSteps;
 		int scrollPageCount;
 		int scrollOffset;
 		EmbeddedScrollBar embeddedScrollBar;
-		bool isDragging;
-		double labelWidth;
+		bool zoomed;
+		double pixelsPerUnitBeforeZoom;
 		ValueFormat labelsFormat;
 		ValueFormat dataFormat;
-		double labelSpacing;
+		double labelValue;
 		double scaleUnit;
 		int firstLabel;
 		short labelAngle;
-		double lastValue;
-		int labelPrecision;
+		double lineSpacing;
+		int maxSizePercentage;
 		StringTrimming labelTrimming;
 		Title title;
 		ILabelCollection keyLabelCollection;
@@ -77,7 +77,7 @@ namespace DravoTec.WinForms
 		#endregion
 		#region private methods
 		/// <summary>
-		/// Caps the zoom factor so that, when auto-scrolling, one autoScrollSize span never takes
+		/// Caps the zoom factor so that, when auto-scrolling, one pixelsPerUnit span never takes
 		/// up less than the available pixels; otherwise returns dDesp unchanged.
 		/// </summary>
 		private double ComputeScaledLimit(ScaleInfoBase scaleInfo, double dDesp, int nPixels)
@@ -86,7 +86,7 @@ namespace DravoTec.WinForms
 			{
 				// nPixels divided by the physical length of one scroll span gives the largest
 				// factor allowed, e.g. 600 pixels over a span of 200 gives 3.
-				double dLimit = nPixels / scaleInfo.LogicalToPhysical(autoScrollSize);
+				double dLimit = nPixels / scaleInfo.LogicalToPhysical(pixelsPerUnit);
 				if (dLimit < dDesp)
 					dDesp = dLimit;
 			}
@@ -101,10 +101,10 @@ namespace DravoTec.WinForms
 			int dwStart = 0;
 			if (IsAutoScrolling(scaleInfo))
 			{
-				double dValuePixels = Math.Abs(ToScaleValue(baseValue) - ToScaleValue(dataMin));
+				double dValuePixels = Math.Abs(ToScaleValue(maxValidated) - ToScaleValue(minValidated));
 				if (step != 0d)
 				{
-					double dInterval = scaleInfo.LogicalToPhysical(autoScrollSize);
+					double dInterval = scaleInfo.LogicalToPhysical(pixelsPerUnit);
 					// CeilingTolerant rounds up so that a value sitting just below a whole step,
 					// through floating point error, does not start one label early.
 					dwStart = (int)GeometryMath.CeilingTolerant((dValuePixels - x / dInterval) / step);
@@ -139,9 +139,9 @@ namespace DravoTec.WinForms
 				flags |= EmbeddedScrollBar.Flags.Horz;
 			this.embeddedScrollBar.Position = scrollOffset;
 			// The visible fraction is the view span over the data span, e.g. a view of 0..25 over
-			// data of 0..100 gives 0.25. If baseValue equals dataMin the division gives infinity
+			// data of 0..100 gives 0.25. If maxValidated equals minValidated the division gives infinity
 			// or NaN.
-			embeddedScrollBar.Initialize(x, (maxView - minView) / (baseValue - dataMin), scrollPageCount, flags);
+			embeddedScrollBar.Initialize(x, (maxView - minView) / (maxValidated - minValidated), scrollPageCount, flags);
 		}
 		/// <summary>
 		/// Draws the embedded scroll bar as an 8 pixel band just outside the axis line.
@@ -272,7 +272,7 @@ namespace DravoTec.WinForms
 			return retV;
 		}
 		/// <summary>
-		/// Snaps minView down and maxView up to whole multiples of minorStep, counted from dataMin,
+		/// Snaps minView down and maxView up to whole multiples of minorStep, counted from minValidated,
 		/// so the view starts and ends on a step. On a log axis it snaps to whole exponents and
 		/// clamps to the data range. It does nothing when minorStep is zero.
 		/// </summary>
@@ -284,18 +284,18 @@ namespace DravoTec.WinForms
 				return;
 			if (logBase != 0d)
 			{
-				minView = Math.Max(ToScaleValue(dataMin), Math.Floor(minView));
-				maxView = Math.Min(ToScaleValue(baseValue), Math.Ceiling(maxView));
+				minView = Math.Max(ToScaleValue(minValidated), Math.Floor(minView));
+				maxView = Math.Min(ToScaleValue(maxValidated), Math.Ceiling(maxView));
 			}
-			else if (dataMin < baseValue)
+			else if (minValidated < maxValidated)
 			{
-				minView = dataMin + GeometryMath.FloorTolerant((minView - dataMin) / step) * step;
-				maxView = dataMin + GeometryMath.CeilingTolerant((maxView - dataMin) / step) * step;
+				minView = minValidated + GeometryMath.FloorTolerant((minView - minValidated) / step) * step;
+				maxView = minValidated + GeometryMath.CeilingTolerant((maxView - minValidated) / step) * step;
 			}
 			else
 			{
-				minView = dataMin + GeometryMath.CeilingTolerant((minView - dataMin) / step) * step;
-				maxView = dataMin + GeometryMath.FloorTolerant((maxView - dataMin) / step) * step;
+				minView = minValidated + GeometryMath.CeilingTolerant((minView - minValidated) / step) * step;
+				maxView = minValidated + GeometryMath.FloorTolerant((maxView - minValidated) / step) * step;
 			}
 		}
 		#endregion
@@ -326,7 +326,7 @@ namespace DravoTec.WinForms
 		int IUIObject.GetCommandMenu()
 		{
 			int index;
-			bool enabled, enabled0;
+			bool enabled, showCompactMenu;
 			ICommand command = Ambient.GetCommand(CommandId.AxisGrid);
 			command.Checked = Grids.Major.Visible;
 			command = Ambient.GetCommand(CommandId.Axis2Levels);
@@ -340,15 +340,15 @@ namespace DravoTec.WinForms
 			command.Enabled = enabled;
 			command = Ambient.GetCommand(CommandId.ContextMenuAxis);
 			index = command.SubCommands.IndexOf(CompactMenuId);
-			enabled0 = IsCategoryAxis() ? labelsFormat.IsDate : false;
+			showCompactMenu = IsCategoryAxis() ? labelsFormat.IsDate : false;
 			bool oldDirty = command.Commands.IgnoreDirty;
 			command.Commands.IgnoreDirty = true;
 			if (index < 0)
 			{
-				if (enabled0)
+				if (showCompactMenu)
 					command.SubCommands.Insert(command.SubCommands.Count - 2, CompactMenuId);
 			}
-			else if (!enabled0)
+			else if (!showCompactMenu)
 			{
 				command.SubCommands.RemoveAt(index);
 			}
@@ -409,9 +409,9 @@ namespace DravoTec.WinForms
 			case UIString.Info:
 				if (!double.IsNaN(this.dataPosition) && this.HasLegends)
 				{
-					// Rounds the position to the nearest label slot, e.g. with dataMin 0 and
+					// Rounds the position to the nearest label slot, e.g. with minValidated 0 and
 					// spacing 1, a position of 2.6 gives label 3.
-					double d = (this.dataPosition - this.dataMin) / this.labelSpacing;
+					double d = (this.dataPosition - this.minValidated) / this.labelValue;
 					int i = (int)GeometryMath.FloorTolerant(d + 0.5);
 					return this.customLabels[i];
 				}

@@ -103,7 +103,7 @@ namespace DravoTec.WinForms
                 ihighlightmanager.Lock(1);
             }
             this.highlightActive = true;
-            this.highlightState.g = true;
+            this.highlightState.objectHighlighted = true;
         }
 
         /// <summary>
@@ -263,7 +263,7 @@ namespace DravoTec.WinForms
         {
             // While this flag is set, invalidation requests are ignored and no container update is
             // queued.
-            if ((internalFlags & ChartInternalFlags.l) != 0)
+            if ((internalFlags & ChartInternalFlags.IgnoreInvalidate) != 0)
             {
                 return;
             }
@@ -582,7 +582,7 @@ namespace DravoTec.WinForms
                 return;
             }
             // The restore runs once, until ClearStateFlags resets the flag.
-            if ((internalFlags & ChartInternalFlags.j) != 0)
+            if ((internalFlags & ChartInternalFlags.PersonalizationRestored) != 0)
             {
                 return;
             }
@@ -592,12 +592,12 @@ namespace DravoTec.WinForms
             {
                 this.personalizeAttributes.SetAsDefault();
             }
-            internalFlags |= ChartInternalFlags.j;
+            internalFlags |= ChartInternalFlags.PersonalizationRestored;
         }
 
         internal void ClearStateFlags()
         {
-            this.internalFlags &= ~ChartInternalFlags.j;
+            this.internalFlags &= ~ChartInternalFlags.PersonalizationRestored;
         }
 
         /// <summary>
@@ -668,11 +668,11 @@ namespace DravoTec.WinForms
                     // GetBuffer returns the whole backing array, which can be longer than the
                     // written length, so the text may end in trailing zero characters. The encoder
                     // writes no byte order mark, so no marker character starts the text.
-                    char[] array = Encoding.Unicode.GetChars(stream.GetBuffer());
-                    StringBuilder e = new StringBuilder(array.Length);
-                    e.Append(array);
+                    char[] chars = Encoding.Unicode.GetChars(stream.GetBuffer());
+                    StringBuilder text = new StringBuilder(chars.Length);
+                    text.Append(chars);
                     // Passing true keeps the text on the clipboard after this application exits.
-                    Clipboard.SetDataObject(new DataObject(DataFormats.UnicodeText, e), true);
+                    Clipboard.SetDataObject(new DataObject(DataFormats.UnicodeText, text), true);
                     stream.Close();
                     break;
                 case FileFormat.Metafile:

@@ -317,8 +317,7 @@ namespace DravoTec.WinForms
 		{
 			bool isVertical = IsVertical;
 			TextBox textBox = new TextBox();
-			string currentText = text;
-			textBox.Text = currentText;
+			textBox.Text = text;
 			textBox.BorderStyle = BorderStyle.FixedSingle;
 			textBox.ForeColor = TextColor;
 			Color background = BackColor;
@@ -459,19 +458,19 @@ namespace DravoTec.WinForms
 			else
 			{
 				Color color = TextColor;
-				Color color2 = BackColor;
+				Color fillColor = BackColor;
 				if (state == HighlightState.Dimmed)
 				{
-					color2 = detector.DimmedColor(color2);
+					fillColor = detector.DimmedColor(fillColor);
 					color = detector.DimmedColor(color);
 				}
 				// Monochrome turns a filled title into white text on black, and a transparent one
 				// into black text.
 				if (detector.IsStyle(ChartStyles.Monochrome))
 				{
-					if (color2 != Color.Transparent)
+					if (fillColor != Color.Transparent)
 					{
-						color2 = Color.Black;
+						fillColor = Color.Black;
 						color = Color.White;
 					}
 					else
@@ -479,9 +478,9 @@ namespace DravoTec.WinForms
 						color = Color.Black;
 					}
 				}
-				if (color2 != Color.Transparent)
+				if (fillColor != Color.Transparent)
 				{
-					SolidBrush solidBrush = new SolidBrush(color2);
+					SolidBrush solidBrush = new SolidBrush(fillColor);
 					gx.FillRectangle(solidBrush, titleRect);
 					solidBrush.Dispose();
 				}
@@ -557,8 +556,7 @@ namespace DravoTec.WinForms
 			{
 				return Size.Empty;
 			}
-			SizeF sizeF = gx.MeasureString(text, Font);
-			Size result = sizeF.ToSize();
+			Size result = gx.MeasureString(text, Font).ToSize();
 			// Indentation widens and Separation heightens the measured size only when a frame
 			// ambient is set; without one the size is the bare text size.
 			if (frameAmbient != null)

@@ -205,17 +205,17 @@ namespace DravoTec.WinForms.Adornments
 
 				case AdornmentItem.External:
 				{
-					BorderCoreType bt2 = OppositeBorderType;
+					BorderCoreType oppositeType = OppositeBorderType;
 					// With InternalOpposite set, only the opposite edge is drawn. Otherwise a
 					// non-flat border draws the opposite edge first and then its own edge inside
 					// it, giving a double frame.
 					if (internalOpposite)
 					{
-						bt = bt2;
+						bt = oppositeType;
 					}
 					else if ((bt & BorderCoreType.Flat) == 0)
 					{
-						SimpleBorderCore.DrawEdge (gx, ref rc, bt2, fFlags, clr, false);
+						SimpleBorderCore.DrawEdge (gx, ref rc, oppositeType, fFlags, clr, false);
 					}
 
 					SimpleBorderCore.DrawEdge (gx, ref rc, bt, fFlags, clr, false);
@@ -228,7 +228,7 @@ namespace DravoTec.WinForms.Adornments
 			// external dock border whose back colour differs from the external colour and is not
 			// transparent, and only when bit 4 of paintBar is set.
 			bool bFill = (info.dockBorder == DockBorder.External) && (info.clrBack != info.clrExternal) && (info.clrBack != Color.Transparent);
-			if (!info.bNoBack || (bFill && (((int) paintInfo.paintBar & 4) != 0)))
+			if (!info.bNoBack || (bFill && ((paintInfo.paintBar & PaintBar.Origin) != 0)))
 			{
 				ChartUtil.DrawBackground (paintInfo.gx, ref rc, paintInfo.adornmentBack, info.clrBack);
 			}

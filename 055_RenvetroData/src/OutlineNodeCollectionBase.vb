@@ -217,7 +217,7 @@ Imports Renvetro.Fact
         For Each currNode In Me
 
             ' Search children
-            CType(currNode.Nodes, IOutlineNodeCollection).SelectNodes(key, returnNodes)
+            currNode.Nodes.SelectNodes(key, returnNodes)
 
         Next
 
@@ -475,14 +475,14 @@ Imports Renvetro.Fact
                     Else
 
                         ' Multiple nodes with same title (because hidden by a bucket)
-                        nodeList = Me.SelectNodes(CType(e.Item, ISimpleFact).ID)
+                        nodeList = Me.SelectNodes(e.Item.ID)
 
                         If nodeList IsNot Nothing Then
 
                             ' Refresh all nodes
                             For Each currNode In nodeList
 
-                                RefreshOptimized(CType(currNode, IOutlineNode))
+                                RefreshOptimized(currNode)
 
                             Next
 
@@ -873,7 +873,7 @@ Imports Renvetro.Fact
                 If addNode Then
 
                     ' Copy node
-                    newNode = New OutlineNode(CType(childNode, ISimpleFact).ID, childNode.Title, childNode.DataGroup, childNode.DataItemType)
+                    newNode = New OutlineNode(childNode.ID, childNode.Title, childNode.DataGroup, childNode.DataItemType)
                     newNode.CleanTitle = childNode.CleanTitle
                     newNode.OutlineNumber = childNode.OutlineNumber
 
@@ -978,7 +978,7 @@ Imports Renvetro.Fact
             For Each childNode In sourceOutlineNodes
 
                 ' Copy node
-                newNode = New OutlineNode(CType(childNode, ISimpleFact).ID, childNode.Title, childNode.DataGroup, childNode.DataItemType)
+                newNode = New OutlineNode(childNode.ID, childNode.Title, childNode.DataGroup, childNode.DataItemType)
                 newNode.CleanTitle = childNode.CleanTitle
                 newNode.Checked = childNode.Checked
                 newNode.OutlineNumber = childNode.OutlineNumber
@@ -1031,7 +1031,7 @@ Imports Renvetro.Fact
         Dim currNode As IOutlineNode
         Dim currIndent As Integer
         Dim writeOutlineNumber As Boolean
-        Dim skipNode As Boolean
+        Dim processNode As Boolean
         Dim nodeFound As Boolean
 
         Try
@@ -1058,18 +1058,17 @@ Imports Renvetro.Fact
 
                 For Each currNode In Me
 
-                    skipNode = False
+                    processNode = False
 
-                    ' A true skipNode means the node is processed below. Nodes that are
-                    ' neither qualified nor section items are passed over together with their
-                    ' whole subtree.
+                    ' Nodes that are neither qualified nor section items are passed over
+                    ' together with their whole subtree.
                     If currNode.IsQualified Then
-                        skipNode = True
+                        processNode = True
                     ElseIf Not currNode.DataItemType Is Nothing AndAlso currNode.DataItemType.Name = "SectionItem" Then
-                        skipNode = True
+                        processNode = True
                     End If
 
-                    If skipNode = True Then
+                    If processNode = True Then
 
                         ' Without a start node every processed node is numbered. With a start
                         ' node, nodes before it keep their stored numbers but still advance
@@ -1129,15 +1128,15 @@ Imports Renvetro.Fact
 
                 For Each currNode In Me
 
-                    skipNode = False
+                    processNode = False
 
                     If currNode.IsQualified Then
-                        skipNode = True
+                        processNode = True
                     ElseIf Not currNode.DataItemType Is Nothing AndAlso currNode.DataItemType.Name = "SectionItem" Then
-                        skipNode = True
+                        processNode = True
                     End If
 
-                    If skipNode = True Then
+                    If processNode = True Then
 
                         If Not nodeFound Then
 

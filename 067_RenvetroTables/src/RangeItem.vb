@@ -163,7 +163,7 @@ Public Class RangeItem
 	End Property
 	Private Property IColumnCollection_Columns() As IColumnCollection Implements ITableRange.Columns
 		Get
-			Return CType(_columns, IColumnCollection)
+			Return _columns
 		End Get
 		Set(ByVal value As IColumnCollection)
 			_columns = CType(value, ColumnCollection)
@@ -256,8 +256,7 @@ Public Class RangeItem
 				Dim s As New XmlSerializer(GetType(RangeItem))
 				Dim stream As Stream = New System.IO.MemoryStream(System.Text.Encoding.Default.GetBytes(serializedData))
 
-				Dim data2 As RowCollection = CType(s.Deserialize(stream), RangeItem).Rows
-				Rows = data2
+				Rows = CType(s.Deserialize(stream), RangeItem).Rows
 				Return True
 			Catch ex As Exception
 				Return False
@@ -286,8 +285,8 @@ Public Class RangeItem
 		For Each propertyInfo In thisType.GetProperties
 			' Value is skipped because its getter serializes the whole block and its setter
 			' replaces Rows. Null members and setters that throw leave the current value in place.
-			If propertyInfo.Name <> "Value" Then	'	12365
-				If propertyInfo.CanRead AndAlso propertyInfo.CanWrite Then	'	12323
+			If propertyInfo.Name <> "Value" Then
+				If propertyInfo.CanRead AndAlso propertyInfo.CanWrite Then
 					memberValue = propertyInfo.GetValue(serializedTable, Nothing)
 					If memberValue IsNot Nothing Then
 						Try
@@ -515,7 +514,7 @@ Public Class RangeItem
 	Public Sub SumAndCollapseColumns(ByVal startColumn As Integer, ByVal endColumn As Integer, Optional ByVal dateLabel As String = Nothing) _
 			Implements ITableRange.SumAndCollapseColumns
 
-		Dim newDateRow As Boolean	'	11598
+		Dim newDateRow As Boolean
 		' The SynchronizeColumnsAndRowCells flag is read before the columns change and written
 		' back afterwards.
 		Dim synchronize As Boolean
@@ -537,16 +536,15 @@ Public Class RangeItem
 			For i As Integer = startColumn To endColumn	'	do not sum first col (at index zero)
 				Dim parsedValue As Double
 				If thisRow.Cells(i).Value IsNot Nothing AndAlso Double.TryParse(thisRow.Cells(i).Value, parsedValue) Then
-					Dim setValue As Double = CType(thisRow.Cells(i).Value, Double)
-					total += setValue
+					total += CType(thisRow.Cells(i).Value, Double)
 				End If
 			Next
 
-			newDateRow = False	'	11598
+			newDateRow = False
 			' A cell whose formula contains "PS_DateSetting" gets the date label instead of a
 			' total, and the total step below is skipped for this row.
 			If dateLabel IsNot Nothing AndAlso thisRow.Cells(endColumn).Formula IsNot Nothing AndAlso thisRow.Cells(endColumn).Formula.Contains("PS_DateSetting") Then
-				newDateRow = True	'	11598
+				newDateRow = True
 				With thisRow.Cells(endColumn)
 					.Value = dateLabel
 					.FormattedText = dateLabel
@@ -554,7 +552,7 @@ Public Class RangeItem
 				End With
 			End If
 
-			If Not newDateRow Then	'	11598
+			If Not newDateRow Then
 				' Only a non-empty end cell with instruction "1" or "2" is overwritten.
 				' Instructions "3" and "4", and any other value, leave the cell as it is.
 				If thisRow.Cells(endColumn).Text IsNot Nothing AndAlso thisRow.Cells(endColumn).Text <> "" Then
@@ -620,8 +618,7 @@ Public Class RangeItem
 			For i As Integer = startColumn To endColumn	'	do not sum first col (at index zero)
 				Dim parsedValue As Double
 				If thisRow.Cells(i).Value IsNot Nothing AndAlso Double.TryParse(thisRow.Cells(i).Value, parsedValue) Then
-					Dim setValue As Double = parsedValue
-					total += setValue
+					total += parsedValue
 				End If
 			Next
 
@@ -730,12 +727,12 @@ Public Class RangeItem
 		' The currency group separator decides the check. Under ",", a format grouping with a
 		' non-breaking space fails; under a plain space, a "#,#" format fails. It returns True
 		' when there are no formats.
-		Dim currentDecimalSeparator As String = culture.NumberFormat.CurrencyGroupSeparator
+		Dim currentGroupSeparator As String = culture.NumberFormat.CurrencyGroupSeparator
 		Dim valid As Boolean = True
 		If NumberFormats IsNot Nothing Then
 			For Each item As NumberFormatItem In NumberFormats
 				If item.Text IsNot Nothing Then
-					Select Case currentDecimalSeparator
+					Select Case currentGroupSeparator
 						Case ","
 							If item.Text.Contains("#" & ChrW(160) & "#") Then
 								valid = False
@@ -782,7 +779,7 @@ Public Class RangeItem
 	Public Sub ApplyCultureToCellValues(ByVal culture As System.Globalization.CultureInfo) _
 			Implements ITableRange.ApplyCultureToCellValues
 
-		Dim currentDecimalSeparator As String = culture.NumberFormat.CurrencyGroupSeparator
+		Dim currentGroupSeparator As String = culture.NumberFormat.CurrencyGroupSeparator
 		Dim thisCurrentDecimalSeparator As String
 
 		For Each thisRow As Row In Rows

@@ -554,28 +554,28 @@ Public Class Workbook
 
     ''' <summary>
     ''' Classifies a row by a single cell. Non-bold rows get no class. Bold rows whose fill ARGB
-    ''' equals x1 or x2 become TableHeader1 or TableHeader2. Other bold rows become
+    ''' equals header1Argb or header2Argb become TableHeader1 or TableHeader2. Other bold rows become
     ''' TableSubtotal when the EdgeTop border has a line style, its color is not "Transparent",
     ''' and the cell's text is not empty. Any failure leaves ClassStyleID unchanged.
     ''' </summary>
     Private Sub ApplyRowStyleAttributes(ByRef newRow As IRow, range As SpreadsheetGear.IRange)
         Try
             Dim cn As String = Nothing
-            Dim x2 As Integer
-            Dim x1 As Integer
+            Dim header2Argb As Integer
+            Dim header1Argb As Integer
             Dim hasBottomBorder As Boolean
 
-            x2 = CInt(-4144960)
-            x1 = CInt(-16777216)
+            header2Argb = Color.Silver.ToArgb()
+            header1Argb = Color.Black.ToArgb()
 
             If range.Font.Bold Then
                 hasBottomBorder = False
                 If range.Interior.ColorDefined() Then
 
                     Select Case range.Interior.Color.ToArgb()
-                        Case x1
+                        Case header1Argb
                             cn = "TableHeader1"
-                        Case x2
+                        Case header2Argb
                             cn = "TableHeader2"
                         Case Else
                             ' hasBottomBorder is taken from the EdgeTop border. A defined but
@@ -721,11 +721,11 @@ Public Class Workbook
     ''' OverwriteLockedCells value is put back afterwards.
     ''' </summary>
     Public Sub SaveRangeItem(rangeItem As RangeItem, tableDefinition As TableDefinition) Implements IWorkbook.SaveRangeItem
-        Dim forceSave As Boolean = False
+        Dim previousOverwriteLockedCells As Boolean = False
         Dim range As SpreadsheetGear.IRange
         If TypeOf tableDefinition Is ClassicUserDefinedTableDefinition Then
             'special case forces save
-            forceSave = OverwriteLockedCells
+            previousOverwriteLockedCells = OverwriteLockedCells
             OverwriteLockedCells = True
             'special case worksheet range
             range = GetRange(tableDefinition.Title)
@@ -764,7 +764,7 @@ Public Class Workbook
         End Try
 
         If TypeOf tableDefinition Is ClassicUserDefinedTableDefinition Then
-            OverwriteLockedCells = forceSave
+            OverwriteLockedCells = previousOverwriteLockedCells
         End If
     End Sub
 
@@ -789,7 +789,7 @@ Public Class Workbook
 
     Private Sub SaveRangeItemSub(rangeItem As RangeItem, range As SpreadsheetGear.IRange, Optional tableDefinition As TableDefinition = Nothing)
 
-        Dim forceSave As Boolean = False
+        Dim wasProtected As Boolean = False
 
         ' Only IDs starting with "db" or "ps" are checked against the workbook set's culture.
         ' If validation fails, all of the item's number formats are cleared before writing.
@@ -810,7 +810,7 @@ Public Class Workbook
 
             ' Protection is lifted for the write and the previous state is put back in
             ' Finally, so it is restored even when the write fails.
-            forceSave = range.Worksheet.ProtectContents
+            wasProtected = range.Worksheet.ProtectContents
             range.Worksheet.ProtectContents = False
 
             Dim rows As Long = range.Rows.Count - 1
@@ -923,7 +923,7 @@ Public Class Workbook
         Catch ex As Exception
         Finally
             Try
-                range.Worksheet.ProtectContents = forceSave
+                range.Worksheet.ProtectContents = wasProtected
             Catch ex As Exception
             End Try
 
@@ -1109,7 +1109,7 @@ Public Class Workbook
                             ' worksheet range. SaveRangeItem then inserts matching worksheet
                             ' rows, because these IDs start with "db_".
                             For i As Integer = 1 To rowDiff
-                                Dim newRow As Row = rngItem.Rows.InsertAfter(rngItem.Rows.Count - 1)
+                                rngItem.Rows.InsertAfter(rngItem.Rows.Count - 1)
                             Next
                             rngItem.ClearCellsWithFormulas()
                             rngItem.ClearAllFormats()
@@ -1235,9 +1235,9 @@ Public Class Workbook
 
     Public Sub InsertRows(range As SpreadsheetGear.IRange, numberOfInsertRows As Integer)
         If range IsNot Nothing Then
-            Dim forceSave As Boolean = False
+            Dim wasProtected As Boolean = False
             Try
-                forceSave = range.Worksheet.ProtectContents
+                wasProtected = range.Worksheet.ProtectContents
                 range.Worksheet.ProtectContents = False
                 ' The first two rows of the range, as entire worksheet rows, receive a
                 ' one-column table of numberOfInsertRows + 2 blank rows with InsertCells. For
@@ -1260,7 +1260,7 @@ Public Class Workbook
                 End Try
             Catch ex As Exception
             Finally
-                range.Worksheet.ProtectContents = forceSave
+                range.Worksheet.ProtectContents = wasProtected
             End Try
         End If
     End Sub
@@ -1278,10 +1278,10 @@ Public Class Workbook
                 Try
                     _internalWorkbook.WorkbookSet.GetLock()
                     range = range.Rows(numberOfInsertRows, 0).EntireRow
-                    Dim forceSave As Boolean = False
-                    forceSave = range.Worksheet.ProtectContents
+                    Dim wasProtected As Boolean = False
+                    wasProtected = range.Worksheet.ProtectContents
                     range.Delete()
-                    range.Worksheet.ProtectContents = forceSave
+                    range.Worksheet.ProtectContents = wasProtected
                 Catch ex As Exception
                 Finally
                     _internalWorkbook.WorkbookSet.ReleaseLock()
@@ -1850,8 +1850,8 @@ Public Class Workbook
             If range IsNot Nothing Then
                 If rowindex < range.RowCount Then
 
-                    Dim forceSave As Boolean = False
-                    forceSave = range.Worksheet.ProtectContents
+                    Dim wasProtected As Boolean = False
+                    wasProtected = range.Worksheet.ProtectContents
 
                     Dim e As New Renvetro.Tables.GetDefinitionEventArgs(rangeItem.ID)
                     RaiseEvent GetTableDef(Me, e)
@@ -1886,7 +1886,7 @@ Public Class Workbook
 
                     End Select
                     'reset the protect contents property
-                    range.Worksheet.ProtectContents = forceSave
+                    range.Worksheet.ProtectContents = wasProtected
                 End If
             End If
         Catch

@@ -30,7 +30,7 @@ namespace DravoTec.WinForms.Internal
 		public Color _lookColor { get; set; }
 		internal static Rectangle GetRect(IResourceSource pe) { return default(Rectangle); }
 		public BorderPainterBase CloneBorder() { return default(BorderPainterBase); }
-		public static void ReadText(IResourceSource source, string p1, out string text) { text = default(string); }
+		public static void ReadText(IResourceSource source, string fileName, out string text) { text = default(string); }
 		public Rectangle tileOffset;
 		public PainterFlags flags;
 		public ElementAdornment[] elements;
@@ -371,43 +371,43 @@ namespace DravoTec.WinForms.Internal
 
 	internal class ControlFactory
 	{
-		public static ComboBox CreateComboBox(object rtTable, string p1) { return default(ComboBox); }
-		public static CommandComboBox CreateCommandCombo(object rtTable, string p1, CommandCollection commands, int p3, int p4, int p5) { return default(CommandComboBox); }
-		public static Label CreateLabel(object rtTable, string p1) { return default(Label); }
-		public static CheckBox CreateCheckBox(object rtTable, string p1) { return default(CheckBox); }
-		public static CommandDropDown CreateColorPicker(object rtTable, string p1, CommandCollection commands, int p3, int p4) { return default(CommandDropDown); }
-		public static ComboBox CreatePaletteCombo(object rtTable, string p1) { return default(ComboBox); }
-		public static NumericUpDown CreateNumericUpDown(object rtTable, string p1) { return default(NumericUpDown); }
-		public static PictureBox CreatePictureBox(object rtTable, string p1) { return default(PictureBox); }
-		public static GroupBox CreateGroupBox(object rtTable, string p1, Control[] p2) { return default(GroupBox); }
-		public static void ApplyResources(object rtTable, DevStudioPromptDialog p1) { }
-		public static RadioButton CreateRadioButton(object rtTable, string p1) { return default(RadioButton); }
-		public static Button CreateButton(object rtTable, string p1) { return default(Button); }
+		public static ComboBox CreateComboBox(object rtTable, string name) { return default(ComboBox); }
+		public static CommandComboBox CreateCommandCombo(object rtTable, string name, CommandCollection commands, int p3, int p4, int p5) { return default(CommandComboBox); }
+		public static Label CreateLabel(object rtTable, string name) { return default(Label); }
+		public static CheckBox CreateCheckBox(object rtTable, string name) { return default(CheckBox); }
+		public static CommandDropDown CreateColorPicker(object rtTable, string name, CommandCollection commands, int p3, int colorArgb) { return default(CommandDropDown); }
+		public static ComboBox CreatePaletteCombo(object rtTable, string name) { return default(ComboBox); }
+		public static NumericUpDown CreateNumericUpDown(object rtTable, string name) { return default(NumericUpDown); }
+		public static PictureBox CreatePictureBox(object rtTable, string name) { return default(PictureBox); }
+		public static GroupBox CreateGroupBox(object rtTable, string name, Control[] controls) { return default(GroupBox); }
+		public static void ApplyResources(object rtTable, DevStudioPromptDialog dialog) { }
+		public static RadioButton CreateRadioButton(object rtTable, string name) { return default(RadioButton); }
+		public static Button CreateButton(object rtTable, string name) { return default(Button); }
 		/// <summary>
 		/// A plain stand-in for the vendor's properties dialog, which is not shipped: grids on the
 		/// parts a chart's custom format keeps (its series, axes and legend), opened on the part
 		/// asked for. The chart draws each change and reports them as the user's on OK.
 		/// </summary>
-		public static bool ShowPropertiesDialog(object chartHost, Chart p1, IUIObject p2, int pageNumber, object p4)
+		public static bool ShowPropertiesDialog(object chartHost, Chart chart, IUIObject context, int pageNumber, object resources)
 		{
-			object[] parts = { p1.AllSeries, p1.AxisX, p1.AxisY, p1.LegendBox };
+			object[] parts = { chart.AllSeries, chart.AxisX, chart.AxisY, chart.LegendBox };
 			string[] names = { "Series", "X Axis", "Y Axis", "Legend" };
 			using (Form form = new Form { Text = "Chart Properties", Size = new Size(420, 520), StartPosition = FormStartPosition.CenterParent }) {
 				TabControl tabs = new TabControl { Dock = DockStyle.Fill };
 				for (int i = 0; i < parts.Length; i++) {
 					PropertyGrid grid = new PropertyGrid { Dock = DockStyle.Fill, SelectedObject = parts[i] };
-					grid.PropertyValueChanged += delegate { p1.Invalidate(true); };
+					grid.PropertyValueChanged += delegate { chart.Invalidate(true); };
 					tabs.TabPages.Add(new TabPage(names[i]));
 					tabs.TabPages[i].Controls.Add(grid);
 				}
-				tabs.SelectedIndex = Math.Max(0, Array.IndexOf(parts, p2));
+				tabs.SelectedIndex = Math.Max(0, Array.IndexOf(parts, context));
 				Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK, Dock = DockStyle.Bottom };
 				form.AcceptButton = form.CancelButton = ok;
 				form.Controls.Add(tabs);
 				form.Controls.Add(ok);
-				form.ShowDialog(p1);
+				form.ShowDialog(chart);
 			}
-			p1.OnChangedByUser(new ChangedByUserEventArgs(p1));
+			chart.OnChangedByUser(new ChangedByUserEventArgs(chart));
 			return true;
 		}
 	}
@@ -498,7 +498,7 @@ namespace DravoTec.WinForms.Internal
 		public IAdornment Background { get; set; }
 		public Control.ControlCollection Controls { get; set; }
 		public Control Container { get; set; }
-		public void RecalcLayout(object p0, LayoutFlag p1) { }
+		public void RecalcLayout(object p0, LayoutFlag flags) { }
 		public Point Origin { get; set; }
 		public IAdornment Border { get; set; }
 		public int IgnoreLayout { get; set; }
@@ -506,8 +506,8 @@ namespace DravoTec.WinForms.Internal
 		public void BeginPaint(IGraphicsEx gr, ref Rectangle rc, PaintBar pb, out LayoutFlag lfIgnorePlotChanged, out LayoutFlag lfImageOldDirty) { lfIgnorePlotChanged = default(LayoutFlag); lfImageOldDirty = default(LayoutFlag); }
 		public void DoPaint(IGraphicsEx gr, ref Rectangle rc, PaintBar pb, LayoutFlag lfIgnorePlotChanged) { }
 		public bool HasSize { get; set; }
-		public void Paint(IGraphicsEx gx, ref Rectangle rect, PaintBar p2) { }
-		public DockableFrame(Chart p0) { }
+		public void Paint(IGraphicsEx gx, ref Rectangle rect, PaintBar pb) { }
+		public DockableFrame(Chart chart) { }
 	}
 
 	public delegate void DrawItemCmdEventHandler(object sender, DrawItemCmdEventArgs e);
@@ -526,7 +526,7 @@ namespace DravoTec.WinForms.Internal
 	{
 		public static string RichTextToPlainText(string text) { return default(string); }
 		public DrawText(Color textColor, StringAlignment textAlign, StringAlignment lineAlign, DrawTextStyles textStyle) { }
-		public DrawText(Color textColor, StringAlignment near, StringAlignment near2) { }
+		public DrawText(Color textColor, StringAlignment textAlign, StringAlignment lineAlign) { }
 		public void DrawString(IGraphicsEx gx, Font itemFont, string text, ref Rectangle r, Color color) { }
 		public void Dispose() { }
 		public DrawText(Color color, StringAlignment alignment, StringAlignment lineAlignment, DrawTextStyles styles, int rotation, bool p5) { }
@@ -675,15 +675,15 @@ namespace DravoTec.WinForms.Internal
 
 	public class HighlightLegendAttributes
 	{
-		public HighlightLegendAttributes(LegendBox p0) { }
+		public HighlightLegendAttributes(LegendBox legendBox) { }
 		public LegendBox Target { get; set; }
 		public Chart Control { get; set; }
-		public void OnVisibleChanged(bool p0) { }
-		public void OnMouseMoveEvent(MouseEventArgs arguments, LegendBox p1) { }
-		public void OnMouseClick(MouseEventArgs arguments, LegendBox p1) { }
-		public void OnMouseLeave(LegendBox p0) { }
-		public void OnMouseEnter(LegendBox p0) { }
-		public void OnMouseHover(LegendBox p0) { }
+		public void OnVisibleChanged(bool visible) { }
+		public void OnMouseMoveEvent(MouseEventArgs arguments, LegendBox legendBox) { }
+		public void OnMouseClick(MouseEventArgs arguments, LegendBox legendBox) { }
+		public void OnMouseLeave(LegendBox legendBox) { }
+		public void OnMouseEnter(LegendBox legendBox) { }
+		public void OnMouseHover(LegendBox legendBox) { }
 		public void SourceMode(HighlightModes mode) { }
 	}
 
@@ -722,7 +722,7 @@ namespace DravoTec.WinForms.Internal
 	{
 		void OnAdornmentDirty(bool layout, bool recalc);
 		void RecalcLayout(bool recalc);
-		void DrawElement(IGraphicsEx p0, AdornmentElement element, ref Rectangle rect);
+		void DrawElement(IGraphicsEx graphics, AdornmentElement element, ref Rectangle rect);
 		IFrameAmbient FrameAmbient { get; }
 		void SetElementInfo(AdornmentElement background, ElementColor ec);
 	}
@@ -840,7 +840,7 @@ namespace DravoTec.WinForms.Internal
 		Font Font { get; set; }
 		CommandPaintStyle Style { get; set; }
 		void Dispose();
-		void Paint(ICommandCollection commands, IGraphicsEx gx, ref Rectangle itemRect, CommandPaintFlags cpf, ICommand command, HiliteFlags hf, ref CommandPaint gdi, int commandIndex, int p8);
+		void Paint(ICommandCollection commands, IGraphicsEx gx, ref Rectangle itemRect, CommandPaintFlags cpf, ICommand command, HiliteFlags hf, ref CommandPaint gdi, int commandIndex, int submenu);
 		void SetImage(Image image, int imageStep, int imageHeight);
 		Size SizeFull { get; }
 		Size SizeGap { get; }
@@ -848,7 +848,7 @@ namespace DravoTec.WinForms.Internal
 		int SelectorBox { get; }
 		void OnDrawItem(ICommandCollection cmds, DrawItemCmdEventArgs e, CommandPaintFlags flags, ICommand cmd, int nCmd);
 		void OnMeasureItem(ICommandCollection cmds, MeasureItemCmdEventArgs e, CommandPaintFlags flags, ICommand cmd, int nCmd);
-		void SyncSystem(bool p0, CommandStyles none);
+		void SyncSystem(bool p0, CommandStyles style);
 	}
 
 	public interface ICommandUI
@@ -934,13 +934,13 @@ namespace DravoTec.WinForms.Internal
 	{
 		void Polygon3D(object gx, Point3D[] gPts3, int count, Brush polyBrush, Pen polyPen);
 		void DrawLine(IGraphicsEx gx, Pen pen, object x, object y, object z, object x2, object y2, object z2);
-		bool IsVisible(int p0, int p1, int p2, out Point3D visible);
-		void Trapezoid(IGraphicsEx gx, Point3D startPoint, Point3D endPoint, object brushFill, object penBorder, Brush clippedBrush, Face face, object none, int p8, object p9);
+		bool IsVisible(int x, int y, int z, out Point3D visible);
+		void Trapezoid(IGraphicsEx gx, Point3D startPoint, Point3D endPoint, object brushFill, object penBorder, Brush clippedBrush, Face face, object flag, int p8, object p9);
 		void MoveTo3D(IGraphicsEx gx, int x1, object xyZero, int zFront);
 		void LineTo3D(IGraphicsEx gx, object penBorder, int x1, int y1, int zFront);
-		Point Project(ref Point3D p0);
-		void SelectColor(IGraphicsEx gx, Brush brush, Color color, BorderEffect none);
-		void Plane(IGraphicsEx gx, Point3D[] array, int p2, Brush brushFill, Pen p4);
+		Point Project(ref Point3D point);
+		void SelectColor(IGraphicsEx gx, Brush brush, Color color, BorderEffect effect);
+		void Plane(IGraphicsEx gx, Point3D[] points, int count, Brush brushFill, Pen penBorder);
 		void Cuboid(IGraphicsEx gx, Point3D pBeg, Point3D pEnd, Brush brushFill, Pen penBorder, Brush br, Face face, Flag3D flag);
 		void Cylinder(IGraphicsEx gx, Point3D pBeg, Point3D pEnd, Brush brushFill, Pen penBorder, Brush br, Face face, Flag3D flag);
 		void Cone(IGraphicsEx gx, Point3D pBeg, Point3D pEnd, Brush brushFill, Pen penBorder, Brush br, Face face, Flag3D flag, int angleBegin, int angleSweep);
@@ -952,7 +952,7 @@ namespace DravoTec.WinForms.Internal
 
 	public interface IFrameAmbient : IAmbientDisplay
 	{
-		void UpdateMargin(RepaintFlags p0);
+		void UpdateMargin(RepaintFlags flags);
 
 	}
 
@@ -981,25 +981,25 @@ namespace DravoTec.WinForms.Internal
 
 	public interface IGalleryTypeEx
 	{
-		bool CanActivate(int p0, int series);
-		void Activate(int galleryIndex, bool p1, int p2, Chart chart);
+		bool CanActivate(int gallery, int series);
+		void Activate(int galleryIndex, bool activate, int p2, Chart chart);
 	}
 
 	public interface IGraphicsEx : IDisposable
 	{
-		SizeF MeasureString(string number, Font font);
+		SizeF MeasureString(string text, Font font);
 		object CurrentObject { get; set; }
 		void FillRectangle(Brush brush, Rectangle rectangle);
 		Graphics Graphics { get; }
 		void DrawImage(Image imgLogo, int x, int y);
-		void DrawImage(Image imgDev, Rectangle rcDev, int p2, int p3, int width, int height, GraphicsUnit pixel, ImageAttributes ia);
+		void DrawImage(Image imgDev, Rectangle rcDev, int srcX, int srcY, int width, int height, GraphicsUnit unit, ImageAttributes ia);
 		void DrawImage(Image chartImage, RectangleF rcChart);
 		void DrawString(string sMessage, Font font, Brush textBrush, RectangleF rcWindow, StringFormat format);
 		int GetFontHeight(Font legendFont);
-		void DrawLine(Pen penBorder, int xSelector, int y, int xSelector2, int p4);
+		void DrawLine(Pen pen, int x1, int y1, int x2, int y2);
 		void FillRectangle(Brush brush, int x, int y, int gutterWidth, int h);
-		void DrawString(string text, Font font, Brush p2, int p3, int p4, StringFormat listFormat);
-		void RenderToolBarCommand(object iD, IUIObject p1, Rectangle rect);
+		void DrawString(string text, Font font, Brush brush, int x, int y, StringFormat listFormat);
+		void RenderToolBarCommand(object id, IUIObject uiObject, Rectangle rect);
 		void DrawImage(Image image, int x, int y, Rectangle source);
 		void DrawRectangle(Pen penBorder, int x, int y, int w, int h);
 		SmoothFlags Smooth { get; set; }
@@ -1031,7 +1031,7 @@ namespace DravoTec.WinForms.Internal
 	public interface ILabelCollection2
 	{
 		void Changed(int index, string text);
-		void SetLabel(int paletteIndex, string p1);
+		void SetLabel(int paletteIndex, string label);
 	}
 
 	public interface ILabelOwner
@@ -1126,8 +1126,8 @@ namespace DravoTec.WinForms.Internal
 	public interface IResourceSource
 	{
 		int GetInt();
-		Bitmap GetBitmap(string p0);
-		bool Has(string p0);
+		Bitmap GetBitmap(string name);
+		bool Has(string name);
 		void Close();
 		void Dispose();
 		AdornmentElement GetValue();
@@ -1283,7 +1283,7 @@ namespace DravoTec.WinForms.Internal
 	public struct PaintInfo
 	{
 		public IGraphicsEx gx;
-		public Rectangle r;
+		public Rectangle rBar;
 		public PaintBar paintBar;
 		public Rectangle rClient;
 		public Rectangle rMain;
@@ -1295,13 +1295,13 @@ namespace DravoTec.WinForms.Internal
 	public class PaintMarkBase
 	{
 		public GalleryProp m_dwTypeProp;
-		public bool IsFlag(AttributesFlags show3D) { return default(bool); }
+		public bool IsFlag(AttributesFlags flag) { return default(bool); }
 		public int m_firstPoint;
 		public int m_lastPoint;
 		public ScaleInfoBase m_scaleInfo;
 		public int m_pointSign;
 		public int m_currentPoint;
-		public bool SelectPoint(int p0, object currentPoint, bool p2) { return default(bool); }
+		public bool SelectPoint(int series, object currentPoint, bool p2) { return default(bool); }
 		public void CreateGDIObjects(bool p0) { }
 		public AttributesBase m_attributesThis;
 		public ACCUMFLAG m_nAccumulate;
@@ -1311,8 +1311,8 @@ namespace DravoTec.WinForms.Internal
 		public int m_seriesSign;
 		public int m_currentSeries;
 		public bool m_bDetecting;
-		public void SelectSeries(int p0) { }
-		public bool IsMulti(MultiFlag gallery) { return default(bool); }
+		public void SelectSeries(int series) { }
+		public bool IsMulti(MultiFlag flag) { return default(bool); }
 		public void DetectLoop(int p0, int p1, int p2) { }
 		public int GetNumberOfConsideredMultiGalleryGrids() { return default(int); }
 		public AttributesBase m_currentAttributes;
@@ -1324,7 +1324,7 @@ namespace DravoTec.WinForms.Internal
 		public void RestoreRectangles() { }
 		public PaintMarkFlags m_flags;
 		public bool ShowMarkers { get; set; }
-		public bool IsStyle(ChartStyles onlyChart) { return default(bool); }
+		public bool IsStyle(ChartStyles style) { return default(bool); }
 		public bool m_detectStacked;
 		public AttributesBase m_globalAttributes;
 		public int m_nValues;
@@ -1346,7 +1346,7 @@ namespace DravoTec.WinForms.Internal
 		public AxesStyle m_axesStyle;
 		public Axis m_axisY;
 		public Axis m_axisX;
-		public Pen CreateBorderPen(Color backColor, BorderEffect opposite, out bool bDisposeLinePen) { bDisposeLinePen = default(bool); return default(Pen); }
+		public Pen CreateBorderPen(Color backColor, BorderEffect effect, out bool bDisposeLinePen) { bDisposeLinePen = default(bool); return default(Pen); }
 		public bool m_rotatedView;
 		public Pen CreatePenWithDimming(Line line, HighlightState highlightState) { return default(Pen); }
 		public int m_xyValue;
@@ -1369,7 +1369,7 @@ namespace DravoTec.WinForms.Internal
 		public Outside m_clippedFlags;
 		public Region m_regionClip;
 		public int m_zDist;
-		public void DrawMarker(int xVal, int yVal, object p2, int diameter) { }
+		public void DrawMarker(int xVal, int yVal, object z, int diameter) { }
 		public Region m_regionFull;
 		public bool m_bBorders;
 		public int m_xyLastValue;
@@ -1388,8 +1388,8 @@ namespace DravoTec.WinForms.Internal
 		public Point m_previousPoint;
 		public bool m_hiddenLast;
 		public MarkerShape m_nOriginalMarkerShape;
-		public void DrawMarker(int a_1, int a_2, object z) { }
-		public void PaintCurrentPointLabel(object p0, bool p1) { }
+		public void DrawMarker(int x, int y, object z) { }
+		public void PaintCurrentPointLabel(object point, bool p1) { }
 		public int m_minXPix;
 		public int m_maxXPix;
 		public int m_nThisCluster;
@@ -1402,18 +1402,18 @@ namespace DravoTec.WinForms.Internal
 		public AttributesBase m_attributesSeries;
 		public AttributesBase m_markerAttributes;
 		public PaneCollection m_panes;
-		public void DrawFloorPlanes(Brush brush, int num1, int num2) { }
+		public void DrawFloorPlanes(Brush brush, int toPixel, int fromPixel) { }
 		public AttributesBase AttributesGlobal { get; set; }
 		public void EndPaint() { }
-		public Color DimmedColor(Color color2) { return default(Color); }
+		public Color DimmedColor(Color color) { return default(Color); }
 		public IHighlightManager m_highlightManager;
 		public void SetHighlight(bool p0) { }
 		public HighlightState m_highlightState;
-		public void DrawMark(int markX, int markY, int markerSize, int markHeight, bool p4) { }
+		public void DrawMark(int markX, int markY, int markerSize, int markHeight, bool drawLine) { }
 		public Rectangle m_rcChart;
 		public bool IsHighlightEnabled() { return default(bool); }
 		public Color MonochromeColor(Color colorText, HighlightState hls) { return default(Color); }
-		public static void DrawMarker(GraphicsEx gx, int p1, int p2, int p3, MarkerShape p4, SolidBrush brush, Pen pen, Pen pen2, bool p8, object p9, object p10, Color colPoint) { }
+		public static void DrawMarker(GraphicsEx gx, int x, int y, int size, MarkerShape shape, SolidBrush brush, Pen pen, Pen pen2, bool p8, object p9, object p10, Color colPoint) { }
 	}
 
 	[Flags]
@@ -1798,18 +1798,18 @@ namespace DravoTec.WinForms.Internal
 
 	public class SimpleBorderCore
 	{
-		public static void DrawEdge(IGraphicsEx gx, ref Rectangle r, BorderCoreType windowFrame, BorderCoreFlag all, Color frameColor, bool p5) { }
+		public static void DrawEdge(IGraphicsEx gx, ref Rectangle r, BorderCoreType bt, BorderCoreFlag fFlags, Color frameColor, bool p5) { }
 		public static void CalcEdge(ref Rectangle rcEdge, BorderCoreType bt, BorderCoreFlag fFlags, bool p3) { }
 	}
 
 	public class PolygonBuilder
 	{
-		public static int a(Point3D[] pts3, Point3D[] gPts3, int yPix, int oldYPix, int p4) { return default(int); }
+		public static int ClipToBand(Point3D[] pts3, Point3D[] gPts3, int yPix, int oldYPix, int cornerCount) { return default(int); }
 	}
 
 	public class NameMapper
 	{
-		public static string Map(string p0) { return default(string); }
+		public static string Map(string name) { return default(string); }
 	}
 
 	/// <summary>Names of types and assemblies as the persistence streams write them.</summary>
@@ -1902,16 +1902,16 @@ namespace DravoTec.WinForms.Internal
 
 	public class ResourceLookup
 	{
-		public ResourceLookup(ResourceSet rsPrompt, Type p1) { }
-		public Label Label(string p0) { return default(Label); }
-		public ComboBox ComboBox(string p0) { return default(ComboBox); }
-		internal CommandDropDown ColorComboBox(string p0, CommandCollection commands, int p2, int p3) { return default(CommandDropDown); }
-		public CheckBox CheckBox(string p0) { return default(CheckBox); }
-		internal GroupBox GroupBox(string p0, CheckBox checkGridlines, Label lbTickmark, ComboBox cbTickmark, Label lbGridColor, CommandDropDown cbGridColor, Label lbGridStyle, ComboBox cbGridStyle, Label lbGridWeight, ComboBox cbGridWeight, CheckBox checkInterlaced, Label lbInterlacedColor, CommandDropDown cbInterlacedColor) { return default(GroupBox); }
-		public TextBox TextBox(string p0) { return default(TextBox); }
-		public NumericUpDown NumericUpDown(string p0) { return default(NumericUpDown); }
-		public GroupBox GroupBox(string p0, Label lbStep, TextBox textStep, Label lbMin, TextBox textMin, Label lbMax, TextBox textMax, Label lbDecimals, NumericUpDown udDecimals, Label lbFormat, ComboBox cbFormat, CheckBox checkLogarithmic) { return default(GroupBox); }
-		public GroupBox GroupBox(string p0, CheckBox check2Levels, Label lbLabelAngle, ComboBox cbLabelAngle) { return default(GroupBox); }
+		public ResourceLookup(ResourceSet rsPrompt, Type ownerType) { }
+		public Label Label(string name) { return default(Label); }
+		public ComboBox ComboBox(string name) { return default(ComboBox); }
+		internal CommandDropDown ColorComboBox(string name, CommandCollection commands, int p2, int colorArgb) { return default(CommandDropDown); }
+		public CheckBox CheckBox(string name) { return default(CheckBox); }
+		internal GroupBox GroupBox(string name, CheckBox checkGridlines, Label lbTickmark, ComboBox cbTickmark, Label lbGridColor, CommandDropDown cbGridColor, Label lbGridStyle, ComboBox cbGridStyle, Label lbGridWeight, ComboBox cbGridWeight, CheckBox checkInterlaced, Label lbInterlacedColor, CommandDropDown cbInterlacedColor) { return default(GroupBox); }
+		public TextBox TextBox(string name) { return default(TextBox); }
+		public NumericUpDown NumericUpDown(string name) { return default(NumericUpDown); }
+		public GroupBox GroupBox(string name, Label lbStep, TextBox textStep, Label lbMin, TextBox textMin, Label lbMax, TextBox textMax, Label lbDecimals, NumericUpDown udDecimals, Label lbFormat, ComboBox cbFormat, CheckBox checkLogarithmic) { return default(GroupBox); }
+		public GroupBox GroupBox(string name, CheckBox check2Levels, Label lbLabelAngle, ComboBox cbLabelAngle) { return default(GroupBox); }
 	}
 
 	/// <summary>
@@ -1955,7 +1955,7 @@ namespace DravoTec.WinForms.Internal
 		public bool Rotated { get; set; }
 		public bool Enabled { get; set; }
 		public int Depth { get; set; }
-		public Attributes3D(Chart p0) { }
+		public Attributes3D(Chart chart) { }
 	}
 
 	/// <summary>Walks the commands of a collection in order.</summary>
@@ -1972,7 +1972,7 @@ namespace DravoTec.WinForms.Internal
 
 	public class AxisEventArgs : EventArgs
 	{
-		public AxisEventArgs(object p0) {  }
+		public AxisEventArgs(object axis) {  }
 	}
 
 
@@ -1988,7 +1988,7 @@ namespace DravoTec.WinForms.Internal
 
 	internal interface IGalleryTypeHitTest
 	{
-		bool HitTest(int gallerySeriesIndex, MarkHitDetector p1, int x, int y, out IUIObject iuiResult);
+		bool HitTest(int gallerySeriesIndex, MarkHitDetector detector, int x, int y, out IUIObject iuiResult);
 	}
 
 	public class AmbientUtils

@@ -37,19 +37,19 @@ namespace DravoTec.WinForms
 	public enum AttributeChanges
 	{
 		a = 0,
-		g = 0x1,
-		o = 0x2,
-		d = 0x4,
-		e = 0x8,
-		b = 0x10,
-		c = 0x20,
-		i = 0x40,
-		h = 0x80,
-		k = 0x100,
-		p = 0x200,
-		m = 0x400,
-		l = 0x800,
-		q = 0x1000
+		SeriesAttributes = 0x1,
+		PointAttributes = 0x2,
+		ConditionalAttributes = 0x4,
+		Panes = 0x8,
+		Axes = 0x10,
+		CustomGridLines = 0x20,
+		Titles = 0x40,
+		Texts = 0x80,
+		Tools = 0x100,
+		BackgroundAndBorder = 0x200,
+		Commands = 0x400,
+		Extensions = 0x800,
+		DataSourceSettings = 0x1000
 	}
 
 
@@ -78,7 +78,7 @@ namespace DravoTec.WinForms
 		public IAmbient Ambient { get; set; }
 		internal ValueFormat GetValueFormat() { return default(ValueFormat); }
 		public Size GetLabelExtent(IGraphicsEx graphics, Font font, bool p2) { return default(Size); }
-		public void Repaint(RepaintFlags p0) { }
+		public void Repaint(RepaintFlags flags) { }
 		public bool IsAutoStep { get; set; }
 		public void Repaint() { }
 		public void InvertLimits() { }
@@ -88,7 +88,7 @@ namespace DravoTec.WinForms
 		public bool IsAutoScrolling(ScaleInfoBase scaleInfo) { return default(bool); }
 		public sbyte ToScaleValue(double baseValue) { return default(sbyte); }
 		public bool IsOpposed(ScaleInfoBase scaleInfo) { return default(bool); }
-		public Size GetLabelSize(IGraphicsEx gs, Font font, object p2, double p3, ValueFormat format) { return default(Size); }
+		public Size GetLabelSize(IGraphicsEx gs, Font font, object value, double p3, ValueFormat format) { return default(Size); }
 		public AxisGrids Grids { get; set; } = new AxisGrids();
 		public bool IsCategoryAxis() { return default(bool); }
 		public bool Visible { get; set; } = true;
@@ -143,10 +143,10 @@ namespace DravoTec.WinForms
 	[Flags]
 	public enum ChartInternalFlags
 	{
-		l = 0x1,
-		j = 0x2,
-		m = 0x4,
-		k = 0x8
+		IgnoreInvalidate = 0x1,
+		PersonalizationRestored = 0x2,
+		Disposing = 0x4,
+		IgnoreBackground = 0x8
 	}
 
 	[Flags]
@@ -296,7 +296,7 @@ namespace DravoTec.WinForms
 
 	public class HighlightStateInfo
 	{
-		public bool g;
+		public bool objectHighlighted;
 	}
 
 	public class View3D
@@ -334,9 +334,9 @@ namespace DravoTec.WinForms.DataProviders
 	internal enum ParseFlags
 	{
 		None = 0,
-		a = 0x1,
-		b = 0x2,
-		d = 0x8
+		Numeric = 0x1,
+		Text = 0x2,
+		EndOfLine = 0x8
 	}
 }
 

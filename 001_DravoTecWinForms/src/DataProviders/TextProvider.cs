@@ -71,7 +71,7 @@ namespace DravoTec.WinForms.DataProviders {
                 for (int column = 0; column < columnCount; column++) {
                     flags = this.ParseField(currentLine, length, ref position, false);
                     this.values[column] = token;
-                    if ((flags & ParseFlags.d) != 0) {
+                    if ((flags & ParseFlags.EndOfLine) != 0) {
                         column++;
                         while (column < columnCount) {
                             this.values[column] = null;
@@ -134,7 +134,7 @@ namespace DravoTec.WinForms.DataProviders {
                 if (type != typeof(string)) {
                     allStrings = false;
                 }
-                if ((flags & ParseFlags.d) != 0) {
+                if ((flags & ParseFlags.EndOfLine) != 0) {
                     break;
                 }
                 column++;
@@ -327,14 +327,14 @@ namespace DravoTec.WinForms.DataProviders {
             this.token = this.buffer.ToString();
             if (detectType) {
                 if (numeric) {
-                    flags |= ParseFlags.a;
+                    flags |= ParseFlags.Numeric;
                 } else {
-                    flags |= ParseFlags.b;
+                    flags |= ParseFlags.Text;
                 }
             }
-            // ParseFlags.d marks that the line is used up, which ends column scanning.
+            // ParseFlags.EndOfLine marks that the line is used up, which ends column scanning.
             if (position == length) {
-                flags |= ParseFlags.d;
+                flags |= ParseFlags.EndOfLine;
             }
             return flags;
         }
@@ -342,7 +342,7 @@ namespace DravoTec.WinForms.DataProviders {
             System.DateTime date;
             // Numeric fields are doubles; text fields are dates if they parse with dateFormat,
             // otherwise strings.
-            if ((flags & ParseFlags.a) != 0) {
+            if ((flags & ParseFlags.Numeric) != 0) {
                 return typeof(double);
             }
             if (token == null) {
@@ -359,39 +359,39 @@ namespace DravoTec.WinForms.DataProviders {
                 this.columnIndex = columnIndex;
             }
             public override object GetValue(object component) {
-                object q;
+                object value;
                 TextProvider textProvider = (TextProvider)component;
-                string p = textProvider.values[this.columnIndex];
+                string text = textProvider.values[this.columnIndex];
                 // Null and empty cells are both returned as null.
-                if (p == null)
+                if (text == null)
                     return null;
-                if (p.Length == 0)
+                if (text.Length == 0)
                     return null;
                 try {
-                    TypeCode r = System.Type.GetTypeCode(this.propertyType);
-                    switch (r) {
+                    TypeCode typeCode = System.Type.GetTypeCode(this.propertyType);
+                    switch (typeCode) {
                         case TypeCode.Double:
-                            q = double.Parse(p, textProvider.culture);
+                            value = double.Parse(text, textProvider.culture);
                             break;
                         case TypeCode.DateTime:
-                            q = System.DateTime.ParseExact(p, textProvider.dateFormat, textProvider.culture);
+                            value = System.DateTime.ParseExact(text, textProvider.dateFormat, textProvider.culture);
                             break;
                         case TypeCode.String:
-                            q = p;
+                            value = text;
                             break;
                         case TypeCode.Int32:
-                            q = int.Parse(p, textProvider.culture);
+                            value = int.Parse(text, textProvider.culture);
                             break;
                         case TypeCode.Decimal:
                         default:
-                            q = p;
+                            value = text;
                             break;
                     }
                 }
                 catch (FormatException) {
-                    q = p;
+                    value = text;
                 }
-                return q;
+                return value;
             }
         }
     }

@@ -63,10 +63,10 @@ namespace DravoTec.WinForms.Galleries {
             }
         }
 
-        object IGalleryType.GetAttr(int gallery, GalleryAttribute id, object obj, PaintMarkBase pmBase) {
+        object IGalleryType.GetAttr(int gallery, GalleryAttribute id, object value, PaintMarkBase pmBase) {
             switch (id) {
                 case GalleryAttribute.DesignString:
-                    this.designString = obj as string;
+                    this.designString = value as string;
                     break;
                 case GalleryAttribute.DesignObject:
                     return new SurfaceDesign();
@@ -194,7 +194,7 @@ namespace DravoTec.WinForms.Galleries {
                 yPix = axis.ValueToPixel(pmBase.m_scaleInfo, yPoint);
 
                 if (!splitCell) {
-                    int count = PolygonBuilder.a(pts3, gPts3, yPix, oldYPix, 4);
+                    int count = PolygonBuilder.ClipToBand(pts3, gPts3, yPix, oldYPix, 4);
                     if (count != 0) {
                         engine.Polygon3D(pmBase.m_gx, gPts3, count, polyBrush, polyPen);
                         this.DrawContourLines(pmBase.m_gx, engine, gPts3, count, oldYPix, contourPen);
@@ -205,7 +205,7 @@ namespace DravoTec.WinForms.Galleries {
                     pts3[1].x = prevX;
                     pts3[1].y = adjacentPrevY;
                     pts3[1].z = z2;
-                    int count = PolygonBuilder.a(pts3, gPts3, yPix, oldYPix, 3);
+                    int count = PolygonBuilder.ClipToBand(pts3, gPts3, yPix, oldYPix, 3);
                     if (count != 0) {
                         engine.Polygon3D(pmBase.m_gx, gPts3, count, polyBrush, polyPen);
                         this.DrawContourLines(pmBase.m_gx, engine, gPts3, count, oldYPix, contourPen);
@@ -215,7 +215,7 @@ namespace DravoTec.WinForms.Galleries {
                     pts3[1].x = x;
                     pts3[1].y = y;
                     pts3[1].z = z;
-                    count = PolygonBuilder.a(pts3, gPts3, yPix, oldYPix, 3);
+                    count = PolygonBuilder.ClipToBand(pts3, gPts3, yPix, oldYPix, 3);
                     if (count != 0) {
                         engine.Polygon3D(pmBase.m_gx, gPts3, count, polyBrush, polyPen);
                         this.DrawContourLines(pmBase.m_gx, engine, gPts3, count, oldYPix, contourPen);
@@ -304,9 +304,9 @@ namespace DravoTec.WinForms.Galleries {
 
         int ILegendItemCollection.CountVisible() {
             Axis axis = this.ambient.GlobalAttributes.axisY;
-            double dummy1, dummy2;
-            axis.a(out dummy1, out dummy2, true);
-            double step = this.GetStep(axis, dummy1, dummy2);
+            double minValue, maxValue;
+            axis.GetLimits(out minValue, out maxValue, true);
+            double step = this.GetStep(axis, minValue, maxValue);
             // The same band count formula as in painting, using the axis limits.
             return (int)Math.Ceiling((axis.Max - axis.Min) / step);
         }
@@ -366,7 +366,7 @@ namespace DravoTec.WinForms.Galleries {
 
             Axis axis = pm.m_axisY;
             double step = this.GetStep(axis, pm.m_minY, pm.m_maxY);
-            ValueFormat format = axis.q();
+            ValueFormat format = axis.GetDataFormat();
             StringBuilder range = new StringBuilder();
             // Both ends are padded to the width of the wider formatted axis limit so that the
             // ranges line up in the legend.
@@ -390,7 +390,7 @@ namespace DravoTec.WinForms.Galleries {
         Size ILegendItemCollection.GetTextExtent(IGraphicsEx gs, Font font, out bool autoMultiLine, out Size offset) {
             offset = Size.Empty;
             Axis axis = this.ambient.GlobalAttributes.axisY;
-            ValueFormat format = axis.q();
+            ValueFormat format = axis.GetDataFormat();
             int maxWidth = Math.Max(format.FormatNumber(axis.Max).Length, format.FormatNumber(axis.Min).Length);
             // Measures the widest possible entry using digit placeholders for both padded numbers
             // and the separator.

@@ -117,9 +117,9 @@ Public Class TextEditorController
 
                 ' IMG sources are updated only after navigation, when the document's image
                 ' elements exist.
-                Dim id As Dictionary(Of String, String) = .Blobs.WriteFiles
+                Dim imageFiles As Dictionary(Of String, String) = .Blobs.WriteFiles
                 Dim imageElements As System.Windows.Forms.HtmlElementCollection = HTMLEditor.Document.GetElementsByTagName("IMG")
-                ValnoLix.Windows.Forms.HTMLHelper.UpdateImagesSrcAttribute(imageElements, id)
+                ValnoLix.Windows.Forms.HTMLHelper.UpdateImagesSrcAttribute(imageElements, imageFiles)
             End If
         End With
 
@@ -224,8 +224,7 @@ Public Class TextEditorController
                 Dim args() As Object
                 For Each dataItem As IDataItem In topicCol
                     current += 1
-                    Dim e1 As New System.ComponentModel.ProgressChangedEventArgs(GetProgress(current, total), "Applying settings to all topics...")
-                    OnProgressChanged(Me, e1)
+                    OnProgressChanged(Me, New System.ComponentModel.ProgressChangedEventArgs(GetProgress(current, total), "Applying settings to all topics..."))
 
                     '-- Strip formatting block.
                     args = New Object() {CType(dataItem, Renvetro.Data.Fenbetix.TextItem), removeFormattingInstruction}

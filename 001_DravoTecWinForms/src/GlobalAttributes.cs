@@ -336,7 +336,7 @@ namespace DravoTec.WinForms
             // The new one is activated after the attributes have been updated.
             if (!force && (GalleryTypeEx != null))
             {
-                GalleryTypeEx.Activate(galleryIndex, false, -1, m_chart);
+                GalleryTypeEx.Activate(GalleryIndex, false, -1, m_chart);
             }
             SetGallery(gallery, galleryIndex, galleryType, galleryTypeEx);
             // This copies the resolved gallery state into m_attrs so that reads through

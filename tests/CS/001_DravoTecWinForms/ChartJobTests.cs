@@ -1,9 +1,11 @@
 using System;
 using System.Drawing;
 using System.IO;
+using System.Reflection;
 using System.Text;
 using DravoTec.WinForms;
 using DravoTec.WinForms.DataProviders;
+using DravoTec.WinForms.Internal;
 using Xunit;
 
 namespace Renvetro.Tests
@@ -85,6 +87,34 @@ namespace Renvetro.Tests
                 Assert.False(seen[1].IsEmpty);
                 Assert.NotEqual(red.ToArgb(), seen[1].ToArgb());
                 Assert.NotEqual(chart.BackColor.ToArgb(), seen[1].ToArgb());
+            }
+        }
+
+        // An exclusive gallery type added to the chart (one that records its activations) is
+        // deactivated with its own index when the chart switches to a built-in gallery.
+        class ExclusiveGallery : IGalleryType, IGalleryTypeEx
+        {
+            public string Calls = "";
+            public void Reset() { }
+            public int GetNumSeries(int gallery) { return 1; }
+            public GalleryProp GetProperties(int gallery) { return GalleryProp.Axis; }
+            public object GetAttr(int gallery, GalleryAttribute attribute, object param, PaintMarkBase pm) { return null; }
+            public void Paint(int gallery, PaintMarkBase pm, out int prev, out int next) { prev = next = 0; }
+            public bool CanActivate(int gallery, int series) { return true; }
+            public void Activate(int galleryIndex, bool activate, int p2, Chart chart) { Calls += galleryIndex + (activate ? "+" : "-"); }
+        }
+
+        [Fact]
+        public void ExclusiveGalleryIsDeactivatedWithItsOwnIndex()
+        {
+            using (Chart chart = ChartFromText())
+            {
+                ExclusiveGallery own = new ExclusiveGallery();
+                // Activated as the chart activates an added gallery type (number 100, index 0).
+                typeof(GlobalAttributes).GetMethod("ActivateGallery", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(chart.AllSeries, new object[] { (Gallery)100, 0, own, own, false });
+                chart.AllSeries.Gallery = Gallery.Area;
+                Assert.Equal("0+0-", own.Calls);
             }
         }
 

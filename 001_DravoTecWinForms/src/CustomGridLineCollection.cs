@@ -142,7 +142,7 @@ namespace DravoTec.WinForms {
             }
 
         /// <summary>Inserts an instance of <see cref="CustomGridLine"/> to the collection at the specified position.</summary>
-        public void Insert(int index, string item) {
+        public void Insert(int index, CustomGridLine item) {
             base.Insert(index, item);
             }
 

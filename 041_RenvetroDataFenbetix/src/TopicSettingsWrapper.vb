@@ -225,7 +225,13 @@ Public Class TopicSettingsWrapper
         Set(value As StyleItem)
             _defaultdocumentStyle = value
             If Not _documentStylesSetting Is Nothing Then
-                DirectCast(_documentStylesSetting, NameValueItem).Value = value
+                ' Only the "Document" style of the collection is replaced, in its place.
+                Dim docStyles As StyleCollection = DirectCast(DirectCast(_documentStylesSetting, NameValueItem).Value, StyleCollection)
+                If docStyles.Contains("Document") Then
+                    docStyles(docStyles.IndexOf(docStyles("Document"))) = value
+                Else
+                    docStyles.Add(value)
+                End If
             End If
         End Set
     End Property

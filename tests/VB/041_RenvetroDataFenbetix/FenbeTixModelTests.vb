@@ -87,4 +87,15 @@ Public Class FenbeTixModelTests
         End Try
     End Sub
 
+    ' A Document style set on the topic settings replaces that one style in the plan's style
+    ' collection; the other styles stay.
+    <Fact>
+    Public Sub DocumentStyleSetKeepsTheOtherStyles()
+        Dim wrapper As New TopicSettingsWrapper(New SettingItemCollection(Of SettingItem))
+        Dim style As New Renvetro.Data.Styles.StyleItem("Document", "Arial", "12", False, False)
+        wrapper.DefaultDocumentStyle = style
+        Assert.Same(style, wrapper.DocumentStyles("Document"))
+        Assert.True(wrapper.DocumentStyles.Contains("H1"))
+    End Sub
+
 End Class

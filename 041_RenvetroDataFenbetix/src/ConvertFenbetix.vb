@@ -299,10 +299,15 @@ Public Class ConvertFenbetix
 
             Case XmlNodeType.Element
                 ' Skip moves the reader past the element's end tag. That way no start tag is
-                ' written and no matching EndElement ever reaches this method.
+                ' written and no matching EndElement ever reaches this method. Skip leaves the
+                ' reader on the next node, which is written here unless it is whitespace; the
+                ' caller's Read then moves on past it.
                 If _removeTheseNodes.ContainsKey(reader.LocalName) Then
                     ' add remove filter to element writer
                     reader.Skip()
+                    If reader.NodeType <> XmlNodeType.Whitespace AndAlso reader.NodeType <> XmlNodeType.SignificantWhitespace Then
+                        WriteNode(reader, writer)
+                    End If
                 Else
                     ' Prefix and namespace are kept; only the local name is mapped.
                     writer.WriteStartElement(reader.Prefix, MapElementName(reader.LocalName), reader.NamespaceURI)

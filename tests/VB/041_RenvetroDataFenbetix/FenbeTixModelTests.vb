@@ -98,4 +98,14 @@ Public Class FenbeTixModelTests
         Assert.True(wrapper.DocumentStyles.Contains("H1"))
     End Sub
 
+    ' An old plan's appdata element directly followed by the next element is dropped on its own.
+    <Fact>
+    Public Sub AppDataFollowedDirectlyByAnElementKeepsThatElement()
+        Dim source As Stream = New MemoryStream(Text.Encoding.UTF8.GetBytes("<fenbetix><appdata><x/></appdata><topics/></fenbetix>"))
+        Dim converted As New XmlDocument
+        converted.Load(New ConvertFenbetix().Go(source))
+        Assert.Null(converted.SelectSingleNode("//appdata"))
+        Assert.NotNull(converted.SelectSingleNode("/FenbeTix/Topics"))
+    End Sub
+
 End Class

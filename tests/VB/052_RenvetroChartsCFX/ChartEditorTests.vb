@@ -104,4 +104,26 @@ Public Class ChartEditorTests
         End Using
     End Sub
 
+    ' A value axis that asks for label notifications keeps its number labels; only date labels
+    ' are shown as their day's letter.
+    <Fact>
+    Public Sub NotifyingValueAxisKeepsNumberLabelsAndLettersDates()
+        Using editor As New ChartEditor
+            Dim chart As Chart = CType(editor.InternalImplementationObject, Chart)
+            chart.Data.Series = 1
+            chart.Data.Points = 2
+            chart.Data(0, 1) = 1500.0
+            chart.AxisY.Notify = True
+            Dim labels As New List(Of String)
+            AddHandler chart.GetAxisLabel, Sub(sender As Object, e As AxisLabelEventArgs) If e.Axis Is chart.AxisY Then labels.Add(e.Text)
+            chart.Export(FileFormat.Bitmap, New IO.MemoryStream)
+            Assert.NotEmpty(labels)
+            Assert.All(labels, Sub(text) Double.Parse(text))
+            labels.Clear()
+            chart.AxisY.LabelsFormat.Format = AxisFormat.Date
+            chart.Export(FileFormat.Bitmap, New IO.MemoryStream)
+            Assert.All(labels, Sub(text) Assert.Equal(1, text.Length))
+        End Using
+    End Sub
+
 End Class

@@ -1051,9 +1051,10 @@ Public Class ChartEditor
 
     Private Sub Chart1_GetAxisLabel(ByVal sender As Object, ByVal e As DravoTec.WinForms.AxisLabelEventArgs) Handles Chart1.GetAxisLabel
         Dim Result As Date
-        ' Any Y-axis label is parsed as a date in the current culture and replaced by the first
-        ' letter of its day name, so Monday becomes "M".
-        If TypeOf e.Axis Is DravoTec.WinForms.AxisY Then
+        ' A Y-axis label in a date format is parsed as a date in the current culture and replaced
+        ' by the first letter of its day name, so Monday becomes "M". Number, currency and
+        ' percentage labels are left as they are.
+        If TypeOf e.Axis Is DravoTec.WinForms.AxisY AndAlso e.Axis.LabelsFormat.IsDate Then
             Result = DateTime.Parse(e.Text)
             e.Text = Result.DayOfWeek.ToString.Substring(0, 1)
         End If

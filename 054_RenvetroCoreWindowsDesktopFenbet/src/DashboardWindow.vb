@@ -46,11 +46,11 @@ Public Class DashboardWindow
         ' The forwarded Navigate handler is moved from the previous component to the new one, so
         ' only the shown component reaches this window's listeners.
         If (TypeOf Me.CurrentDashboardComponent Is Renvetro.Views.INavigator) Then
-            RemoveHandler CType(Me.CurrentDashboardComponent, Renvetro.Views.INavigator).Navigate, NavigateEvent
+            RemoveHandler CType(Me.CurrentDashboardComponent, Renvetro.Views.INavigator).Navigate, AddressOf CurrentDashboardComponent_Navigate
         End If
         Me.CurrentDashboardComponent = Component
         If (TypeOf Me.CurrentDashboardComponent Is Renvetro.Views.INavigator) Then
-            AddHandler CType(Me.CurrentDashboardComponent, Renvetro.Views.INavigator).Navigate, NavigateEvent
+            AddHandler CType(Me.CurrentDashboardComponent, Renvetro.Views.INavigator).Navigate, AddressOf CurrentDashboardComponent_Navigate
         End If
     End Sub
 
@@ -72,6 +72,13 @@ Public Class DashboardWindow
 
     Public Event Navigate As Renvetro.Views.NavigateDelegate Implements Renvetro.Views.INavigator.Navigate
 
+    ''' <summary>
+    ''' Passes the shown component's Navigate on to the listeners the window has when it is raised.
+    ''' </summary>
+    Private Sub CurrentDashboardComponent_Navigate(ByVal Sender As Object, ByVal EventArgs As Renvetro.Views.NavigationEventArgs)
+        RaiseEvent Navigate(Sender, EventArgs)
+    End Sub
+
     Private Sub ButtonClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonClose.Click
         Me.Close()
     End Sub
@@ -88,7 +95,7 @@ Public Class DashboardWindow
     Private Sub DashboardWindow_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         Me.Panel2.Controls.Clear()
         If (TypeOf Me.CurrentDashboardComponent Is Renvetro.Views.INavigator) Then
-            RemoveHandler CType(Me.CurrentDashboardComponent, Renvetro.Views.INavigator).Navigate, NavigateEvent
+            RemoveHandler CType(Me.CurrentDashboardComponent, Renvetro.Views.INavigator).Navigate, AddressOf CurrentDashboardComponent_Navigate
         End If
         Me.CurrentDashboardComponent = Nothing
     End Sub

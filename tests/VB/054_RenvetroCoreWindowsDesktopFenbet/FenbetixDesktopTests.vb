@@ -160,6 +160,43 @@ Public Class FenbetixDesktopTests
         plan.Close()
     End Sub
 
+    ' A dashboard page that asks to go to another place of the plan.
+    Private Class NavigatingPage
+        Inherits UserControl
+        Implements IDashboardComponent, Renvetro.Views.INavigator
+        Public Sub Init(ByVal Document As Renvetro.Document.IDocument) Implements IDashboardComponent.Init
+        End Sub
+        Public ReadOnly Property Title As String Implements IDashboardComponent.Title
+            Get
+                Return "Page"
+            End Get
+        End Property
+        Public ReadOnly Property Description As String Implements IDashboardComponent.Description
+            Get
+                Return String.Empty
+            End Get
+        End Property
+        Public Event NavigateInDashboard(ByVal sender As Object, ByVal e As NavigateInDashboardEventArgs) Implements IDashboardComponent.NavigateInDashboard
+        Public Event Navigate As Renvetro.Views.NavigateDelegate Implements Renvetro.Views.INavigator.Navigate
+        Public Sub NavigateTo(ByVal Key As String)
+            RaiseEvent Navigate(Me, New Renvetro.Views.NavigationEventArgs(Key))
+        End Sub
+    End Class
+
+    ' A listener that joins the dashboard window after its pages are set hears where the shown
+    ' page navigates.
+    <Fact>
+    Public Sub DashboardWindowPassesNavigationToAListenerThatJoinsLater()
+        Dim page As New NavigatingPage
+        Dim heard As String = Nothing
+        Using window As New DashboardWindow
+            window.DashboardComponents = New DashboardComponents From {{"Main", page}}
+            AddHandler window.Navigate, Sub(sender, e) heard = e.Key
+            page.NavigateTo("Tables/SalesForecast")
+        End Using
+        Assert.Equal("Tables/SalesForecast", heard)
+    End Sub
+
     Private Const TablePlan As String =
         "<FenbeTix Ver=""10.0.0""><DataGroups><Tables ID=""Tables""><TableItem ID=""Payroll""><Title>Payroll</Title>" &
         "<IsReady><CompareValue FactID=""PlanSettings/PayPeriod"" Value=""Monthly""/></IsReady></TableItem></Tables></DataGroups>" &

@@ -33,8 +33,8 @@ Public Class FormSaveAsTemplate
 
         If ShowDialog(Parent) = System.Windows.Forms.DialogResult.OK Then
 
-            ' This clears the open document's own table blocks and topic text and saves each
-            ' item. The plan itself loses these figures and this text.
+            ' This clears the table blocks and topic text of the document handed in, the copy
+            ' that becomes the template, and saves each item. The open plan keeps them.
             If CheckBoxTableData.Checked = False Then
 
                 For Each TableItem As TableItem In Document.ContentModel.Data.DataGroups("Tables")

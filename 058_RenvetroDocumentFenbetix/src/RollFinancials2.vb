@@ -238,8 +238,8 @@ Public Class RollFinancials2
     ''' <summary>
     ''' Handles populating the array with the correct cell for each row.
     ''' </summary>
-    ''' <param name="TargetColumnIndex">Target Column.</param>
-    ''' <param name="SourceColumnIndex">Source Column.</param>
+    ''' <param name="TargetColumnIndex">First of the twelve target month columns.</param>
+    ''' <param name="SourceColumnIndex">First of the twelve source month columns.</param>
     Private Sub CopyCellValueForEachRow(ByVal RangeItemID As String, ByVal TargetColumnIndex As Integer, _
                                         ByVal SourceColumnIndex As Integer)
         Dim RangeItem As Renvetro.Tables.RangeItem = Workbook.GetRangeItem(RangeItemID, False)
@@ -256,8 +256,8 @@ Public Class RollFinancials2
 
         For RowIndex = 0 To RangeItem.Rows.Count - 1
             For MonthIndex = 0 To 11
-                CopyCellValue(RangeItem, RowIndex, TargetColumnIndex, _
-                                 RangeItem, RowIndex, SourceColumnIndex)
+                CopyCellValue(RangeItem, RowIndex, TargetColumnIndex + MonthIndex, _
+                                 RangeItem, RowIndex, SourceColumnIndex + MonthIndex)
             Next
         Next
     End Sub

@@ -81,6 +81,30 @@ Public Class PackagedPlanDocumentTests
         opened.Close()
     End Sub
 
+    ' Archive and Roll Forward: a copy of each row's twelve months moves every month, the
+    ' second year's January to December into the first year's.
+    <Fact>
+    Public Sub RollCopiesEachRowsTwelveMonths()
+        Dim plan As PackagedPlanDocument = NewPlan()
+        Dim workbook As IWorkbook = plan.SpreadsheetModel.CurrentWorkbook
+        Dim monthly As RangeItem = workbook.GetRangeItem("db_sales_monthly", False)
+        For m As Integer = 0 To 11
+            monthly.Rows(0).Cells(13 + m).Value = 100.0 + m
+        Next
+        workbook.OverwriteLockedCells = True
+        workbook.SaveRangeItem(monthly)
+        plan.ContentModel.InitializeExpertModel()
+        Dim facts As Object = plan.ContentModel.ExpertModel.FactGroups
+        Dim roll As New RollFinancials2
+        roll.Startup = CType(New Renvetro.Data.Services.Fact With {.FactId = "PlanSettings/Startup", .Type = "System.Boolean", .DefaultValue = "1", .Facts = facts}.GetFact(), Renvetro.Fact.IValue)
+        roll.StartingYear = CType(New Renvetro.Data.Services.Fact With {.FactId = "PlanSettings/StartingYear", .Type = "System.Int32", .DefaultValue = "2024", .Facts = facts}.GetFact(), Renvetro.Fact.IValue)
+        roll.Add(New RollFinancials2.CopyCellValueForEachRowAction With {.RangeItemID = "db_sales_monthly", .TargetColumnIndex = 1, .SourceColumnIndex = 13})
+        roll.Run(New DocumentEventArgs(plan))
+        Dim row As Row = workbook.GetRangeItem("db_sales_monthly", False).Rows(0)
+        Assert.Equal(Enumerable.Range(100, 12).Select(Function(v) CDbl(v)).ToArray(), Enumerable.Range(1, 12).Select(Function(c) CDbl(row.Cells(c).Value)).ToArray())
+        plan.Close()
+    End Sub
+
     ' A file that is no plan is refused; without a Jet provider it can't be a legacy plan.
     <Fact>
     Public Sub FileThatIsNoPlanIsRefusedAsNotLegacy()

@@ -703,7 +703,7 @@ Public Class DocumentOutline
         AddHandler myOutlinefactory.OutlineFactoryEvent, AddressOf NotifyOutlineFactoryEvent
         myOutlinefactory.CreateNodeCollection()
         TreeView.ExpandAll()
-        TreeView.TopNode = TreeView.Nodes(0)
+        If TreeView.Nodes.Count > 0 Then TreeView.TopNode = TreeView.Nodes(0)
     End Sub
 
     ''' <summary>

@@ -139,4 +139,26 @@ Public Class DocumentOutlineTests
         End Try
     End Sub
 
+    ' A plan whose outline holds no items yet is shown as an empty tree.
+    <Fact>
+    Public Sub PlanWithAnEmptyOutlineShowsAnEmptyTree()
+        Dim path As String = IO.Path.GetTempFileName()
+        Try
+            File.WriteAllText(path, PlanXml.Replace(PlanXml.Substring(PlanXml.IndexOf("<RelationshipGroups>")), "<RelationshipGroups><Relationships ID=""Main""/></RelationshipGroups></FenbeTix>"))
+            Dim model As New FenbeTixModel
+            model.OpenDocument(path)
+            Dim doc As New PlanDocument With {.ContentModel = model, .DataItemInfo = New Renvetro.Document.DataItemInfo}
+            doc.DataItemInfo.DataTypes = New Renvetro.Document.DataTypes From {NewType("Sections", True), NewType("Topics", False)}
+            doc.DataItemInfo.DataGroups = New Renvetro.Document.DataGroups
+            Using form As New Form, outline As New DocumentOutline
+                form.Controls.Add(outline)
+                form.Show()
+                outline.Document = doc
+                Assert.Equal(0, outline.Controls.OfType(Of TreeView).Single.Nodes.Count)
+            End Using
+        Finally
+            File.Delete(path)
+        End Try
+    End Sub
+
 End Class

@@ -23,9 +23,8 @@ Public MustInherit Class CommandFactory
     ''' </remarks>
     Public Function CreateDefaultCollection() As Views.CommandCollection Implements Views.ICommandFactory.CreateDefaultCollection
         Dim collection As New Views.CommandCollection
-        ' One Try covers every Add and the Catch is empty: if CreateCommand throws, every
-        ' later ID is skipped and the partial collection is still returned with no error. For
-        ' example, a throw on "paste" leaves only copy, cut and delete.
+        ' One Try covers every Add: if CreateCommand throws, the error is passed on to the
+        ' caller, so no partial collection is returned.
         Try
             ' Commands enter the collection in the order of these calls.
             collection.Add(CreateCommand("copy"))
@@ -70,9 +69,9 @@ Public MustInherit Class CommandFactory
             collection.Add(CreateCommand("displayFormulaMessageBox"))
 
         Catch ex As Exception
+            Throw
         End Try
 
-        ' This is empty when the very first CreateCommand call throws.
         Return collection
 
     End Function

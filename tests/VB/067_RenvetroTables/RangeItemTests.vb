@@ -84,4 +84,19 @@ Public Class RangeItemTests
         Assert.Equal(702, Renvetro.Tables.Definitions.TableDefinition.WorkbookColumnToNumber("AAA"))
     End Sub
 
+    Private Class FactoryWithoutPaste
+        Inherits CommandFactory
+        Public Overrides Function CreateCommand(ByVal commandID As String) As Renvetro.Views.ICommand
+            If commandID = "paste" Then Throw New NotSupportedException(commandID)
+            Return New Renvetro.Views.NullCommand(commandID)
+        End Function
+    End Class
+
+    ' A command the factory can't create is reported to the caller, not left out of the table
+    ' editor's commands with every command after it.
+    <Fact>
+    Public Sub DefaultCommandsReportACommandThatCantBeCreated()
+        Assert.Throws(Of NotSupportedException)(Function() New FactoryWithoutPaste().CreateDefaultCollection())
+    End Sub
+
 End Class

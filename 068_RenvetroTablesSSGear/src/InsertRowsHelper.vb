@@ -172,10 +172,11 @@ Public Class InsertRowsHelper
 
     ''' <summary>
     ''' The first pass inserts into the block that contains the target, and then into each block
-    ''' listed after it at the same relative row. Blocks listed before it get nothing in that
-    ''' pass. The second pass visits every other block with skipInsert set, so it only copies
-    ''' down, resets and marks rows. Names are resolved again on each visit, so the ranges
-    ''' reflect rows already inserted. A name that fails is skipped without stopping the others.
+    ''' listed after it at the same relative row. Blocks listed before it get nothing in either
+    ''' pass. The second pass visits the blocks listed after it again with skipInsert set, so it
+    ''' only copies down, resets and marks the rows inserted there. Names are resolved again on
+    ''' each visit, so the ranges reflect rows already inserted. A name that fails is skipped
+    ''' without stopping the others.
     ''' </summary>
     Private Sub ExecuteDuplicateInsertRanges()
         Dim meetsIntersect As Boolean = False
@@ -207,10 +208,12 @@ Public Class InsertRowsHelper
             Catch
             End Try
         Next
+        meetsIntersect = False
         For Each dupName As String In Me.DuplicateRangeNames
             Try
                 Dim dupRange As SpreadsheetGear.IRange = Me.Workbook.Names(dupName).RefersToRange
                 If Me.TargetRange.Intersect(dupRange) IsNot Nothing Then
+                    meetsIntersect = True
                     Continue For
                 Else
                     If meetsIntersect Then

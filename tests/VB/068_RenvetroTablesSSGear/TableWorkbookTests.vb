@@ -147,6 +147,38 @@ Public Class TableWorkbookTests
         End Using
     End Sub
 
+    ' Insert Rows in the second of two linked blocks (the names the duplicate-insert column
+    ' lists): the block listed before it keeps its rows and figures.
+    <Fact>
+    Public Sub InsertInALaterLinkedBlockLeavesTheBlocksBeforeIt()
+        Dim book As New HSSFWorkbook
+        Dim sheet As SS.ISheet = book.CreateSheet("Sales")
+        Dim input As SS.ICellStyle = book.CreateCellStyle()
+        input.IsLocked = False
+        Put(sheet, 0, "Units")
+        Put(sheet, 1, "Widgets", 10.0)
+        Put(sheet, 2, "Gadgets", 20.0)
+        Put(sheet, 4, "Prices")
+        Put(sheet, 5, "Widgets", 3.0)
+        Put(sheet, 6, "Gadgets", 4.0)
+        For Each r As Integer In {1, 2, 5, 6}
+            sheet.GetRow(r).GetCell(1).CellStyle = input
+        Next
+        For Each entry As String() In {New String() {"blk_units", "$A$2:$B$3"}, New String() {"blk_prices", "$A$6:$B$7"}}
+            Dim name As SS.IName = book.CreateName()
+            name.NameName = entry(0)
+            name.RefersToFormula = "Sales!" & entry(1)
+        Next
+        Dim stream As New IO.MemoryStream
+        book.Write(stream)
+        Dim wb As SpreadsheetGear.IWorkbook = SpreadsheetGear.Factory.GetWorkbookSet().Workbooks.OpenFromStream(stream)
+        Dim helper As New InsertRowsHelper(wb.Worksheets("Sales").Cells(6, 0).EntireRow, 1, 0, New ObjectModel.Collection(Of String) From {"blk_units", "blk_prices"}, wb)
+        helper.Execute()
+        Dim texts As Func(Of String, String()) = Function(n) wb.Names(n).RefersToRange.Cells.Cast(Of SpreadsheetGear.IRange).Select(Function(c) c.Text).ToArray()
+        Assert.Equal(New String() {"Widgets", "10", "Gadgets", "20"}, texts("blk_units"))
+        Assert.Equal(New String() {"Widgets", "3", "Inserted Row", "0", "Gadgets", "4"}, texts("blk_prices"))
+    End Sub
+
     ' Find and replace reaches the tables through the workbook's IReplace: by default whole
     ' cells whatever their case; with partial matching, parts of cells in the given case.
     <Fact>

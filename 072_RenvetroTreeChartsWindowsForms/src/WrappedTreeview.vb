@@ -124,6 +124,7 @@ Public Class WrappedTreeview
         Get
             If _commands Is Nothing Then
                 Dim cF As New TreeviewCommandFactory(_model, Me)
+                _commands = cF.CreateDefaultCollection()
             End If
             Return _commands
         End Get

@@ -14,4 +14,12 @@ Public Class TagStyleFormationVisitorTests
         Assert.Equal(600.0, Width.Value)
     End Sub
 
+    ' The document start forms no tag of its own.
+    <Fact>
+    Public Sub DocumentStartFormsNoTag()
+        Dim TagFormation As New Renvetro.TSD.Visitor.StateToTagFormationVisitor
+        Call New DocStateEntity.StartDocumentState("").Accept(TagFormation)
+        Assert.Empty(TagFormation.DocTags)
+    End Sub
+
 End Class

@@ -24,7 +24,7 @@ Public Class StartDocumentState
         End Set
     End Property
     Public Overrides Function Accept(ByVal visitor As Interfaces.IDocStateVisitor) As Boolean
-        Return visitor.visitStartCloseTagState(Me)
+        Return visitor.visitStartDocumentState(Me)
     End Function
 End Class
 End Namespace

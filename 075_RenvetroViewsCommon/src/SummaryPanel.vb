@@ -91,7 +91,7 @@ Public Class SummaryPanel
                 Dim ctrShift As Integer = 0
                 Dim ctrLocation As Integer = Me.VerticalScroll.Value
                 ' ctrShift is the lowest Bottom among the children of the view's first child,
-                ' relative to that child. It stays 0 when either level has no controls.
+                ' relative to the view. It stays 0 when either level has no controls.
                 If View.Controls.Count > 0 Then
                     If View.Controls(0).Controls.Count > 0 Then
                         For Each FieldControl As Control In View.Controls(0).Controls
@@ -99,17 +99,17 @@ Public Class SummaryPanel
                                 ctrShift = FieldControl.Bottom
                             End If
                         Next
+                        ctrShift = ctrShift + View.Controls(0).Top
                     End If
                 End If
-                ' Adds the Top of each ancestor from the view's parent up to and including this
-                ' panel. ctrLocation starts at the scroll value, so the sum is in scrolled-content
-                ' coordinates.
+                ' Adds the Top of the view and of each ancestor below this panel. ctrLocation
+                ' starts at the scroll value, so the sum is in scrolled-content coordinates.
                 While Control IsNot Me
+                    ctrLocation = ctrLocation + Control.Top
                     Control = Control.Parent
                     If Control Is Nothing Then
                         Throw New ApplicationException("Control is not a child of Me")
                     End If
-                    ctrLocation = ctrLocation + Control.Top
                 End While
                 ' Scrolls only when that bottom lies below the visible area. Content above the
                 ' view is never scrolled back into sight here.

@@ -9,6 +9,8 @@ Partial Class WizardView
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            ' A lingering view is taken out first, so the base disposal of child controls spares it.
+            If disposing AndAlso TypeOf CurrentControl Is ILinger Then Me.Controls.Remove(CurrentControl)
         Finally
             MyBase.Dispose(disposing)
         End Try

@@ -105,4 +105,19 @@ Public Class WizardControllerTests
         Assert.Single(Closed)
     End Sub
 
+    Private Class LingeringStep
+        Inherits WizardStepView
+        Implements ILinger
+    End Class
+
+    ' A lingering view outlives the panel that shows it.
+    <Fact>
+    Public Sub LingeringViewOutlivesItsPanel()
+        Dim View As New WizardView
+        Dim Lingering As New LingeringStep
+        View.ShowStep(New Renvetro.Views.NavigationEventArgs("Lingering", Lingering, "Lingering"))
+        View.Dispose()
+        Assert.False(Lingering.IsDisposed)
+    End Sub
+
 End Class

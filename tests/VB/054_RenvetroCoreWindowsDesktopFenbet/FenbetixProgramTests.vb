@@ -67,11 +67,12 @@ Public Class FenbetixProgramTests
     End Sub
 
     ' From the program's start: the main page's "More" link opens Sales plan vs actual, whose
-    ' monthly Actuals chart is drawn from the seed plan's Actual table.
+    ' monthly Actuals chart is drawn from the seed plan's Actual table, and whose "Edit Table"
+    ' link shows the plan's Sales Forecast table.
     <Fact>
     Public Sub DashboardPlanVsActualShowsTheActualChart()
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
-        Dim Title As String = Nothing, Rows As String = Nothing
+        Dim Title As String = Nothing, Rows As String = Nothing, Shown As String = Nothing
         StartupTests.RunProgram({}, AddressOf StartupTests.StartsAPlan,
                    Function()
                        If Desktop() Is Nothing Then Return False
@@ -89,12 +90,16 @@ Public Class FenbetixProgramTests
                        Dim Chart = CType(Page.Controls.Find("ChartDisplay", True)(0), Renvetro.Charts.CFX.Windows.Forms.ChartEditor)
                        Title = Chart.Title
                        Rows = String.Join(",", Chart.RangeDataSource.Rows.Cast(Of Renvetro.Tables.Row).Select(Function(r) CStr(r.Cells(0).Value)))
+                       Dim EditTable As Control = Page.Controls.Find("LinkLabel1", True)(0)
+                       EditTable.GetType().GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(EditTable, {New LinkLabelLinkClickedEventArgs(Nothing)})
+                       Shown = CType(CType(Desktop().CurrentView, Renvetro.Core.Editor.EditorPage).DataItem, Renvetro.Data.PlanItem).Title
                        Window.Close()
                        Return True
                    End Function, AddressOf StartupTests.Closes, AddressOf StartupTests.AnswersNo)
 
         Assert.Equal("Sales Actual by Month", Title)
         Assert.Equal("Sales,Other Sales", Rows)
+        Assert.Equal("Sales Forecast", Shown)
         Registry.CurrentUser.DeleteSubKeyTree("Software\Renvetro\Activation", False)
     End Sub
 

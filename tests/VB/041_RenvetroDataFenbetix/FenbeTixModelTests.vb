@@ -87,4 +87,25 @@ Public Class FenbeTixModelTests
         End Try
     End Sub
 
+    ' A Document style set on the topic settings replaces that one style in the plan's style
+    ' collection; the other styles stay.
+    <Fact>
+    Public Sub DocumentStyleSetKeepsTheOtherStyles()
+        Dim wrapper As New TopicSettingsWrapper(New SettingItemCollection(Of SettingItem))
+        Dim style As New Renvetro.Data.Styles.StyleItem("Document", "Arial", "12", False, False)
+        wrapper.DefaultDocumentStyle = style
+        Assert.Same(style, wrapper.DocumentStyles("Document"))
+        Assert.True(wrapper.DocumentStyles.Contains("H1"))
+    End Sub
+
+    ' An old plan's appdata element directly followed by the next element is dropped on its own.
+    <Fact>
+    Public Sub AppDataFollowedDirectlyByAnElementKeepsThatElement()
+        Dim source As Stream = New MemoryStream(Text.Encoding.UTF8.GetBytes("<fenbetix><appdata><x/></appdata><topics/></fenbetix>"))
+        Dim converted As New XmlDocument
+        converted.Load(New ConvertFenbetix().Go(source))
+        Assert.Null(converted.SelectSingleNode("//appdata"))
+        Assert.NotNull(converted.SelectSingleNode("/FenbeTix/Topics"))
+    End Sub
+
 End Class

@@ -64,6 +64,16 @@ Public Class DocumentOutlineTests
         Return t
     End Function
 
+    ' The plan in the file at path, with section and topic types, as the outline is given it.
+    Private Shared Function OpenPlan(path As String) As PlanDocument
+        Dim model As New FenbeTixModel
+        model.OpenDocument(path)
+        Dim doc As New PlanDocument With {.ContentModel = model, .DataItemInfo = New Renvetro.Document.DataItemInfo}
+        doc.DataItemInfo.DataTypes = New Renvetro.Document.DataTypes From {NewType("Sections", True), NewType("Topics", False)}
+        doc.DataItemInfo.DataGroups = New Renvetro.Document.DataGroups
+        Return doc
+    End Function
+
     Private Shared Function Titles(nodes As TreeNodeCollection) As String
         Dim s As New List(Of String)
         For Each n As TreeNode In nodes
@@ -80,11 +90,8 @@ Public Class DocumentOutlineTests
         Dim path As String = IO.Path.GetTempFileName()
         Try
             File.WriteAllText(path, PlanXml)
-            Dim model As New FenbeTixModel
-            model.OpenDocument(path)
-            Dim doc As New PlanDocument With {.ContentModel = model, .DataItemInfo = New Renvetro.Document.DataItemInfo}
-            doc.DataItemInfo.DataTypes = New Renvetro.Document.DataTypes From {NewType("Sections", True), NewType("Topics", False)}
-            doc.DataItemInfo.DataGroups = New Renvetro.Document.DataGroups
+            Dim doc As PlanDocument = OpenPlan(path)
+            Dim model As ContentModel = doc.ContentModel
 
             Using form As New Form, outline As New DocumentOutline
                 form.Controls.Add(outline)
@@ -145,11 +152,7 @@ Public Class DocumentOutlineTests
         Dim path As String = IO.Path.GetTempFileName()
         Try
             File.WriteAllText(path, PlanXml.Replace(PlanXml.Substring(PlanXml.IndexOf("<RelationshipGroups>")), "<RelationshipGroups><Relationships ID=""Main""/></RelationshipGroups></FenbeTix>"))
-            Dim model As New FenbeTixModel
-            model.OpenDocument(path)
-            Dim doc As New PlanDocument With {.ContentModel = model, .DataItemInfo = New Renvetro.Document.DataItemInfo}
-            doc.DataItemInfo.DataTypes = New Renvetro.Document.DataTypes From {NewType("Sections", True), NewType("Topics", False)}
-            doc.DataItemInfo.DataGroups = New Renvetro.Document.DataGroups
+            Dim doc As PlanDocument = OpenPlan(path)
             Using form As New Form, outline As New DocumentOutline
                 form.Controls.Add(outline)
                 form.Show()

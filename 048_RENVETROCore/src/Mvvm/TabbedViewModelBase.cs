@@ -1,7 +1,13 @@
 namespace RENVETRO.Core.Mvvm;
 
 using System.Collections.Generic;
+using Microsoft.Extensions.Logging;
+using Prism.Events;
 using Prism.Regions;
+using Prism.Services.Dialogs;
+using RENVETRO.Services.Interfaces.ConfigService;
+using RENVETRO.Services.Interfaces.Modbus;
+using RENVETRO.Services.Interfaces.OptionsService;
 using RENVETRO.Services.Interfaces.TabService;
 
 /// <summary>
@@ -15,7 +21,16 @@ public class TabbedViewModelBase : RegionViewModelBase
     private int _deviceId;
     private string _viewMode;
 
-    public TabbedViewModelBase(ITabStructureProvider tabStructureProvider)
+    public TabbedViewModelBase(
+        IRegionManager regionManager,
+        IEventAggregator eventAggregator,
+        IConfigProvider configService,
+        IOptionsProvider optionsProvider,
+        IModbusProvider modBusProvider,
+        IDialogService dialogService,
+        ILogger loggerService,
+        ITabStructureProvider tabStructureProvider)
+        : base(regionManager, eventAggregator, configService, optionsProvider, modBusProvider, dialogService, loggerService)
     {
         this._tabStructureProvider = tabStructureProvider;
 

@@ -533,9 +533,8 @@ Public Overrides Function GetTableDefinitions(ByVal workbook As IWorkbook) As Ta
                         definition.DbRangeGroupName = CStr(.Cells(4).Value)
                         definition.DataRanges = GetDataRanges(definition.DbRangeGroupName, workbook)
 
-                        ' The ID is read through this instance's group name, not through the row's
-                        ' DbRangeGroupName.
-                        definition.LastSavedID = ReadLastSavedID(workbook)
+                        ' The ID is read through the row's own DbRangeGroupName.
+                        definition.LastSavedID = definition.ReadLastSavedID(workbook)
 
 
                         definition.Views = StringToBoolean(CStr(.Cells(5).Value))

@@ -77,6 +77,40 @@ Public Class RangeItemTests
         Assert.Equal(New Object() {"Price", 2.0}, (From c As Cell In text.Rows(1).Cells Select c.Value).ToArray())
     End Sub
 
+    ' A "Table Definitions" sheet with the given number of header columns and a row for each
+    ' group name (its ID too); each group is a named row whose first cell holds "saved <group>".
+    Private Shared Function LoadDefinitions(ByVal columns As Integer, ByVal ParamArray groups() As String) As Renvetro.Tables.Definitions.TableDefinitions
+        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook
+        Dim data As NPOI.SS.UserModel.ISheet = book.CreateSheet("Data")
+        Dim sheet As NPOI.SS.UserModel.ISheet = book.CreateSheet("Table Definitions")
+        Dim header As NPOI.SS.UserModel.IRow = sheet.CreateRow(0)
+        For c As Integer = 0 To columns - 1
+            header.CreateCell(c).SetCellValue("Column " & c)
+        Next
+        For i As Integer = 0 To groups.Length - 1
+            Dim row As NPOI.SS.UserModel.IRow = sheet.CreateRow(i + 1)
+            row.CreateCell(0).SetCellValue(groups(i)) : row.CreateCell(2).SetCellValue(groups(i)) : row.CreateCell(4).SetCellValue(groups(i))
+            data.CreateRow(i).CreateCell(0).SetCellValue("saved " & groups(i))
+            Dim name As NPOI.SS.UserModel.IName = book.CreateName()
+            name.NameName = groups(i)
+            name.RefersToFormula = "Data!$A$" & (i + 1) & ":$B$" & (i + 1)
+        Next
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "RangeItemTests-" & Guid.NewGuid().ToString("N") & ".xls")
+        Using file As IO.FileStream = IO.File.Create(path)
+            book.Write(file)
+        End Using
+        Dim model As New Renvetro.Tables.SSGear.SpreadsheetModel(New Renvetro.Tables.SSGear.XLSDocument(path))
+        Return New Renvetro.Tables.Definitions.ClassicTableDefinition().GetTableDefinitions(model.CurrentWorkbook)
+    End Function
+
+    ' Each definition reads its last saved ID from its own database group.
+    <Fact>
+    Public Sub DefinitionsReadTheirOwnLastSavedIDs()
+        Dim definitions As Renvetro.Tables.Definitions.TableDefinitions = LoadDefinitions(29, "dbg_sales", "dbg_costs")
+        Assert.Equal("saved dbg_sales", CType(definitions("dbg_sales"), Renvetro.Tables.Definitions.ClassicTableDefinition).LastSavedID)
+        Assert.Equal("saved dbg_costs", CType(definitions("dbg_costs"), Renvetro.Tables.Definitions.ClassicTableDefinition).LastSavedID)
+    End Sub
+
     ' Column letters count in base 26, so the column after ZZ (701) is AAA (702).
     <Fact>
     Public Sub ThreeLetterColumnIsNumberedAfterZZ()

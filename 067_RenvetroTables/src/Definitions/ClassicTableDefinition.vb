@@ -616,9 +616,9 @@ Public Overrides Function GetTableDefinitions(ByVal workbook As IWorkbook) As Ta
                         ' is dropped.
                         definition.FormulaResets = GetFormulaResets(CStr(.Cells(15).Value), definition)
 
-                        ' Sheets with 29 columns or fewer have no alternate-view columns, so these
+                        ' Sheets with 30 columns or fewer have no alternate-view text column, so these
                         ' definitions keep a group ID of Nothing and never join a group.
-                        If tableDefinitionRows.Columns.Count > 29 Then
+                        If tableDefinitionRows.Columns.Count > 30 Then
                             definition.AlernateViewGroupID = CStr(.Cells(29).Value)
                             definition.Text = CStr(.Cells(30).Value)
 

@@ -111,6 +111,13 @@ Public Class RangeItemTests
         Assert.Equal("saved dbg_costs", CType(definitions("dbg_costs"), Renvetro.Tables.Definitions.ClassicTableDefinition).LastSavedID)
     End Sub
 
+    ' A sheet that ends with the view group column (29), before the view text column, still
+    ' loads its definitions.
+    <Fact>
+    Public Sub SheetOfThirtyColumnsLoadsItsDefinitions()
+        Assert.Equal(1, LoadDefinitions(30, "dbg_sales").Count)
+    End Sub
+
     ' Column letters count in base 26, so the column after ZZ (701) is AAA (702).
     <Fact>
     Public Sub ThreeLetterColumnIsNumberedAfterZZ()

@@ -783,22 +783,36 @@ Public Class RangeItem
 		Dim thisCurrentDecimalSeparator As String
 
 		For Each thisRow As Row In Rows
-			' Every comma or period in the text is swapped, so "3.5" becomes "3,5" under a ","
-			' separator. Other separators leave the text unchanged.
+			' Only a number written with the other separators has its commas and periods swapped,
+			' so "3.5" becomes "3,5" and "1,234.5" becomes "1.234,5" under a "," separator. Other
+			' text, and other separators, leave the text unchanged.
 			thisCurrentDecimalSeparator = culture.NumberFormat.CurrencyDecimalSeparator
 			For Each thisCell As Cell In thisRow.Cells
 				If thisCell.Text IsNot Nothing Then
 					Select Case thisCurrentDecimalSeparator
 						Case "."
-							thisCell.Text = thisCell.Text.Replace(",", ".")
+							thisCell.Text = SwapSeparatorsOfNumber(thisCell.Text, ".", ",")
 						Case ","
-							thisCell.Text = thisCell.Text.Replace(".", ",")
+							thisCell.Text = SwapSeparatorsOfNumber(thisCell.Text, ",", ".")
 					End Select
 				End If
 			Next
 		Next
 
 	End Sub
+
+	''' <summary>
+	''' Returns a number written with decimalSeparator and groupSeparator the other way round with
+	''' its commas and periods swapped, and any other text as it is. A number that reads either
+	''' way, such as "1,234" under a "." separator, is taken as already written for the culture.
+	''' </summary>
+	Private Shared Function SwapSeparatorsOfNumber(ByVal text As String, ByVal decimalSeparator As String, ByVal groupSeparator As String) As String
+		Const number As String = "^[^\d.,]*(\d{1,3}(G\d{3})*|\d+)(D\d+)?[^\d.,]*$"
+		Dim written As String = number.Replace("G", "\" & groupSeparator).Replace("D", "\" & decimalSeparator)
+		Dim other As String = number.Replace("G", "\" & decimalSeparator).Replace("D", "\" & groupSeparator)
+		If System.Text.RegularExpressions.Regex.IsMatch(text, written) OrElse Not System.Text.RegularExpressions.Regex.IsMatch(text, other) Then Return text
+		Return text.Replace(decimalSeparator, vbNullChar).Replace(groupSeparator, decimalSeparator).Replace(vbNullChar, groupSeparator)
+	End Function
 
 	Public Function SetSelectedRows(ByVal rows() As Integer) As Object Implements ITableRange.SetSelectedRows
 

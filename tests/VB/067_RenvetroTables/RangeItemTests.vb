@@ -118,6 +118,15 @@ Public Class RangeItemTests
         Assert.Equal(1, LoadDefinitions(30, "dbg_sales").Count)
     End Sub
 
+    ' A "," culture swaps the separators of numbers written with "." for decimals only; a number
+    ' written for it and prose stay as they are.
+    <Fact>
+    Public Sub CultureChangesOnlyNumbersWrittenTheOtherWay()
+        Dim sales As RangeItem = NewRange("db_sales", New Object() {"3.5", "1,234.5", "1.234,5", "Sales, net."})
+        sales.ApplyCultureToCellValues(New Globalization.CultureInfo("de-DE"))
+        Assert.Equal(New Object() {"3,5", "1.234,5", "1.234,5", "Sales, net."}, (From c As Cell In sales.Rows(0).Cells Select c.Value).ToArray())
+    End Sub
+
     ' Column letters count in base 26, so the column after ZZ (701) is AAA (702).
     <Fact>
     Public Sub ThreeLetterColumnIsNumberedAfterZZ()

@@ -1001,6 +1001,7 @@ Public Class Workbook
             _internalWorkbook.WorkbookSet.GetLock()
             _internalWorkbook.Save()
         Catch ex As Exception
+            Throw
         Finally
             _internalWorkbook.WorkbookSet.ReleaseLock()
         End Try

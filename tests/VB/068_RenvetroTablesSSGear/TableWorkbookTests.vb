@@ -179,6 +179,20 @@ Public Class TableWorkbookTests
         Assert.Equal(New String() {"Widgets", "3", "Inserted Row", "0", "Gadgets", "4"}, texts("blk_prices"))
     End Sub
 
+    ' The workbook saved where its folder does not exist: the caller gets the error instead of
+    ' believing that the plan was written.
+    <Fact>
+    Public Sub SavingIntoAMissingFolderReportsTheFailure()
+        Dim stream As New IO.MemoryStream
+        Dim book As New HSSFWorkbook
+        book.CreateSheet("Sales")
+        book.Write(stream)
+        Dim wb As SpreadsheetGear.IWorkbook = SpreadsheetGear.Factory.GetWorkbookSet().Workbooks.OpenFromStream(stream)
+        wb.FullName = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"), "Plan.xls")
+        Dim workbook As New Workbook(wb)
+        Assert.ThrowsAny(Of Exception)(Sub() workbook.Save())
+    End Sub
+
     ' Find and replace reaches the tables through the workbook's IReplace: by default whole
     ' cells whatever their case; with partial matching, parts of cells in the given case.
     <Fact>

@@ -314,7 +314,7 @@ Public Class InsertRowsHelper
                 End If
 
             Catch ex As Exception
-
+                Throw
             Finally
                 range.WorkbookSet.ReleaseLock()
 

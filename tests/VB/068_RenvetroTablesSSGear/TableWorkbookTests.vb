@@ -193,6 +193,21 @@ Public Class TableWorkbookTests
         Assert.ThrowsAny(Of Exception)(Sub() workbook.Save())
     End Sub
 
+    ' Insert Rows on a block in the sheet's first row has no row above to copy: the insert
+    ' fails, and no rows are counted as inserted.
+    <Theory, InlineData(False)>
+    Public Sub AFailedInsertCountsNoRowsInserted(ByVal atEnd As Boolean)
+        Dim stream As New IO.MemoryStream
+        Dim book As New HSSFWorkbook
+        Put(book.CreateSheet("Sales"), 0, "Widgets", 10.0)
+        book.Write(stream)
+        Dim wb As SpreadsheetGear.IWorkbook = SpreadsheetGear.Factory.GetWorkbookSet().Workbooks.OpenFromStream(stream)
+        Dim helper As New InsertRowsHelper(wb.Worksheets("Sales").Cells(0, 0).EntireRow, 1, 0)
+        helper.InsertAsLastRowInRange = atEnd
+        helper.Execute()
+        Assert.Equal(0, helper.RowsInserted)
+    End Sub
+
     ' Find and replace reaches the tables through the workbook's IReplace: by default whole
     ' cells whatever their case; with partial matching, parts of cells in the given case.
     <Fact>

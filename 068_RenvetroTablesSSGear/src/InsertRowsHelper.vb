@@ -401,7 +401,7 @@ Public Class InsertRowsHelper
                 Next
 
             Catch ex As Exception
-
+                Throw
             Finally
                 range.WorkbookSet.ReleaseLock()
 

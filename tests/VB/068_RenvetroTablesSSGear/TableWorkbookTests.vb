@@ -195,7 +195,7 @@ Public Class TableWorkbookTests
 
     ' Insert Rows on a block in the sheet's first row has no row above to copy: the insert
     ' fails, and no rows are counted as inserted.
-    <Theory, InlineData(False)>
+    <Theory, InlineData(False), InlineData(True)>
     Public Sub AFailedInsertCountsNoRowsInserted(ByVal atEnd As Boolean)
         Dim stream As New IO.MemoryStream
         Dim book As New HSSFWorkbook

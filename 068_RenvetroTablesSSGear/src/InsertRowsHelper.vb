@@ -359,11 +359,11 @@ Public Class InsertRowsHelper
                     If rng.Hidden Then
                         rng.Hidden = False
                     End If
-                    ' This applies only to the first row of the shifted block, whose input
-                    ' values go up into the row above. Take one row inserted at target row 20.
-                    ' The old target moves to row 21, and row 20, a copy of row 19, receives
-                    ' row 21's unlocked non-formula values. Row 21 is then reset and marked,
-                    ' so the blank row ends up last.
+                    ' This applies only to the first row of the shifted block: the old target,
+                    ' its last row, gives its input values to the row above the block. Take two
+                    ' rows inserted at target row 20. The old target moves to row 22, and row
+                    ' 20, a copy of row 19, receives row 22's unlocked non-formula values. Rows
+                    ' 21 and 22 are then reset and marked, so the blank rows end up last.
                     If rng.Row = range.Rows.Row Then
                         ' copy non locked values down to TargetRange row that are NOT formulas - which are populated by rules elsewhere in code
                         Dim aRange As SpreadsheetGear.IRange = range.Cells(-1, 0, -1, 0)
@@ -371,7 +371,7 @@ Public Class InsertRowsHelper
                         For i As Integer = 0 To aRange.ColumnCount - 1
                             With aRange.Cells(0, i)
                                 If Not (.HasFormula) And Not (.Locked) Then
-                                    .Value = range.Cells(0, i).Value
+                                    .Value = range.Cells(range.RowCount - 1, i).Value
                                 End If
                             End With
 

@@ -208,6 +208,29 @@ Public Class TableWorkbookTests
         Assert.Equal(0, helper.RowsInserted)
     End Sub
 
+    ' Two rows inserted as the last rows of a block: the old last row keeps its figures, one
+    ' row up, and the two blank inserted rows follow it.
+    <Fact>
+    Public Sub TwoRowsInsertedAtTheEndKeepTheLastRowsFigures()
+        Dim stream As New IO.MemoryStream
+        Dim book As New HSSFWorkbook
+        Dim sheet As SS.ISheet = book.CreateSheet("Sales")
+        Dim input As SS.ICellStyle = book.CreateCellStyle()
+        input.IsLocked = False
+        Put(sheet, 0, "Widgets", 10.0)
+        Put(sheet, 1, "Gadgets", 20.0)
+        For Each cell As SS.ICell In sheet.GetRow(0).Cells.Concat(sheet.GetRow(1).Cells)
+            cell.CellStyle = input
+        Next
+        book.Write(stream)
+        Dim wb As SpreadsheetGear.IWorkbook = SpreadsheetGear.Factory.GetWorkbookSet().Workbooks.OpenFromStream(stream)
+        Dim helper As New InsertRowsHelper(wb.Worksheets("Sales").Cells(1, 0).EntireRow, 2, 0)
+        helper.InsertAsLastRowInRange = True
+        helper.Execute()
+        Assert.Equal(New String() {"Widgets", "10", "Gadgets", "20", "Inserted Row", "0", "Inserted Row", "0"},
+                     wb.Worksheets("Sales").Cells("A1:B4").Cells.Cast(Of SpreadsheetGear.IRange).Select(Function(c) c.Text).ToArray())
+    End Sub
+
     ' Find and replace reaches the tables through the workbook's IReplace: by default whole
     ' cells whatever their case; with partial matching, parts of cells in the given case.
     <Fact>

@@ -50,7 +50,7 @@ Public Class StructuredTagDoc
     End Sub
 
     Sub New(ByVal corpus As String, ByVal styleClass As List(Of Entity.StyleClassEntity.StyleClass))
-        MyBase.New(corpus)
+        MyBase.New(corpus, New DocStyleEntity.DocStyle, styleClass)
         ' The tree interpreter reads from the DocTagInterpreter built by the base constructor,
         ' with a default DocStyle.
         _DocTreeTagInterpreter = New Renvetro.TSD.Interpreter.DocTreeTagInterpreter(DocTagInterpreter, New DocStyleEntity.DocStyle)

@@ -30,4 +30,15 @@ Public Class StyledTreeTests
         Assert.IsType(Of ListDocTreeTagEntity.UnOrderedListDocTreeTag)(Doc.DocTreeTagInterpreter.Root.Children(1))
     End Sub
 
+    <Fact>
+    Public Sub ClassesGivenWithoutABaseStyleStillApply()
+        Dim Sheet As New DocStyleInterpreter(".note { font-weight: bold; }", False)
+        Sheet.Interpret()
+
+        Dim Doc As New StructuredTagDoc("<p><span class=""note"">noted</span></p>", Sheet.Classes)
+        Doc.Process()
+
+        Assert.True(Doc.DocTreeTagInterpreter.Root.Children(0).Children(0).Children(0).Style.FontBold.Value)
+    End Sub
+
 End Class

@@ -68,16 +68,16 @@ Namespace Converter
                 Case ConversionType.Ems
                     converted_size = pixel_size * conversion(1)
                 Case ConversionType.HTMLDocumentSize
-                    ' The first matching band wins, so 45 gives 6. Values between bands, such as
-                    ' 30 or 12.5, match nothing and stay at -1.
-                    Select Case pixel_size
+                    ' The pixel size is rounded to a whole pixel first, so 18.5 gives 3. The first
+                    ' matching band wins, so 45 gives 6.
+                    Select Case Math.Round(pixel_size)
                         Case 0 To 8 : converted_size = 0
                         Case 9 To 12 : converted_size = 1
                         Case 13 To 15 : converted_size = 2
                         Case 16 To 18 : converted_size = 3
                         Case 19 To 23 : converted_size = 4
                         Case 24 To 29 : converted_size = 5
-                        Case 32 To 45 : converted_size = 6
+                        Case 30 To 45 : converted_size = 6
                         Case 45 To 999 : converted_size = 7
                     End Select
                 Case ConversionType.NotSet

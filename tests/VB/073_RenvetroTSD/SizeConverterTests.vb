@@ -12,4 +12,11 @@ Public Class SizeConverterTests
         Assert.InRange(Size.Value, 17.5, 18.5)
     End Sub
 
+    ' Pixel sizes between the bands still find the nearest HTML font size.
+    <Fact>
+    Public Sub PixelsBetweenBandsBecomeAnHtmlSize()
+        Assert.Equal("6", SizeConverter.ConvertTo(SizeConverter.ConversionType.Pixel, SizeConverter.ConversionType.HTMLDocumentSize, 30))
+        Assert.Equal("3", SizeConverter.ConvertTo(SizeConverter.ConversionType.Pixel, SizeConverter.ConversionType.HTMLDocumentSize, 18.5))
+    End Sub
+
 End Class

@@ -57,9 +57,6 @@ Namespace Converter
             End If
 
             If docUnit.Type = UnitType.Em Then
-                ' Em is always emitted as 1em. Setting Value reparses the caller's DocUnit, so
-                ' both its Type and Value change after this call.
-                docUnit.Value = 1
                 componentOneUnit = New C1.C1Preview.Unit(docUnit.Value, C1.C1Preview.UnitTypeEnum.Em)
                 Return componentOneUnit
             End If

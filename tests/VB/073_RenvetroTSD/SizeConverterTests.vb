@@ -19,4 +19,14 @@ Public Class SizeConverterTests
         Assert.Equal("3", SizeConverter.ConvertTo(SizeConverter.ConversionType.Pixel, SizeConverter.ConversionType.HTMLDocumentSize, 18.5))
     End Sub
 
+    ' An em size keeps its value in the preview unit and in the caller's DocUnit.
+    <Fact>
+    Public Sub EmSizeKeepsItsValueForThePreview()
+        Dim Size As New DocUnit("2em")
+        Dim Preview As C1.C1Preview.Unit = DocUnitConverter.ConvertToComponentOneUnit(Size)
+        Assert.Equal(2.0, Preview.Value)
+        Assert.Equal(C1.C1Preview.UnitTypeEnum.Em, Preview.Units)
+        Assert.Equal(2.0, Size.Value)
+    End Sub
+
 End Class

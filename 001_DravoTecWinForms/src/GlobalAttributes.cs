@@ -380,7 +380,7 @@ namespace DravoTec.WinForms
         {
             m_attrs.galleryType = GalleryType;
             m_attrs.galleryTypeEx = GalleryTypeEx;
-            m_attrs.galleryIndex = (int)(Gallery);
+            m_attrs.galleryIndex = GalleryIndex;
             m_attrs.typeProp = TypeProp;
         }
 

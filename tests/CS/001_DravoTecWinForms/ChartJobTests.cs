@@ -118,6 +118,20 @@ namespace Renvetro.Tests
             }
         }
 
+        // The gallery state that the chart's attributes hold for its engines (read through the
+        // ambient) takes an added gallery type's own index, not its gallery number.
+        [Fact]
+        public void AddedGalleryStateKeepsItsOwnIndex()
+        {
+            using (Chart chart = ChartFromText())
+            {
+                ExclusiveGallery own = new ExclusiveGallery();
+                typeof(GlobalAttributes).GetMethod("ActivateGallery", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(chart.AllSeries, new object[] { (Gallery)100, 0, own, own, false });
+                Assert.Equal(0, ((IAmbient)chart).GlobalAttributes.galleryIndex);
+            }
+        }
+
         // Export to metafile, as the dashboard, Cash Pilot and printing ask for it (Wmf): where
         // no metafile encoder is had (Mono) the chart still comes out as a picture of its size.
         [Fact]

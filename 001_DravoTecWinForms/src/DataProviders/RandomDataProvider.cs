@@ -295,7 +295,7 @@ namespace DravoTec.WinForms.DataProviders
                         }
                         else if (propertyDescriptor.PropertyType == typeof(DateTime))
                         {
-                            if ((this.styles & RandomDataStyles.XValues) == RandomDataStyles.None)
+                            if ((this.styles & RandomDataStyles.XValues) != RandomDataStyles.None)
                             {
                                 fieldMapCollection.Add(new FieldMap(propertyDescriptor.Name, FieldUsage.XValue));
                             }

@@ -132,6 +132,34 @@ namespace Renvetro.Tests
             }
         }
 
+        // Sample data for a bound list: with the x-values style set, a date field gives the
+        // x-values; without it the date field is left out.
+        class Sale
+        {
+            public DateTime Day { get; set; }
+            public double Amount { get; set; }
+        }
+
+        [Fact]
+        public void SampleDataTakesDateFieldAsXValuesWhenAsked()
+        {
+            using (Chart chart = ChartFromText())
+            {
+                Type type = typeof(Chart).Assembly.GetType("DravoTec.WinForms.DataProviders.RandomDataProvider");
+                Func<FieldMapCollection> map = () => ((IDataProviderEx)Activator.CreateInstance(type,
+                    new object[] { chart, 1, 3, System.ComponentModel.TypeDescriptor.GetProperties(typeof(Sale)) })).TransformFieldMap(null);
+                chart.RandomData.Style = RandomDataStyles.XValues;
+                FieldMapCollection fields = map();
+                Assert.Equal(2, fields.Count);
+                Assert.Equal(FieldUsage.XValue, fields[0].Usage);
+                Assert.Equal("Day", fields[0].Name);
+                chart.RandomData.Style = RandomDataStyles.Labels;
+                fields = map();
+                Assert.Equal(1, fields.Count);
+                Assert.Equal(FieldUsage.Value, fields[0].Usage);
+            }
+        }
+
         // Export to metafile, as the dashboard, Cash Pilot and printing ask for it (Wmf): where
         // no metafile encoder is had (Mono) the chart still comes out as a picture of its size.
         [Fact]

@@ -104,9 +104,14 @@ namespace DravoTec.WinForms.DataProviders {
                 this.dateFormat = this.culture.DateTimeFormat.ShortDatePattern;
             }
             nextLine = reader.ReadLine();
+            // Empty input has no columns and no rows.
+            if (nextLine == null) {
+                this.properties = new PropertyDescriptorCollection(new PropertyDescriptor[0]);
+                return this.properties;
+            }
             // A line starting with a separator means an empty top-left cell, which marks both a
-            // header row and a legend column; an empty first line makes this throw.
-            firstChar = nextLine[0];
+            // header row and a legend column; an empty first line is one empty data field.
+            firstChar = nextLine.Length > 0 ? nextLine[0] : '\0';
             foreach (char separator in separators) {
                 if (separator == firstChar) {
                     hasColumnNames = true;

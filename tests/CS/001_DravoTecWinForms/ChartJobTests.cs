@@ -160,6 +160,20 @@ namespace Renvetro.Tests
             }
         }
 
+        // Importing an empty text file gives an empty chart; a text whose first line is empty
+        // reads its data rows.
+        [Fact]
+        public void EmptyTextImportsAsNoData()
+        {
+            using (Chart chart = ChartFromText())
+            {
+                chart.Import(FileFormat.Text, new MemoryStream());
+                Assert.Equal(0, chart.Data.Points);
+                chart.Import(FileFormat.Text, new MemoryStream(Encoding.UTF8.GetBytes("\n10\n20\n")));
+                Assert.Equal(20d, chart.Data.Y[0, 2]);
+            }
+        }
+
         // Export to metafile, as the dashboard, Cash Pilot and printing ask for it (Wmf): where
         // no metafile encoder is had (Mono) the chart still comes out as a picture of its size.
         [Fact]

@@ -23,14 +23,15 @@ Public Class ChartEditorTests
     End Sub
 
     ''' <summary>
-    ''' A plan workbook with a sales table (series in columns), a two-slice share table and four
-    ''' chart definitions on it: bar and line (alternate views of one group), pie, combination.
+    ''' A plan workbook with a sales table (series in columns), a two-slice share table, a
+    ''' two-row bubble table and five chart definitions on it: bar and line (alternate views of
+    ''' one group), pie, combination, bubble.
     ''' </summary>
     Private Shared Function OpenChartWorkbook() As SpreadsheetModel
         Dim book As New HSSFWorkbook
         Dim sales As SS.ISheet = book.CreateSheet("Sales")
-        Put(sales, 0, "Month", "Widgets", "Gadgets", Nothing, "North", 60.0)
-        Put(sales, 1, "Jan", 10.0, 5.0, Nothing, "South", 40.0)
+        Put(sales, 0, "Month", "Widgets", "Gadgets", Nothing, "North", 60.0, Nothing, "Alpha", 10.0, 2.0, 3.0)
+        Put(sales, 1, "Jan", 10.0, 5.0, Nothing, "South", 40.0, Nothing, "Beta", 20.0, 4.0, 5.0)
         Put(sales, 2, "Feb", 20.0, 8.0)
         Put(sales, 3, "Mar", 30.0, 12.0)
         Dim name As SS.IName = book.CreateName()
@@ -39,12 +40,16 @@ Public Class ChartEditorTests
         name = book.CreateName()
         name.NameName = "db_share"
         name.RefersToFormula = "Sales!$E$1:$F$2"
+        name = book.CreateName()
+        name.NameName = "db_bubble"
+        name.RefersToFormula = "Sales!$H$1:$K$2"
         Dim defs As SS.ISheet = book.CreateSheet("Chart Definitions")
         Put(defs, 0, "Title", "", "ID", "", "Data", "Format", "Group", "View")
         Put(defs, 1, "Sales", "", "sales_bar", "", "db_sales", "<chartformat><yformat>#,##0</yformat><type>clusterbar</type><dimensions>2</dimensions></chartformat>", "sales_bar", "Bar")
         Put(defs, 2, "Sales", "", "sales_line", "", "db_sales", "<chartformat><yformat>#,##0</yformat><type>line</type><dimensions>2</dimensions></chartformat>", "sales_bar", "Line")
         Put(defs, 3, "Share", "", "share_pie", "", "db_share", "<chartformat><yformat>#,##0</yformat><type>pie</type></chartformat>")
         Put(defs, 4, "Mix", "", "sales_mix", "", "db_sales", "<chartformat><yformat>#,##0</yformat><type>combination</type><CombinationChartTypes><type>line</type><type>clusterbar</type></CombinationChartTypes></chartformat>")
+        Put(defs, 5, "Growth", "", "growth_bubble", "", "db_bubble", "<chartformat><yformat>#,##0</yformat><type>bubble</type></chartformat>")
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "ChartEditorTests-" & Guid.NewGuid().ToString("N") & ".xls")
         Using file As IO.FileStream = IO.File.Create(path)
             book.Write(file)
@@ -101,6 +106,23 @@ Public Class ChartEditorTests
             controller.Item = New ChartItem With {.ID = "sales_mix"}
             Assert.Equal(Gallery.Scatter, chart.Series(0).Gallery)
             Assert.Equal(Gallery.Bar, chart.Series(1).Gallery)
+        End Using
+    End Sub
+
+    ' A bubble chart shown again keeps one legend entry per row, named from its first cell.
+    <Fact>
+    Public Sub BubbleChartShownTwiceKeepsOneLegendEntryPerRow()
+        Using form As New System.Windows.Forms.Form, editor As New ChartEditor
+            form.Controls.Add(editor)
+            form.Show()
+            Dim controller As New ChartEditorController(editor, OpenChartWorkbook())
+            controller.ChartSettingsWrapper = New ChartSettingsWrapper(New Renvetro.Data.SettingItemCollection(Of Renvetro.Data.SettingItem))
+            Dim chart As Chart = CType(editor.InternalImplementationObject, Chart)
+            controller.Item = New ChartItem With {.ID = "growth_bubble"}
+            controller.Item = New ChartItem With {.ID = "growth_bubble"}
+            Assert.Equal(Gallery.Bubble, chart.Gallery)
+            Assert.Equal(2, chart.LegendBox.CustomItems.Count)
+            Assert.Equal("Beta", chart.LegendBox.CustomItems(1).Text)
         End Using
     End Sub
 

@@ -430,8 +430,9 @@ Public Class ChartEditor
         Dim myLegendItemAttributes As New DravoTec.WinForms.LegendItemAttributes
         myLegendItemAttributes.Visible = False
         ' The X-axis legend entries are hidden and replaced by one custom item per row, named from
-        ' cell 0.
+        ' cell 0. Items left by an earlier display are dropped first.
         Chart1.LegendBox.ItemAttributes(Chart1.AxisX) = myLegendItemAttributes
+        Chart1.LegendBox.CustomItems.Clear()
         iLabels = 0
         For iPoint = 0 To Chart1.Data.Points - 1
             Dim ChartLegendItem As New DravoTec.WinForms.CustomLegendItem

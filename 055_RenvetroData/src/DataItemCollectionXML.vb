@@ -306,13 +306,14 @@ Partial Public Class DataItemCollectionXML(Of T As {IDataItem})
 		writer.Flush()
 
 		Try
-			' An exception from an item stops the loop, but the closing tag is still written,
-			' so the output ends at the last item written.
+			' An exception from an item stops the loop and reaches the caller, so a plan is
+			' never written cut short at the last item that serialized.
 			For Each item As T In _internalCollection
 				item.Serialize(stream)
 			Next
 
 		Catch ex As Exception
+			Throw
 		End Try
 
 		writer.Write(String.Concat("</", GroupName, ">"))

@@ -129,6 +129,23 @@ Public Class PlanDataTests
         End Try
     End Sub
 
+    ' A section item that cannot write itself, as when its stream fails.
+    <Xml.Serialization.XmlRoot("SectionItem")> Public Class UnwritableItem
+        Inherits SectionItem
+        Public Overrides Sub Serialize(ByRef stream As Stream)
+            Throw New IOException("The item could not be written.")
+        End Sub
+    End Class
+
+    ' An item that fails to write itself fails its group's XML, which is not returned cut short.
+    <Fact>
+    Public Sub ItemThatFailsToWriteFailsItsGroupXml()
+        Dim xml As New XmlDocument
+        xml.LoadXml("<Sections ID=""Sections""><SectionItem ID=""A""><Title>A</Title></SectionItem></Sections>")
+        Dim group As IDataItemCollection = New DataFactoryXML().GetDataItemCollection("Sections", "SectionItem", GetType(UnwritableItem), xml.DocumentElement)
+        Assert.Throws(Of IOException)(Function() group.Serialize())
+    End Sub
+
     Private Class TopicItem
     End Class
 

@@ -210,7 +210,9 @@ Public Class TopicSettingsWrapper
 
     Public Function GetDefaultFontSettings() As Dictionary(Of String, SettingItem)
         Dim _defaultFontSetting As New Dictionary(Of String, SettingItem)
-        _defaultFontSetting.Add("DefaultFont", _settings("DefaultFont"))
+        ' The constructor replaced the old DefaultFont key with the "Styles" setting, whose
+        ' Document style holds the default font.
+        _defaultFontSetting.Add("DefaultFont", _documentStylesSetting)
 
         Return _defaultFontSetting
     End Function

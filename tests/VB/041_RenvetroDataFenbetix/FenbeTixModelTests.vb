@@ -98,6 +98,14 @@ Public Class FenbeTixModelTests
         Assert.True(wrapper.DocumentStyles.Contains("H1"))
     End Sub
 
+    ' The topics' default font setting is the one that holds the Document style's font.
+    <Fact>
+    Public Sub DefaultFontSettingHoldsTheDocumentFont()
+        Dim wrapper As New TopicSettingsWrapper(New SettingItemCollection(Of SettingItem))
+        Dim setting As SettingItem = wrapper.GetDefaultFontSettings()("DefaultFont")
+        Assert.Equal(wrapper.DefaultFont.Name, CType(setting.Value, Renvetro.Data.Styles.StyleCollection)("Document").Font.Name)
+    End Sub
+
     ' An old plan's appdata element directly followed by the next element is dropped on its own.
     <Fact>
     Public Sub AppDataFollowedDirectlyByAnElementKeepsThatElement()

@@ -69,7 +69,8 @@ Public Class FindCommand
 
         ' Without a start node, the base traversal runs from the beginning. Otherwise the search
         ' continues after the browser selection. If that finds nothing, traversal resumes at
-        ' _currentNode when searching all items; otherwise Handled is set to stop.
+        ' _currentNode when searching all items; otherwise Handled is set to stop. True is
+        ' returned when a match was found: in the browser, or at the node the walk stopped on.
         If Me.StartNode Is Nothing Then
             MyBase.Execute()
         Else
@@ -81,12 +82,16 @@ Public Class FindCommand
                     MyBase.Execute(_currentNode)
                 Else
                     Me.Handled = True
+                    Return False
                 End If
 
+            Else
+                Return True
             End If
 
         End If
 
+        Return Me.Handled
     End Function
 
     ''' <summary>

@@ -54,15 +54,7 @@ Public Class FindAndReplaceTests
     <Fact>
     Public Sub ReplaceAllChangesWholeWordsInEveryTextItem()
         Dim xml As New XmlDocument
-        xml.LoadXml(PlanXml)
-        Dim model As New TestModel
-        model.ExpertModel = New Renvetro.Expert.ExpertModel
-        model.Data.DataGroups.Add(New DataFactoryXML().GetDataItemCollection("Text", "TextItem", GetType(TopicItem), _
-            CType(xml.SelectSingleNode("/FenbeTix/DataGroups/Text"), XmlElement)))
-        Dim relations As New RelationNodeCollection
-        relations.Deserialize(CType(xml.SelectSingleNode("/FenbeTix/Relationships"), XmlElement))
-        model.Data.RelationshipGroups.Add(relations)
-        Dim outline As IOutlineNodeCollection = New OutlineFactory(Of OutlineNode)(model, relations, Nothing).CreateNodeCollection()
+        Dim outline As IOutlineNodeCollection = NewOutline(xml)
 
         Dim command As New FindAndReplaceCommand("findAndReplace", Nothing)
         AddHandler command.GetStartNode, Sub(sender As Object, e As GetStartNodeEventArgs) e.StartNode = outline(0)
@@ -76,5 +68,32 @@ Public Class FindAndReplaceTests
         Assert.Equal("<P>The dog sat.</P>", xml.SelectSingleNode("//TextItem[@ID='Summary']/Text").InnerText)
         Assert.Equal("<P>Cats and a <B>dog</B> concatenate.</P>", xml.SelectSingleNode("//TextItem[@ID='Market']/Text").InnerText)
     End Sub
+
+    ' Find, as the Find dialog runs it, tells whether it stopped on a match.
+    <Fact>
+    Public Sub FindTellsWhetherItStoppedOnAMatch()
+        Dim outline As IOutlineNodeCollection = NewOutline(New XmlDocument)
+        Dim command As New FindCommand
+        AddHandler command.GetStartNode, Sub(sender As Object, e As GetStartNodeEventArgs) e.StartNode = outline(0)
+        command.FindText = "concatenate"
+        Assert.True(command.PerformFindText())
+        Assert.Equal("Market", CType(command.PlanItem, TopicItem).ID)
+        command.Clear()
+        command.FindText = "dog"
+        Assert.False(command.PerformFindText())
+    End Sub
+
+    ' The plan's outline, its items read from PlanXml into xml.
+    Private Shared Function NewOutline(xml As XmlDocument) As IOutlineNodeCollection
+        xml.LoadXml(PlanXml)
+        Dim model As New TestModel
+        model.ExpertModel = New Renvetro.Expert.ExpertModel
+        model.Data.DataGroups.Add(New DataFactoryXML().GetDataItemCollection("Text", "TextItem", GetType(TopicItem), _
+            CType(xml.SelectSingleNode("/FenbeTix/DataGroups/Text"), XmlElement)))
+        Dim relations As New RelationNodeCollection
+        relations.Deserialize(CType(xml.SelectSingleNode("/FenbeTix/Relationships"), XmlElement))
+        model.Data.RelationshipGroups.Add(relations)
+        Return New OutlineFactory(Of OutlineNode)(model, relations, Nothing).CreateNodeCollection()
+    End Function
 
 End Class

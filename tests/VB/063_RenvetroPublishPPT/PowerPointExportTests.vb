@@ -22,4 +22,14 @@ Public Class PowerPointExportTests
         File.Delete(Ppt)
     End Sub
 
+    ' Exported with no publish document, the show is still saved, its title slide blank.
+    <Fact>
+    Public Sub ShowIsSavedWithoutAPublishDocument()
+        Dim Ppt As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ppt")
+        Dim Factory As New Renvetro.Core.Publish.PublishProviderFactory
+        Factory.CreatePPTExportProvider().Go(New Object() {Nothing, Ppt})
+        Assert.True(File.Exists(Ppt))
+        File.Delete(Ppt)
+    End Sub
+
 End Class

@@ -76,7 +76,10 @@ Public Class FindCommand
         Else
             Me.Handled = False
 
-            If Not PerformFindTextSub(GetSelectedRange(Me.WebBrowser)) Then
+            ' A browser showing no document has no selection to search after, so the walk
+            ' goes on from the current node.
+            Dim range As mshtml.IHTMLTxtRange = GetSelectedRange(Me.WebBrowser)
+            If range Is Nothing OrElse Not PerformFindTextSub(range) Then
 
                 If Me.UseFindAll Then
                     MyBase.Execute(_currentNode)

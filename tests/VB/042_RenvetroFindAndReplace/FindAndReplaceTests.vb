@@ -83,6 +83,19 @@ Public Class FindAndReplaceTests
         Assert.False(command.PerformFindText())
     End Sub
 
+    ' Find Next, with no browser selection to search after, goes on to the next item's match.
+    <Fact>
+    Public Sub FindNextGoesOnToTheNextItem()
+        Dim outline As IOutlineNodeCollection = NewOutline(New XmlDocument)
+        Dim command As New FindCommand
+        AddHandler command.GetStartNode, Sub(sender As Object, e As GetStartNodeEventArgs) e.StartNode = outline(0)
+        command.FindText = "cat"
+        command.PerformFindText()
+        Assert.Equal("Summary", CType(command.PlanItem, TopicItem).ID)
+        Assert.True(command.PerformFindText())
+        Assert.Equal("Market", CType(command.PlanItem, TopicItem).ID)
+    End Sub
+
     ' The plan's outline, its items read from PlanXml into xml.
     Private Shared Function NewOutline(xml As XmlDocument) As IOutlineNodeCollection
         xml.LoadXml(PlanXml)

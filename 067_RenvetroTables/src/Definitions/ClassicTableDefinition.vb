@@ -533,9 +533,8 @@ Public Overrides Function GetTableDefinitions(ByVal workbook As IWorkbook) As Ta
                         definition.DbRangeGroupName = CStr(.Cells(4).Value)
                         definition.DataRanges = GetDataRanges(definition.DbRangeGroupName, workbook)
 
-                        ' The ID is read through this instance's group name, not through the row's
-                        ' DbRangeGroupName.
-                        definition.LastSavedID = ReadLastSavedID(workbook)
+                        ' The ID is read through the row's own DbRangeGroupName.
+                        definition.LastSavedID = definition.ReadLastSavedID(workbook)
 
 
                         definition.Views = StringToBoolean(CStr(.Cells(5).Value))
@@ -617,9 +616,9 @@ Public Overrides Function GetTableDefinitions(ByVal workbook As IWorkbook) As Ta
                         ' is dropped.
                         definition.FormulaResets = GetFormulaResets(CStr(.Cells(15).Value), definition)
 
-                        ' Sheets with 29 columns or fewer have no alternate-view columns, so these
+                        ' Sheets with 30 columns or fewer have no alternate-view text column, so these
                         ' definitions keep a group ID of Nothing and never join a group.
-                        If tableDefinitionRows.Columns.Count > 29 Then
+                        If tableDefinitionRows.Columns.Count > 30 Then
                             definition.AlernateViewGroupID = CStr(.Cells(29).Value)
                             definition.Text = CStr(.Cells(30).Value)
 

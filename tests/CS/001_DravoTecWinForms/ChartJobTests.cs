@@ -118,6 +118,62 @@ namespace Renvetro.Tests
             }
         }
 
+        // The gallery state that the chart's attributes hold for its engines (read through the
+        // ambient) takes an added gallery type's own index, not its gallery number.
+        [Fact]
+        public void AddedGalleryStateKeepsItsOwnIndex()
+        {
+            using (Chart chart = ChartFromText())
+            {
+                ExclusiveGallery own = new ExclusiveGallery();
+                typeof(GlobalAttributes).GetMethod("ActivateGallery", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(chart.AllSeries, new object[] { (Gallery)100, 0, own, own, false });
+                Assert.Equal(0, ((IAmbient)chart).GlobalAttributes.galleryIndex);
+            }
+        }
+
+        // Sample data for a bound list: with the x-values style set, a date field gives the
+        // x-values; without it the date field is left out.
+        class Sale
+        {
+            public DateTime Day { get; set; }
+            public double Amount { get; set; }
+        }
+
+        [Fact]
+        public void SampleDataTakesDateFieldAsXValuesWhenAsked()
+        {
+            using (Chart chart = ChartFromText())
+            {
+                Type type = typeof(Chart).Assembly.GetType("DravoTec.WinForms.DataProviders.RandomDataProvider");
+                Func<FieldMapCollection> map = () => ((IDataProviderEx)Activator.CreateInstance(type,
+                    new object[] { chart, 1, 3, System.ComponentModel.TypeDescriptor.GetProperties(typeof(Sale)) })).TransformFieldMap(null);
+                chart.RandomData.Style = RandomDataStyles.XValues;
+                FieldMapCollection fields = map();
+                Assert.Equal(2, fields.Count);
+                Assert.Equal(FieldUsage.XValue, fields[0].Usage);
+                Assert.Equal("Day", fields[0].Name);
+                chart.RandomData.Style = RandomDataStyles.Labels;
+                fields = map();
+                Assert.Equal(1, fields.Count);
+                Assert.Equal(FieldUsage.Value, fields[0].Usage);
+            }
+        }
+
+        // Importing an empty text file gives an empty chart; a text whose first line is empty
+        // reads its data rows.
+        [Fact]
+        public void EmptyTextImportsAsNoData()
+        {
+            using (Chart chart = ChartFromText())
+            {
+                chart.Import(FileFormat.Text, new MemoryStream());
+                Assert.Equal(0, chart.Data.Points);
+                chart.Import(FileFormat.Text, new MemoryStream(Encoding.UTF8.GetBytes("\n10\n20\n")));
+                Assert.Equal(20d, chart.Data.Y[0, 2]);
+            }
+        }
+
         // Export to metafile, as the dashboard, Cash Pilot and printing ask for it (Wmf): where
         // no metafile encoder is had (Mono) the chart still comes out as a picture of its size.
         [Fact]

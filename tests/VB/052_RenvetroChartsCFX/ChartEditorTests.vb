@@ -58,8 +58,8 @@ Public Class ChartEditorTests
     End Function
 
     ' The chart editor controller shows a chart item from its definition's table range (bar),
-    ' switches to the line alternate view, takes the item's colour set, shows a pie and a
-    ' combination, and the chart's image is made.
+    ' switches to the line alternate view, takes the item's colour set, shows a pie, a
+    ' combination and a bubble chart, and the chart's image is made.
     <Fact>
     Public Sub ChartIsShownFromItsTableRangeRetypedRecolouredAndExported()
         Using form As New System.Windows.Forms.Form, editor As New ChartEditor
@@ -106,18 +106,8 @@ Public Class ChartEditorTests
             controller.Item = New ChartItem With {.ID = "sales_mix"}
             Assert.Equal(Gallery.Scatter, chart.Series(0).Gallery)
             Assert.Equal(Gallery.Bar, chart.Series(1).Gallery)
-        End Using
-    End Sub
 
-    ' A bubble chart shown again keeps one legend entry per row, named from its first cell.
-    <Fact>
-    Public Sub BubbleChartShownTwiceKeepsOneLegendEntryPerRow()
-        Using form As New System.Windows.Forms.Form, editor As New ChartEditor
-            form.Controls.Add(editor)
-            form.Show()
-            Dim controller As New ChartEditorController(editor, OpenChartWorkbook())
-            controller.ChartSettingsWrapper = New ChartSettingsWrapper(New Renvetro.Data.SettingItemCollection(Of Renvetro.Data.SettingItem))
-            Dim chart As Chart = CType(editor.InternalImplementationObject, Chart)
+            ' A bubble chart shown again keeps one legend entry per row, named from its first cell.
             controller.Item = New ChartItem With {.ID = "growth_bubble"}
             controller.Item = New ChartItem With {.ID = "growth_bubble"}
             Assert.Equal(Gallery.Bubble, chart.Gallery)

@@ -14,7 +14,7 @@ using RENVETRO.Services.Interfaces.TabService;
 /// Base for tabbed screens: reads the device Id and mode from navigation and loads the tab list for
 /// the navigated view.
 /// </summary>
-public class TabbedViewModelBase : RegionViewModelBase
+public abstract class TabbedViewModelBase : RegionViewModelBase
 {
     private readonly ITabStructureProvider _tabStructureProvider;
     private int _selectedTabIndex;

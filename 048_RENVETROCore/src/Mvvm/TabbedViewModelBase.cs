@@ -59,8 +59,6 @@ public abstract class TabbedViewModelBase : RegionViewModelBase
 
     public override void OnNavigatedTo(NavigationContext navigationContext)
     {
-        base.OnNavigatedTo(navigationContext);
-
         // Missing parameters give the type defaults, 0 for Id and null for Mode.
         this.DeviceId = navigationContext.Parameters.GetValue<int>("Id");
         this.ViewMode = navigationContext.Parameters.GetValue<string>("Mode");
